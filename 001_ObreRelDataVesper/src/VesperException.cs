@@ -1,0 +1,137 @@
+using System;
+using System.Reflection;
+using System.Runtime.Serialization;
+using System.Security;
+using System.Security.Permissions;
+using System.Text;
+
+namespace ObreRel.Data.Vesper
+{
+	[Serializable]
+	public class VesperException : Exception
+	{
+		#region CONSTRUCTORS
+
+		public VesperException()
+		{
+			Reason = VesperExceptionReason.Unknown;
+			Initialize();
+		}
+
+		public VesperException(string message)
+			: base(message)
+		{
+			Reason = VesperExceptionReason.Unknown;
+			Initialize();
+		}
+
+		public VesperException(string message, Exception innerException)
+			: base(message, innerException)
+		{
+			Reason = VesperExceptionReason.Unknown;
+			Initialize();
+		}
+
+		protected VesperException(SerializationInfo info, StreamingContext context)
+			: base(info, context)
+		{
+			// The saved "callingAssembly" value is never read back. Initialize recomputes it.
+			// Reason is not serialized, so a deserialized instance always has Reason Unknown.
+			Reason = VesperExceptionReason.Unknown;
+			if (info == null)
+				throw new ArgumentNullException(Localizer.Get("ExceptionErrorArgumentInfoNull"), Localizer.Get("ExceptionErrorSerializationInfoNull"));
+			Initialize();
+		}
+
+		public VesperException(VesperExceptionReason reason)
+		{
+			Reason = reason;
+			Initialize();
+		}
+
+		public VesperException(string message, VesperExceptionReason reason)
+			: base(message)
+		{
+			Reason = reason;
+			Initialize();
+		}
+
+		public VesperException(string message, Exception innerException, VesperExceptionReason reason)
+			: base(message, innerException)
+		{
+			Reason = reason;
+			Initialize();
+		}
+
+		protected VesperException(SerializationInfo info, StreamingContext context, VesperExceptionReason reason)
+			: base(info, context)
+		{
+			Reason = VesperExceptionReason.Unknown;
+			if (info == null)
+				throw new ArgumentNullException(Localizer.Get("ExceptionErrorArgumentInfoNull"), Localizer.Get("ExceptionErrorSerializationInfoNull"));
+			Reason = reason;
+			Initialize();
+		}
+
+		#endregion
+
+		#region PROPERTIES
+
+		public string CallingAssembly { get; private set; }
+
+		public VesperExceptionReason Reason { get; set; }
+
+		#endregion
+
+		#region METHODS
+
+		/// <summary>
+		/// GetCallingAssembly reports the assembly of the method that called Initialize. That is a
+		/// constructor here, so this records this type's own assembly, not the code that threw. If
+		/// the lookup fails, localized text is stored instead.
+		/// </summary>
+		private void Initialize()
+		{
+			try
+			{
+				CallingAssembly = Assembly.GetCallingAssembly().FullName;
+			}
+			catch (SecurityException)
+			{
+				CallingAssembly = Localizer.Get("ExceptionErrorPermissionDenied");
+			}
+			catch
+			{
+				CallingAssembly = Localizer.Get("ExceptionErrorInformationAccess");
+			}
+		}
+
+		public override string ToString()
+		{
+			var result = new StringBuilder(128);
+			result.Append(base.ToString());
+			// The reason and assembly lines are added only when the base text is not empty.
+			if (result.Length > 0)
+			{
+				result.Append(Environment.NewLine + Environment.NewLine);
+				result.Append(String.Concat("Reason : ", Reason, Environment.NewLine));
+				result.Append("Assembly Name : " + CallingAssembly + Environment.NewLine);
+			}
+			return result.ToString();
+		}
+
+		/// <summary>
+		/// Callers must hold the serialization formatter permission to get this data.
+		/// </summary>
+		[SecurityPermission(SecurityAction.Demand, SerializationFormatter = true)]
+		public override void GetObjectData(SerializationInfo info, StreamingContext context)
+		{
+			// Only CallingAssembly is stored. Reason is not written, so it is lost across
+			// serialization.
+			info.AddValue("callingAssembly", CallingAssembly);
+			base.GetObjectData(info, context);
+		}
+
+		#endregion
+	}
+}

@@ -1,0 +1,17 @@
+using System.Runtime.InteropServices;
+using System.Security.Permissions;
+using System.Runtime.CompilerServices;
+using Microsoft.VisualC;
+
+
+
+/// <summary>
+/// Opaque struct of 4 bytes, set by Size.
+/// </summary>
+[StructLayout(LayoutKind.Sequential, CharSet=CharSet.Auto, Size=4), DebugInfoInPDB, NativeCppClass, MiscellaneousBits(0x41)]
+internal struct HWND__
+{
+    // Fields
+    private int data;
+   
+}

@@ -1,0 +1,17 @@
+using System.Runtime.InteropServices;
+using System.Security.Permissions;
+using System.Runtime.CompilerServices;
+using Microsoft.VisualC;
+
+
+
+/// <summary>
+/// Opaque struct of 0x10, which is 16 bytes, set by Size.
+/// </summary>
+[StructLayout(LayoutKind.Sequential, CharSet=CharSet.Auto, Size=0x10), NativeCppClass, MiscellaneousBits(0x41), DebugInfoInPDB]
+internal struct MetaBlend
+{
+    // Fields
+    private int data;
+
+}

@@ -1,0 +1,15 @@
+using System.Runtime.InteropServices;
+using System.Security.Permissions;
+using System.Runtime.CompilerServices;
+using Microsoft.VisualC;
+
+
+
+/// <summary>
+/// Opaque struct of 0x28, which is 40 bytes, set by the layout attribute.
+/// </summary>
+[StructLayout(LayoutKind.Sequential, CharSet=CharSet.Auto, Size=0x28), UnsafeValueType, NativeCppClass, DebugInfoInPDB, MiscellaneousBits(0x41)]
+internal struct MetaClip
+{
+    private long data;
+}

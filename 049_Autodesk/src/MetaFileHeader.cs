@@ -1,0 +1,15 @@
+using System.Runtime.InteropServices;
+using System.Security.Permissions;
+using System.Runtime.CompilerServices;
+using Microsoft.VisualC;
+
+
+
+/// <summary>
+/// Opaque struct of 0x44, which is 68 bytes, set by the layout attribute.
+/// </summary>
+[StructLayout(LayoutKind.Sequential, CharSet=CharSet.Auto, Size=0x44), NativeCppClass, UnsafeValueType, DebugInfoInPDB, MiscellaneousBits(0x41)]
+internal struct MetaFileHeader
+{
+    private long data;
+}

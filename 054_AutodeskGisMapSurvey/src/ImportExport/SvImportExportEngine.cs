@@ -1,0 +1,420 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.CodeDom.Compiler;
+using System.ComponentModel;
+using System.Diagnostics;
+using System.Text;
+using System.Reflection;
+using System.Xml.Serialization;
+using Autodesk.Gis.Map.Survey;
+using Autodesk.Gis.Map.Survey.Resources;
+using Autodesk.Gis.Map.Shared;
+using Autodesk.Gis.Map.Shared.AsciiImport;
+
+
+namespace Autodesk.Gis.Map.Survey.ImportExport
+{
+  public class SvImportExportEngine
+  {
+    private bool accumulateExceptions;
+    private Exception[] exceptions;
+    private string plugInLocation = "";
+    private Hashtable plugInList = new Hashtable();
+    private Hashtable importPlugIns = new Hashtable();
+    private Hashtable exportPlugIns = new Hashtable();
+    
+    public SvImportExportEngine(string plugInLocation)
+    {
+      this.plugInLocation = plugInLocation;
+      Assembly assembly = Assembly.GetExecutingAssembly();
+      this.AddPlugInRange(new SvImportExportPlugin[] { new SvImportExportPlugin(assembly, new ISvImportExportHandler[] { 
+          new Autodesk.Gis.Map.Survey.ImportExport.LandXml.SvLandXmlPlugIn(),
+          new Autodesk.Gis.Map.Survey.ImportExport.ASCII.SvAsciiPlugIn() }) });
+    }
+
+    internal void AddPlugInRange(SvImportExportPlugin[] plugIns)
+    {
+      foreach (SvImportExportPlugin plugIn in plugIns)
+      {
+        foreach (ISvImportExportHandler instance in plugIn.Instances)
+        {
+          if (plugInList[(object)instance] == null)
+            plugInList.Add((object)instance, (object)instance);
+        }
+      }
+      RebuildCachedFormats();
+    }
+
+    private void RebuildCachedFormats()
+    {
+      importPlugIns.Clear();
+      exportPlugIns.Clear();
+      foreach (ISvImportExportHandler key in plugInList.Values)
+      {
+        if (key.SupportedFormats != null)
+        {
+          foreach (ISvIoFormat supportedFormat in key.SupportedFormats)
+          {
+            if (supportedFormat != null && supportedFormat.IoOperationType != SvIoOperationType.None)
+            {
+              switch (supportedFormat.IoOperationType)
+              {
+                case SvIoOperationType.Export:
+                  if (exportPlugIns[(object)supportedFormat] == null)
+                  {
+                    exportPlugIns.Add((object)supportedFormat, (object)key);
+                    break;
+                  }
+                  break;
+                case SvIoOperationType.Import:
+                  if (importPlugIns[(object)supportedFormat] == null)
+                  {
+                    importPlugIns.Add((object)supportedFormat, (object)key);
+                    break;
+                  }
+                  break;
+                case SvIoOperationType.ImportExport:
+                  if (importPlugIns[(object)supportedFormat] == null)
+                    importPlugIns.Add((object)supportedFormat, (object)key);
+                  if (exportPlugIns[(object)supportedFormat] == null)
+                  {
+                    exportPlugIns.Add((object)supportedFormat, (object)key);
+                    break;
+                  }
+                  break;
+              }
+            }
+          }
+        }
+      }
+    }
+
+    public static string BuildFormatString(ISvIoFormat[] formats, bool addDefault)
+    {
+      string str = LocalizedStrings.GetString("AllFilesFilter");
+      if (formats == null || formats.Length == 0)
+        return str;
+      Hashtable hashtable = new Hashtable();
+      StringBuilder buf = new StringBuilder();
+      foreach (ISvIoFormat format in formats)
+      {
+        if (format.Formats != null && format.Formats.Length != 0)
+        {
+          foreach (string format1 in format.Formats)
+          {
+            if (format1 != null && format1.Length != 0 && hashtable[(object)format1] == null)
+            {
+              hashtable.Add((object)format1, (object)new object());
+              buf.Append(format1);
+              buf.Append('|');
+            }
+          }
+        }
+      }
+      if (hashtable[(object)str] == null && addDefault)
+        buf.Append(str);
+      else
+        buf.Remove(buf.Length - 1, 1);
+      return buf.ToString();
+    }
+
+    public ISvIoFormat[] ImportFormatsByKey(string key)
+    {
+      ArrayList list = new ArrayList();
+      if (importPlugIns.Count > 0)
+      {
+        foreach (ISvIoFormat key1 in importPlugIns.Keys)
+        {
+          if (key1.Key == key)
+            list.Add((object)key1);
+        }
+      }
+      ISvIoFormat[] formats = new ISvIoFormat[list.Count];
+      if (formats.Length > 0)
+        list.CopyTo((Array)formats, 0);
+      Array.Sort((Array)formats, (IComparer)new FormatComparer());
+      return formats;
+    }
+
+    public ISvIoFormat[] ExportFormatsByKey(string key)
+    {
+      ArrayList list = new ArrayList();
+      if (exportPlugIns.Count > 0)
+      {
+        foreach (ISvIoFormat key1 in exportPlugIns.Keys)
+        {
+          if (key1.Key == key)
+            list.Add((object)key1);
+        }
+      }
+      ISvIoFormat[] formats = new ISvIoFormat[list.Count];
+      if (formats.Length > 0)
+        list.CopyTo((Array)formats, 0);
+      Array.Sort((Array)formats, (IComparer)new FormatComparer());
+      return formats;
+    }
+
+    public ISvIoFormat[] ImportFormats
+    {
+      get
+      {
+        ISvIoFormat[] formats = new ISvIoFormat[importPlugIns.Count];
+        if (formats.Length > 0)
+          importPlugIns.Keys.CopyTo((Array)formats, 0);
+        Array.Sort((Array)formats, (IComparer)new FormatComparer());
+        return formats;
+      }
+    }
+
+    public ISvIoFormat[] ExportFormats
+    {
+      get
+      {
+        ISvIoFormat[] formats = new ISvIoFormat[exportPlugIns.Count];
+        if (formats.Length > 0)
+          exportPlugIns.Keys.CopyTo((Array)formats, 0);
+        Array.Sort((Array)formats, (IComparer)new FormatComparer());
+        return formats;
+      }
+    }
+
+    public bool AccumulateExceptions
+    {
+      get
+      {
+        return accumulateExceptions;
+      }
+      set
+      {
+        accumulateExceptions = value;
+      }
+    }
+
+    public Exception[] Exceptions
+    {
+      get
+      {
+        return exceptions;
+      }
+    }
+
+    public ISvImportExportHandler GetHandlerFromFormat(ISvIoFormat format)
+    {
+      ISvImportExportHandler handler = null;
+      switch (format.IoOperationType)
+      {
+        case SvIoOperationType.Export:
+          handler = exportPlugIns[(object)format] as ISvImportExportHandler;
+          break;
+        case SvIoOperationType.Import:
+          handler = importPlugIns[(object)format] as ISvImportExportHandler;
+          break;
+        case SvIoOperationType.ImportExport:
+          handler = importPlugIns[(object)format] as ISvImportExportHandler;
+          if (handler == null)
+            handler = exportPlugIns[(object)format] as ISvImportExportHandler;
+          break;
+      }
+      return handler;
+    }
+
+    public bool Import(SvObjectWriter handler, string fileName, ISvIoFormat format)
+    {
+      bool flag = false;
+      exceptions = null;
+      ISvImportExportHandler iep = this.GetHandlerFromFormat(format);
+      if (iep != null)
+      {
+        try
+        {
+          iep.AccumulateExceptions = accumulateExceptions;
+          flag = iep.Import(handler, fileName, format);
+          exceptions = iep.Exceptions;
+        }
+        finally
+        {
+          format.CancelHandler = null;
+        }
+      }
+      return flag;
+    }
+
+    public IPreviewDataReader ImportPreview(string fileName, ISvIoFormat format)
+	{
+		IPreviewDataReader previewDataReader = null;
+		exceptions = null;
+		ISvImportExportHandler exportHandlerFromFormat = this.GetHandlerFromFormat(format);
+		if (exportHandlerFromFormat != null)
+		{
+			if (!format.SupportsPreview)
+				throw new Exception(LocalizedStrings.GetString("ExcNoPreviewFormat"));
+			exportHandlerFromFormat.AccumulateExceptions = this.accumulateExceptions;
+			previewDataReader = exportHandlerFromFormat.ImportPreview(fileName, format);
+			this.exceptions = exportHandlerFromFormat.Exceptions;
+		}
+		return previewDataReader;
+	}
+
+	public bool Export(SvObjectReader handler, string fileName, ISvIoFormat format)
+	{
+		bool flag = false;
+		this.exceptions = null;
+		ISvImportExportHandler exportHandlerFromFormat = this.GetHandlerFromFormat(format);
+		if (exportHandlerFromFormat != null)
+		{
+			try
+			{
+				exportHandlerFromFormat.AccumulateExceptions = this.accumulateExceptions;
+				flag = exportHandlerFromFormat.Export(handler, fileName, format);
+				this.exceptions = exportHandlerFromFormat.Exceptions;
+			}
+			finally
+			{
+				ExportDescriptor exportDescriptor = handler.ExportDescriptor;
+				if (exportDescriptor != null && exportDescriptor.ProcessedPoints.Count > 0)
+				{
+					foreach (SurveyPoint surveyPoint in exportDescriptor.ProcessedPoints.Values)
+						surveyPoint.UnloadFullObject();
+					exportDescriptor.ProcessedPoints.Clear();
+				}
+				format.CancelHandler = null;
+			}
+		}
+		return flag;
+	}
+
+    public bool GetFileMeasures(string fileName, ISvIoFormat format, ref SvUnits units, ref SvCoordinateSystem coordSys)
+    {
+      return GetHandlerFromFormat(format)?.GetFileMeasures(fileName, format, ref units, ref coordSys) ?? false;
+    }
+  }
+}
+
+namespace Autodesk.Gis.Map.Survey.ImportExport.LandXml
+{
+  [GeneratedCode("xsd", "2.0.50727.42")]
+  [DebuggerStepThrough]
+  [DesignerCategory("code")]
+  [XmlRoot("LandXML", Namespace = "http://www.landxml.org", IsNullable = true)]
+  [Serializable]
+  [XmlType(AnonymousType = true, Namespace = "http://www.landxml.org")]
+  public class LandXMLInfo
+  {
+
+    private ProjectInfo projectField;
+
+    private CoordinateSystemInfo coordinateSystemField;
+
+    private UnitsInfo unitsField;
+
+    private string dateField;
+
+    private string timeField;
+
+    private string versionField;
+    
+    [XmlElement("Project", typeof(ProjectInfo))]
+    public ProjectInfo Project
+    {
+      get
+      {
+        return projectField;
+      }
+      set
+      {
+        projectField = value;
+      }
+    }
+
+    [XmlElement("CoordinateSystem", typeof(CoordinateSystemInfo))]
+    public CoordinateSystemInfo CoordinateSystem
+    {
+      get
+      {
+        return coordinateSystemField;
+      }
+      set
+      {
+        coordinateSystemField = value;
+      }
+    }
+
+    [XmlElement("Units", typeof(UnitsInfo))]
+    public UnitsInfo Units
+    {
+      get
+      {
+        return unitsField;
+      }
+      set
+      {
+        unitsField = value;
+      }
+    }
+
+    [XmlAttribute]
+    public string date
+    {
+      get
+      {
+        return dateField;
+      }
+      set
+      {
+        dateField = value;
+      }
+    }
+
+    [XmlAttribute]
+    public string time
+    {
+      get
+      {
+        return timeField;
+      }
+      set
+      {
+        timeField = value;
+      }
+    }
+
+    [XmlAttribute]
+    public string version
+    {
+      get
+      {
+        return versionField;
+      }
+      set
+      {
+        versionField = value;
+      }
+    }
+  }
+
+  [GeneratedCode("xsd", "2.0.50727.42")]
+  [DesignerCategory("code")]
+  [DebuggerStepThrough]
+  [XmlRoot(Namespace = "http://www.landxml.org", IsNullable = true)]
+  [Serializable]
+  [XmlType(AnonymousType = true, Namespace = "http://www.landxml.org")]
+  public class LandXML
+  {
+
+    private string versionField;
+
+    [XmlAttribute]
+    public string version
+    {
+      get
+      {
+        return versionField;
+      }
+      set
+      {
+        versionField = value;
+      }
+    }
+  }
+}

@@ -1,0 +1,12 @@
+namespace std
+{
+    internal struct Chunk
+    {
+        /// <summary>
+        /// Copy operator.
+        /// </summary>
+        unsafe public static void Clone(Chunk* This, Chunk* other)
+        {
+        }
+    };
+}

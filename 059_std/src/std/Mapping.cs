@@ -1,0 +1,12 @@
+namespace std
+{
+    internal struct Mapping
+    {
+        /// <summary>
+        /// Copy operator.
+        /// </summary>
+        unsafe public static void Remap(Mapping* This, Mapping* other)
+        {
+        }
+    };
+}

@@ -1,0 +1,72 @@
+namespace Autodesk.Gis.Map.Metadata.FGDC {
+
+  /// <remarks/>
+  [System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42")]
+  [System.SerializableAttribute()]
+  [System.Diagnostics.DebuggerStepThroughAttribute()]
+  [System.ComponentModel.DesignerCategoryAttribute("code")]
+  [System.Xml.Serialization.XmlRootAttribute("lambertc", Namespace="", IsNullable=false)]
+  public class lambertcBindType {
+    
+    private System.Collections.Generic.List<FGDCDouble> stdparllField;
+    
+    private double longcmField;
+    
+    private double latprjoField;
+    
+    private double feastField;
+    
+    private double fnorthField;
+    
+    /// <remarks/>
+    [System.Xml.Serialization.XmlElementAttribute("stdparll")]
+    public System.Collections.Generic.List<FGDCDouble> stdparll {
+      get {
+        return this.stdparllField;
+      }
+      set {
+        this.stdparllField = value;
+      }
+    }
+    
+    /// <remarks/>
+    public double longcm {
+      get {
+        return this.longcmField;
+      }
+      set {
+        this.longcmField = value;
+      }
+    }
+    
+    /// <remarks/>
+    public double latprjo {
+      get {
+        return this.latprjoField;
+      }
+      set {
+        this.latprjoField = value;
+      }
+    }
+    
+    /// <remarks/>
+    public double feast {
+      get {
+        return this.feastField;
+      }
+      set {
+        this.feastField = value;
+      }
+    }
+    
+    /// <remarks/>
+    public double fnorth {
+      get {
+        return this.fnorthField;
+      }
+      set {
+        this.fnorthField = value;
+      }
+    }
+  }
+}

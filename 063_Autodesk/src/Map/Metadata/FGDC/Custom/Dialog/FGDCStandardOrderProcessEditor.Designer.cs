@@ -1,0 +1,50 @@
+namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
+{
+    partial class FGDCStandardOrderProcessEditor
+    {
+        /// <summary>
+        /// Required designer variable.
+        /// </summary>
+        private System.ComponentModel.IContainer components = null;
+
+        /// <summary>
+        /// Clean up any resources being used.
+        /// </summary>
+        /// <param name="disposing">true if managed resources should be disposed; otherwise, false.</param>
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && (components != null))
+            {
+                components.Dispose();
+            }
+            base.Dispose(disposing);
+        }
+
+        #region Windows Form Designer generated code
+
+        /// <summary>
+        /// Required method for Designer support - do not modify
+        /// the contents of this method with the code editor.
+        /// </summary>
+        private void InitializeComponent()
+        {
+            System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(FGDCStandardOrderProcessEditor));
+            this.SuspendLayout();
+            // 
+            // _elementDescriptorViewer
+            // 
+            resources.ApplyResources(this._elementDescriptorViewer, "_elementDescriptorViewer");
+            // 
+            // FGDCStandardOrderProcessEditor
+            // 
+            resources.ApplyResources(this, "$this");
+            this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
+            this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle;
+            this.Name = "FGDCStandardOrderProcessEditor";
+            this.ResumeLayout(false);
+
+        }
+
+        #endregion
+    }
+}

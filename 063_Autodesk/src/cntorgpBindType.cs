@@ -1,0 +1,31 @@
+using System.Xml.Serialization;
+
+	[System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42")]
+	[System.SerializableAttribute()]
+	[System.Diagnostics.DebuggerStepThroughAttribute()]
+	[System.ComponentModel.DesignerCategoryAttribute("code")]
+	[System.Xml.Serialization.XmlRootAttribute("cntorgp", Namespace="", IsNullable=false)]
+	public class cntorgpBindType
+	{
+		private string cntorgField;
+
+		private string cntperField;
+
+		public string cntorg {
+			get {
+				return this.cntorgField;
+			}
+			set {
+				this.cntorgField = value;
+			}
+		}
+
+		public string cntper {
+			get {
+				return this.cntperField;
+			}
+			set {
+				this.cntperField = value;
+			}
+		}
+	}

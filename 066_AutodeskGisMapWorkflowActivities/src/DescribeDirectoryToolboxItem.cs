@@ -1,0 +1,22 @@
+using System;
+using System.Workflow.ComponentModel.Design;
+using System.Runtime.Serialization;
+using System.Security.Permissions;
+using Autodesk.Gis.Map.Workflow.Resource;
+
+namespace Autodesk.Gis.Map.Workflow.Activities
+{
+    public class DescribeDirectoryToolboxItem : ActivityToolboxItem
+    {
+        public DescribeDirectoryToolboxItem(Type type)
+            : base(type)
+        {
+            DisplayName = LocalizedStrings.GetString("ExposeDirectoryContents");
+        }
+
+        public DescribeDirectoryToolboxItem(SerializationInfo info, StreamingContext context)
+            : base(info, context)
+        {
+        }
+    }
+}

@@ -1,0 +1,22 @@
+using System;
+using System.Workflow.ComponentModel.Design;
+using System.Runtime.Serialization;
+using System.Security.Permissions;
+using Autodesk.Gis.Map.Workflow.Resource;
+
+namespace Autodesk.Gis.Map.Workflow.Activities
+{
+    public class DescribeExistingLayerToolboxItem : ActivityToolboxItem
+    {
+        public DescribeExistingLayerToolboxItem(Type type)
+            : base(type)
+        {
+            DisplayName = LocalizedStrings.GetString("DescribeExistingLayer");
+        }
+
+        public DescribeExistingLayerToolboxItem(SerializationInfo info, StreamingContext context)
+            : base(info, context)
+        {
+        }
+    }
+}    

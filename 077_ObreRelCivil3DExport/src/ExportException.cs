@@ -1,0 +1,178 @@
+using System;
+using System.Reflection;
+using System.Runtime.Serialization;
+using System.Security.Permissions;
+using System.Text;
+
+namespace ObreRel.Civil3D.Export
+{
+    /// <summary>
+    ///  This exception is thrown when an export-defined error occurs.
+    /// </summary>
+    [Serializable]
+    public class ExportException : Exception
+    {
+        /// <summary>
+        ///  Gets the assembly that called the exception object.
+        /// </summary>
+        public string CallingAssembly { get; private set; }
+
+        /// <summary>
+        ///  Gets or sets the reason for the exception.
+        /// </summary>
+        public ExportErrorReason ErrorReason { get; set; }
+
+        /// <summary>
+        ///  Initializes a new instance of the <see cref="ExportException"/> class.
+        /// </summary>
+        public ExportException() : base()
+        {
+            // Every constructor ends with Initialize so that CallingAssembly is always filled in.
+            ErrorReason = ExportErrorReason.Unknown;
+            Initialize();
+        }
+
+        /// <summary>
+        ///  Initializes a new instance of the <see cref="ExportException"/> class.
+        /// </summary>
+        /// <param name="message">message in which the exception is thrown</param>
+        public ExportException(string message) : base(message)
+        {
+            ErrorReason = ExportErrorReason.Unknown;
+            Initialize();
+        }
+
+        /// <summary>
+        ///  Initializes a new instance of the <see cref="ExportException"/> class.
+        /// </summary>
+        /// <param name="message">message in which the exception is thrown</param>
+        /// <param name="innerException">inner exception that caused the current exception</param>
+        public ExportException(string message, Exception innerException) : base(message, innerException)
+        {
+            ErrorReason = ExportErrorReason.Unknown;
+            Initialize();
+        }
+
+        /// <summary>
+        ///  Initializes a new instance of the <see cref="ExportException"/> class.
+        /// </summary>
+        /// <param name="info">serialized object being thrown</param>
+        /// <param name="context">information about the serialized object being thrown</param>
+        protected ExportException(SerializationInfo info, StreamingContext context) : base(info, context)
+        {
+            // The reason is not taken from the serialization info, so after deserialization it is
+            // always Unknown here.
+            ErrorReason = ExportErrorReason.Unknown;
+
+            if (info == null)
+                throw new ArgumentNullException(Localizer.Get("ExceptionErrorArgumentInfoNull"), Localizer.Get("ExceptionErrorSerializationInfoNull"));
+
+            Initialize();
+        }
+
+        /// <summary>
+        ///  Initializes a new instance of the <see cref="ExportException"/> class.
+        /// </summary>
+        /// <param name="errorReason">exception error reason</param>
+        public ExportException(ExportErrorReason errorReason) : base()
+        {
+            ErrorReason = errorReason;
+            Initialize();
+        }
+
+        /// <summary>
+        ///  Initializes a new instance of the <see cref="ExportException"/> class.
+        /// </summary>
+        /// <param name="message">message in which the exception is thrown</param>
+        /// <param name="errorReason">exception error reason</param>
+        public ExportException(string message, ExportErrorReason errorReason) : base(message)
+        {
+            ErrorReason = errorReason;
+            Initialize();
+        }
+
+        /// <summary>
+        ///  Initializes a new instance of the <see cref="ExportException"/> class.
+        /// </summary>
+        /// <param name="message">message in which the exception is thrown</param>
+        /// <param name="innerException">inner exception that caused the current exception</param>
+        /// <param name="errorReason">exception error reason</param>
+        public ExportException(string message, Exception innerException, ExportErrorReason errorReason) : base(message, innerException)
+        {
+            ErrorReason = errorReason;
+            Initialize();
+        }
+
+        /// <summary>
+        ///  Initializes a new instance of the <see cref="ExportException"/> class.
+        /// </summary>
+        /// <param name="info">serialized object being thrown</param>
+        /// <param name="context">information about the serialized object being thrown</param>
+        /// <param name="errorReason">exception error reason</param>
+        protected ExportException(SerializationInfo info, StreamingContext context, ExportErrorReason errorReason) : base(info, context)
+        {
+            // Set to Unknown first so the property has a value if the null check below throws.
+            ErrorReason = ExportErrorReason.Unknown;
+
+            if (info == null)
+                throw new ArgumentNullException(Localizer.Get("ExceptionErrorArgumentInfoNull"), Localizer.Get("ExceptionErrorSerializationInfoNull"));
+
+            ErrorReason = errorReason;
+            Initialize();
+        }
+
+        /// <summary>
+        ///  Initialize the exception class by setting the calling assembly.
+        /// </summary>
+        private void Initialize()
+        {
+            try
+            {
+                // GetCallingAssembly is called from this private method, so it reports the
+                // assembly that called Initialize, not the one that threw.
+                CallingAssembly = Assembly.GetCallingAssembly().FullName;
+            }
+            catch (System.Security.SecurityException)
+            {   //  not authorized to access the calling assembly information
+                // A permission failure is reported as a localized text instead of an assembly
+                // name, so building the exception never fails here.
+                CallingAssembly = Localizer.Get("ExceptionErrorPermissionDenied");
+            }
+            catch
+            {   //  not authorized to access the information, or otherwise unknown error accessing info
+                CallingAssembly = Localizer.Get("ExceptionErrorInformationAccess");
+            }
+        }
+
+        /// <summary>
+        ///  Creates and returns a string representation of the current exception.
+        /// </summary>
+        /// <returns>string representation of the current exception</returns>
+        public override string ToString()
+        {
+            StringBuilder message = new StringBuilder(128);
+            message.Append(base.ToString());
+            // The reason and assembly lines are only added when the base text is not empty.
+            if (message.Length > 0)
+            {
+                message.Append(Environment.NewLine + Environment.NewLine);
+                message.Append("Exception Reason : " + ErrorReason + Environment.NewLine);
+                message.Append("Assembly Name : " + CallingAssembly + Environment.NewLine);
+            }
+            return message.ToString();
+        }
+
+        /// <summary>
+        ///  Sets the <see cref="SerializationInfo"/> applicable with this <see cref="ExportException"/> class.
+        /// </summary>
+        /// <param name="info">serialized object being thrown</param>
+        /// <param name="context">information about the serialized object being thrown</param>
+        [SecurityPermission(SecurityAction.Demand, SerializationFormatter = true)]
+        public override void GetObjectData(SerializationInfo info, StreamingContext context)
+        {
+            // Only the calling assembly is stored; ErrorReason is not serialized.
+            info.AddValue("callingAssembly", CallingAssembly);
+            base.GetObjectData(info, context);
+        }
+    }
+}

@@ -1,0 +1,490 @@
+namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
+{
+    /// <summary>
+    /// Gives the property grid one entry per slot, Note1 to Note37, each reading and writing the
+    /// Note of the item at index N-1. No property reads past index 36, so any slot beyond the
+    /// thirty-seventh never shows in the grid.
+    /// </summary>
+    internal class SurveyFieldNoteExpBase37 : SurveyFieldNoteExpBase
+    {
+        /// <summary>
+        /// Every property below checks its own slot for null before use, so the array given here
+        /// may hold null entries for absent items.
+        /// </summary>
+        public SurveyFieldNoteExpBase37(SurveyFieldNoteExp[] a)
+            : base(a)
+        { }
+
+        /// <summary>
+        /// The editor is registered against UITypeEditor, which is how the property grid finds the
+        /// text-list editor for this entry. Every NoteN property carries the same three attributes,
+        /// so keep them identical when adding or removing entries.
+        /// </summary>
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(0)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note1
+        {
+            // The cast to object forces a reference comparison, which bypasses any == operator the
+            // item type might overload, so only a missing item counts as absent. An absent item
+            // yields a null SurveyProperty, which the grid shows as an empty value instead of
+            // throwing.
+            get { return (((object)(this[0])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[0])).Note); }
+            // The value is not checked here. Whatever the editor hands back, including null, goes
+            // straight to the item's Note.
+            set
+            {
+                // This is the same reference check as the getter. When the item at this slot is
+                // absent, the assigned value is dropped without error. The next read still returns
+                // null, so an edit to an absent entry appears to undo itself.
+                if (((object)(this[0])) != null)
+                    this[0].Note = value;
+            }
+        }
+
+        /// <summary>
+        /// The mapping shows here: Note2 uses PropertyOrder(1) and slot 1 in both the getter and
+        /// the setter. If these three numbers drift apart, the grid shows one item's note but
+        /// writes edits to another's.
+        /// </summary>
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(1)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note2
+        {
+            // The getter casts to SurveyFieldNoteExp before reading Note. The setter uses
+            // this[1].Note directly, so both must keep pointing at the same slot.
+            get { return (((object)(this[1])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[1])).Note); }
+            set
+            {
+                if (((object)(this[1])) != null)
+                    this[1].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(2)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note3
+        {
+            get { return (((object)(this[2])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[2])).Note); }
+            set
+            {
+                if (((object)(this[2])) != null)
+                    this[2].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(3)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note4
+        {
+            get { return (((object)(this[3])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[3])).Note); }
+            set
+            {
+                if (((object)(this[3])) != null)
+                    this[3].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(4)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note5
+        {
+            get { return (((object)(this[4])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[4])).Note); }
+            set
+            {
+                if (((object)(this[4])) != null)
+                    this[4].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(5)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note6
+        {
+            get { return (((object)(this[5])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[5])).Note); }
+            set
+            {
+                if (((object)(this[5])) != null)
+                    this[5].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(6)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note7
+        {
+            get { return (((object)(this[6])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[6])).Note); }
+            set
+            {
+                if (((object)(this[6])) != null)
+                    this[6].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(7)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note8
+        {
+            get { return (((object)(this[7])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[7])).Note); }
+            set
+            {
+                if (((object)(this[7])) != null)
+                    this[7].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(8)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note9
+        {
+            get { return (((object)(this[8])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[8])).Note); }
+            set
+            {
+                if (((object)(this[8])) != null)
+                    this[8].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(9)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note10
+        {
+            get { return (((object)(this[9])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[9])).Note); }
+            set
+            {
+                if (((object)(this[9])) != null)
+                    this[9].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(10)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note11
+        {
+            get { return (((object)(this[10])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[10])).Note); }
+            set
+            {
+                if (((object)(this[10])) != null)
+                    this[10].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(11)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note12
+        {
+            get { return (((object)(this[11])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[11])).Note); }
+            set
+            {
+                if (((object)(this[11])) != null)
+                    this[11].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(12)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note13
+        {
+            get { return (((object)(this[12])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[12])).Note); }
+            set
+            {
+                if (((object)(this[12])) != null)
+                    this[12].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(13)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note14
+        {
+            get { return (((object)(this[13])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[13])).Note); }
+            set
+            {
+                if (((object)(this[13])) != null)
+                    this[13].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(14)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note15
+        {
+            get { return (((object)(this[14])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[14])).Note); }
+            set
+            {
+                if (((object)(this[14])) != null)
+                    this[14].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(15)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note16
+        {
+            get { return (((object)(this[15])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[15])).Note); }
+            set
+            {
+                if (((object)(this[15])) != null)
+                    this[15].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(16)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note17
+        {
+            get { return (((object)(this[16])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[16])).Note); }
+            set
+            {
+                if (((object)(this[16])) != null)
+                    this[16].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(17)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note18
+        {
+            get { return (((object)(this[17])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[17])).Note); }
+            set
+            {
+                if (((object)(this[17])) != null)
+                    this[17].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(18)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note19
+        {
+            // Note19 reads and writes slot 18, the same index as its PropertyOrder.
+            get { return (((object)(this[18])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[18])).Note); }
+            set
+            {
+                if (((object)(this[18])) != null)
+                    this[18].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(19)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note20
+        {
+            get { return (((object)(this[19])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[19])).Note); }
+            set
+            {
+                if (((object)(this[19])) != null)
+                    this[19].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(20)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note21
+        {
+            get { return (((object)(this[20])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[20])).Note); }
+            set
+            {
+                if (((object)(this[20])) != null)
+                    this[20].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(21)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note22
+        {
+            get { return (((object)(this[21])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[21])).Note); }
+            set
+            {
+                if (((object)(this[21])) != null)
+                    this[21].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(22)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note23
+        {
+            get { return (((object)(this[22])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[22])).Note); }
+            set
+            {
+                if (((object)(this[22])) != null)
+                    this[22].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(23)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note24
+        {
+            get { return (((object)(this[23])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[23])).Note); }
+            set
+            {
+                if (((object)(this[23])) != null)
+                    this[23].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(24)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note25
+        {
+            get { return (((object)(this[24])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[24])).Note); }
+            set
+            {
+                if (((object)(this[24])) != null)
+                    this[24].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(25)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note26
+        {
+            get { return (((object)(this[25])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[25])).Note); }
+            set
+            {
+                if (((object)(this[25])) != null)
+                    this[25].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(26)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note27
+        {
+            get { return (((object)(this[26])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[26])).Note); }
+            set
+            {
+                if (((object)(this[26])) != null)
+                    this[26].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(27)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note28
+        {
+            get { return (((object)(this[27])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[27])).Note); }
+            set
+            {
+                if (((object)(this[27])) != null)
+                    this[27].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(28)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note29
+        {
+            get { return (((object)(this[28])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[28])).Note); }
+            set
+            {
+                if (((object)(this[28])) != null)
+                    this[28].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(29)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note30
+        {
+            get { return (((object)(this[29])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[29])).Note); }
+            set
+            {
+                if (((object)(this[29])) != null)
+                    this[29].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(30)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note31
+        {
+            get { return (((object)(this[30])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[30])).Note); }
+            set
+            {
+                if (((object)(this[30])) != null)
+                    this[30].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(31)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note32
+        {
+            get { return (((object)(this[31])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[31])).Note); }
+            set
+            {
+                if (((object)(this[31])) != null)
+                    this[31].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(32)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note33
+        {
+            get { return (((object)(this[32])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[32])).Note); }
+            set
+            {
+                if (((object)(this[32])) != null)
+                    this[32].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(33)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note34
+        {
+            get { return (((object)(this[33])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[33])).Note); }
+            set
+            {
+                if (((object)(this[33])) != null)
+                    this[33].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(34)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note35
+        {
+            get { return (((object)(this[34])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[34])).Note); }
+            set
+            {
+                if (((object)(this[34])) != null)
+                    this[34].Note = value;
+            }
+        }
+
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(35)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note36
+        {
+            get { return (((object)(this[35])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[35])).Note); }
+            set
+            {
+                if (((object)(this[35])) != null)
+                    this[35].Note = value;
+            }
+        }
+
+        /// <summary>
+        /// This is the last entry, with order 36 at the bottom of the grid.
+        /// </summary>
+        [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
+        [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(36)]
+        public Autodesk.Gis.Map.Survey.SurveyProperty Note37
+        {
+            // Note37 reads slot 36, the highest index this class touches. A thirty-eighth entry
+            // would need a Note38 property using PropertyOrder(37) and this[37] in both accessors.
+            get { return (((object)(this[36])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[36])).Note); }
+            set
+            {
+                if (((object)(this[36])) != null)
+                    this[36].Note = value;
+            }
+        }
+
+    }
+}

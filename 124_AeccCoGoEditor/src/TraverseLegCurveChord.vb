@@ -1,0 +1,39 @@
+Imports Autodesk.AutoCAD
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports System
+
+Public Class TraverseLegCurveChord
+    Inherits TraverseLegCurve
+    Public Sub New(ByVal i As Integer, ByVal s1 As String, ByVal s2 As String, ByVal s3 As String, ByVal s4 As String, ByVal s5 As String, ByVal s6 As String, ByVal b1 As Boolean, ByRef host As Traverse)
+        MyBase.New(i, s1, s2, s3, s4, s5, s6, b1, host)
+    End Sub
+    Public Overloads Overrides Sub Draw()
+        Try
+            MyBase.Draw()
+            oArc.Center = cPt
+            oArc.Radius = System.Math.Abs(dRadius)
+            ' An Arc always sweeps counterclockwise from StartAngle to EndAngle. With a negative
+            ' radius the leg turns clockwise, so its start and end angles are swapped.
+            If dRadius > 0 Then
+                oArc.StartAngle = cPt.GetVectorTo(sPt).AngleOnPlane(xyz)
+                oArc.EndAngle = cPt.GetVectorTo(ePt).AngleOnPlane(xyz)
+                ' The end tangent of a counterclockwise sweep is the radius angle plus π/2. In the
+                ' clockwise case the leg ends at the arc's StartAngle, heading radius angle minus
+                ' π/2.
+                endDirection = oArc.EndAngle + System.Math.PI / 2
+            Else
+                oArc.StartAngle = cPt.GetVectorTo(ePt).AngleOnPlane(xyz)
+                oArc.EndAngle = cPt.GetVectorTo(sPt).AngleOnPlane(xyz)
+                endDirection = oArc.StartAngle - System.Math.PI / 2
+            End If
+            ' Transform after endDirection is set, so the stored tangent stays in traverse
+            ' coordinates.
+            If gHost.bScaleRotate Then oArc.TransformBy(gHost.m3)
+            gHost.g_tm.UpdateTransient(oArc, iC)
+        Catch e As Exception
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,27 @@
+using System;
+
+namespace Autodesk.GeoSpatialManager.GMSchemaEditor
+{
+    class ImportXMLAction : Action
+    {
+        IActionVisitor visitor;
+
+        public override IActionVisitor Visitor
+        {
+            get
+            {
+                return visitor;
+            }
+        }
+
+        /// <summary>
+        /// The visitor is bound to the form here, and Visitor returns this same instance for the
+        /// action's lifetime.
+        /// </summary>
+        public ImportXMLAction(SchemaEditorForm form, Item curItem, ItemTreeNode curNode)
+            : base(form, curItem, curNode)
+        {
+            visitor = new ImportXMLActionVisitor(form);
+        }
+    };
+}

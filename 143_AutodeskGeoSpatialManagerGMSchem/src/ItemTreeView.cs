@@ -1,0 +1,36 @@
+using System;
+using System.Windows.Forms;
+
+namespace Autodesk.GeoSpatialManager.GMSchemaEditor
+{
+    public class ItemTreeView : TreeView
+    {
+        /// <summary>
+        /// The AfterSelect event is raised again on request, so the selection panel refreshes even
+        /// when the selection has not changed.
+        /// </summary>
+        public void Select(bool displayPanel)
+        {
+            this.Select();
+            if (displayPanel == true)
+            {
+                TreeViewEventArgs treeArag = new TreeViewEventArgs(this.SelectedNode);
+                OnAfterSelect(treeArag);
+            }
+        }
+
+        /// <summary>
+        /// When the tree gets focus, the current selection is raised again so the panel matches it.
+        /// </summary>
+        protected override void OnEnter(EventArgs e)
+        {
+            if (this.SelectedNode != null)
+            {
+                TreeViewEventArgs treeArag = new TreeViewEventArgs(this.SelectedNode);
+                OnAfterSelect(treeArag);
+            }
+            base.OnEnter(e);
+        }
+    }
+
+}

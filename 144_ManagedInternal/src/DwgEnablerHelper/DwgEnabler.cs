@@ -1,0 +1,9 @@
+namespace ManagedInternal.DwgEnablerHelper
+{
+    /// <summary>
+    /// Has no members, so it carries no state or behaviour.
+    /// </summary>
+    public class DwgEnabler
+    {
+    }
+}

@@ -1,0 +1,9 @@
+namespace ManagedInternal.UserDefinedFunctionsHelper
+{
+    /// <summary>
+    /// Has no members, so it carries no state or behaviour.
+    /// </summary>
+    public class UserFunctions
+    {
+    }
+}

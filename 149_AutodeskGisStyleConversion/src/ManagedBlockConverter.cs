@@ -1,0 +1,34 @@
+using System;
+using System.Runtime.InteropServices;
+
+namespace Autodesk.Gis.StyleConversion {
+	public partial class ManagedBlockConverter : IDisposable {
+		private unsafe BlockConverter* m_pBlkConv;
+		private unsafe AcDbDatabase* m_pDb;
+
+		private void InitConverter() {
+			this.Init();
+		}
+
+		public ObjectModels.SymbolDefinition.SymbolDefinitionBase Convert(string blockName) {
+			double num = 0.0;
+			double num2 = 0.0;
+			// Both ref values start at zero, and whatever the overload writes back is discarded;
+			// only the symbol definition is returned.
+			return this.Convert(blockName, ref num2, ref num);
+		}
+
+		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
+			if (disposing) {
+				this.Init();
+			} else {
+				this.Init();
+			}
+		}
+
+		public void Dispose() {
+			this.Dispose(true);
+			GC.SuppressFinalize(this);
+		}
+	}
+}

@@ -1,0 +1,12 @@
+namespace Renritor.License
+{
+    internal class LicenseUtilities
+    {
+        /// <summary>
+        /// Private constructor keeps this class from being instantiated.
+        /// </summary>
+        private LicenseUtilities()
+        {
+        }
+    }   //class
+}   //namespace

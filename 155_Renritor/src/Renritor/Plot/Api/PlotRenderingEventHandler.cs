@@ -1,0 +1,10 @@
+namespace Renritor.Plot.Api
+{
+    /// <summary>
+    /// Event Handler to handle Plot rendering events
+    /// </summary>
+    /// <param name="sender">The sender</param>
+    /// <param name="eventArgs">The event parameters</param>
+    public delegate void PlotRenderingEventHandler(object sender,
+            PltPlotRenderingEventArgs eventArgs);
+}
