@@ -1,0 +1,32 @@
+#!/usr/bin/env bash
+# Builds every project in Build.sln into out/ and runs every test assembly under Mono and Xvfb.
+# The last line is "N passed, N failed"; the exit code is non-zero when anything failed.
+set -u
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+passed=0 failed=0
+if ! dotnet build Build.sln -nologo -clp:ErrorsOnly -m:2; then
+  echo "build failed"
+  echo "0 passed, 1 failed"
+  exit 1
+fi
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+mkdir -p out/test-results
+for dll in tests/*.Tests/bin/*.Tests.dll; do
+  [ -e "$dll" ] || continue
+  name=$(basename "$dll" .dll)
+  xml="out/test-results/$name.xml"
+  rm -f "$xml"
+  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$xml"
+  if [ -s "$xml" ]; then
+    p=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*')
+    f=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*')
+    e=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' errors="[0-9]*"' | grep -o '[0-9]*')
+    passed=$((passed + ${p:-0})); failed=$((failed + ${f:-0} + ${e:-0}))
+  else
+    echo "$name: the runner wrote no result"
+    failed=$((failed + 1))
+  fi
+done
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ]
