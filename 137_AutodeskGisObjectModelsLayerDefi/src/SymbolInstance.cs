@@ -104,14 +104,14 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         //default value and _required variables for all optional properties
         //of the  Usage context    
         private bool _UsageContext_Required;
-        private UsageContextType _UsageContext_Default = UsageContextType.All;
-        private UsageContextType _UsageContext = UsageContextType.All;
+        private UsageContextType _UsageContext_Default = UsageContextType.Unspecified;
+        private UsageContextType _UsageContext = UsageContextType.Unspecified;
 
         //default value and _required variables for all optional properties
         //of the  Usage Geometry constext  
         private bool _GeometryContext_Required;
-        private GeometryContextType _GeometryContext_Default = GeometryContextType.Any;
-        private GeometryContextType _GeometryContext = GeometryContextType.Any;
+        private GeometryContextType _GeometryContext_Default = GeometryContextType.Unspecified;
+        private GeometryContextType _GeometryContext = GeometryContextType.Unspecified;
 
         //default value and _required variables for all optional properties
         //of the Reserved for third-party extensions.   
@@ -824,7 +824,7 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         private void CreateUsageContext(XmlNode node)
         {
            // Unknown or misspelled text throws here instead of falling back to
-           // UsageContextType.All.
+           // UsageContextType.Unspecified.
            this.UsageContext = (UsageContextType)Enum.Parse(this._UsageContext.GetType(), node.InnerText);;
         }
         #endregion
