@@ -1,0 +1,20 @@
+using Autodesk.Gis.Map.Survey.Resources;
+using Xunit;
+
+public class LocalizedStringsTests
+{
+    [Fact]
+    public void LooksUpTheRecordedText()
+    {
+        Assert.Equal("All files (*.*)|*.*", LocalizedStrings.GetString("AllFilesFilter"));
+        Assert.Equal("&Cancel", LocalizedStrings.GetString("btnCancelTxt"));
+        Assert.Equal("LandXML (*.xml)|*.xml;\nAll files(*.*)|*.*", LocalizedStrings.GetString("ExpFileLandXmlCat"));
+    }
+
+    [Fact]
+    public void EmptyOrUnknownNamesGiveAnEmptyString()
+    {
+        Assert.Equal("", LocalizedStrings.GetString(""));
+        Assert.Equal("", LocalizedStrings.GetString("NoSuchString"));
+    }
+}
