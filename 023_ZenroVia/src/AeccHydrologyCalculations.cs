@@ -1,5 +1,10 @@
 using System;
 using System.Collections.Generic;
+using AeccAntecedentWetnessConditionAdjustment = ZenroVia.BelretecAntecedentWetnessConditionAdjustment;
+using AeccChannelFlowData = ZenroVia.BelretecChannelFlowData;
+using AeccHydroProperties = ZenroVia.BelretecHydroProperties;
+using AeccShallowConcentratedFlowData = ZenroVia.BelretecShallowConcentratedFlowData;
+using AeccSheetFlowData = ZenroVia.BelretecSheetFlowData;
 
 namespace ZenroVia
 {
@@ -45,19 +50,19 @@ namespace ZenroVia
 					}
 					else
 					{
-						string sfield = ZenroVia.AECC_HYDCALCSCS_STR_INITIAL_ABSTRACTION;
+						string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_MAXiMUM_RETENTION;
 						Emsg += MsgInvalidOutputFor(sfield);
 					}
 				}
 				else
 				{
-					string sfield = ZenroVia.AECC_HYDCALCSCS_STR_MAXiMUM_RETENTION;
+					string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_INITIAL_ABSTRACTION;
 					Emsg += MsgInvalidOutputFor(sfield);
 				}
 			}
 			else
 			{
-				string sfield = ZenroVia.AECC_HYDCALCSCS_STR_RAINFALL;
+				string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_RAINFALL;
 				Emsg += MsgInvalidOutputFor(sfield);
 			}
 
@@ -85,7 +90,7 @@ namespace ZenroVia
 			}
 			else
 			{
-				string sfield = ZenroVia.AECC_HYDCALCSCS_STR_CURVE_NUMBER;
+				string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_CURVE_NUMBER;
 				Emsg += MsgInvalidOutputFor(sfield);
 			}
 
@@ -281,13 +286,13 @@ namespace ZenroVia
 				}
 				else
 				{
-					string sfield = ZenroVia.AECC_HYDCALCSCS_STR_CURVE_NUMBER;
+					string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_CURVE_NUMBER;
 					Emsg += MsgInvalidOutputFor(sfield);
 				}
 			}
 			else
 			{
-				string sfield = ZenroVia.AECC_HYDCALCSCS_STR_PERCENT_IMPERVIOUS_AREA;
+				string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_PERCENT_IMPERVIOUS_AREA;
 				Emsg += MsgInvalidOutputFor(sfield);
 			}
 
@@ -299,7 +304,7 @@ namespace ZenroVia
 		/// </summary>
 		public string MsgInvalidOutputFor(string Parameter)
 		{
-			string ipsMsg = ZenroVia.AECC_HYDCALCSCS_STR_INVALID_INPUT_FOR;
+			string ipsMsg = ZenroVia.BELRETEC_HYDCALCSCS_STR_INVALID_INPUT_FOR;
 			ipsMsg += " ";
 			ipsMsg += Parameter;
 			ipsMsg += "\n";
@@ -352,13 +357,13 @@ namespace ZenroVia
 				}
 				else
 				{
-					string sfield = ZenroVia.AECC_HYDCALCSCS_STR_PERCENT_IMPERVIOUS_AREA;
+					string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_PERCENT_IMPERVIOUS_AREA;
 					Emsg += MsgInvalidOutputFor(sfield);
 				}
 			}
 			else
 			{
-				string sfield = ZenroVia.AECC_HYDCALCSCS_STR_UNCONNECTED_IMPERVIOUS_AREA;
+				string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_UNCONNECTED_IMPERVIOUS_AREA;
 				Emsg += MsgInvalidOutputFor(sfield);
 			}
 
@@ -463,7 +468,7 @@ namespace ZenroVia
 															}
 															else
 															{
-																string sfield = ZenroVia.AECC_HYDCALCSCS_STR_CURVE_NUMBER;
+																string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_CURVE_NUMBER;
 																Emsg += MsgInvalidOutputFor(sfield);
 															}
 														}
@@ -548,7 +553,7 @@ namespace ZenroVia
 						}
 						else
 						{
-							string sfield = ZenroVia.AECC_HYDCALCSCS_STR_AREA;
+							string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_AREA;
 							Emsg += MsgInvalidOutputFor(sfield);
 							bOK = false;
 							break;
@@ -556,7 +561,7 @@ namespace ZenroVia
 					}
 					else
 					{
-						string sfield = ZenroVia.AECC_HYDCALCSCS_STR_ANTECEDENT_WETNESS;
+						string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_ANTECEDENT_WETNESS;
 						Emsg += MsgInvalidOutputFor(sfield);
 						bOK = false;
 						break;
@@ -564,7 +569,7 @@ namespace ZenroVia
 				}
 				else
 				{
-					string sfield = ZenroVia.AECC_HYDCALCSCS_STR_CURVE_NUMBER;
+					string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_CURVE_NUMBER;
 					Emsg += MsgInvalidOutputFor(sfield);
 					bOK = false;
 					break;
@@ -608,21 +613,21 @@ namespace ZenroVia
 								}
 								else
 								{
-									string sfield = ZenroVia.AECC_HYDCALCSCS_STR_SLOPE;
+									string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_SLOPE;
 									Emsg += MsgInvalidOutputFor(sfield);
 									bOK = false;
 								}
 							}
 							else
 							{
-								string sfield = ZenroVia.AECC_HYDCALCSCS_STR_RAINFALL;
+								string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_RAINFALL;
 								Emsg += MsgInvalidOutputFor(sfield);
 								bOK = false;
 							}
 						}
 						else
 						{
-							string sfield = ZenroVia.AECC_HYDCALCSCS_STR_MANNINGS_COEFFICIENT;
+							string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_MANNINGS_COEFFICIENT;
 							Emsg += MsgInvalidOutputFor(sfield);
 							bOK = false;
 						}
@@ -633,7 +638,7 @@ namespace ZenroVia
 					}
 					else
 					{
-						string sfield = ZenroVia.AECC_HYDCALCSCS_STR_FLOW_LENGTH;
+						string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_FLOW_LENGTH;
 						Emsg += MsgInvalidOutputFor(sfield);
 						bOK = false;
 					}
@@ -679,7 +684,7 @@ namespace ZenroVia
 						}
 						else
 						{
-							string sfield = ZenroVia.AECC_HYDCALCSCS_STR_SLOPE;
+							string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_SLOPE;
 							Emsg += MsgInvalidOutputFor(sfield);
 							bOK = false;
 						}
@@ -690,7 +695,7 @@ namespace ZenroVia
 					}
 					else
 					{
-						string sfield = ZenroVia.AECC_HYDCALCSCS_STR_FLOW_LENGTH;
+						string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_FLOW_LENGTH;
 						Emsg += MsgInvalidOutputFor(sfield);
 						bOK = false;
 					}
@@ -710,7 +715,7 @@ namespace ZenroVia
 						}
 						else
 						{
-							string sfield = ZenroVia.AECC_HYDCALCSCS_STR_SURFACE_TYPE;
+							string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_SURFACE_TYPE;
 							Emsg += MsgInvalidOutputFor(sfield);
 						}
 					}
@@ -745,7 +750,7 @@ namespace ZenroVia
 						}
 						else
 						{
-							string sfield = ZenroVia.AECC_HYDCALCSCS_STR_SLOPE;
+							string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_SLOPE;
 							Emsg += MsgInvalidOutputFor(sfield);
 						}
 					}
@@ -755,7 +760,7 @@ namespace ZenroVia
 					}
 					else
 					{
-						string sfield = ZenroVia.AECC_HYDCALCSCS_STR_FLOW_LENGTH;
+						string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_FLOW_LENGTH;
 						Emsg += MsgInvalidOutputFor(sfield);
 					}
 
@@ -772,7 +777,7 @@ namespace ZenroVia
 						}
 						else
 						{
-							string sfield = ZenroVia.AECC_HYDCALCSCS_STR_SURFACE_TYPE;
+							string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_SURFACE_TYPE;
 							Emsg += MsgInvalidOutputFor(sfield);
 						}
 					}
@@ -814,28 +819,28 @@ namespace ZenroVia
 									}
 									else
 									{
-										string sfield = ZenroVia.AECC_HYDCALCSCS_STR_WETTED_PERIMETER;
+										string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_WETTED_PERIMETER;
 										Emsg += MsgInvalidOutputFor(sfield);
 										bOK = false;
 									}
 								}
 								else
 								{
-									string sfield = ZenroVia.AECC_HYDCALCSCS_STR_AREA;
+									string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_AREA;
 									Emsg += MsgInvalidOutputFor(sfield);
 									bOK = false;
 								}
 							}
 							else
 							{
-								string sfield = ZenroVia.AECC_HYDCALCSCS_STR_MANNINGS_COEFFICIENT;
+								string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_MANNINGS_COEFFICIENT;
 								Emsg += MsgInvalidOutputFor(sfield);
 								bOK = false;
 							}
 						}
 						else
 						{
-							string sfield = ZenroVia.AECC_HYDCALCSCS_STR_SLOPE;
+							string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_SLOPE;
 							Emsg += MsgInvalidOutputFor(sfield);
 							bOK = false;
 						}
@@ -846,7 +851,7 @@ namespace ZenroVia
 					}
 					else
 					{
-						string sfield = ZenroVia.AECC_HYDCALCSCS_STR_FLOW_LENGTH;
+						string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_FLOW_LENGTH;
 						Emsg += MsgInvalidOutputFor(sfield);
 						bOK = false;
 					}
@@ -901,25 +906,25 @@ namespace ZenroVia
 									}
 									else
 									{
-										string sfield = ZenroVia.AECC_HYDCALCSCS_STR_WETTED_PERIMETER;
+										string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_WETTED_PERIMETER;
 										Emsg += MsgInvalidOutputFor(sfield);
 									}
 								}
 								else
 								{
-									string sfield = ZenroVia.AECC_HYDCALCSCS_STR_AREA;
+									string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_AREA;
 									Emsg += MsgInvalidOutputFor(sfield);
 								}
 							}
 							else
 							{
-								string sfield = ZenroVia.AECC_HYDCALCSCS_STR_MANNINGS_COEFFICIENT;
+								string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_MANNINGS_COEFFICIENT;
 								Emsg += MsgInvalidOutputFor(sfield);
 							}
 						}
 						else
 						{
-							string sfield = ZenroVia.AECC_HYDCALCSCS_STR_SLOPE;
+							string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_SLOPE;
 							Emsg += MsgInvalidOutputFor(sfield);
 						}
 					}
@@ -929,7 +934,7 @@ namespace ZenroVia
 					}
 					else
 					{
-						string sfield = ZenroVia.AECC_HYDCALCSCS_STR_FLOW_LENGTH;
+						string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_FLOW_LENGTH;
 						Emsg += MsgInvalidOutputFor(sfield);
 					}
 
@@ -1010,19 +1015,19 @@ namespace ZenroVia
 					}
 					else
 					{
-						string sfield = ZenroVia.AECC_HYDCALCSCS_STR_AREA;
+						string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_AREA;
 						Emsg += MsgInvalidOutputFor(sfield);
 					}
 				}
 				else
 				{
-					string sfield = ZenroVia.AECC_HYDCALCSCS_STR_RAINFALL;
+					string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_RAINFALL;
 					Emsg += MsgInvalidOutputFor(sfield);
 				}
 			}
 			else
 			{
-				string sfield = ZenroVia.AECC_HYDCALCSCS_STR_RUNOFF_COEFFICIENT;
+				string sfield = ZenroVia.BELRETEC_HYDCALCSCS_STR_RUNOFF_COEFFICIENT;
 				Emsg += MsgInvalidOutputFor(sfield);
 			}
 

@@ -660,7 +660,7 @@ namespace ZenroVia
                     RetValue += " = ";
                     RetValue += kvp2.Key.ToString();
                     RetValue += " ";
-                    RetValue += ZenroVia.BELRETEC_HYDCALCSCS_STR_HR;
+                    RetValue += ZenroVia.BELRETEC_HYDCALCSCS_STR_MIN;
                     RetValue += "; ";
                     RetValue += ZenroVia.BELRETEC_HYDCALCSCS_STR_RAINFALL;
                     RetValue += " = ";

@@ -697,7 +697,7 @@ namespace Autodesk.UUDM.Embedded {
         public override void Close() {
             // Records that were held back by the page + 1 rule are decoded at Close; a record that
             // is cut short raises UnexpectedEndOfStream.
-            if (this.read != null && !this.read.Value && this.mode == System.IO.Compression.CompressionMode.Decompress && !object.ReferenceEquals(null, this.memoryStream))
+            if (this.read != null && !this.read.Value && this.mode == System.IO.Compression.CompressionMode.Decompress && !object.ReferenceEquals(null, this.memoryStream) && !object.ReferenceEquals(null, this.pageBuffer))
             {
                 int remaining = (int) (this.memoryStream.Length - this.position);
                 if (remaining > 0)
