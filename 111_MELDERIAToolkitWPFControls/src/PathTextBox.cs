@@ -199,6 +199,27 @@ namespace MELDERIA.Toolkit.WPF.Controls
             GotFocus += (s, e) => TextBox.Focus();
         }
 
+        /// <summary>
+        /// Binds the template's text box to Text through the path rules, so each rule sees this
+        /// control as the binding's source, and hooks the browse button.
+        /// </summary>
+        public override void OnApplyTemplate()
+        {
+            base.OnApplyTemplate();
+
+            TextBox = GetTemplateChild(PART_Text) as TextBox;
+            if (TextBox != null)
+            {
+                var binding = new Binding(nameof(Text)) { Source = this, Mode = BindingMode.TwoWay, UpdateSourceTrigger = UpdateSourceTrigger.PropertyChanged };
+                foreach (var rule in PathValidationRules)
+                    binding.ValidationRules.Add(rule);
+                TextBox.SetBinding(TextBox.TextProperty, binding);
+            }
+
+            if (GetTemplateChild(PART_BrowseButton) is ButtonBase browseButton)
+                browseButton.Click += OnBrowseButtonClick;
+        }
+
         private void OnBrowseButtonClick(object s, RoutedEventArgs e)
         {
             var fileDialog = new FileDialogType

@@ -37,6 +37,27 @@ namespace Autodesk.Gis.Map.UI
         private SetShowCancelDelegate m_SetShowCancelDelegate = null;
 
         /// <summary>
+        /// Builds the dialog on the caller's thread without showing it; ProgressThreadFunction
+        /// shows it later on the thread that runs it.
+        /// </summary>
+        public ProgressControl(string title, string message, int delaySeconds, bool showCancel)
+        {
+            InitializeComponent();
+            animatedImage = (System.Drawing.Bitmap)new ComponentResourceManager(typeof(ProgressControl)).GetObject("animatedImage");
+
+            m_delaySeconds = delaySeconds;
+            m_ProgressThreadDelegate = new ProgressThreadDelegate(ProgressThreadInternal);
+            m_EndDelegate = new EndDelegate(EndInternal);
+            m_SetTitleDelegate = new SetTitleDelegate(SetTitleInternal);
+            m_SetMessageDelegate = new SetMessageDelegate(SetMessageInternal);
+            m_SetShowCancelDelegate = new SetShowCancelDelegate(SetShowCancelInternal);
+
+            SetTitleInternal(title);
+            SetMessageInternal(message);
+            SetShowCancelInternal(showCancel);
+        }
+
+        /// <summary>
         /// When called off the form's thread and a marshalling delegate is set, the body runs on
         /// the form's thread. Otherwise it runs on the caller's thread, so the dialog's message
         /// loop belongs to that thread.
@@ -88,9 +109,13 @@ namespace Autodesk.Gis.Map.UI
 
         private bool m_ended = false;
 
+        /// <summary>
+        /// A dialog that the user already closed is disposed and has no thread left to marshal
+        /// to (Mono still reports InvokeRequired for it), so End only sets the flag then.
+        /// </summary>
         public void End()
         {
-            if (this.InvokeRequired && m_EndDelegate != null)
+            if (this.InvokeRequired && m_EndDelegate != null && !IsDisposed)
             {
                 this.Invoke(m_EndDelegate);
             }
