@@ -11,6 +11,7 @@ using Autodesk.AutoCAD.Runtime;
 using Autodesk.Internal.InfoCenter;
 using Autodesk.Windows;
 using Microsoft.Win32;
+using Exception = System.Exception;
 
 namespace Autodesk.Map.InfoCenter.InfoToolBar
 {

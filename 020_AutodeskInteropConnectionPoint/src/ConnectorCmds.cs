@@ -54,12 +54,12 @@ namespace Autodesk.Interop.ConnectionPoint
       PromptResult pr = ed.GetKeywords (pko);
       string result = pr.StringResult;
       // Any result matching neither keyword, such as a cancelled prompt, leaves tooltips
-      // unchanged.
-      if( result == LocalResources.IDS_ABC_KEYWORD_ON )
+      // unchanged. The prompt's keywords are ON and OFF, so the case is not compared.
+      if( string.Equals (result, LocalResources.IDS_ABC_KEYWORD_ON, StringComparison.OrdinalIgnoreCase) )
       {
         Tooltips.TurnOn ();
       }
-      else if (result == LocalResources.IDS_ABC_KEYWORD_OFF)
+      else if (string.Equals (result, LocalResources.IDS_ABC_KEYWORD_OFF, StringComparison.OrdinalIgnoreCase))
       {
         Tooltips.TurnOff ();
       }
@@ -74,6 +74,11 @@ namespace Autodesk.Interop.ConnectionPoint
       {
         Editor ed = Application.DocumentManager.MdiActiveDocument.Editor;
         PromptKeywordOptions pko = new PromptKeywordOptions (LocalResources.IDS_ABC_RELEASE_PROMPT, LocalResources.IDS_ABC_RELEASE_KEYWORDS);
+        // The sub-command keywords compared below are offered besides the prompt's own.
+        foreach (string keyword in new string[] { LocalResources.IDS_ABC_KEYWORD_INSERT, LocalResources.IDS_ABC_KEYWORD_EDIT,
+          LocalResources.IDS_ABC_KEYWORD_CHANGE, LocalResources.IDS_ABC_KEYWORD_CONNECT, LocalResources.IDS_ABC_KEYWORD_DISCONNECT,
+          LocalResources.IDS_ABC_KEYWORD_LIST, LocalResources.IDS_ABC_KEYWORD_EXPORT, LocalResources.IDS_ABC_KEYWORD_HIGHLIGHT })
+          pko.Keywords.Add (keyword);
 
         PromptResult pr = ed.GetKeywords (pko);
         string result = pr.StringResult;

@@ -1,0 +1,8 @@
+namespace Autodesk.UUDM.Embedded.Schema {
+	public interface IEmbeddedSchemaReader {
+		/// <summary>
+		/// Returns null when the file holds no metadata.
+		/// </summary>
+		EmbeddedDrawingFiles ReadEmbeddedSchema();
+	}
+}

@@ -1,0 +1,5 @@
+namespace Autodesk.UUDM.Embedded.Schema {
+	public interface IEmbeddedSchemaWriter {
+		void WriteEmbeddedSchema(EmbeddedDrawingFiles metadata);
+	}
+}
