@@ -139,7 +139,7 @@ ErrorTrap: ' Yes bad form but Microsoft forces us to use them
     End Sub
 
     Private Sub DownloadFile(ByRef strURL As String, ByRef strDestination As String)
-
+        ModuleH.DownloadFile(strURL, strDestination)
     End Sub
 
 End Class

@@ -150,6 +150,18 @@ Module ExpressEnums
         MainMenu_Kirpich = 5
     End Enum
 	
+    ''' <summary>
+    ''' The solution a page shows, numbered as the Task codes "1" to "5".
+    ''' </summary>
+    Public Enum EnumSolType
+        NONE = 0
+        mnCulvert = 1
+        mnChannel = 2
+        mnInlet = 3
+        mnHydraulics = 4
+        mnWeir = 5
+    End Enum
+
     Public Enum EnumSHALLOWVEL
         NONE = 0
         ExpressApp_Paved = 1

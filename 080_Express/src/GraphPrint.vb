@@ -28,7 +28,7 @@ Partial Friend Class GRAPHPRINT
 	End Sub
 	
 	Private Sub GRAPHPRINT_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-		CANCELBUT_Click(CANCELBUT, New System.EventArgs())
+		If Me.DialogResult <> System.Windows.Forms.DialogResult.OK Then CANCELBUT_Click(CANCELBUT, New System.EventArgs())
 	End Sub
 	
 	Private Sub LANDSCAPE_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles LANDSCAPE.CheckStateChanged

@@ -319,10 +319,6 @@ Public Class HydroPictureBox
             End If
       End Sub
 
-      Public Sub Line(ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single, Optional ByVal color As Int32 = -1, Optional ByVal box As Boolean = False, Optional ByVal fill As Boolean = False)
-            Line(False, x1, y1, False, x2, y2, color, box, fill)
-      End Sub
-
       Public Sub Line(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, Optional ByVal color As Int32 = -1, Optional ByVal box As Boolean = False, Optional ByVal fill As Boolean = False)
             Line(False, CSng(x1), CSng(y1), False, CSng(x2), CSng(y2), color, box, fill)
       End Sub
@@ -562,8 +558,8 @@ Public Class HydroPictureBox
             Return result
       End Function
 
-      Public Sub Circle(ByVal x As Single, ByVal y As Single, ByVal radius As Single, Optional ByVal color As Int32 = -1, Optional ByVal startAngle As Single = Single.NaN, Optional ByVal endAngle As Single = Single.NaN, Optional ByVal aspect As Single = 1)
-            Circle(False, x, y, radius, color, startAngle, endAngle, aspect)
+      Public Sub Circle(ByVal x As Double, ByVal y As Double, ByVal radius As Double, Optional ByVal color As Int32 = -1, Optional ByVal startAngle As Single = Single.NaN, Optional ByVal endAngle As Single = Single.NaN, Optional ByVal aspect As Single = 1)
+            Circle(False, CSng(x), CSng(y), CSng(radius), color, startAngle, endAngle, aspect)
       End Sub
 
       'Draws a circle, ellipse, or eliptic arc or pie.

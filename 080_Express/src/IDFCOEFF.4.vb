@@ -374,7 +374,7 @@ Partial Friend Class IDFCOEFF
 		On Error GoTo 0
 		Me.Refresh()
 
-		With Printer
+		With MainMenu.Printer
 			If PrintGraph = 1 Then
 				Me.Cursor = Cursors.WaitCursor
 				PrintPlot()

@@ -36,16 +36,16 @@ Friend Class LagKirpich
             ' stored.
             Tlag = SLEN ^ 0.8 * (S + 1) ^ 0.7 / (1900 * BS(Sc) ^ 0.5)
             Tc = 1.67 * Tlag
-            TC(Sc) = CShort(Tc * 60)
+            Module1.TC(Sc) = CShort(Tc * 60)
         Else
             Dim SLength As Single
             SLength = HYL(Sc).EngValue
             ' Kirpich gives minutes directly, with slope taken from percent to a fraction. With
             ' 1000 ft at 1%: Tc ≈ 9.4, stored as 9.
             Tc = 0.0078 * SLength ^ 0.77 * (BS(Sc) * 0.01) ^ -0.385
-            TC(Sc) = CShort(Tc)
+            Module1.TC(Sc) = CShort(Tc)
         End If
-        ComputedTc.Text = VB6.Format(TC(Sc), "0")
+        ComputedTc.Text = VB6.Format(Module1.TC(Sc), "0")
     End Sub
     Private Sub EXITBUT_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles EXITBUT.Click
         DialogResult = Windows.Forms.DialogResult.Cancel

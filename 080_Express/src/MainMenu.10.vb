@@ -6,7 +6,6 @@ Imports System.Math
 Imports Express.clsUnitConv
 Partial Public Class MainMenu
   Inherits System.Windows.Forms.UserControl
-  Const HMDFfactor As Single = 0.075
 
   Sub InletGridSet()
     ' Sc is clamped to the range 1 to Max, so a zero index shows the first inlet and a too-large

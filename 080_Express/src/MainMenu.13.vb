@@ -473,7 +473,7 @@ Partial Public Class MainMenu
             ' Vertical-line fill in a box echoes the vertical lines of the storage area.
             Pic1.FillStyle = 3
             Pic1.DrawWidth = 1
-            Pic1.Line(Pic1.CurrentX, Pic1.CurrentY, XPIX, YPIX, HydColorIn, True, 0)
+            Pic1.Line(Pic1.CurrentX, Pic1.CurrentY, XPIX, YPIX, HydColorIn, True, False)
             ' Restores the solid blue fill used elsewhere.
             Pic1.FillStyle = 0
             Pic1.FillColor = RGB(0, 0, 255)

@@ -3,7 +3,6 @@ Imports Microsoft.VisualBasic.Compatibility
 Partial Public Class MainMenu
     Inherits System.Windows.Forms.UserControl
 
-    Public Shared WithEvents Printer As Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer
     Private GraphPen As System.Drawing.Pen
 
 #Region " Printing Module "

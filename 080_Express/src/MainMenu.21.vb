@@ -11,6 +11,9 @@ Imports ExpressEnums
 Partial Public Class MainMenu
     Inherits System.Windows.Forms.UserControl
 
+    ' QBColor index of black.
+    Private Const BLACK As Integer = 0
+
 #Region " Weir Printing "
 
     ''' <summary>

@@ -3,7 +3,6 @@ Imports Microsoft.VisualBasic.Compatibility
 Partial Public Class MainMenu
     Inherits System.Windows.Forms.UserControl
 
-    Const HMDFfactor As Single = 0.075
 
 #Region "WEIR CALCULATIONS"
 

@@ -9,7 +9,6 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Partial Class MainMenu
     Inherits System.Windows.Forms.UserControl
 
-    Private Const HMDFfactor As Single = 0.075
 
     Sub WeirPCurvePlot()
 

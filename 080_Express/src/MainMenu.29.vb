@@ -156,6 +156,13 @@ Partial Public Class MainMenu
         RunButClicked = False
         PreTabIndex = 0
         MainMenu_Activated(Me, New EventArgs)
+        ' The project handed over at start (argument 3) is loaded as Open does.
+        If FILN <> String.Empty Then
+            Title = System.IO.Path.GetFileName(FILN)
+            OpenFile()
+            SetSectionBut()
+            MainMenu_Activated(Me, New EventArgs)
+        End If
         On Error GoTo 0
         Exit Sub
 

@@ -7,7 +7,6 @@ Imports Microsoft.VisualBasic.Compatibility
 Partial Public Class MainMenu
     Inherits System.Windows.Forms.UserControl
 
-    Const HMDFfactor As Single = 0.075
 
     Sub CulvGridSet()
         ' Sc indexes every per-section array read below, so it is clamped to 1..Max first. A

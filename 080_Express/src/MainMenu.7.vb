@@ -10,7 +10,6 @@ Imports SharedCode
 Partial Public Class MainMenu
     Inherits System.Windows.Forms.UserControl
 
-    Private Const HMDFfactor As Single = 0.075
 
     Public Sub HydReport()
         Dim i As Short

@@ -4,7 +4,6 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Partial Public Class MainMenu
     Inherits System.Windows.Forms.UserControl
 
-    Private Const HMDFfactor As Single = 0.075
     Private DrawPen As System.Drawing.Pen
 
 

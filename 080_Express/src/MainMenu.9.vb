@@ -10,7 +10,6 @@ Partial Public Class MainMenu
 
 #Region " Fields "
 
-    Private Const HMDFfactor As Single = 0.075 'height factor for GridCR in report
 
 #End Region
 

@@ -6,7 +6,6 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Partial Public Class MainMenu
     Inherits System.Windows.Forms.UserControl
 
-    Public Shared Property Printer As Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer
 
     '   Plot Scaling variables
 

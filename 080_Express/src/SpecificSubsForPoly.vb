@@ -15,6 +15,7 @@ Friend Module SpecificSubsForPoly
     ''' <summary>
     ''' Mirrors SetIntensityValueByPoly, so saving and loading use the same field.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension()> _
     Public Function GetIntensityValueByPoly(ByRef instance As IntensityInhr2Cmhr) As Single
         If IDFType = ExpressEnums.EnumIDFType.idfcoeff_Poly Then
             Return instance.Value

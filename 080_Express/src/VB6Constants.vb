@@ -79,3 +79,22 @@ Module VB6Constants
 	Public VbDiagonalCross As Integer = 7
 
 End Module
+
+''' <summary>
+''' VB6 drawing setting codes, as the forms' designer code assigns them to a HydroPictureBox.
+''' </summary>
+Public Enum DrawModeConstants
+	vbCopyPen = 13
+End Enum
+
+Public Enum DrawStyleConstants
+	vbSolid = 0
+End Enum
+
+Public Enum FillStyleConstants
+	vbFSTransparent = 1
+End Enum
+
+Public Enum ScaleModeConstants
+	vbTwips = 1
+End Enum

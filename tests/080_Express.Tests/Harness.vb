@@ -1,0 +1,122 @@
+Imports System.Drawing.Printing
+Imports System.IO
+Imports Express
+
+''' <summary>
+''' Starts the program's state the way MyApplication_Startup leaves it after a passed launch check
+''' (the check itself is never passed here), answers modal boxes, and catches printed pages.
+''' </summary>
+Module Harness
+    Public ReadOnly DataDir As String = Path.Combine(Path.GetTempPath(), "express-tests")
+
+    Public Sub StartBehindCheck()
+        Directory.CreateDirectory(DataDir)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HHApps", "Express", "Express.ini"), Path.Combine(DataDir, "Express.ini"), True)
+        LocalRootFolderExpress = DataDir
+        LocalRootFolderIDF = DataDir
+        MainMenu.m_bRunningFromC3D = True
+        MainMenu.InitializeAtStartUp()
+    End Sub
+
+    Public Function OpenMainWindow() As MainWindow
+        StartBehindCheck()
+        Dim w As New MainWindow()
+        w.Show()
+        Application.DoEvents()
+        Return w
+    End Function
+
+    ''' <summary>Shows a form and, where no window manager activates it (bare Xvfb), activates it as one would.</summary>
+    Public Function Show(Of T As Form)(ByVal form As T) As T
+        Dim activated As Boolean
+        AddHandler form.Activated, Sub() activated = True
+        form.Show()
+        Application.DoEvents()
+        If Not activated Then form.GetType().GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {EventArgs.Empty})
+        Return form
+    End Function
+
+    ''' <summary>Runs an action that opens modal boxes, pressing their default button as a user would.</summary>
+    Public Function Answering(ByVal action As Action, Optional ByVal fileName As String = Nothing) As List(Of String)
+        Dim seen As New List(Of String)
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                       If f.Modal Then
+                                           seen.Add(f.Text & ": " & Describe(f))
+                                           If fileName IsNot Nothing Then TypeFileName(f, fileName)
+                                           If f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.Close()
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Stop()
+            timer.Dispose()
+        End Try
+        Return seen
+    End Function
+
+    ''' <summary>Types the name into a file dialog's editable name box.</summary>
+    Private Sub TypeFileName(ByVal c As Control, ByVal fileName As String)
+        For Each child As Control In c.Controls
+            If TypeOf child Is ComboBox AndAlso CType(child, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then child.Text = fileName
+            TypeFileName(child, fileName)
+        Next
+    End Sub
+
+    Private Function Describe(ByVal c As Control) As String
+        Dim s As String = String.Empty
+        For Each child As Control In c.Controls
+            s &= child.Text & " " & Describe(child)
+        Next
+        Dim field = c.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If field IsNot Nothing Then s &= CStr(field.GetValue(c))
+        Return s.Trim()
+    End Function
+
+    ''' <summary>Sets the current cell of a grid and edits it as typed, raising BeforeEdit and AfterEdit.</summary>
+    Public Sub Type(ByVal grid As C1.Win.C1FlexGrid.Classic.C1FlexGridClassic, ByVal row As Integer, ByVal col As Integer, ByVal text As String)
+        If grid.StartEditing(row, col) Then
+            grid.Editor.Text = text
+            grid.FinishEditing()
+        End If
+    End Sub
+
+    ''' <summary>Draws printed pages into bitmaps.</summary>
+    Public Class PagePrinter
+        Inherits PrintController
+        Public ReadOnly Pages As New List(Of Bitmap)
+
+        Public Overrides Function OnStartPage(ByVal document As PrintDocument, ByVal e As PrintPageEventArgs) As Graphics
+            Dim page As New Bitmap(e.PageBounds.Width, e.PageBounds.Height)
+            page.SetResolution(100, 100)
+            Pages.Add(page)
+            Dim g As Graphics = Graphics.FromImage(page)
+            g.Clear(Color.White)
+            Return g
+        End Function
+
+        Public Overrides Sub OnEndPage(ByVal document As PrintDocument, ByVal e As PrintPageEventArgs)
+            e.Graphics.Dispose()
+        End Sub
+
+        Public Function Inked(ByVal page As Integer) As Integer
+            Dim n As Integer
+            For x As Integer = 0 To Pages(page).Width - 1 Step 3
+                For y As Integer = 0 To Pages(page).Height - 1 Step 3
+                    If Pages(page).GetPixel(x, y).GetBrightness() < 0.6 Then n += 1
+                Next
+            Next
+            Return n
+        End Function
+    End Class
+
+    Public Function CapturePrinter() As PagePrinter
+        Dim pages As New PagePrinter()
+        MainMenu.Printer = New Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer() With {.PrintController = pages}
+        Return pages
+    End Function
+End Module

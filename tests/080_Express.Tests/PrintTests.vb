@@ -1,0 +1,53 @@
+Imports Express
+
+''' <summary>The printed reports, drawn through the Printer stand-in onto pages kept as bitmaps.</summary>
+Public Class PrintTests
+    <Fact>
+    Public Sub TR55WorksheetPrintsOnePage()
+        StartBehindCheck()
+        Sc = 1
+        Dim pages = CapturePrinter()
+        Using f = Show(New TR55())
+            f.SHEETN(0).Text = "0.24" : f.SHEETL(0).Text = "100" : f.SHEETP2(0).Text = "3.5" : f.SHEETS(0).Text = "2"
+            f.COMPUTEBUT.PerformClick()
+            ' What PRINTBut runs once a printer is chosen.
+            PRINTTR55.TR55PRINT()
+            MainMenu.Printer.EndDoc()
+        End Using
+        Assert.Single(pages.Pages)
+        Assert.True(pages.Inked(0) > 500)
+    End Sub
+
+    <Fact>
+    Public Sub WeirReportPrintsTheResultsAndTheSection()
+        Using w = OpenMainWindow()
+            Dim menu As MainMenu = w.Panel1
+            menu.TaskBut4.PerformClick() : Application.DoEvents()
+            For Each cell In {({3, "10"}), ({4, "2"}), ({7, "3.33"}), ({8, "ExpressApp_Known_Q"}), ({9, "20"})}
+                Type(menu.Grid, CInt(cell(0)), 2, CStr(cell(1)))
+            Next
+            Record.Exception(Sub() Answering(Sub() menu.RunBut.PerformClick()))
+            Dim pages = CapturePrinter()
+            Assert.Empty(Answering(Sub()
+                                       menu.PrintWeir()
+                                       MainMenu.Printer.EndDoc()
+                                   End Sub))
+            Assert.Single(pages.Pages)
+            Assert.True(pages.Inked(0) > 500)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IDFReportPrintsTheCoefficientTable()
+        StartBehindCheck()
+        IDFType = EnumIDFType.ExpressApp_FHA
+        B2.Value = 56.2!
+        Dim pages = CapturePrinter()
+        Using f = Show(New IDFCOEFF())
+            f.IDFReport()
+            MainMenu.Printer.EndDoc()
+        End Using
+        Assert.Single(pages.Pages)
+        Assert.True(pages.Inked(0) > 500)
+    End Sub
+End Class

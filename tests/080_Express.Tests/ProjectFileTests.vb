@@ -1,0 +1,67 @@
+Imports System.IO
+Imports Express
+
+''' <summary>Saving and opening the program's files: projects (.hxp), the project handed over at start (.exp), IDF curves (.idf).</summary>
+Public Class ProjectFileTests
+    Private Shared Sub EnterCulvert(ByVal menu As MainMenu)
+        For Each cell In {({1, "100"}), ({2, "50"}), ({4, "100.5"}), ({5, "24"}), ({11, "106"}), ({12, "20"}), ({13, "40"}), ({14, "10"}), ({15, "20"}), ({16, "5"})}
+            Type(menu.Grid, CInt(cell(0)), 2, CStr(cell(1)))
+        Next
+        Record.Exception(Sub() Answering(Sub() menu.RunBut.PerformClick()))
+    End Sub
+
+    <Fact>
+    Public Sub ProjectSavedFromTheFileMenuOpensAgain()
+        Dim file = Path.Combine(Harness.DataDir, "Sample.hxp")
+        IO.File.Delete(file)
+        Using w = OpenMainWindow()
+            Dim menu As MainMenu = w.Panel1
+            EnterCulvert(menu)
+            FILN = file
+            Assert.Contains("FileModule__0__saved", Answering(Sub() menu.MNUSave.PerformClick())(0))
+            Assert.True(IO.File.Exists(file))
+            INVD(Sc).Value = 0
+            INeedSaved = False
+            Answering(Sub() menu.MNUOpen.PerformClick(), file)
+            Assert.Equal(100.0!, INVD(Sc).Value)
+            Assert.Equal("Sample.hxp", Title)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ProjectHandedOverAtStartIsLoaded()
+        Dim file = Path.Combine(Harness.DataDir, "Sample.exp")
+        Using w = OpenMainWindow()
+            EnterCulvert(w.Panel1)
+            FILN = file
+            Answering(Sub() FileModule.SaveFile())
+        End Using
+        Assert.True(MainMenu.IsEXPFilenameValid(file))
+        INVD(Sc).Value = 0
+        Sc = 0
+        ' MyApplication_Startup sets FILN from argument 3 once the file is found valid.
+        FILN = file
+        Using w = OpenMainWindow()
+            Assert.Equal(100.0!, INVD(Sc).Value)
+            Assert.Equal("100.00", w.Panel1.Grid.TextMatrix(1, 2))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub IDFCurvesSaveAndOpen()
+        StartBehindCheck()
+        Dim file = Path.Combine(Harness.DataDir, "Sample.idf")
+        IO.File.Delete(file)
+        IDFType = EnumIDFType.ExpressApp_FHA
+        B2.Value = 61.5!
+        IDFFILN = file
+        Using f = Show(New IDFCOEFF())
+            Answering(Sub() f.SAVEIDF.PerformClick())
+            Assert.True(IO.File.Exists(file))
+            B2.Value = 0
+            Answering(Sub() f.OPENIDF.PerformClick(), file)
+        End Using
+        Assert.Equal(61.5!, B2.Value)
+        Assert.Equal("Sample.idf", IDFTITLE)
+    End Sub
+End Class
