@@ -12,6 +12,7 @@ using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using System.IO;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
+using OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode;
 
 namespace ExportForConstruction
 {

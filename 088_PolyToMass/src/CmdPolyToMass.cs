@@ -11,6 +11,7 @@ using Autodesk.AutoCAD.EditorInput;
 using Microsoft.VisualBasic;
 using Autodesk.AutoCAD.Geometry;
 using AeccSurface = Autodesk.AECC.Interop.Land.AeccSurface;
+using OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode;
 
 namespace PolyToMass
 {

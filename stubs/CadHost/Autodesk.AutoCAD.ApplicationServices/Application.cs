@@ -5,23 +5,83 @@ using System.Collections;
 using System.Collections.Generic;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
+using System.Windows.Forms;
 
 namespace Autodesk.AutoCAD.ApplicationServices
 {
     public static class Application
     {
+        private static Interop.QuadatorApplication quadatorApplication;
+
         public static DocumentCollection DocumentManager { get; internal set; }
+
+        /// <summary>The program's COM automation object (Autodesk.AutoCAD.Interop.QuadatorApplication).</summary>
+        public static object QuadatorApplication
+        {
+            get { return quadatorApplication ?? (quadatorApplication = new Interop.QuadatorApplication()); }
+        }
+
+        /// <summary>Dialogs open as real Windows Forms.</summary>
+        public static DialogResult ShowModalDialog(Form formToShow) { return formToShow.ShowDialog(); }
+
+        public static DialogResult ShowModalDialog(IWin32Window owner, Form formToShow) { return formToShow.ShowDialog(owner); }
+
+        public static DialogResult ShowModalDialog(IWin32Window owner, Form formToShow, bool persistSizeAndPosition) { return formToShow.ShowDialog(owner); }
+
+        public static void ShowModelessDialog(Form formToShow) { formToShow.Show(); }
+
+        public static void ShowModelessDialog(IWin32Window owner, Form formToShow) { formToShow.Show(owner); }
+
+        public static void ShowAlertDialog(string message) { CadHost.Host.Show("Alert: " + message); }
+
+        public static void UpdateScreen() { }
+
+        /// <summary>Help has no viewer in the console host: the request is shown.</summary>
+        public static void InvokeHelp(string helpFile, string helpTopic) { CadHost.Host.Show("Help: " + helpFile + " " + helpTopic); }
+
+        /// <summary>VIEWSIZE is the height of the active drawing's view; the others are kept by name.</summary>
+        public static object GetSystemVariable(string name)
+        {
+            if (string.Equals(name, "VIEWSIZE", StringComparison.OrdinalIgnoreCase))
+                return DocumentManager.MdiActiveDocument.Editor.GetCurrentView().Height;
+            return SystemObjects.Variables[name].Value;
+        }
+
+        public static void SetSystemVariable(string name, object value) { SystemObjects.Variables.Set(name, value); }
+    }
+
+    public enum DocumentLockMode { NotLocked = 0, AutoWrite = 1, ProtectedAutoWrite = 2, Read = 4, Write = 8, ExclusiveWrite = 16 }
+
+    /// <summary>The console host runs one command at a time, so a lock only has to be released.</summary>
+    public sealed class DocumentLock : IDisposable
+    {
+        public void Dispose() { }
     }
 
     public sealed class Document
     {
-        internal Document(Database database)
+        internal Document(Database database, string name)
         {
             Database = database;
+            Name = name;
             Editor = new Editor(this);
+            GraphicsManager = new GraphicsSystem.Manager();
         }
 
+        internal Document(Database database) : this(database, "Drawing1.dwg") { }
+
         public Database Database { get; private set; }
+
+        public string Name { get; private set; }
+
+        public GraphicsSystem.Manager GraphicsManager { get; private set; }
+
+        public DocumentLock LockDocument() { return new DocumentLock(); }
+
+        public DocumentLock LockDocument(DocumentLockMode lockMode, string globalCommandName, string localCommandName, bool promptIfFails)
+        {
+            return new DocumentLock();
+        }
 
         public Editor Editor { get; private set; }
 
@@ -50,12 +110,56 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
         public Document MdiActiveDocument { get; private set; }
 
-#pragma warning disable 67 // The host opens no further drawing and closes none, so neither is raised yet.
+        public int Count { get { return documents.Count; } }
+
+        /// <summary>Opens a drawing saved by the stand-in and makes it the active document.</summary>
+        public Document Open(string fileName, bool forReadOnly)
+        {
+            Database database = new Database(false, false);
+            database.ReadDwgFile(fileName, forReadOnly ? System.IO.FileShare.Read : System.IO.FileShare.ReadWrite, true, null);
+            Document document = new Document(database, fileName);
+            documents.Add(document);
+            MdiActiveDocument = document;
+            HostApplicationServices.WorkingDatabase = database;
+            if (DocumentCreated != null)
+                DocumentCreated(this, new DocumentCollectionEventArgs(document));
+            return document;
+        }
+
+        public Document Open(string fileName) { return Open(fileName, false); }
+
         public event DocumentCollectionEventHandler DocumentCreated;
 
+#pragma warning disable 67 // The host closes no drawing, so it is not raised yet.
         public event DocumentCollectionEventHandler DocumentToBeDestroyed;
 #pragma warning restore 67
 
         public IEnumerator GetEnumerator() { return documents.GetEnumerator(); }
+    }
+}
+
+namespace Autodesk.AutoCAD.ApplicationServices.Core
+{
+    /// <summary>The application object's core members, as the drawing engine's own assembly has them.</summary>
+    public static class Application
+    {
+        public static DocumentCollection DocumentManager { get { return ApplicationServices.Application.DocumentManager; } }
+
+        public static void UpdateScreen() { }
+
+        public static object GetSystemVariable(string name) { return ApplicationServices.Application.GetSystemVariable(name); }
+
+        public static void SetSystemVariable(string name, object value) { ApplicationServices.Application.SetSystemVariable(name, value); }
+
+        public static void ShowAlertDialog(string message) { ApplicationServices.Application.ShowAlertDialog(message); }
+    }
+}
+
+namespace Autodesk.AutoCAD.GraphicsSystem
+{
+    /// <summary>The graphics system of a document's window; the console host's is a fixed size.</summary>
+    public sealed class Manager
+    {
+        public System.Drawing.Size DisplaySize { get { return new System.Drawing.Size(1024, 768); } }
     }
 }

@@ -6,6 +6,7 @@ using System.Collections.Generic;
 using System.Runtime.Serialization;
 using Autodesk.AutoCAD.Colors;
 using Autodesk.AutoCAD.Geometry;
+using Autodesk.AutoCAD.GraphicsInterface;
 using Autodesk.AutoCAD.Runtime;
 using Exception = Autodesk.AutoCAD.Runtime.Exception;
 
@@ -13,6 +14,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     public enum DxfCode
     {
+        Operator = -4,
+        Start = 0,
+        LayerName = 8,
         BinaryChunk = 310,
         ExtendedDataAsciiString = 1000,
         ExtendedDataRegAppName = 1001,
@@ -46,7 +50,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public abstract class DBObject : IDisposable
+    public abstract class DBObject : Drawable
     {
         [NonSerialized]
         private Database database;
@@ -72,11 +76,36 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public ObjectId ObjectId { get { return database == null ? ObjectId.Null : new ObjectId(database, handle); } }
 
+        public ObjectId Id { get { return ObjectId; } }
+
+        public Drawable Drawable { get { return this; } }
+
         public Handle Handle { get { return new Handle(handle); } }
 
         public bool IsErased { get { return erased; } }
 
         public virtual void Erase(bool erasing) { erased = erasing; }
+
+        public void Erase() { Erase(true); }
+
+        /// <summary>Reopens the object for write in the top transaction, which keeps its state to undo.</summary>
+        public void UpgradeOpen()
+        {
+            if (database != null && database.TransactionManager.TopTransaction != null)
+                database.TransactionManager.TopTransaction.GetObject(ObjectId, OpenMode.ForWrite, true);
+        }
+
+        public void DowngradeOpen() { }
+
+        public ObjectId OwnerId { get; internal set; }
+
+        /// <summary>The entity name drawing files and selection filters use: a class's DxfName
+        /// constant when it has one, else its name in capitals.</summary>
+        internal static string DxfNameOf(Type type)
+        {
+            System.Reflection.FieldInfo field = type.GetField("DxfName", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public);
+            return field != null ? (string)field.GetValue(null) : type.Name.ToUpperInvariant();
+        }
 
         /// <summary>Setting replaces the data of each application named in the buffer; an
         /// application name with no values after it removes that application's data.</summary>
@@ -125,13 +154,63 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return start >= 0;
         }
 
-        public void Dispose() { }
+    }
+
+    public enum LineWeight
+    {
+        ByLineWeightDefault = -3, ByBlock = -2, ByLayer = -1,
+        LineWeight000 = 0, LineWeight005 = 5, LineWeight009 = 9, LineWeight013 = 13, LineWeight015 = 15, LineWeight018 = 18,
+        LineWeight020 = 20, LineWeight025 = 25, LineWeight030 = 30, LineWeight035 = 35, LineWeight040 = 40, LineWeight050 = 50,
+        LineWeight053 = 53, LineWeight060 = 60, LineWeight070 = 70, LineWeight080 = 80, LineWeight090 = 90, LineWeight100 = 100,
+        LineWeight106 = 106, LineWeight120 = 120, LineWeight140 = 140, LineWeight158 = 158, LineWeight200 = 200, LineWeight211 = 211,
     }
 
     [Serializable]
     public abstract class Entity : DBObject
     {
+        private string layer = "0";
+
         public Color Color { get; set; }
+
+        /// <summary>The colour's index (256 by layer, 0 by block).</summary>
+        public int ColorIndex { get; set; } = 256;
+
+        public LineWeight LineWeight { get; set; } = LineWeight.ByLayer;
+
+        public string Layer
+        {
+            get { return layer; }
+            set
+            {
+                if (Database != null && !((SymbolTable)Database.Lookup(Database.LayerTableHandle)).Has(value))
+                    throw new Exception(ErrorStatus.KeyNotFound);
+                layer = value;
+            }
+        }
+
+        public ObjectId LayerId
+        {
+            get { return Database == null ? ObjectId.Null : ((SymbolTable)Database.Lookup(Database.LayerTableHandle))[layer]; }
+        }
+
+        /// <summary>Puts the entity on the current layer of the working drawing (or of the given one).</summary>
+        public void SetDatabaseDefaults() { SetDatabaseDefaults(Database ?? HostApplicationServices.WorkingDatabase); }
+
+        public void SetDatabaseDefaults(Database database)
+        {
+            if (database != null)
+                layer = ((SymbolTableRecord)database.Lookup(database.Clayer.Value)).Name;
+        }
+
+        /// <summary>The points where this entity and another cross, in plan; the entities that
+        /// support it (the civil add-on's among them) override it.</summary>
+        public virtual void IntersectWith(Entity entityPointer, Intersect intersectType, Plane projectionPlane, Point3dCollection points, IntPtr thisGraphicSystemMarker, IntPtr otherGraphicSystemMarker)
+        {
+            throw new Exception(ErrorStatus.NotApplicable);
+        }
+
+        /// <summary>Joins another entity to this one, end to end; the stand-in joins curves only.</summary>
+        public virtual void JoinEntity(Entity secondaryEntity) { throw new Exception(ErrorStatus.NotApplicable); }
 
         public virtual void TransformBy(Matrix3d transform) { }
 
@@ -144,6 +223,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
             CadHost.Host.Show("Highlighted " + ids[ids.Length - 1].Handle);
         }
     }
+
+    public enum Intersect { OnBothOperands = 0, ExtendThis = 1, ExtendArgument = 2, ExtendBoth = 3 }
 
     public struct SubentityId { }
 

@@ -13,7 +13,27 @@ using Exception = Autodesk.AutoCAD.Runtime.Exception;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public enum DwgVersion { AC1024 }
+    public enum DwgVersion { AC1024, AC1027, Current = AC1027 }
+
+    public enum DuplicateRecordCloning { Ignore, Replace, MangleName }
+
+    /// <summary>The pairs of source and copy ids a deep clone made.</summary>
+    public sealed class IdMapping : IDisposable
+    {
+        internal readonly Dictionary<ObjectId, ObjectId> Pairs = new Dictionary<ObjectId, ObjectId>();
+
+        public ObjectId Lookup(ObjectId key) { return Pairs[key]; }
+
+        public void Dispose() { }
+    }
+
+    public static class SymbolUtilityServices
+    {
+        public static ObjectId GetBlockModelSpaceId(Database database)
+        {
+            return ((BlockTable)database.Lookup(Database.BlockTableHandle))[BlockTableRecord.ModelSpace];
+        }
+    }
 
     public enum OpenMode { ForRead, ForWrite }
 
@@ -58,6 +78,37 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         internal long Value { get { return handle; } }
 
+        /// <summary>Handed to the COM automation as the object's number: here its handle.</summary>
+        public IntPtr OldIdPtr { get { return new IntPtr(handle); } }
+
+        public long OldId { get { return handle; } }
+
+        public bool IsValid { get { return database != null && database.Lookup(handle) != null; } }
+
+        public bool IsErased { get { DBObject obj = database == null ? null : database.Lookup(handle); return obj == null || obj.IsErased; } }
+
+        public RXClass ObjectClass
+        {
+            get
+            {
+                DBObject obj = database == null ? null : database.Lookup(handle);
+                return obj == null ? null : RXObject.GetClass(obj.GetType());
+            }
+        }
+
+        /// <summary>Opens the object through the top transaction, or directly when none is open.</summary>
+        public DBObject GetObject(OpenMode mode) { return GetObject(mode, false); }
+
+        public DBObject GetObject(OpenMode mode, bool openErased)
+        {
+            if (database != null && database.TransactionManager.TopTransaction != null)
+                return database.TransactionManager.TopTransaction.GetObject(this, mode, openErased);
+            DBObject obj = database == null ? null : database.Lookup(handle);
+            if (obj == null)
+                throw new Exception(ErrorStatus.NullObjectId);
+            return obj;
+        }
+
         public static bool operator ==(ObjectId a, ObjectId b) { return a.database == b.database && a.handle == b.handle; }
 
         public static bool operator !=(ObjectId a, ObjectId b) { return !(a == b); }
@@ -69,9 +120,15 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override string ToString() { return "(" + handle + ")"; }
     }
 
+    /// <summary>Enumerates by index, so ids removed while enumerating shift the rest down, as in
+    /// the CAD program's own collection.</summary>
     public class ObjectIdCollection : IEnumerable, IDisposable
     {
         private readonly List<ObjectId> ids = new List<ObjectId>();
+
+        public ObjectIdCollection() { }
+
+        public ObjectIdCollection(ObjectId[] values) { ids.AddRange(values); }
 
         public int Count { get { return ids.Count; } }
 
@@ -79,7 +136,21 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public int Add(ObjectId value) { ids.Add(value); return ids.Count - 1; }
 
-        public IEnumerator GetEnumerator() { return ids.GetEnumerator(); }
+        public void Remove(ObjectId value) { ids.Remove(value); }
+
+        public bool Contains(ObjectId value) { return ids.Contains(value); }
+
+        public int IndexOf(ObjectId value) { return ids.IndexOf(value); }
+
+        public void Clear() { ids.Clear(); }
+
+        public void CopyTo(ObjectId[] array, int index) { ids.CopyTo(array, index); }
+
+        public IEnumerator GetEnumerator()
+        {
+            for (int i = 0; i < ids.Count; i++)
+                yield return ids[i];
+        }
 
         public void Dispose() { }
     }
@@ -88,7 +159,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         // A new drawing's own objects take the first handles; objects added later start at 100 (hex),
         // so handles in scripts stay put when more default objects are added here.
-        internal const long BlockTableHandle = 1, RegAppTableHandle = 2, NamedObjectsHandle = 3;
+        internal const long BlockTableHandle = 1, RegAppTableHandle = 2, NamedObjectsHandle = 3, LayerTableHandle = 5, TableStyleDictionaryHandle = 7;
         private const long FirstAddedHandle = 0x100;
 
         private Dictionary<long, DBObject> objects = new Dictionary<long, DBObject>();
@@ -104,10 +175,40 @@ namespace Autodesk.AutoCAD.DatabaseServices
             AddObject(new RegAppTable());
             AddObject(new DBDictionary());
             ((BlockTable)objects[BlockTableHandle]).Add(new BlockTableRecord { Name = BlockTableRecord.ModelSpace });
+            AddObject(new LayerTable());
+            ((LayerTable)objects[LayerTableHandle]).Add(new LayerTableRecord { Name = "0" });
+            ((DBDictionary)objects[NamedObjectsHandle]).SetAt("ACAD_TABLESTYLE", new DBDictionary());
+            if (DefaultDrawingBuilding != null)
+                DefaultDrawingBuilding(this);
             nextHandle = FirstAddedHandle;
         }
 
+        /// <summary>Lets the add-ons put their own default objects into each new drawing (below handle 100 hex).</summary>
+        internal static event Action<Database> DefaultDrawingBuilding;
+
         public TransactionManager TransactionManager { get; private set; }
+
+        public ObjectId LayerTableId { get { return new ObjectId(this, LayerTableHandle); } }
+
+        public ObjectId TableStyleDictionaryId { get { return new ObjectId(this, TableStyleDictionaryHandle); } }
+
+        /// <summary>The stand-in draws in model space only.</summary>
+        public ObjectId CurrentSpaceId { get { return SymbolUtilityServices.GetBlockModelSpaceId(this); } }
+
+        /// <summary>The file the drawing was read from or last saved to; empty for a new drawing.</summary>
+        public string Filename { get; private set; } = "";
+
+        /// <summary>The current layer new entities go on (layer 0 of a new drawing).</summary>
+        public ObjectId Clayer
+        {
+            get { return clayer == 0 ? ((LayerTable)Lookup(LayerTableHandle))["0"] : new ObjectId(this, clayer); }
+            set { clayer = value.Value; }
+        }
+
+        private long clayer;
+
+        /// <summary>The drawing's COM automation object (Autodesk.AutoCAD.Interop.Common.QuadatorDatabase).</summary>
+        public object QuadatorDatabase { get { return new Interop.Common.QuadatorDatabase(this); } }
 
         public ObjectId BlockTableId { get { return new ObjectId(this, BlockTableHandle); } }
 
@@ -139,6 +240,22 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         internal void Replace(long handle, DBObject obj) { objects[handle] = obj; }
 
+        /// <summary>Copies the entities into the owner block of another database; layers they are on
+        /// that the other database lacks are added to it.</summary>
+        public void WblockCloneObjects(ObjectIdCollection identifiers, ObjectId id, IdMapping mapping, DuplicateRecordCloning cloning, bool deferTranslation)
+        {
+            Database target = id.Database;
+            BlockTableRecord owner = (BlockTableRecord)target.Lookup(id.Value);
+            LayerTable layers = (LayerTable)target.Lookup(LayerTableHandle);
+            foreach (ObjectId source in identifiers)
+            {
+                Entity entity = (Entity)target.Copy(Lookup(source.Value));
+                if (!layers.Has(entity.Layer))
+                    layers.Add(new LayerTableRecord { Name = entity.Layer });
+                mapping.Pairs[source] = owner.AppendEntity(entity);
+            }
+        }
+
         internal void Remove(long handle) { objects.Remove(handle); }
 
         /// <summary>The stand-in does not track references between objects, so every id handed in stays.</summary>
@@ -167,6 +284,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             {
                 throw new Exception(ErrorStatus.FileSharingViolation);
             }
+            Filename = Path.GetFullPath(fileName);
             object[] content = (object[])Formatter().Deserialize(file);
             nextHandle = (long)content[0];
             objects = (Dictionary<long, DBObject>)content[1];
@@ -191,6 +309,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             }
             using (FileStream stream = File.Create(fileName))
                 Write(stream);
+            Filename = Path.GetFullPath(fileName);
         }
 
         /// <summary>Erased objects are not written, as in a saved drawing.</summary>
@@ -260,9 +379,13 @@ namespace Autodesk.AutoCAD.DatabaseServices
         {
             { "WBDEFAULTBROWSER", new SystemVariable((short)0) },
             { "WBHELPONLINE", new SystemVariable((short)0) },
+            { "FILEDIA", new SystemVariable((short)1) },
+            { "CPROFILE", new SystemVariable("<<Unnamed Profile>>") },
         };
 
         public SystemVariable this[string name] { get { return variables[name]; } }
+
+        internal void Set(string name, object value) { variables[name] = new SystemVariable(value); }
     }
 
     public static class SystemObjects

@@ -74,6 +74,29 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public sealed class RegAppTable : SymbolTable { }
 
     [Serializable]
+    public sealed class LayerTable : SymbolTable { }
+
+    /// <summary>A view: what part of the drawing the screen shows.</summary>
+    [Serializable]
+    public sealed class ViewTableRecord : SymbolTableRecord
+    {
+        public Geometry.Point2d CenterPoint { get; set; }
+        public double Height { get; set; }
+        public double Width { get; set; }
+        public Geometry.Point3d Target { get; set; }
+        public Geometry.Vector3d ViewDirection { get; set; } = Geometry.Vector3d.ZAxis;
+    }
+
+    [Serializable]
+    public sealed class LayerTableRecord : SymbolTableRecord
+    {
+        public bool IsFrozen { get; set; }
+        public bool IsOff { get; set; }
+        public bool IsLocked { get; set; }
+        public Colors.Color Color { get; set; }
+    }
+
+    [Serializable]
     public sealed class RegAppTableRecord : SymbolTableRecord { }
 
     /// <summary>A block definition: enumerating it gives the ids of its entities.</summary>

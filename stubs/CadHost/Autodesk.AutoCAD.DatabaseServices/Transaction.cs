@@ -7,7 +7,7 @@ using Exception = Autodesk.AutoCAD.Runtime.Exception;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public class TransactionManager
+    public class TransactionManager : IDisposable
     {
         private readonly Database database;
         private readonly List<Transaction> open = new List<Transaction>();
@@ -22,6 +22,17 @@ namespace Autodesk.AutoCAD.DatabaseServices
             open.Add(transaction);
             return transaction;
         }
+
+        /// <summary>A transaction of its own, outside the nested stack: objects it opens are kept
+        /// as they were so Abort can restore them.</summary>
+        public OpenCloseTransaction StartOpenCloseTransaction() { return new OpenCloseTransaction(database); }
+
+        public void QueueForGraphicsFlush() { }
+
+        /// <summary>The drawing's transaction manager stays usable after a plug-in disposes it.</summary>
+        public void Dispose() { }
+
+        public void AddNewlyCreatedDBObject(DBObject obj, bool add) { }
 
         public DBObject GetObject(ObjectId id, OpenMode mode) { return TopTransaction.GetObject(id, mode); }
 
@@ -52,6 +63,11 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
 
         public DBObject GetObject(ObjectId id, OpenMode mode) { return GetObject(id, mode, false); }
+
+        public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased, bool forceOpenOnLockedLayer)
+        {
+            return GetObject(id, mode, openErased);
+        }
 
         public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased)
         {
@@ -102,5 +118,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (!ended)
                 Abort();
         }
+    }
+
+    public sealed class OpenCloseTransaction : Transaction
+    {
+        internal OpenCloseTransaction(Database database) : base(database, null) { }
     }
 }

@@ -7,6 +7,7 @@ using System.Linq;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
+using Autodesk.AutoCAD.Runtime;
 using CadHost;
 
 namespace Autodesk.AutoCAD.EditorInput
@@ -38,7 +39,17 @@ namespace Autodesk.AutoCAD.EditorInput
         public ObjectId[] GetContainers() { return new ObjectId[0]; }
     }
 
-    public sealed class SelectionSet
+    public sealed class SelectedObject
+    {
+        internal SelectedObject(ObjectId objectId) { ObjectId = objectId; }
+
+        public ObjectId ObjectId { get; private set; }
+
+        /// <summary>Objects are picked whole, by handle: there is no subentity marker.</summary>
+        public IntPtr GraphicsSystemMarkerPtr { get { return IntPtr.Zero; } }
+    }
+
+    public sealed class SelectionSet : System.Collections.IEnumerable
     {
         private readonly ObjectId[] ids;
 
@@ -46,7 +57,74 @@ namespace Autodesk.AutoCAD.EditorInput
 
         public int Count { get { return ids.Length; } }
 
+        public SelectedObject this[int index] { get { return new SelectedObject(ids[index]); } }
+
         public ObjectId[] GetObjectIds() { return (ObjectId[])ids.Clone(); }
+
+        public System.Collections.IEnumerator GetEnumerator()
+        {
+            foreach (ObjectId id in ids)
+                yield return new SelectedObject(id);
+        }
+    }
+
+    /// <summary>Entity conditions as in drawing files: 0 (Start) compares the entity name (a
+    /// comma-separated list with * and ? wildcards), 8 the layer; -4 opens and closes &lt;or, &lt;and
+    /// and &lt;not groups.</summary>
+    public sealed class SelectionFilter
+    {
+        private readonly TypedValue[] values;
+
+        public SelectionFilter(TypedValue[] value) { values = value; }
+
+        internal bool Accepts(Entity entity)
+        {
+            int index = 0;
+            return Group(entity, "and", ref index, values.Length);
+        }
+
+        private bool Group(Entity entity, string kind, ref int index, int end)
+        {
+            List<bool> results = new List<bool>();
+            while (index < end)
+            {
+                TypedValue value = values[index++];
+                if (value.TypeCode == (int)DxfCode.Operator)
+                {
+                    string op = ((string)value.Value).Trim().ToLowerInvariant();
+                    if (op.EndsWith(">"))
+                        break;
+                    results.Add(Group(entity, op.TrimStart('<'), ref index, end));
+                }
+                else
+                    results.Add(Condition(entity, value));
+            }
+            switch (kind)
+            {
+                case "or": return results.Any(r => r);
+                case "not": return !results.All(r => r);
+                case "xor": return results.Count(r => r) == 1;
+                default: return results.All(r => r);
+            }
+        }
+
+        private static bool Condition(Entity entity, TypedValue value)
+        {
+            string text;
+            switch (value.TypeCode)
+            {
+                case (int)DxfCode.Start: text = RXObject.GetClass(entity.GetType()).DxfName; break;
+                case (int)DxfCode.LayerName: text = entity.Layer; break;
+                default: return true;
+            }
+            foreach (string pattern in Convert.ToString(value.Value).Split(','))
+            {
+                string regex = "^" + System.Text.RegularExpressions.Regex.Escape(pattern.Trim()).Replace("\\*", ".*").Replace("\\?", ".") + "$";
+                if (System.Text.RegularExpressions.Regex.IsMatch(text, regex, System.Text.RegularExpressions.RegexOptions.IgnoreCase))
+                    return true;
+            }
+            return false;
+        }
     }
 
     public sealed class PromptSelectionResult
@@ -55,6 +133,124 @@ namespace Autodesk.AutoCAD.EditorInput
 
         public PromptStatus Status { get; private set; }
         public SelectionSet Value { get; private set; }
+    }
+
+    public sealed class PromptEntityResult : PromptResult
+    {
+        internal PromptEntityResult(PromptStatus status, ObjectId objectId) : base(status, null) { ObjectId = objectId; }
+
+        public ObjectId ObjectId { get; private set; }
+
+        /// <summary>Entities are picked by handle: the pick point is the origin.</summary>
+        public Point3d PickedPoint { get { return Point3d.Origin; } }
+    }
+
+    public sealed class PromptDoubleResult : PromptResult
+    {
+        internal PromptDoubleResult(PromptStatus status, double value) : base(status, null) { Value = value; }
+
+        public double Value { get; private set; }
+    }
+
+    public sealed class PromptIntegerResult : PromptResult
+    {
+        internal PromptIntegerResult(PromptStatus status, int value) : base(status, null) { Value = value; }
+
+        public int Value { get; private set; }
+    }
+
+    public class PromptOptions
+    {
+        public PromptOptions(string message) { Message = message; Keywords = new KeywordCollection(); }
+
+        public string Message { get; set; }
+        public bool AppendKeywordsToMessage { get; set; }
+        public KeywordCollection Keywords { get; private set; }
+    }
+
+    public sealed class PromptStringOptions : PromptOptions
+    {
+        public PromptStringOptions(string message) : base(message) { }
+
+        public bool AllowSpaces { get; set; }
+        public string DefaultValue { get; set; }
+        public bool UseDefaultValue { get; set; }
+    }
+
+    public sealed class PromptPointOptions : PromptOptions
+    {
+        public PromptPointOptions(string message) : base(message) { }
+
+        public bool AllowNone { get; set; }
+        public bool UseBasePoint { get; set; }
+        public Point3d BasePoint { get; set; }
+        public bool UseDashedLine { get; set; }
+    }
+
+    public sealed class PromptDistanceOptions : PromptOptions
+    {
+        public PromptDistanceOptions(string message) : base(message) { }
+
+        public bool AllowNone { get; set; }
+        public bool AllowNegative { get; set; }
+        public bool AllowZero { get; set; } = true;
+        public bool Only2d { get; set; }
+        public bool UseBasePoint { get; set; }
+        public Point3d BasePoint { get; set; }
+        public double DefaultValue { get; set; }
+        public bool UseDefaultValue { get; set; }
+    }
+
+    public sealed class PromptAngleOptions : PromptOptions
+    {
+        public PromptAngleOptions(string message) : base(message) { }
+
+        public bool AllowNone { get; set; }
+        public bool UseBasePoint { get; set; }
+        public Point3d BasePoint { get; set; }
+        public double DefaultValue { get; set; }
+        public bool UseDefaultValue { get; set; }
+    }
+
+    public sealed class PromptDoubleOptions : PromptOptions
+    {
+        public PromptDoubleOptions(string message) : base(message) { }
+
+        public bool AllowNone { get; set; }
+        public bool AllowNegative { get; set; } = true;
+        public bool AllowZero { get; set; } = true;
+        public double DefaultValue { get; set; }
+        public bool UseDefaultValue { get; set; }
+    }
+
+    public sealed class PromptIntegerOptions : PromptOptions
+    {
+        public PromptIntegerOptions(string message) : base(message) { }
+
+        public bool AllowNone { get; set; }
+        public bool AllowNegative { get; set; } = true;
+        public bool AllowZero { get; set; } = true;
+        public int DefaultValue { get; set; }
+        public bool UseDefaultValue { get; set; }
+        public int LowerLimit { get; set; } = int.MinValue;
+        public int UpperLimit { get; set; } = int.MaxValue;
+    }
+
+    /// <summary>Allowed classes, when given, limit what a pick takes; other picks show the reject message.</summary>
+    public sealed class PromptEntityOptions : PromptOptions
+    {
+        internal readonly List<KeyValuePair<Type, bool>> Allowed = new List<KeyValuePair<Type, bool>>();
+        internal string RejectMessage = "\nInvalid selection.";
+
+        public PromptEntityOptions(string message) : base(message) { }
+
+        public bool AllowNone { get; set; }
+
+        public void SetRejectMessage(string message) { RejectMessage = message; }
+
+        public void AddAllowedClass(Type type, bool exactMatch) { Allowed.Add(new KeyValuePair<Type, bool>(type, exactMatch)); }
+
+        public void RemoveAllowedClass(Type type) { Allowed.RemoveAll(a => a.Key == type); }
     }
 
     public sealed class PromptSelectionOptions
@@ -151,6 +347,145 @@ namespace Autodesk.AutoCAD.EditorInput
 
         public void UpdateScreen() { }
 
+        private ObjectId[] implied = new ObjectId[0];
+        private ViewTableRecord view = new ViewTableRecord { Height = 100, Width = 100 };
+
+        public Document Document { get { return document; } }
+
+        public Matrix3d CurrentUserCoordinateSystem { get; set; } = Matrix3d.Identity;
+
+        public ViewTableRecord GetCurrentView() { return view; }
+
+        /// <summary>The console host has no screen: the view is only kept.</summary>
+        public void SetCurrentView(ViewTableRecord value) { view = value; }
+
+        /// <summary>The pickfirst selection: what was selected before the command started.</summary>
+        public PromptSelectionResult SelectImplied()
+        {
+            return implied.Length == 0 ? new PromptSelectionResult(PromptStatus.Error, null) : new PromptSelectionResult(PromptStatus.OK, new SelectionSet(implied));
+        }
+
+        public void SetImpliedSelection(ObjectId[] selectedObjects) { implied = selectedObjects ?? new ObjectId[0]; }
+
+        public PromptResult GetString(PromptStringOptions options)
+        {
+            string line = Host.Ask(options.Message);
+            if (line == null)
+                return new PromptResult(PromptStatus.Cancel, null);
+            if (!options.AllowSpaces && line.IndexOf(' ') >= 0)
+                line = line.Substring(0, line.IndexOf(' '));
+            if (line.Length == 0 && options.UseDefaultValue)
+                line = options.DefaultValue ?? "";
+            return new PromptResult(PromptStatus.OK, line);
+        }
+
+        public PromptPointResult GetPoint(PromptPointOptions options) { return GetPoint(options.Message); }
+
+        public PromptPointResult GetCorner(string message, Point3d basePoint) { return GetPoint(message); }
+
+        /// <summary>A distance is typed as a number, or as a second point when a base point is set.</summary>
+        public PromptDoubleResult GetDistance(PromptDistanceOptions options)
+        {
+            return GetNumber(options.Message, options.UseDefaultValue, options.DefaultValue, line =>
+            {
+                Point3d point;
+                if (options.UseBasePoint && ParsePoint(line, out point))
+                    return options.Only2d ? new Point2d(options.BasePoint.X, options.BasePoint.Y).GetDistanceTo(new Point2d(point.X, point.Y)) : options.BasePoint.DistanceTo(point);
+                return null;
+            });
+        }
+
+        /// <summary>An angle is typed in degrees, counter-clockwise from east; it is returned in radians.</summary>
+        public PromptDoubleResult GetAngle(PromptAngleOptions options)
+        {
+            PromptDoubleResult result = GetNumber(options.Message, options.UseDefaultValue, options.DefaultValue * 180 / Math.PI, line => null);
+            return result.Status == PromptStatus.OK ? new PromptDoubleResult(PromptStatus.OK, result.Value * Math.PI / 180) : result;
+        }
+
+        public PromptDoubleResult GetDouble(PromptDoubleOptions options)
+        {
+            return GetNumber(options.Message, options.UseDefaultValue, options.DefaultValue, line => null);
+        }
+
+        public PromptDoubleResult GetDouble(string message) { return GetDouble(new PromptDoubleOptions(message)); }
+
+        public PromptIntegerResult GetInteger(PromptIntegerOptions options)
+        {
+            while (true)
+            {
+                PromptDoubleResult result = GetNumber(options.Message, options.UseDefaultValue, options.DefaultValue, line => null);
+                if (result.Status != PromptStatus.OK)
+                    return new PromptIntegerResult(result.Status, 0);
+                if (result.Value == Math.Floor(result.Value) && result.Value >= options.LowerLimit && result.Value <= options.UpperLimit)
+                    return new PromptIntegerResult(PromptStatus.OK, (int)result.Value);
+                Host.Write("Requires an integer value.\n");
+            }
+        }
+
+        public PromptIntegerResult GetInteger(string message) { return GetInteger(new PromptIntegerOptions(message)); }
+
+        private PromptDoubleResult GetNumber(string message, bool useDefault, double defaultValue, Func<string, double?> other)
+        {
+            while (true)
+            {
+                string line = Host.Ask(message);
+                if (line == null)
+                    return new PromptDoubleResult(PromptStatus.Cancel, 0);
+                if (line.Trim().Length == 0)
+                    return useDefault ? new PromptDoubleResult(PromptStatus.OK, defaultValue) : new PromptDoubleResult(PromptStatus.None, 0);
+                double value;
+                if (double.TryParse(line.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, out value))
+                    return new PromptDoubleResult(PromptStatus.OK, value);
+                double? computed = other(line);
+                if (computed.HasValue)
+                    return new PromptDoubleResult(PromptStatus.OK, computed.Value);
+                Host.Write("Requires numeric value.\n");
+            }
+        }
+
+        private static bool ParsePoint(string line, out Point3d point)
+        {
+            string[] parts = line.Split(',');
+            double[] values = new double[3];
+            point = Point3d.Origin;
+            if ((parts.Length != 2 && parts.Length != 3)
+                || !parts.Select((p, i) => double.TryParse(p, NumberStyles.Float, CultureInfo.InvariantCulture, out values[i])).All(ok => ok))
+                return false;
+            point = new Point3d(values[0], values[1], values[2]);
+            return true;
+        }
+
+        /// <summary>An entity is picked by its handle (hex).</summary>
+        public PromptEntityResult GetEntity(PromptEntityOptions options)
+        {
+            while (true)
+            {
+                string line = Host.Ask(options.Message);
+                if (line == null)
+                    return new PromptEntityResult(PromptStatus.Cancel, ObjectId.Null);
+                if (line.Trim().Length == 0)
+                    return new PromptEntityResult(options.AllowNone ? PromptStatus.None : PromptStatus.Cancel, ObjectId.Null);
+                ObjectId id = FindEntity(line);
+                if (id.IsNull)
+                {
+                    Host.Write("Nothing selected.\n");
+                    continue;
+                }
+                Type type = document.Database.Lookup(id.Value).GetType();
+                if (options.Allowed.Count == 0 || options.Allowed.Any(a => a.Value ? a.Key == type : a.Key.IsAssignableFrom(type)))
+                    return new PromptEntityResult(PromptStatus.OK, id);
+                Host.Write(options.RejectMessage.TrimStart('\r', '\n') + "\n");
+            }
+        }
+
+        public PromptEntityResult GetEntity(string message) { return GetEntity(new PromptEntityOptions(message)); }
+
+        public PromptSelectionResult GetSelection() { return GetSelection(new PromptSelectionOptions(), null); }
+
+        public PromptSelectionResult GetSelection(SelectionFilter filter) { return GetSelection(new PromptSelectionOptions(), filter); }
+
+        public PromptSelectionResult GetSelection(PromptSelectionOptions options) { return GetSelection(options, null); }
+
         public PromptResult GetString(string message)
         {
             string line = Host.Ask(message);
@@ -197,13 +532,14 @@ namespace Autodesk.AutoCAD.EditorInput
         }
 
         /// <summary>Objects are picked by their handles (hex), separated by spaces or commas.</summary>
-        public PromptSelectionResult GetSelection(PromptSelectionOptions options)
+        public PromptSelectionResult GetSelection(PromptSelectionOptions options, SelectionFilter filter)
         {
             string line = Host.Ask(options.MessageForAdding ?? "Select objects: ");
             if (line == null)
                 return new PromptSelectionResult(PromptStatus.Cancel, null);
             ObjectId[] ids = line.Split(new[] { ' ', ',' }, StringSplitOptions.RemoveEmptyEntries)
-                .Select(FindEntity).Where(id => !id.IsNull).ToArray();
+                .Select(FindEntity).Where(id => !id.IsNull)
+                .Where(id => filter == null || filter.Accepts((Entity)document.Database.Lookup(id.Value))).ToArray();
             if (options.SingleOnly)
                 ids = ids.Take(1).ToArray();
             return ids.Length == 0 ? new PromptSelectionResult(PromptStatus.Error, null) : new PromptSelectionResult(PromptStatus.OK, new SelectionSet(ids));

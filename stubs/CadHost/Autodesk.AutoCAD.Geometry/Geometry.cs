@@ -9,6 +9,8 @@ namespace Autodesk.AutoCAD.Geometry
     {
         public Point3d(double x, double y, double z) { X = x; Y = y; Z = z; }
 
+        public Point3d(double[] xyz) : this(xyz[0], xyz[1], xyz[2]) { }
+
         public double X { get; private set; }
         public double Y { get; private set; }
         public double Z { get; private set; }
@@ -16,6 +18,31 @@ namespace Autodesk.AutoCAD.Geometry
         public static Point3d Origin { get { return new Point3d(0, 0, 0); } }
 
         public Vector3d GetVectorTo(Point3d point) { return new Vector3d(point.X - X, point.Y - Y, point.Z - Z); }
+
+        public double DistanceTo(Point3d point) { return GetVectorTo(point).Length; }
+
+        public Point3d RotateBy(double angle, Vector3d vector, Point3d centerPoint) { return TransformBy(Matrix3d.Rotation(angle, vector, centerPoint)); }
+
+        public static bool operator ==(Point3d a, Point3d b) { return a.X == b.X && a.Y == b.Y && a.Z == b.Z; }
+
+        public static bool operator !=(Point3d a, Point3d b) { return !(a == b); }
+
+        public override bool Equals(object obj) { return obj is Point3d && this == (Point3d)obj; }
+
+        public override int GetHashCode() { return X.GetHashCode() ^ Y.GetHashCode() ^ Z.GetHashCode(); }
+
+        public double[] ToArray() { return new[] { X, Y, Z }; }
+
+        /// <summary>The point's coordinates in the plane's own X and Y axes.</summary>
+        public Point2d Convert2d(Plane plane) { return plane.ToPlane(this); }
+
+        public bool IsEqualTo(Point3d point) { return DistanceTo(point) <= 1e-10; }
+
+        public static Point3d operator +(Point3d p, Vector3d v) { return new Point3d(p.X + v.X, p.Y + v.Y, p.Z + v.Z); }
+
+        public static Point3d operator -(Point3d p, Vector3d v) { return new Point3d(p.X - v.X, p.Y - v.Y, p.Z - v.Z); }
+
+        public static Vector3d operator -(Point3d a, Point3d b) { return b.GetVectorTo(a); }
 
         public Point3d TransformBy(Matrix3d m)
         {
@@ -43,6 +70,27 @@ namespace Autodesk.AutoCAD.Geometry
         public double Length { get { return Math.Sqrt(X * X + Y * Y + Z * Z); } }
 
         public Vector3d GetNormal() { double l = Length; return new Vector3d(X / l, Y / l, Z / l); }
+
+        public Vector3d RotateBy(double angle, Vector3d axis) { return TransformBy(Matrix3d.Rotation(angle, axis, Point3d.Origin)); }
+
+        /// <summary>The angle of the vector's projection on the plane, counter-clockwise from the
+        /// plane's X axis (0 to 2 pi).</summary>
+        public double AngleOnPlane(Plane plane)
+        {
+            Vector3d x = plane.Normal.GetPerpendicularVector(), y = plane.Normal.CrossProduct(x);
+            double a = Math.Atan2(DotProduct(y), DotProduct(x));
+            return a < 0 ? a + 2 * Math.PI : a;
+        }
+
+        public static Vector3d operator *(double s, Vector3d v) { return new Vector3d(s * v.X, s * v.Y, s * v.Z); }
+
+        public static Vector3d operator *(Vector3d v, double s) { return s * v; }
+
+        public static Vector3d operator +(Vector3d a, Vector3d b) { return new Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z); }
+
+        public static Vector3d operator -(Vector3d a, Vector3d b) { return new Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z); }
+
+        public static Vector3d operator -(Vector3d v) { return new Vector3d(-v.X, -v.Y, -v.Z); }
 
         public double DotProduct(Vector3d v) { return X * v.X + Y * v.Y + Z * v.Z; }
 
@@ -84,6 +132,15 @@ namespace Autodesk.AutoCAD.Geometry
         public double this[int row, int column] { get { return m == null ? (row == column ? 1 : 0) : m[row * 4 + column]; } }
 
         public static Matrix3d Identity { get { return new Matrix3d(new double[] { 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1 }); } }
+
+        public static Matrix3d Scaling(double scaleAll, Point3d center)
+        {
+            return new Matrix3d(new double[] {
+                scaleAll, 0, 0, center.X * (1 - scaleAll),
+                0, scaleAll, 0, center.Y * (1 - scaleAll),
+                0, 0, scaleAll, center.Z * (1 - scaleAll),
+                0, 0, 0, 1 });
+        }
 
         public static Matrix3d Displacement(Vector3d v)
         {

@@ -20,6 +20,19 @@ namespace CadHost
         private static readonly Dictionary<string, MethodInfo> commands = new Dictionary<string, MethodInfo>(StringComparer.OrdinalIgnoreCase);
         private static readonly Dictionary<Type, object> commandObjects = new Dictionary<Type, object>();
         private static readonly List<IExtensionApplication> applications = new List<IExtensionApplication>();
+        private static readonly List<Assembly> plugins = new List<Assembly>();
+
+        /// <summary>The assemblies loaded in this run (add-ons and plug-ins).</summary>
+        internal static IEnumerable<Assembly> Plugins { get { return plugins; } }
+
+        /// <summary>A type of a loaded assembly by its full name, of any visibility.</summary>
+        internal static Type FindType(string fullName)
+        {
+            Type type = plugins.Select(a => a.GetType(fullName, false)).FirstOrDefault(t => t != null);
+            if (type == null)
+                throw new ArgumentException("No loaded type " + fullName);
+            return type;
+        }
 
         [STAThread]
         public static void Main(string[] args)
@@ -37,13 +50,17 @@ namespace CadHost
             commands.Clear();
             commandObjects.Clear();
             applications.Clear();
+            plugins.Clear();
             HostApplicationServices.Current = new CadHostServices();
             ComponentManager.InfoCenterToolBar = new InfoToolbar();
+            Autodesk.AutoCAD.Ribbon.RibbonServices.RibbonPaletteSet = new Autodesk.AutoCAD.Ribbon.RibbonPaletteSet();
+            RegisterCommands(typeof(HostCommands));
+            foreach (string addOn in AddOns)
+                LoadAddOn(addOn);
             Database database = new Database(true, false);
             Application.DocumentManager = new DocumentCollection(new Document(database));
             HostApplicationServices.WorkingDatabase = database;
 
-            RegisterCommands(typeof(HostCommands));
             foreach (string path in pluginPaths)
                 Report(() => Load(Assembly.LoadFrom(Path.GetFullPath(path))));
             try
@@ -55,6 +72,7 @@ namespace CadHost
                     if (line.Length > 0)
                         Execute(line);
                 }
+                WaitForOpenForms();
             }
             finally
             {
@@ -63,11 +81,30 @@ namespace CadHost
             }
         }
 
+        /// <summary>The add-ons the program loads itself, before any drawing opens, when their
+        /// assemblies lie beside the host: the civil add-on and the architecture add-on stand-ins.</summary>
+        private static readonly string[] AddOns = { "CivilHost", "AecHost" };
+
+        private static void LoadAddOn(string name)
+        {
+            Assembly assembly;
+            try
+            {
+                assembly = Assembly.Load(name);
+            }
+            catch (FileNotFoundException)
+            {
+                return;
+            }
+            Report(() => Load(assembly));
+        }
+
         /// <summary>Starts the assembly's extension applications (those its ExtensionApplication
         /// attributes name, else all its IExtensionApplication classes) and registers the commands of
         /// its CommandClass types (else of all its types).</summary>
         private static void Load(Assembly assembly)
         {
+            plugins.Add(assembly);
             Type[] types = assembly.GetTypes();
             Type[] applicationTypes = assembly.GetCustomAttributes(typeof(ExtensionApplicationAttribute), false)
                 .Select(a => ((ExtensionApplicationAttribute)a).Type).ToArray();
@@ -93,7 +130,8 @@ namespace CadHost
                 foreach (CommandMethodAttribute command in method.GetCustomAttributes(typeof(CommandMethodAttribute), false))
                 {
                     commands[command.GlobalName] = method;
-                    commands[command.GroupName + "." + command.GlobalName] = method;
+                    if (!string.IsNullOrEmpty(command.GroupName))
+                        commands[command.GroupName + "." + command.GlobalName] = method;
                 }
         }
 
@@ -111,6 +149,29 @@ namespace CadHost
             if (!method.IsStatic && !commandObjects.TryGetValue(method.DeclaringType, out target))
                 commandObjects[method.DeclaringType] = target = Activator.CreateInstance(method.DeclaringType, true);
             Report(() => method.Invoke(target, null));
+        }
+
+        /// <summary>Windows the plug-ins left open (palettes, modeless forms) stay up, working,
+        /// until the user closes them. Without a display (no X server under Mono) no form can be open.</summary>
+        private static void WaitForOpenForms()
+        {
+            if (Type.GetType("Mono.Runtime") != null && string.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")))
+                return;
+            System.Windows.Forms.Form[] open = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Visible).ToArray();
+            if (open.Length == 0)
+                return;
+            System.Windows.Forms.ApplicationContext context = new System.Windows.Forms.ApplicationContext();
+            EventHandler closed = (sender, e) =>
+            {
+                if (!System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Any(f => f.Visible))
+                    context.ExitThread();
+            };
+            foreach (System.Windows.Forms.Form form in open)
+            {
+                form.FormClosed += (sender, e) => closed(sender, e);
+                form.VisibleChanged += closed;
+            }
+            System.Windows.Forms.Application.Run(context);
         }
 
         /// <summary>What the program shows when a plug-in throws: the error on the command line.</summary>

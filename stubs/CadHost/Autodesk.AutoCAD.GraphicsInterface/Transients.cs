@@ -1,0 +1,40 @@
+// Stand-in for the CAD program's graphics interface (Autodesk.AutoCAD.GraphicsInterface): the
+// drawable base of database objects and the transient manager that shows temporary graphics
+// (kept as a list: the console host has no screen).
+using System;
+using System.Collections.Generic;
+using Autodesk.AutoCAD.Geometry;
+using Autodesk.AutoCAD.Runtime;
+
+namespace Autodesk.AutoCAD.GraphicsInterface
+{
+    [Serializable]
+    public abstract class Drawable : RXObject, IDisposable
+    {
+        public void Dispose() { }
+    }
+
+    public enum TransientDrawingMode { DirectShortTerm = 0, Highlight = 1, DirectTopmost = 2, Main = 3, Contrast = 4 }
+
+    public sealed class TransientManager
+    {
+        private static readonly TransientManager current = new TransientManager();
+        private readonly List<Drawable> shown = new List<Drawable>();
+
+        public static TransientManager CurrentTransientManager { get { return current; } }
+
+        /// <summary>The drawables shown now.</summary>
+        internal IList<Drawable> Shown { get { return shown; } }
+
+        public bool AddTransient(Drawable drawable, TransientDrawingMode mode, int subDrawingMode, IntegerCollection viewportNumbers)
+        {
+            if (!shown.Contains(drawable))
+                shown.Add(drawable);
+            return true;
+        }
+
+        public bool EraseTransient(Drawable drawable, IntegerCollection viewportNumbers) { return shown.Remove(drawable); }
+
+        public void UpdateTransient(Drawable drawable, IntegerCollection viewportNumbers) { }
+    }
+}
