@@ -9,6 +9,7 @@ using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.DatabaseServices;
 
 using Autodesk.Civil.ApplicationServices;
+using Exception = System.Exception;
 
 /// <summary>
 /// Static helpers shared by the best-fit report commands and dialog.

@@ -12,6 +12,7 @@ namespace Autodesk.Civil.Windows
   using Autodesk.Windows;
   using Autodesk.Civil.DatabaseServices;
   using ApplicationServices = Autodesk.AutoCAD.ApplicationServices;
+  using DBObject = Autodesk.AutoCAD.DatabaseServices.DBObject;
 
   /// <summary>
   /// Helper functions to determine various conditions to be used in context rules

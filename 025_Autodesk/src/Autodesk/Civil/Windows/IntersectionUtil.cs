@@ -7,6 +7,7 @@ using Autodesk.Civil.Land;
 using Autodesk.Civil.Land.DatabaseServices;
 using Autodesk.Civil.Roadway.DatabaseServices;
 using Autodesk.Civil.ApplicationServices;
+using Autodesk.Civil.DatabaseServices;
 
 namespace Autodesk.Civil.Windows
 {
