@@ -44,7 +44,7 @@ Public Class CoGoEditor : Implements IExtensionApplication
     
 End Class
 
-Namespace Autodesk.Aecc
+Namespace Global.Autodesk.Aecc
 Friend Module AssemblyInformation
 
   Public Const BuildTag As String = "C3D_12Main_Prod64_1619.0"

@@ -378,19 +378,18 @@ Partial Public Class DialogBase
                 gridTraverseData(4, rowIndex).Value = vSplitLine(4)
 
                 Dim j As Integer
-                ' Fields 5 through UBound-2 are appended to column 5, each after a comma, and
-                ' field UBound-1 is never read. When the loop ends, j is UBound-1, so j+1 always
-                ' points at the last field, which holds the check flag. Example: with 8 fields
-                ' (UBound 7), field 5 is appended, field 6 is skipped and field 7 is the flag. A
-                ' line needs at least seven fields.
-                For j = 5 To UBound(vSplitLine) - 2
+                ' Fields 5 through UBound-1 are the description (it may hold commas), rejoined
+                ' in column 5. When the loop ends, j is UBound, the last field, which holds the
+                ' check flag. A line needs at least seven fields.
+                gridTraverseData(5, rowIndex).Value = vSplitLine(5)
+                For j = 6 To UBound(vSplitLine) - 1
                     gridTraverseData(5, rowIndex).Value = gridTraverseData(5, rowIndex).Value.ToString & "," & vSplitLine(j)
                 Next j
                 Dim lastColumnSheck As DataGridViewCheckBoxCell = CType(gridTraverseData.Rows(rowIndex).Cells(6), DataGridViewCheckBoxCell)
 
                 ' Only a value of 1 checks the box. A non-numeric last field throws and ends the
                 ' whole load.
-                If (CDbl(vSplitLine(j + 1)) = 1) Then
+                If (CDbl(vSplitLine(j)) = 1) Then
                     gridTraverseData(6, rowIndex).Value = True
                 Else
                     gridTraverseData(6, rowIndex).Value = False

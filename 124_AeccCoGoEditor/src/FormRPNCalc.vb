@@ -50,6 +50,8 @@ Public Class FormRPNCalc
             Else
                 strText = ""
             End If
+        Else
+            strText = ""
         End If
         ' A leading point becomes "0." so the text stays numeric and reaches the stack.
         If (strText = "" And sNum = ".") Then

@@ -369,7 +369,7 @@ Partial Public Class Traverse
             ' After this loop tLeg is the last leg, which the closure below uses. The empty
             ' case has already returned.
             For Each tLeg In cLegs
-                If Not tLeg.bHoldSide Then
+                If Not tLeg.bHoldSide AndAlso tLeg.eSideType <> SideType.eSideShot Then
                     dblTotLength += tLeg.Length()
                     dblTotalX += Math.Abs(tLeg.Vector().X)
                     dblTotalY += Math.Abs(tLeg.Vector().Y)
@@ -736,8 +736,8 @@ Partial Public Class Traverse
 
             If (ipts.GetLength(0) = 2) Then
                 ' the requested point can be reached with two different direction angle of tleg1
-                Dim dir1 As Double = Math.PI * 2 - pt1.GetVectorTo(ipts(0)).Angle
-                Dim dir2 As Double = Math.PI * 2 - pt1.GetVectorTo(ipts(1)).Angle
+                Dim dir1 As Double = pt1.GetVectorTo(ipts(0)).Angle
+                Dim dir2 As Double = pt1.GetVectorTo(ipts(1)).Angle
 
                 ' tLegL's length is the distance from the intersection to the gap end.
                 Dim len1 As Double = pt2.GetDistanceTo(ipts(0))
@@ -764,7 +764,7 @@ Partial Public Class Traverse
                     tLegL.dLength = len1
                 End If
             ElseIf (ipts.GetLength(0) = 1) Then
-                Dim dir1 As Double = Math.PI * 2 - pt1.GetVectorTo(ipts(0)).Angle
+                Dim dir1 As Double = pt1.GetVectorTo(ipts(0)).Angle
                 Dim len1 As Double = pt2.GetDistanceTo(ipts(0))
 
                 tLegC.dDirection = dir1
@@ -831,12 +831,12 @@ Partial Public Class Traverse
             ' bend to either side.
             If (ipts.GetLength(0) = 2) Then
                 ' the requested point can be reached with two different direction angle of tleg1
-                Dim dir11 As Double = Math.PI * 2 - pt1.GetVectorTo(ipts(0)).Angle
+                Dim dir11 As Double = pt1.GetVectorTo(ipts(0)).Angle
                 ' tLeg2 runs from the joint to the gap end, so its vector starts at the
                 ' intersection.
-                Dim dir12 As Double = Math.PI * 2 - ipts(0).GetVectorTo(pt2).Angle
-                Dim dir21 As Double = Math.PI * 2 - pt1.GetVectorTo(ipts(1)).Angle
-                Dim dir22 As Double = Math.PI * 2 - ipts(1).GetVectorTo(pt2).Angle
+                Dim dir12 As Double = ipts(0).GetVectorTo(pt2).Angle
+                Dim dir21 As Double = pt1.GetVectorTo(ipts(1)).Angle
+                Dim dir22 As Double = ipts(1).GetVectorTo(pt2).Angle
 
 
                 tLeg1.dDirection = dir11
@@ -860,8 +860,8 @@ Partial Public Class Traverse
 
             ElseIf (ipts.GetLength(0) = 1) Then
                 ipt = ipts(0)
-                tLeg1.dDirection = Math.PI * 2 - pt1.GetVectorTo(ipt).Angle()
-                tLeg2.dDirection = Math.PI * 2 - pt2.GetVectorTo(ipt).Angle()
+                tLeg1.dDirection = pt1.GetVectorTo(ipt).Angle()
+                tLeg2.dDirection = ipt.GetVectorTo(pt2).Angle()
             Else
                 MsgBox(My.Resources.AECCTRT_STR_NO_SOLUTION_FOUND)
             End If
@@ -1479,7 +1479,7 @@ MsgBoxStyle.Information, My.Resources.AECCTRT_STR_COORDINATE_GEOMETRY_EDITOR)
             Dim fi As FileInfo = New FileInfo(sFileName)
             Dim sw As StreamWriter = File.CreateText(sFileName)
 
-            If fi.Extension = "trv" Then
+            If fi.Extension = ".trv" Then
 
                 sw.WriteLine("""Record Data file""")
 
@@ -1492,8 +1492,8 @@ MsgBoxStyle.Information, My.Resources.AECCTRT_STR_COORDINATE_GEOMETRY_EDITOR)
                     End If
                 End If
 
-                If pPOB.bValid AndAlso pPOC.sName <> "" Then
-                    sw.WriteLine("""" & pPOB.sName & """")
+                If pPOC.bValid AndAlso pPOC.sName <> "" Then
+                    sw.WriteLine("""" & pPOC.sName & """")
                 Else
                     sw.WriteLine("""""")
                 End If

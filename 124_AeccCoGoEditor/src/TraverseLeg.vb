@@ -114,6 +114,39 @@ Public Class TraverseLeg
     Return dLength
   End Function
 
+  ''' <summary>
+  ''' Places the leg: it starts where the previous leg ends (the POB for side 1), takes its
+  ''' direction from its angle and the previous direction, and runs dLength along it.
+  ''' </summary>
+  Public Overridable Sub Calculate()
+    Try
+      Dim lastAng As Double = 0
+      Dim bLastAngleUnknown As Boolean = False
+      StartFromLastLeg(lastAng, bLastAngleUnknown)
+      SetAngle(lastAng, bLastAngleUnknown)
+      vec = New Vector3d(dLength, 0, 0).RotateBy(dDirection, Vector3d.ZAxis)
+      ePt = sPt + vec
+      Draw()
+    Catch
+      PrintError("error Calculate " + iSide.ToString)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' sPt becomes the end of the previous leg, lastAng its outgoing direction (a curve's end
+  ''' tangent), bLastAngleUnknown whether its direction is still unknown.
+  ''' </summary>
+  Protected Sub StartFromLastLeg(ByRef lastAng As Double, ByRef bLastAngleUnknown As Boolean)
+    sPt = gHost.pPOB.pt
+    If iSide > 1 Then
+      Dim lastLeg As TraverseLeg = DirectCast(gHost.cLegs(iSide - 1), TraverseLeg)
+      sPt = lastLeg.ePt
+      lastAng = lastLeg.dDirection
+      If TypeOf lastLeg Is TraverseLegCurve Then lastAng = CType(lastLeg, TraverseLegCurve).endDirection
+      bLastAngleUnknown = lastLeg.bUnknownA
+    End If
+  End Sub
+
   Public Function Vector() As Vector3d
     Return vec
   End Function

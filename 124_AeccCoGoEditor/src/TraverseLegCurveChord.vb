@@ -10,6 +10,31 @@ Public Class TraverseLegCurveChord
     Public Sub New(ByVal i As Integer, ByVal s1 As String, ByVal s2 As String, ByVal s3 As String, ByVal s4 As String, ByVal s5 As String, ByVal s6 As String, ByVal b1 As Boolean, ByRef host As Traverse)
         MyBase.New(i, s1, s2, s3, s4, s5, s6, b1, host)
     End Sub
+    ''' <summary>
+    ''' The angle and distance give the chord. The centre lies on the chord's perpendicular
+    ''' bisector, to the left for a positive radius (counterclockwise) and to the right for a
+    ''' negative one. A chord longer than the diameter has no curve.
+    ''' </summary>
+    Public Overloads Overrides Sub Calculate()
+        Try
+            MyBase.Calculate()
+            Dim dHalfChord As Double = dLength / 2
+            If Not GetDistance(sRawRadius, dRadius) OrElse dRadius = 0 OrElse dHalfChord > System.Math.Abs(dRadius) Then
+                gHost.g_Dialog.SetErrorOnCell(3, iSide - 1, My.Resources.Resources.AECCTRT_STR_INVALID_RADIUS_VALUE)
+                Exit Sub
+            Else
+                gHost.g_Dialog.ClearErrorOnCell(3, iSide - 1)
+            End If
+
+            dDeltaAngle = 2 * System.Math.Asin(dHalfChord / System.Math.Abs(dRadius))
+            dBulge = System.Math.Tan(dDeltaAngle / 4) * System.Math.Sign(dRadius)
+            Dim vOffset As Vector3d = vec.RotateBy(System.Math.PI / 2, Vector3d.ZAxis) * (System.Math.Sign(dRadius) / dLength)
+            cPt = sPt + vec * 0.5 + vOffset * System.Math.Sqrt(dRadius * dRadius - dHalfChord * dHalfChord)
+            Draw()
+        Catch e As Exception
+            PrintError("error: chord Calculate")
+        End Try
+    End Sub
     Public Overloads Overrides Sub Draw()
         Try
             MyBase.Draw()

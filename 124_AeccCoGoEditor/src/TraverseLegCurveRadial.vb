@@ -106,21 +106,21 @@ Public Class TraverseLegCurveRadial
     Public Overloads Overrides Sub Calculate()
         Try
             MyBase.Calculate()
-            ' Radius is column 3 of the grid, row iSide + 1. An invalid radius stops before any
+            ' Radius is column 3 of the grid, row iSide - 1. An invalid radius stops before any
             ' geometry is built.
             If Not GetDistance(sRawRadius, dRadius) Then
-                gHost.g_Dialog.SetErrorOnCell(3, iSide + 1, My.Resources.Resources.AECCTRT_STR_INVALID_RADIUS_VALUE)
+                gHost.g_Dialog.SetErrorOnCell(3, iSide - 1, My.Resources.Resources.AECCTRT_STR_INVALID_RADIUS_VALUE)
                 Exit Sub
             Else
-                gHost.g_Dialog.ClearErrorOnCell(3, iSide + 1)
+                gHost.g_Dialog.ClearErrorOnCell(3, iSide - 1)
             End If
 
             ' An invalid delta is flagged but does not stop the calculation. The centre and arc
             ' are still drawn with whatever dDeltaAngle holds.
             If Not GetAngleFromString(sRawDelta, dDeltaAngle) Then
-                gHost.g_Dialog.SetErrorOnCell(4, iSide + 1, My.Resources.Resources.AECCTRT_STR_INVALID_DELTA_ANGLE)
+                gHost.g_Dialog.SetErrorOnCell(4, iSide - 1, My.Resources.Resources.AECCTRT_STR_INVALID_DELTA_ANGLE)
             Else
-                gHost.g_Dialog.ClearErrorOnCell(4, iSide + 1)
+                gHost.g_Dialog.ClearErrorOnCell(4, iSide - 1)
             End If
             ' The centre lies |radius| along dDirection from the start. For example, radius 50 and
             ' direction 0 put it at sPt + (50, 0, 0).
@@ -129,6 +129,7 @@ Public Class TraverseLegCurveRadial
             cPt = sPt + v1
             v1 *= -1.0
             Draw()
+            vec = sPt.GetVectorTo(ePt)
 
         Catch e As Exception
             PrintError("error: radial Calculate")

@@ -25,18 +25,18 @@ Public Class TraverseLegCurveTangent
             MyBase.Calculate()
 
             If Not GetDistance(sRawRadius, dRadius) Then
-                gHost.g_Dialog.SetErrorOnCell(3, iSide + 1, My.Resources.Resources.AECCTRT_STR_INVALID_RADIUS_VALUE)
+                gHost.g_Dialog.SetErrorOnCell(3, iSide - 1, My.Resources.Resources.AECCTRT_STR_INVALID_RADIUS_VALUE)
                 Exit Sub
             Else
-                gHost.g_Dialog.ClearErrorOnCell(3, iSide + 1)
+                gHost.g_Dialog.ClearErrorOnCell(3, iSide - 1)
             End If
 
             dLength = dRadius
             If Not GetAngleFromString(sRawDelta, dDeltaAngle) Then
-                gHost.g_Dialog.SetErrorOnCell(4, iSide + 1, My.Resources.Resources.AECCTRT_STR_INVALID_DELTA_ANGLE)
+                gHost.g_Dialog.SetErrorOnCell(4, iSide - 1, My.Resources.Resources.AECCTRT_STR_INVALID_DELTA_ANGLE)
                 Exit Sub
             Else
-                gHost.g_Dialog.ClearErrorOnCell(4, iSide + 1)
+                gHost.g_Dialog.ClearErrorOnCell(4, iSide - 1)
             End If
 
             Dim TraverseLegLast As TraverseLeg = Nothing
@@ -90,6 +90,7 @@ Public Class TraverseLegCurveTangent
 
             ' Arc length is |R|·|Δ|. For example, R 20 and Δ π/2 give about 31.42.
             dLength = dArcRadius * System.Math.Abs(dDeltaAngle)
+            vec = sPt.GetVectorTo(ePt)
 
             Draw()
         Catch e As Exception

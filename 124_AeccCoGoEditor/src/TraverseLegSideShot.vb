@@ -30,6 +30,22 @@ Public Class TraverseLegSideShot
         End Try
 
     End Sub
+    Public Overrides Sub Calculate()
+        Try
+            Dim lastAng As Double = 0
+            Dim bLastAngleUnknown As Boolean = False
+            StartFromLastLeg(lastAng, bLastAngleUnknown)
+            SetAngle(lastAng, bLastAngleUnknown)
+            ' The shot runs out from the station, and the chain goes on from the station itself.
+            ePtSideShot = sPt + New Vector3d(dLength, 0, 0).RotateBy(dShotDirection, Vector3d.ZAxis)
+            ePt = sPt
+            vec = New Vector3d
+            ePtA = ePtSideShot
+            Draw()
+        Catch e As Exception
+            PrintError("error Calculate side shot" + iSide.ToString)
+        End Try
+    End Sub
     Public Overloads Sub Draw()
         '
         '   Draw side shot line.

@@ -170,6 +170,16 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         private string layer = "0";
 
+        /// <summary>A new entity takes the working drawing's current layer, as in the CAD program.</summary>
+        protected Entity()
+        {
+            Database working = HostApplicationServices.WorkingDatabase;
+            LayerTable layers = working == null ? null : working.Lookup(Database.LayerTableHandle) as LayerTable;
+            SymbolTableRecord current = layers == null || !layers.Has("0") ? null : working.Lookup(working.Clayer.Value) as SymbolTableRecord;
+            if (current != null)
+                layer = current.Name;
+        }
+
         public Color Color { get; set; }
 
         /// <summary>The colour's index (256 by layer, 0 by block).</summary>

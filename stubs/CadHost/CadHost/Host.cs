@@ -63,6 +63,8 @@ namespace CadHost
 
             foreach (string path in pluginPaths)
                 Report(() => Load(Assembly.LoadFrom(Path.GetFullPath(path))));
+            if (HasDisplay)
+                System.Windows.Forms.Application.Idle += EnableForms;
             try
             {
                 string line;
@@ -76,6 +78,8 @@ namespace CadHost
             }
             finally
             {
+                if (HasDisplay)
+                    System.Windows.Forms.Application.Idle -= EnableForms;
                 for (int i = applications.Count - 1; i >= 0; i--)
                     Report(() => applications[i].Terminate());
             }
@@ -153,9 +157,24 @@ namespace CadHost
 
         /// <summary>Windows the plug-ins left open (palettes, modeless forms) stay up, working,
         /// until the user closes them. Without a display (no X server under Mono) no form can be open.</summary>
+        private static bool HasDisplay
+        {
+            get { return Type.GetType("Mono.Runtime") == null || !string.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")); }
+        }
+
+        /// <summary>As on Windows, the latest modal dialog on screen and the forms opened after it
+        /// take input: Mono leaves the other forms disabled when a modal dialog ends by hiding itself.</summary>
+        private static void EnableForms(object sender, EventArgs e)
+        {
+            List<System.Windows.Forms.Form> open = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Visible).ToList();
+            int top = open.FindLastIndex(f => f.Modal);
+            foreach (System.Windows.Forms.Form form in open.Skip(Math.Max(0, top)).Where(f => !f.Enabled))
+                form.Enabled = true;
+        }
+
         private static void WaitForOpenForms()
         {
-            if (Type.GetType("Mono.Runtime") != null && string.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")))
+            if (!HasDisplay)
                 return;
             System.Windows.Forms.Form[] open = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Visible).ToArray();
             if (open.Length == 0)

@@ -38,7 +38,7 @@ namespace Autodesk.Civil.Land.DatabaseServices
     }
 
     [Serializable]
-    public sealed class SampleLineGroup : Autodesk.Civil.DatabaseServices.DBObject
+    public sealed class SampleLineGroup : Entity
     {
         public ObjectId ParentAlignmentId { get; internal set; }
 

@@ -8,7 +8,7 @@ using CivilHost;
 namespace Autodesk.Civil.Land.DatabaseServices
 {
     [Serializable]
-    public sealed class Site : Autodesk.Civil.DatabaseServices.DBObject
+    public sealed class Site : Autodesk.Civil.DatabaseServices.Entity
     {
         public static ObjectId Create(CivilDocument document, string name)
         {
