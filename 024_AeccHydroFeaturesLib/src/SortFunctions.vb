@@ -127,7 +127,7 @@ QSSkip1:
             s = s + 1
             While List(s).m_Station < SampleLineDataObj.m_Station
                 s = s + 1
-                If s >= i Then GoTo Pivot
+                If s >= i Then GoTo Pivot1
             End While
             If s >= i Then
                 GoTo Pivot1

@@ -19,26 +19,26 @@ Public Class AeccHECRASImport
             Dim lprofstyles As String()
             Dim lproflabs As String()
             'Preload the site control
-            LoadedList = LoadC3DObjectList(eC3DObjectType.eSite, Nothing, Nothing)
+            LoadedList = LoadC3DObjectList(eC3DObjectType.kSites, Nothing, Nothing)
             FSiteList.Items.AddRange(LoadedList)
             ' The none entry goes last, so index 0 picks a real site whenever any site exists.
             FSiteList.Items.Add(GetNoneName)
             FSiteList.SelectedIndex = 0
-            lalignstyles = LoadC3DObjectList(eC3DObjectType.eAlignStyle, Nothing, Nothing)
+            lalignstyles = LoadC3DObjectList(eC3DObjectType.kAlignmentStyles, Nothing, Nothing)
             FAlignStyleList.Items.AddRange(lalignstyles)
             ' Browse stays disabled until both this list and the site list have a selection. An
             ' empty style list makes SelectedIndex = 0 throw, and the lists after it stay empty.
             FAlignStyleList.SelectedIndex = 0
 
-            lalignlabs = LoadC3DObjectList(eC3DObjectType.eAlignLabs, Nothing, Nothing)
+            lalignlabs = LoadC3DObjectList(eC3DObjectType.kAlignmentLabelSet, Nothing, Nothing)
             FAlignLabelSetList.Items.AddRange(lalignlabs)
             FAlignLabelSetList.SelectedIndex = 0
 
-            lprofstyles = LoadC3DObjectList(eC3DObjectType.eProfileStyle, Nothing, Nothing)
+            lprofstyles = LoadC3DObjectList(eC3DObjectType.kProfileStyles, Nothing, Nothing)
             ProfileStyle.Items.AddRange(lprofstyles)
             ProfileStyle.SelectedIndex = 0
 
-            lproflabs = LoadC3DObjectList(eC3DObjectType.eProfileLabs, Nothing, Nothing)
+            lproflabs = LoadC3DObjectList(eC3DObjectType.kProfileLabelSet, Nothing, Nothing)
             FProfileLabelSetList.Items.AddRange(lproflabs)
             FProfileLabelSetList.SelectedIndex = 0
 
@@ -279,7 +279,7 @@ Public Class AeccHECRASImport
 
                                     lorp = InStr(1, txtln, ",")
                                     tmpname1 = txtln.Substring(0, lorp - 1)
-                                    txtln = txtln.Substring(txtln.Length - lorp)
+                                    txtln = txtln.Substring(lorp)
                                     lorp = InStr(1, txtln, ",")
                                     tmpname2 = txtln.Substring(0, lorp - 1)
                                     centerLine(skipnum) = CleanString(tmpname1)
@@ -370,7 +370,7 @@ Public Class AeccHECRASImport
                             rslt(csnum, lrnum) = intern
 
                             If txtln.Length >= tpos Then
-                                txtln = txtln.Substring(txtln.Length - tpos)
+                                txtln = txtln.Substring(tpos)
                             End If
 
                         Next lrnum

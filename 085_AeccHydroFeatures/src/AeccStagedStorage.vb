@@ -127,7 +127,7 @@ Partial Public Class AeccStagedStorage
 
                 ' These three variables first hold unit labels for the headers and are then reused
                 ' as cell values in the row loop, so the headers must be written before the loop.
-                If eUnits = C3DFuncs.eC3DUnitsType.Imperial Then
+                If eUnits = C3DFuncs.eC3DUnitsType.kFeet Then
                     ContourElevation = "ft" : ContourArea = "sq. ft" : IncrDepth = "cu. ft"
                 Else
                     ContourElevation = "m" : ContourArea = "sq. m" : IncrDepth = "cu. m"
@@ -401,15 +401,15 @@ Partial Public Class AeccStagedStorage
         ' The form is hidden while the table is added to the drawing and shown again afterwards.
         Me.Hide()
         ' Stays UnLoaded only if no method button is checked.
-        Dim dataType As C3DFuncs.eC3DStorageTableType = C3DFuncs.eC3DStorageTableType.UnLoaded
+        Dim dataType As C3DFuncs.eC3DStorageTableType = C3DFuncs.eC3DStorageTableType.kStorageTableNone
         If OptionButtonBoth.Checked Then
-            dataType = C3DFuncs.eC3DStorageTableType.AvgEndAndConicVolTable
+            dataType = C3DFuncs.eC3DStorageTableType.kStorageTableBoth
         Else
             If OptionButtonAvg.Checked Then
-                dataType = C3DFuncs.eC3DStorageTableType.AvgEndAreaTable
+                dataType = C3DFuncs.eC3DStorageTableType.kStorageTableAverage
             Else
                 If OptionButtonConic.Checked Then
-                    dataType = C3DFuncs.eC3DStorageTableType.ConicVolTable
+                    dataType = C3DFuncs.eC3DStorageTableType.kStorageTableConic
                 End If
             End If
         End If
@@ -673,7 +673,7 @@ Partial Public Class AeccStagedStorage
         Dim iPixFactor As Integer
         Dim eUnits As C3DFuncs.eC3DUnitsType
         eUnits = C3DFuncs.GetUnits
-        If eUnits = C3DFuncs.eC3DUnitsType.Imperial Then
+        If eUnits = C3DFuncs.eC3DUnitsType.kFeet Then
             sElevation = My.Resources.AeccHF_ft
             sCtArea = My.Resources.AeccHF_sq_ft
             IncDepth = My.Resources.AeccHF_cu_ft

@@ -46,13 +46,13 @@ Public Class AlignToHECRAS
         ' Surfaces are loaded before sites. Selecting a site cascades down to the reach and
         ' section group handlers, and those enable Export only if a surface is already in
         ' SurfaceCB.
-        Surfaces = LoadC3DObjectList(eC3DObjectType.c3dSurface)
+        Surfaces = LoadC3DObjectList(eC3DObjectType.kSurfaces)
         If Surfaces.Length > 0 Then
             Me.SurfaceCB.Items.AddRange(Surfaces)
             Me.SurfaceCB.SelectedIndex = 0
         End If
         Me.SiteCB.Items.Clear()
-        Sites = LoadC3DObjectList(eC3DObjectType.c3dSite)
+        Sites = LoadC3DObjectList(eC3DObjectType.kSites)
         If Sites.Length > 0 Then
             Me.SiteCB.Items.AddRange(Sites)
             Me.SiteCB.SelectedIndex = 0
@@ -66,7 +66,7 @@ Public Class AlignToHECRAS
         If Me.SiteCB.Text = Dummy Then
             Me.ReachAlignCB.Items.Clear()
             Dim Reaches As String()
-            Reaches = LoadC3DObjectList(eC3DObjectType.c3dAlignment)
+            Reaches = LoadC3DObjectList(eC3DObjectType.kAlignments)
             If Reaches.Length > 0 Then
                 Me.ReachAlignCB.Items.AddRange(Reaches)
                 Me.ReachAlignCB.SelectedIndex = 0
@@ -248,7 +248,7 @@ Public Class AlignToHECRAS
         ' With no surfaces left, the dialog closes.
         Me.SurfaceCB.Items.Clear()
         Dim Surfaces As String()
-        Surfaces = LoadC3DObjectList(eC3DObjectType.c3dSurface)
+        Surfaces = LoadC3DObjectList(eC3DObjectType.kSurfaces)
         If Surfaces.Length = 0 Then
             MsgBox(My.Resources.AeccHF_NoSurfaces_Exiting, vbExclamation, Application.ProductName)
             Me.Close()
@@ -265,7 +265,7 @@ Public Class AlignToHECRAS
     Private Sub SiteCB_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SiteCB.SelectedIndexChanged
         Me.ReachAlignCB.Items.Clear()
         Dim Reaches As String()
-        Reaches = LoadC3DObjectList(eC3DObjectType.c3dAlignment, Me.SiteCB.Text)
+        Reaches = LoadC3DObjectList(eC3DObjectType.kAlignments, Me.SiteCB.Text)
         If Reaches.Length > 0 Then
             Me.ReachAlignCB.Items.AddRange(Reaches)
             Me.ReachAlignCB.SelectedIndex = 0
@@ -280,7 +280,7 @@ Public Class AlignToHECRAS
         ' Export stays disabled when the reach has no sample line groups.
         Me.Export.Enabled = False
         Dim SectionGroups As String()
-        SectionGroups = LoadC3DObjectList(eC3DObjectType.c3dSampleLineGroup, Me.SiteCB.Text, Me.ReachAlignCB.Text)
+        SectionGroups = LoadC3DObjectList(eC3DObjectType.kSampleLineGroup, Me.SiteCB.Text, Me.ReachAlignCB.Text)
         If SectionGroups.Length > 0 Then
             Me.SectGrpCB.Items.AddRange(SectionGroups)
             Me.SectGrpCB.SelectedIndex = 0
