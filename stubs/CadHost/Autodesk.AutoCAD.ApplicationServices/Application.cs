@@ -110,8 +110,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
         public Document MdiActiveDocument { get; private set; }
 
-        public int Count { get { return documents.Count; } }
-
         /// <summary>Opens a drawing saved by the stand-in and makes it the active document.</summary>
         public Document Open(string fileName, bool forReadOnly)
         {

@@ -85,8 +85,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public bool IsValid { get { return database != null && database.Lookup(handle) != null; } }
 
-        public bool IsErased { get { DBObject obj = database == null ? null : database.Lookup(handle); return obj == null || obj.IsErased; } }
-
         public RXClass ObjectClass
         {
             get
