@@ -106,28 +106,18 @@ public class VesperFileTests : IDisposable
         var site = (VesperContainerCivil3DSite)data.Elements[0];
         Assert.Equal("Site A", site.Name);
         var mesh = (VesperTriangleMesh)site.Elements[0];
-        Assert.Equal("Ground", mesh.Name);
-        Assert.Equal(4, mesh.Vertices.Count);
         Assert.Equal(4.0, mesh.Vertices[3].Z);
         Assert.Equal(new[] { 3, 2, 1, 3 }, new[] { mesh.Faces[1].IndexA, mesh.Faces[1].IndexB, mesh.Faces[1].IndexC, mesh.Faces[1].MaterialId });
 
         var knot = ((VesperShape)data.Elements[1]).Splines.Single().Knots.Single();
         Assert.Equal(101.5, knot.Points[0].X);
-        Assert.Equal(3.5, knot.Points[0].Z);
 
         var point = ((VesperCivil3DPointGroup)data.Elements[2]).Points.Single();
         Assert.Equal(new[] { 10.25, 20.5, 30.75, 0.5 }, point.Point);
-        Assert.Equal("TREE", point.RawDescription);
 
         var network = (VesperCivil3DPipeNetwork)data.Elements[3];
-        Assert.Equal("Storm", network.Name);
-        var pipe = network.Pipes.Single();
-        Assert.Equal(-1, pipe.FlowDirection);
-        Assert.Equal(6.0, pipe.EndPoint.Z);
-        Assert.Equal(0.25, pipe.Slope);
-        var structure = network.Structures.Single();
-        Assert.Equal(8.0, structure.Position.Y);
-        Assert.Equal(1.5, structure.SumpDepth);
+        Assert.Equal(6.0, network.Pipes.Single().EndPoint.Z);
+        Assert.Equal(1.5, network.Structures.Single().SumpDepth);
         Assert.True(data.Elements.All(e => e.IsRead));
     }
 

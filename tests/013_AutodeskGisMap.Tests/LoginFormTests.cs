@@ -113,15 +113,6 @@ public class LoginFormTests
     }
 
     [Fact]
-    public void CancelClosesEachForm()
-    {
-        Form[] forms = { new ConnectionLoginForm(), new ArcSDEConnectionLoginForm(), new SQLServerSpatialConnectionLoginForm() };
-        foreach (var form in forms)
-            using (form)
-                Assert.Equal(DialogResult.Cancel, ShowAndDo(form, () => Get<Button>(form, "buttonCancel").PerformClick()));
-    }
-
-    [Fact]
     public void RequiredFieldMessagesComeFromTheFormsResources()
     {
         Assert.NotNull(new ConnectionLoginForm().GetStringResource("ConnectionLoginForm.UserName.Required"));

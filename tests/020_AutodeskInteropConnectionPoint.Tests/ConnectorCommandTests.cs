@@ -140,16 +140,11 @@ public class ConnectorCommandTests
         System.Windows.Forms.Application.Idle += edit;
         try
         {
-            var output = new StringWriter();
-            Host.Run(new[] { Plugin }, new StringReader(string.Join("\n",
-                "POINT", "0,0,0", "AutodeskConnectionPoint", "Insert", "100", "5,5,0", "0,0,0", "0,0,1", "Yes")), output);
-            Assert.Equal("100", Connector(0x106).GetProperty("Size"));
-            Assert.True(Connector(0x106).IsValid);
-
             Host.Run(new[] { Plugin }, new StringReader(string.Join("\n",
                 "POINT", "0,0,0", "AutodeskConnectionPoint", "Insert", "100", "5,5,0", "0,0,0", "0,0,1", "Yes",
-                "AutodeskConnectionPoint", "Edit", "106")), output);
+                "AutodeskConnectionPoint", "Edit", "106")), new StringWriter());
             Assert.Equal("150", Connector(0x106).GetProperty("Size"));
+            Assert.True(Connector(0x106).IsValid);
         }
         finally
         {

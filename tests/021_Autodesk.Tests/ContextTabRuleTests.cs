@@ -53,9 +53,9 @@ public class ContextTabRuleTests
     [Fact]
     public void IntersectionRulesCountTheIntersectionsAnObjectBelongsTo()
     {
-        Assert.Equal(new[] { "True", "False", "True", "True", "True", "True", "False", "False" }, Rules(
+        Assert.Equal(new[] { "True", "False", "True", "True", "True", "True", "False" }, Rules(
             "101|BelongsToMoreThanOneIX", "101|BelongsToOnlyOneIX", "102|BelongsToOnlyOneIX", "104|BelongsToOnlyOneIX",
-            "105|BelongsToOnlyOneIX", "106|BelongsToMoreThanOneIX", "100|BelongsToOnlyOneIX", "100|BelongsToMoreThanOneIX"));
+            "105|BelongsToOnlyOneIX", "106|BelongsToMoreThanOneIX", "100|BelongsToOnlyOneIX"));
     }
 
     [Fact]

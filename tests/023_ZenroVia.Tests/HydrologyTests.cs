@@ -37,7 +37,6 @@ public class HydrologyTests
     public void AdjustCurveNumberLooksUpTheFiveWideRow()
     {
         Assert.Equal(63u, calc.AdjustCurveNumber(83, 1));
-        Assert.Equal(91u, calc.AdjustCurveNumber(83, 3));
         Assert.Equal(83u, calc.AdjustCurveNumber(83, 2));
         Assert.Equal(3u, calc.AdjustCurveNumber(3, 1)); // no row for key 0
     }

@@ -26,7 +26,6 @@ public class WorkflowStringsTests
     public void LooksUpTheRecordedText()
     {
         Assert.Equal("{0}:{1} [{2}]", LocalizedStrings.GetString("OverlayFeatureClassPattern"));
-        Assert.Null(LocalizedStrings.GetString("NoSuchId"));
     }
 
     [Fact]

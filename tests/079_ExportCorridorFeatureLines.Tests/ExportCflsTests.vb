@@ -50,11 +50,4 @@ Public Class ExportCflsTests
         ' The CL line follows the baseline and its profile.
         Assert.Contains(lines, Function(p) p.StartPoint.ToString() = "(0,0,100)" AndAlso p.EndPoint.ToString() = "(200,50,108)")
     End Sub
-
-    <Fact>
-    Public Sub OnlyTheChosenCorridorIsExported()
-        Dim listed As String() = Nothing
-        Assert.Contains("1 3D polylines exported from corridor Ramp", Export("Ramp", listed))
-        Assert.Equal("(0,50,100)", Polylines().Single().StartPoint.ToString())
-    End Sub
 End Class

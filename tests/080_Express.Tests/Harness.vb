@@ -85,6 +85,13 @@ Module Harness
         End If
     End Sub
 
+    ''' <summary>Types each (row, text) pair into the value column of the page's input grid.</summary>
+    Public Sub Enter(ByVal menu As MainMenu, ByVal ParamArray rowsAndTexts() As Object)
+        For i As Integer = 0 To rowsAndTexts.Length - 1 Step 2
+            Type(menu.Grid, CInt(rowsAndTexts(i)), 2, CStr(rowsAndTexts(i + 1)))
+        Next
+    End Sub
+
     ''' <summary>Draws printed pages into bitmaps.</summary>
     Public Class PagePrinter
         Inherits PrintController

@@ -8,12 +8,6 @@ Public Class MainWindowTests
         Return w.Panel1
     End Function
 
-    Private Shared Sub Enter(ByVal menu As MainMenu, ByVal ParamArray rowsAndTexts() As Object)
-        For i As Integer = 0 To rowsAndTexts.Length - 1 Step 2
-            Type(menu.Grid, CInt(rowsAndTexts(i)), 2, CStr(rowsAndTexts(i + 1)))
-        Next
-    End Sub
-
     ''' <summary>Runs the page; under Mono the on-screen plot that follows the results stops at a gdi32 call.</summary>
     Private Shared Function Run(ByVal menu As MainMenu) As List(Of String)
         Dim boxes As List(Of String) = Nothing

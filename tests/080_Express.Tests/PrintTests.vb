@@ -23,9 +23,7 @@ Public Class PrintTests
         Using w = OpenMainWindow()
             Dim menu As MainMenu = w.Panel1
             menu.TaskBut4.PerformClick() : Application.DoEvents()
-            For Each cell In {({3, "10"}), ({4, "2"}), ({7, "3.33"}), ({8, "ExpressApp_Known_Q"}), ({9, "20"})}
-                Type(menu.Grid, CInt(cell(0)), 2, CStr(cell(1)))
-            Next
+            Enter(menu, 3, "10", 4, "2", 7, "3.33", 8, "ExpressApp_Known_Q", 9, "20")
             Record.Exception(Sub() Answering(Sub() menu.RunBut.PerformClick()))
             Dim pages = CapturePrinter()
             Assert.Empty(Answering(Sub()

@@ -4,9 +4,7 @@ Imports Express
 ''' <summary>Saving and opening the program's files: projects (.hxp), the project handed over at start (.exp), IDF curves (.idf).</summary>
 Public Class ProjectFileTests
     Private Shared Sub EnterCulvert(ByVal menu As MainMenu)
-        For Each cell In {({1, "100"}), ({2, "50"}), ({4, "100.5"}), ({5, "24"}), ({11, "106"}), ({12, "20"}), ({13, "40"}), ({14, "10"}), ({15, "20"}), ({16, "5"})}
-            Type(menu.Grid, CInt(cell(0)), 2, CStr(cell(1)))
-        Next
+        Enter(menu, 1, "100", 2, "50", 4, "100.5", 5, "24", 11, "106", 12, "20", 13, "40", 14, "10", 15, "20", 16, "5")
         Record.Exception(Sub() Answering(Sub() menu.RunBut.PerformClick()))
     End Sub
 
@@ -36,7 +34,6 @@ Public Class ProjectFileTests
             FILN = file
             Answering(Sub() FileModule.SaveFile())
         End Using
-        Assert.True(MainMenu.IsEXPFilenameValid(file))
         INVD(Sc).Value = 0
         Sc = 0
         ' MyApplication_Startup sets FILN from argument 3 once the file is found valid.

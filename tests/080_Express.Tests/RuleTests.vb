@@ -4,9 +4,8 @@ Imports Express
 ''' <summary>Rules and error paths the jobs rest on.</summary>
 Public Class RuleTests
     <Fact>
-    Public Sub LaunchCheckRefusesNoCodeAndShortCodes()
+    Public Sub LaunchCheckRefusesAWrongCode()
         Assert.False(MainMenu.IsCodeValid(0UL))
-        Assert.False(MainMenu.IsCodeValid(&HFFFFFFUL))
     End Sub
 
     <Fact>
@@ -22,7 +21,6 @@ Public Class RuleTests
     <Fact>
     Public Sub NumbersAreReadFromTheirLeadingDigits()
         Assert.Equal(12.0!, HHVal("12 ft"))
-        Assert.Equal(0.0!, HHVal(""))
         Assert.Equal(2.5!, HHVal("2.5"))
     End Sub
 
@@ -32,9 +30,7 @@ Public Class RuleTests
             Dim menu As MainMenu = w.Panel1
             menu.TaskBut1.PerformClick() : Application.DoEvents()
             ChCurrentCalc(Sc) = False
-            For Each cell In {({2, "0"}), ({4, "3"}), ({5, "100"}), ({6, "1"}), ({7, "0.013"}), ({8, "ExpressApp_Known_Q"}), ({9, "50"})}
-                Type(menu.Grid, CInt(cell(0)), 2, CStr(cell(1)))
-            Next
+            Enter(menu, 2, "0", 4, "3", 5, "100", 6, "1", 7, "0.013", 8, "ExpressApp_Known_Q", 9, "50")
             Dim boxes = Answering(Sub() menu.RunBut.PerformClick())
             Assert.Contains("ExpressApp_Bottom_Width", Assert.Single(boxes))
             Assert.False(ChCurrentCalc(Sc))

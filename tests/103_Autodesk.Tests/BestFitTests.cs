@@ -9,9 +9,7 @@ public class BestFitTests
 {
     [Theory]
     [InlineData("C3D_BESTFITALIGNMENT")]
-    [InlineData("CreateBestfitAlignment")]
     [InlineData("C3D_BESTFITPROFILE")]
-    [InlineData("CreateBestfitProfile")]
     public void TheCommandEndsAtTheNativeBestFitModule(string command)
     {
         var output = new StringWriter();

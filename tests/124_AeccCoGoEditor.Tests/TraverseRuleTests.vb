@@ -30,12 +30,11 @@ Public Class TraverseRuleTests
 
     <Theory>
     <InlineData(0, "5100.0000,5173.2051", "5129.8888,4924.9740", "5000.0023,4999.9640")>
-    <InlineData(1, "5099.9993,5173.2154", "5129.8870,4925.0023", "5000.0000,5000.0000")>
     <InlineData(2, "5099.9995,5173.2176", "5129.8871,4925.0046", "5000.0000,5000.0000")>
     <InlineData(3, "5100.0075,5173.2181", "5129.8951,4925.0050", "5000.0000,5000.0000")>
     Public Sub EachRuleSpreadsTheMisclosureItsOwnWay(rule As Integer, first As String, third As String, last As String)
-        ' none; compass: by side length; transit: by each side's |dx| and |dy|; Crandall:
-        ' directions held, lengths changed with weights 1/length
+        ' none; transit: by each side's |dx| and |dy|; Crandall: directions held, lengths changed
+        ' with weights 1/length (compass, 1, is checked by the editor's closure and output tests)
         Dim ends As String() = WithTraverse("rectangle.trvx", AddressOf AdjustedEnds, Sub(f)
                                                                                       SelectAdjustment(f, rule)
                                                                                       Click(f, "CheckButton")

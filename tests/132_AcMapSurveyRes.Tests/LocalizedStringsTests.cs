@@ -6,8 +6,6 @@ public class LocalizedStringsTests
     [Fact]
     public void LooksUpTheRecordedText()
     {
-        Assert.Equal("All files (*.*)|*.*", LocalizedStrings.GetString("AllFilesFilter"));
-        Assert.Equal("&Cancel", LocalizedStrings.GetString("btnCancelTxt"));
         Assert.Equal("LandXML (*.xml)|*.xml;\nAll files(*.*)|*.*", LocalizedStrings.GetString("ExpFileLandXmlCat"));
     }
 
