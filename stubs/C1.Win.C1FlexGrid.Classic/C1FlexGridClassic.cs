@@ -1,4 +1,4 @@
-// Stand-in for the commercial ComponentOne FlexGrid Classic (C1.Win.C1FlexGrid.Classic): the VB6-style
+// Stand-in for the commercial FlexGrid Classic (C1.Win.C1FlexGrid.Classic): the VB6-style
 // API (Rows, Cols, Row, Col, Text, indexed ColWidth/RowHeight/alignment) over the FlexGrid stand-in's
 // cells. Only the members Express calls are here.
 using System;
@@ -11,16 +11,11 @@ namespace C1.Win.C1FlexGrid.Classic
     public enum ExplorerBarSettings { None = 0, flexExNone = 0 }
     public enum OutlineBarSettings { None = 0, flexOutlineBarNone = 0 }
     public enum MergeSettings { flexMergeNever = 0, flexMergeFree = 1, RestrictRows = 2 }
-    public enum RedrawSettings { flexRDNone = 0, flexRDDirect = 1, flexRDBuffered = 2 }
-    public enum EditableSettings { flexEDNone = 0, flexEDKbd = 1, flexEDKbdMouse = 2 }
+    public enum RedrawSettings { flexRDNone = 0, flexRDDirect = 1 }
+    public enum EditableSettings { flexEDNone = 0, flexEDKbdMouse = 2 }
     public enum SelModeSettings { flexSelectionFree = 0, flexSelectionByRow = 1 }
     public enum CellPropertySettings { flexcpText = 0 }
-    public enum AlignmentSettings
-    {
-        flexAlignLeftTop = 0, flexAlignLeftCenter = 1, flexAlignLeftBottom = 2,
-        flexAlignCenterTop = 3, flexAlignCenterCenter = 4, flexAlignCenterBottom = 5,
-        flexAlignRightTop = 6, flexAlignRightCenter = 7, flexAlignRightBottom = 8, flexAlignGeneral = 9
-    }
+    public enum AlignmentSettings { flexAlignLeftTop = 0, flexAlignCenterCenter = 4, flexAlignRightCenter = 7 }
 
     /// <summary>A property indexed by row or column, read and written as Grid.Name(i).</summary>
     public class IndexedProperty<T>

@@ -1,4 +1,4 @@
-// Stand-in for the commercial ComponentOne FlexGrid (C1.Win.C1FlexGrid): a Windows Forms control that
+// Stand-in for the commercial FlexGrid (C1.Win.C1FlexGrid): a Windows Forms control that
 // keeps a table of cell texts with fixed rows and columns, draws it, edits a cell in a text box or a
 // drop-down list, and saves or prints its cells. Only the members Express calls are here.
 using System;
@@ -11,8 +11,8 @@ using System.Windows.Forms;
 
 namespace C1.Win.C1FlexGrid
 {
-    public enum HighLightEnum { Never = 0, Always = 1, WithFocus = 2 }
-    public enum FocusRectEnum { None = 0, Light = 1, Heavy = 2, Solid = 3, Inset = 4, Raised = 5 }
+    public enum HighLightEnum { Never = 0, WithFocus = 2 }
+    public enum FocusRectEnum { None = 0 }
     [Flags] public enum TreeStyleFlags { None = 0 }
     public enum FileFormatEnum { TextComma = 0, TextTab = 1 }
     [Flags] public enum FileFlags { None = 0, IncludeFixedCells = 1 }
@@ -22,7 +22,6 @@ namespace C1.Win.C1FlexGrid
         public RowColEventArgs(int row, int col) { Row = row; Col = col; }
         public int Row { get; private set; }
         public int Col { get; private set; }
-        public bool Cancel { get; set; }
     }
 
     public delegate void RowColEventHandler(object sender, RowColEventArgs e);
@@ -36,7 +35,7 @@ namespace C1.Win.C1FlexGrid
 
     public class GridPrinter
     {
-        public string Footer { get; set; } = "";
+        public string Footer { get; } = "";
         public Font FooterFont { get; set; }
     }
 
@@ -235,9 +234,8 @@ namespace C1.Win.C1FlexGrid
             if (r < fixedRows || c < fixedCols || r >= RowCount || c >= cols) return false;
             MoveTo(r, c);
             if (!CanEdit) return false;
-            var args = new RowColEventArgs(r, c);
-            BeforeEdit?.Invoke(this, args);
-            if (args.Cancel || !CanEdit) return false;
+            BeforeEdit?.Invoke(this, new RowColEventArgs(r, c));
+            if (!CanEdit) return false;
             string list = ComboList ?? "";
             if (list == "...")
             {
@@ -339,8 +337,6 @@ namespace C1.Win.C1FlexGrid
                     }
                     y += h;
                 }
-                if (PrintParameters.Footer.Length > 0)
-                    e.Graphics.DrawString(PrintParameters.Footer, PrintParameters.FooterFont ?? Font, Brushes.Black, e.MarginBounds.Left, e.MarginBounds.Bottom);
                 e.HasMorePages = next < RowCount;
             };
             doc.Print();

@@ -1,4 +1,4 @@
-// Stand-in for the commercial ComponentOne True DBGrid (C1.Win.C1TrueDBGrid): a data-bound grid on a
+// Stand-in for the commercial True DBGrid (C1.Win.C1TrueDBGrid): a data-bound grid on a
 // Windows Forms DataGridView, with the members Express calls (binding, splits with display columns and
 // heading styles, current row and column, Change when a cell is edited).
 using System;
@@ -10,12 +10,12 @@ using System.Windows.Forms;
 
 namespace C1.Win.C1TrueDBGrid
 {
-    public enum AlignHorzEnum { General = 0, Near = 1, Center = 2, Far = 3, Justify = 4 }
-    public enum AlignVertEnum { Top = 0, Center = 1, Bottom = 2 }
+    public enum AlignHorzEnum { General = 0, Center = 2 }
+    public enum AlignVertEnum { Top = 0, Center = 1 }
     public enum CellStyleFlag { AllCells = 0 }
-    public enum MultiSelectEnum { None = 0, Simple = 1, Extended = 2 }
-    public enum LineStyleEnum { None = 0, Single = 1 }
-    public enum TabActionEnum { ControlNavigation = 0, ColumnNavigation = 1, GridNavigation = 2 }
+    public enum MultiSelectEnum { None = 0, Simple = 1 }
+    public enum LineStyleEnum { None = 0 }
+    public enum TabActionEnum { ControlNavigation = 0, GridNavigation = 2 }
 
     public class Style
     {
@@ -27,8 +27,8 @@ namespace C1.Win.C1TrueDBGrid
         {
             get
             {
-                int h = HorizontalAlignment == AlignHorzEnum.Center ? 1 : HorizontalAlignment == AlignHorzEnum.Far ? 2 : 0;
-                int v = VerticalAlignment == AlignVertEnum.Center ? 1 : VerticalAlignment == AlignVertEnum.Bottom ? 2 : 0;
+                int h = HorizontalAlignment == AlignHorzEnum.Center ? 1 : 0;
+                int v = VerticalAlignment == AlignVertEnum.Center ? 1 : 0;
                 return (DataGridViewContentAlignment)(1 << (v * 4 + h));
             }
         }

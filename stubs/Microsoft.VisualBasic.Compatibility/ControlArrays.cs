@@ -12,7 +12,6 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
     {
         protected readonly SortedDictionary<short, object> items = new SortedDictionary<short, object>();
 
-        protected BaseControlArray() { }
         protected BaseControlArray(IContainer container) { if (container != null) container.Add(this); }
 
         public void BeginInit() { }
@@ -35,7 +34,6 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
 
     public class ControlArray<T> : BaseControlArray where T : Control
     {
-        public ControlArray() { }
         public ControlArray(IContainer container) : base(container) { }
 
         public event EventHandler Enter;
@@ -52,43 +50,36 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
 
     public class TextBoxArray : ControlArray<TextBox>
     {
-        public TextBoxArray() { }
         public TextBoxArray(IContainer container) : base(container) { }
     }
 
     public class LabelArray : ControlArray<Label>
     {
-        public LabelArray() { }
         public LabelArray(IContainer container) : base(container) { }
     }
 
     public class ComboBoxArray : ControlArray<ComboBox>
     {
-        public ComboBoxArray() { }
         public ComboBoxArray(IContainer container) : base(container) { }
     }
 
     public class ButtonArray : ControlArray<Button>
     {
-        public ButtonArray() { }
         public ButtonArray(IContainer container) : base(container) { }
     }
 
     public class PanelArray : ControlArray<Panel>
     {
-        public PanelArray() { }
         public PanelArray(IContainer container) : base(container) { }
     }
 
     public class PictureBoxArray : ControlArray<PictureBox>
     {
-        public PictureBoxArray() { }
         public PictureBoxArray(IContainer container) : base(container) { }
     }
 
     public class ToolStripMenuItemArray : BaseControlArray
     {
-        public ToolStripMenuItemArray() { }
         public ToolStripMenuItemArray(IContainer container) : base(container) { }
 
         protected override void HookUpEvents(object o) { }

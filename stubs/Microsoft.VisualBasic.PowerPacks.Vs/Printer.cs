@@ -10,8 +10,8 @@ using System.Drawing.Printing;
 namespace Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
 {
     public enum PrinterObjectConstants { vbPRORPortrait = 1, prPRORPortrait = 1, vbPRORLandscape = 2 }
-    public enum ScaleModeConstants { vbUser = 0, vbTwips = 1, vbPoints = 2, vbPixels = 3, vbCharacters = 4, vbInches = 5, vbMillimeters = 6, vbCentimeters = 7, vbHimetric = 8 }
-    public enum DrawStyleConstants { vbSolid = 0, vbDash = 1, vbDot = 2, vbDashDot = 3, vbDashDotDot = 4, vbInvisible = 5, vbInsideSolid = 6 }
+    public enum ScaleModeConstants { vbUser = 0 }
+    public enum DrawStyleConstants { vbSolid = 0 }
     public enum FillStyleConstants { vbFSSolid = 0, vbFSTransparent = 1 }
 
     public class Printer

@@ -15,8 +15,6 @@ namespace Autodesk.Aec.Geometry
     {
         private readonly List<Point2d> vertices = new List<Point2d>();
 
-        public IList<Point2d> Vertices { get { return vertices.AsReadOnly(); } }
-
         /// <summary>The polyline's vertices in its own plane (the ECS the matrix gives).</summary>
         public static Profile CreateFromEntity(Entity entity, Matrix3d ecs)
         {

@@ -24,16 +24,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
         /// <summary>Dialogs open as real Windows Forms.</summary>
         public static DialogResult ShowModalDialog(Form formToShow) { return formToShow.ShowDialog(); }
 
-        public static DialogResult ShowModalDialog(IWin32Window owner, Form formToShow) { return formToShow.ShowDialog(owner); }
-
-        public static DialogResult ShowModalDialog(IWin32Window owner, Form formToShow, bool persistSizeAndPosition) { return formToShow.ShowDialog(owner); }
-
-        public static void ShowModelessDialog(Form formToShow) { formToShow.Show(); }
-
-        public static void ShowModelessDialog(IWin32Window owner, Form formToShow) { formToShow.Show(owner); }
-
-        public static void ShowAlertDialog(string message) { CadHost.Host.Show("Alert: " + message); }
-
         public static void UpdateScreen() { }
 
         /// <summary>Help has no viewer in the console host: the request is shown.</summary>
@@ -50,7 +40,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public static void SetSystemVariable(string name, object value) { SystemObjects.Variables.Set(name, value); }
     }
 
-    public enum DocumentLockMode { NotLocked = 0, AutoWrite = 1, ProtectedAutoWrite = 2, Read = 4, Write = 8, ExclusiveWrite = 16 }
+    public enum DocumentLockMode { NotLocked = 0, AutoWrite = 1 }
 
     /// <summary>The console host runs one command at a time, so a lock only has to be released.</summary>
     public sealed class DocumentLock : IDisposable
@@ -124,8 +114,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
             return document;
         }
 
-        public Document Open(string fileName) { return Open(fileName, false); }
-
         public event DocumentCollectionEventHandler DocumentCreated;
 
 #pragma warning disable 67 // The host closes no drawing, so it is not raised yet.
@@ -144,12 +132,6 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
         public static DocumentCollection DocumentManager { get { return ApplicationServices.Application.DocumentManager; } }
 
         public static void UpdateScreen() { }
-
-        public static object GetSystemVariable(string name) { return ApplicationServices.Application.GetSystemVariable(name); }
-
-        public static void SetSystemVariable(string name, object value) { ApplicationServices.Application.SetSystemVariable(name, value); }
-
-        public static void ShowAlertDialog(string message) { ApplicationServices.Application.ShowAlertDialog(message); }
     }
 }
 

@@ -4,7 +4,7 @@ using System;
 
 namespace Autodesk.AutoCAD.Colors
 {
-    public enum ColorMethod { ByBlock = 193, ByLayer = 192, ByColor = 194, ByAci = 195, None = 200 }
+    public enum ColorMethod { ByColor = 194, ByAci = 195 }
 
     [Serializable]
     public sealed class Color

@@ -20,22 +20,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public virtual bool Closed { get; set; }
 
-        public double StartParam { get { return 0; } }
-
         public abstract double EndParam { get; }
 
         public abstract Point3d GetPointAtParameter(double value);
-
-        public virtual double Length
-        {
-            get
-            {
-                double length = 0;
-                for (int i = 0; i < (int)Math.Ceiling(EndParam); i++)
-                    length += GetPointAtParameter(i).DistanceTo(GetPointAtParameter(Math.Min(i + 1, EndParam)));
-                return length;
-            }
-        }
     }
 
     [Serializable]
@@ -68,21 +55,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
     [Serializable]
     public sealed class Arc : Curve
     {
-        public Arc() { Normal = Vector3d.ZAxis; }
-
-        public Arc(Point3d center, double radius, double startAngle, double endAngle) : this()
-        {
-            Center = center;
-            Radius = radius;
-            StartAngle = startAngle;
-            EndAngle = endAngle;
-        }
-
         public Point3d Center { get; set; }
         public double Radius { get; set; }
         public double StartAngle { get; set; }
         public double EndAngle { get; set; }
-        public Vector3d Normal { get; set; }
 
         private double Sweep
         {
@@ -97,7 +73,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override Point3d StartPoint { get { return GetPointAtParameter(0); } }
         public override Point3d EndPoint { get { return GetPointAtParameter(Sweep); } }
         public override double EndParam { get { return Sweep; } }
-        public override double Length { get { return Radius * Sweep; } }
 
         public override Point3d GetPointAtParameter(double value)
         {
@@ -123,7 +98,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         internal readonly Polyline Shape = new Polyline();
 
-        public double Elevation { get { return Shape.Elevation; } set { Shape.Elevation = value; } }
+        public double Elevation { get { return Shape.Elevation; } }
         public override bool Closed { get { return Shape.Closed; } set { Shape.Closed = value; } }
         public override Point3d StartPoint { get { return Shape.StartPoint; } }
         public override Point3d EndPoint { get { return Shape.EndPoint; } }
@@ -170,8 +145,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         {
             vertices.Insert(index, new Vertex { Point = pt, Bulge = bulge, StartWidth = startWidth, EndWidth = endWidth });
         }
-
-        public void RemoveVertexAt(int index) { vertices.RemoveAt(index); }
 
         /// <summary>Keeps the first vertices (all when not reusing) or removes them all.</summary>
         public void Reset(bool reuse, int vertices)
@@ -243,22 +216,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return new Point3d(p.X, p.Y, Elevation).TransformBy(Ecs);
         }
 
-        public override double Length
-        {
-            get
-            {
-                double length = 0;
-                int segments = Closed ? vertices.Count : vertices.Count - 1;
-                for (int i = 0; i < segments; i++)
-                {
-                    double chord = vertices[i].Point.GetDistanceTo(vertices[(i + 1) % vertices.Count].Point);
-                    double angle = 4 * Math.Atan(Math.Abs(vertices[i].Bulge));
-                    length += angle == 0 ? chord : chord / (2 * Math.Sin(angle / 2)) * angle;
-                }
-                return length;
-            }
-        }
-
         /// <summary>The area enclosed as if closed, arc segments included.</summary>
         public double Area
         {
@@ -282,7 +239,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public enum Poly3dType { SimplePoly, QuadSplinePoly, CubicSplinePoly }
+    public enum Poly3dType { SimplePoly }
 
     /// <summary>A 3D polyline of straight segments.</summary>
     [Serializable]
@@ -299,8 +256,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             points.AddRange(vertices.ToArray());
             Closed = closed;
         }
-
-        internal IList<Point3d> Points { get { return points; } }
 
         public override Point3d StartPoint { get { return points[0]; } }
 

@@ -16,7 +16,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         Operator = -4,
         Start = 0,
-        LayerName = 8,
         BinaryChunk = 310,
         ExtendedDataAsciiString = 1000,
         ExtendedDataRegAppName = 1001,
@@ -95,10 +94,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 database.TransactionManager.TopTransaction.GetObject(ObjectId, OpenMode.ForWrite, true);
         }
 
-        public void DowngradeOpen() { }
-
-        public ObjectId OwnerId { get; internal set; }
-
         /// <summary>The entity name drawing files and selection filters use: a class's DxfName
         /// constant when it has one, else its name in capitals.</summary>
         internal static string DxfNameOf(Type type)
@@ -156,14 +151,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     }
 
-    public enum LineWeight
-    {
-        ByLineWeightDefault = -3, ByBlock = -2, ByLayer = -1,
-        LineWeight000 = 0, LineWeight005 = 5, LineWeight009 = 9, LineWeight013 = 13, LineWeight015 = 15, LineWeight018 = 18,
-        LineWeight020 = 20, LineWeight025 = 25, LineWeight030 = 30, LineWeight035 = 35, LineWeight040 = 40, LineWeight050 = 50,
-        LineWeight053 = 53, LineWeight060 = 60, LineWeight070 = 70, LineWeight080 = 80, LineWeight090 = 90, LineWeight100 = 100,
-        LineWeight106 = 106, LineWeight120 = 120, LineWeight140 = 140, LineWeight158 = 158, LineWeight200 = 200, LineWeight211 = 211,
-    }
+    public enum LineWeight { ByLayer = -1, LineWeight000 = 0, LineWeight035 = 35 }
 
     [Serializable]
     public abstract class Entity : DBObject
@@ -198,11 +186,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             }
         }
 
-        public ObjectId LayerId
-        {
-            get { return Database == null ? ObjectId.Null : ((SymbolTable)Database.Lookup(Database.LayerTableHandle))[layer]; }
-        }
-
         /// <summary>Puts the entity on the current layer of the working drawing (or of the given one).</summary>
         public void SetDatabaseDefaults() { SetDatabaseDefaults(Database ?? HostApplicationServices.WorkingDatabase); }
 
@@ -234,7 +217,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public enum Intersect { OnBothOperands = 0, ExtendThis = 1, ExtendArgument = 2, ExtendBoth = 3 }
+    public enum Intersect { OnBothOperands = 0, ExtendBoth = 3 }
 
     public struct SubentityId { }
 

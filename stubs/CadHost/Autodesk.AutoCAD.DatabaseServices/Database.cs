@@ -15,17 +15,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     public enum DwgVersion { AC1024, AC1027, Current = AC1027 }
 
-    public enum DuplicateRecordCloning { Ignore, Replace, MangleName }
+    public enum DuplicateRecordCloning { Ignore, Replace }
 
-    /// <summary>The pairs of source and copy ids a deep clone made.</summary>
-    public sealed class IdMapping : IDisposable
-    {
-        internal readonly Dictionary<ObjectId, ObjectId> Pairs = new Dictionary<ObjectId, ObjectId>();
-
-        public ObjectId Lookup(ObjectId key) { return Pairs[key]; }
-
-        public void Dispose() { }
-    }
+    /// <summary>Handed to a deep clone; the stand-in keeps no pairs of source and copy ids (nothing reads them).</summary>
+    public sealed class IdMapping { }
 
     public static class SymbolUtilityServices
     {
@@ -136,13 +129,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public void Remove(ObjectId value) { ids.Remove(value); }
 
-        public bool Contains(ObjectId value) { return ids.Contains(value); }
-
-        public int IndexOf(ObjectId value) { return ids.IndexOf(value); }
-
         public void Clear() { ids.Clear(); }
-
-        public void CopyTo(ObjectId[] array, int index) { ids.CopyTo(array, index); }
 
         public IEnumerator GetEnumerator()
         {
@@ -250,7 +237,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 Entity entity = (Entity)target.Copy(Lookup(source.Value));
                 if (!layers.Has(entity.Layer))
                     layers.Add(new LayerTableRecord { Name = entity.Layer });
-                mapping.Pairs[source] = owner.AppendEntity(entity);
+                owner.AppendEntity(entity);
             }
         }
 

@@ -55,7 +55,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Point3d Position { get; set; }
     }
 
-    public enum BooleanOperationType { BoolUnite, BoolIntersect, BoolSubtract }
+    public enum BooleanOperationType { BoolUnite = 0, BoolSubtract = 2 }
 
     [Serializable]
     public sealed class Solid3d : Entity

@@ -83,18 +83,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Geometry.Point2d CenterPoint { get; set; }
         public double Height { get; set; }
         public double Width { get; set; }
-        public Geometry.Point3d Target { get; set; }
-        public Geometry.Vector3d ViewDirection { get; set; } = Geometry.Vector3d.ZAxis;
     }
 
     [Serializable]
-    public sealed class LayerTableRecord : SymbolTableRecord
-    {
-        public bool IsFrozen { get; set; }
-        public bool IsOff { get; set; }
-        public bool IsLocked { get; set; }
-        public Colors.Color Color { get; set; }
-    }
+    public sealed class LayerTableRecord : SymbolTableRecord { }
 
     [Serializable]
     public sealed class RegAppTableRecord : SymbolTableRecord { }

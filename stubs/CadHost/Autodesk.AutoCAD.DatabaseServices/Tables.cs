@@ -7,7 +7,7 @@ using Autodesk.AutoCAD.Geometry;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public enum CellAlignment { TopLeft = 1, TopCenter = 2, TopRight = 3, MiddleLeft = 4, MiddleCenter = 5, MiddleRight = 6, BottomLeft = 7, BottomCenter = 8, BottomRight = 9 }
+    public enum CellAlignment { TopLeft = 1 }
 
     [Serializable]
     public sealed class TableStyle : DBObject
@@ -20,7 +20,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public sealed class CellContent
     {
         public object Value { get; set; }
-        public string TextString { get { return Convert.ToString(Value); } set { Value = value; } }
         public double TextHeight { get; set; } = 0.18;
     }
 
@@ -28,8 +27,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public sealed class CellContentsCollection
     {
         private readonly List<CellContent> contents = new List<CellContent>();
-
-        public int Count { get { return contents.Count; } }
 
         public CellContent this[int index] { get { return contents[index]; } }
 
@@ -47,12 +44,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public CellContentsCollection Contents { get; } = new CellContentsCollection();
 
         public CellAlignment Alignment { get; set; } = CellAlignment.TopLeft;
-
-        public string TextString
-        {
-            get { return Contents.Count == 0 ? "" : Contents[0].TextString; }
-            set { (Contents.Count == 0 ? Contents.Add() : Contents[0]).TextString = value; }
-        }
     }
 
     /// <summary>A rectangle of cells, from its top-left to its bottom-right row and column.</summary>

@@ -27,8 +27,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         /// as they were so Abort can restore them.</summary>
         public OpenCloseTransaction StartOpenCloseTransaction() { return new OpenCloseTransaction(database); }
 
-        public void QueueForGraphicsFlush() { }
-
         /// <summary>The drawing's transaction manager stays usable after a plug-in disposes it.</summary>
         public void Dispose() { }
 

@@ -69,8 +69,8 @@ namespace Autodesk.AutoCAD.EditorInput
     }
 
     /// <summary>Entity conditions as in drawing files: 0 (Start) compares the entity name (a
-    /// comma-separated list with * and ? wildcards), 8 the layer; -4 opens and closes &lt;or, &lt;and
-    /// and &lt;not groups.</summary>
+    /// comma-separated list with * and ? wildcards); -4 opens and closes &lt;or, &lt;and and &lt;not
+    /// groups.</summary>
     public sealed class SelectionFilter
     {
         private readonly TypedValue[] values;
@@ -114,7 +114,6 @@ namespace Autodesk.AutoCAD.EditorInput
             switch (value.TypeCode)
             {
                 case (int)DxfCode.Start: text = RXObject.GetClass(entity.GetType()).DxfName; break;
-                case (int)DxfCode.LayerName: text = entity.Layer; break;
                 default: return true;
             }
             foreach (string pattern in Convert.ToString(value.Value).Split(','))
@@ -140,9 +139,6 @@ namespace Autodesk.AutoCAD.EditorInput
         internal PromptEntityResult(PromptStatus status, ObjectId objectId) : base(status, null) { ObjectId = objectId; }
 
         public ObjectId ObjectId { get; private set; }
-
-        /// <summary>Entities are picked by handle: the pick point is the origin.</summary>
-        public Point3d PickedPoint { get { return Point3d.Origin; } }
     }
 
     public sealed class PromptDoubleResult : PromptResult
@@ -152,20 +148,11 @@ namespace Autodesk.AutoCAD.EditorInput
         public double Value { get; private set; }
     }
 
-    public sealed class PromptIntegerResult : PromptResult
-    {
-        internal PromptIntegerResult(PromptStatus status, int value) : base(status, null) { Value = value; }
-
-        public int Value { get; private set; }
-    }
-
     public class PromptOptions
     {
-        public PromptOptions(string message) { Message = message; Keywords = new KeywordCollection(); }
+        public PromptOptions(string message) { Message = message; }
 
         public string Message { get; set; }
-        public bool AppendKeywordsToMessage { get; set; }
-        public KeywordCollection Keywords { get; private set; }
     }
 
     public sealed class PromptStringOptions : PromptOptions
@@ -180,60 +167,18 @@ namespace Autodesk.AutoCAD.EditorInput
     public sealed class PromptPointOptions : PromptOptions
     {
         public PromptPointOptions(string message) : base(message) { }
-
-        public bool AllowNone { get; set; }
-        public bool UseBasePoint { get; set; }
-        public Point3d BasePoint { get; set; }
-        public bool UseDashedLine { get; set; }
     }
 
     public sealed class PromptDistanceOptions : PromptOptions
     {
         public PromptDistanceOptions(string message) : base(message) { }
 
-        public bool AllowNone { get; set; }
-        public bool AllowNegative { get; set; }
-        public bool AllowZero { get; set; } = true;
         public bool Only2d { get; set; }
-        public bool UseBasePoint { get; set; }
-        public Point3d BasePoint { get; set; }
-        public double DefaultValue { get; set; }
-        public bool UseDefaultValue { get; set; }
     }
 
     public sealed class PromptAngleOptions : PromptOptions
     {
         public PromptAngleOptions(string message) : base(message) { }
-
-        public bool AllowNone { get; set; }
-        public bool UseBasePoint { get; set; }
-        public Point3d BasePoint { get; set; }
-        public double DefaultValue { get; set; }
-        public bool UseDefaultValue { get; set; }
-    }
-
-    public sealed class PromptDoubleOptions : PromptOptions
-    {
-        public PromptDoubleOptions(string message) : base(message) { }
-
-        public bool AllowNone { get; set; }
-        public bool AllowNegative { get; set; } = true;
-        public bool AllowZero { get; set; } = true;
-        public double DefaultValue { get; set; }
-        public bool UseDefaultValue { get; set; }
-    }
-
-    public sealed class PromptIntegerOptions : PromptOptions
-    {
-        public PromptIntegerOptions(string message) : base(message) { }
-
-        public bool AllowNone { get; set; }
-        public bool AllowNegative { get; set; } = true;
-        public bool AllowZero { get; set; } = true;
-        public int DefaultValue { get; set; }
-        public bool UseDefaultValue { get; set; }
-        public int LowerLimit { get; set; } = int.MinValue;
-        public int UpperLimit { get; set; } = int.MaxValue;
     }
 
     /// <summary>Allowed classes, when given, limit what a pick takes; other picks show the reject message.</summary>
@@ -244,13 +189,9 @@ namespace Autodesk.AutoCAD.EditorInput
 
         public PromptEntityOptions(string message) : base(message) { }
 
-        public bool AllowNone { get; set; }
-
         public void SetRejectMessage(string message) { RejectMessage = message; }
 
         public void AddAllowedClass(Type type, bool exactMatch) { Allowed.Add(new KeyValuePair<Type, bool>(type, exactMatch)); }
-
-        public void RemoveAllowedClass(Type type) { Allowed.RemoveAll(a => a.Key == type); }
     }
 
     public sealed class PromptSelectionOptions
@@ -350,10 +291,6 @@ namespace Autodesk.AutoCAD.EditorInput
         private ObjectId[] implied = new ObjectId[0];
         private ViewTableRecord view = new ViewTableRecord { Height = 100, Width = 100 };
 
-        public Document Document { get { return document; } }
-
-        public Matrix3d CurrentUserCoordinateSystem { get; set; } = Matrix3d.Identity;
-
         public ViewTableRecord GetCurrentView() { return view; }
 
         /// <summary>The console host has no screen: the view is only kept.</summary>
@@ -383,48 +320,17 @@ namespace Autodesk.AutoCAD.EditorInput
 
         public PromptPointResult GetCorner(string message, Point3d basePoint) { return GetPoint(message); }
 
-        /// <summary>A distance is typed as a number, or as a second point when a base point is set.</summary>
-        public PromptDoubleResult GetDistance(PromptDistanceOptions options)
-        {
-            return GetNumber(options.Message, options.UseDefaultValue, options.DefaultValue, line =>
-            {
-                Point3d point;
-                if (options.UseBasePoint && ParsePoint(line, out point))
-                    return options.Only2d ? new Point2d(options.BasePoint.X, options.BasePoint.Y).GetDistanceTo(new Point2d(point.X, point.Y)) : options.BasePoint.DistanceTo(point);
-                return null;
-            });
-        }
+        /// <summary>A distance is typed as a number.</summary>
+        public PromptDoubleResult GetDistance(PromptDistanceOptions options) { return GetNumber(options.Message); }
 
         /// <summary>An angle is typed in degrees, counter-clockwise from east; it is returned in radians.</summary>
         public PromptDoubleResult GetAngle(PromptAngleOptions options)
         {
-            PromptDoubleResult result = GetNumber(options.Message, options.UseDefaultValue, options.DefaultValue * 180 / Math.PI, line => null);
+            PromptDoubleResult result = GetNumber(options.Message);
             return result.Status == PromptStatus.OK ? new PromptDoubleResult(PromptStatus.OK, result.Value * Math.PI / 180) : result;
         }
 
-        public PromptDoubleResult GetDouble(PromptDoubleOptions options)
-        {
-            return GetNumber(options.Message, options.UseDefaultValue, options.DefaultValue, line => null);
-        }
-
-        public PromptDoubleResult GetDouble(string message) { return GetDouble(new PromptDoubleOptions(message)); }
-
-        public PromptIntegerResult GetInteger(PromptIntegerOptions options)
-        {
-            while (true)
-            {
-                PromptDoubleResult result = GetNumber(options.Message, options.UseDefaultValue, options.DefaultValue, line => null);
-                if (result.Status != PromptStatus.OK)
-                    return new PromptIntegerResult(result.Status, 0);
-                if (result.Value == Math.Floor(result.Value) && result.Value >= options.LowerLimit && result.Value <= options.UpperLimit)
-                    return new PromptIntegerResult(PromptStatus.OK, (int)result.Value);
-                Host.Write("Requires an integer value.\n");
-            }
-        }
-
-        public PromptIntegerResult GetInteger(string message) { return GetInteger(new PromptIntegerOptions(message)); }
-
-        private PromptDoubleResult GetNumber(string message, bool useDefault, double defaultValue, Func<string, double?> other)
+        private PromptDoubleResult GetNumber(string message)
         {
             while (true)
             {
@@ -432,27 +338,12 @@ namespace Autodesk.AutoCAD.EditorInput
                 if (line == null)
                     return new PromptDoubleResult(PromptStatus.Cancel, 0);
                 if (line.Trim().Length == 0)
-                    return useDefault ? new PromptDoubleResult(PromptStatus.OK, defaultValue) : new PromptDoubleResult(PromptStatus.None, 0);
+                    return new PromptDoubleResult(PromptStatus.None, 0);
                 double value;
                 if (double.TryParse(line.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, out value))
                     return new PromptDoubleResult(PromptStatus.OK, value);
-                double? computed = other(line);
-                if (computed.HasValue)
-                    return new PromptDoubleResult(PromptStatus.OK, computed.Value);
                 Host.Write("Requires numeric value.\n");
             }
-        }
-
-        private static bool ParsePoint(string line, out Point3d point)
-        {
-            string[] parts = line.Split(',');
-            double[] values = new double[3];
-            point = Point3d.Origin;
-            if ((parts.Length != 2 && parts.Length != 3)
-                || !parts.Select((p, i) => double.TryParse(p, NumberStyles.Float, CultureInfo.InvariantCulture, out values[i])).All(ok => ok))
-                return false;
-            point = new Point3d(values[0], values[1], values[2]);
-            return true;
         }
 
         /// <summary>An entity is picked by its handle (hex).</summary>
@@ -464,7 +355,7 @@ namespace Autodesk.AutoCAD.EditorInput
                 if (line == null)
                     return new PromptEntityResult(PromptStatus.Cancel, ObjectId.Null);
                 if (line.Trim().Length == 0)
-                    return new PromptEntityResult(options.AllowNone ? PromptStatus.None : PromptStatus.Cancel, ObjectId.Null);
+                    return new PromptEntityResult(PromptStatus.Cancel, ObjectId.Null);
                 ObjectId id = FindEntity(line);
                 if (id.IsNull)
                 {
@@ -477,12 +368,6 @@ namespace Autodesk.AutoCAD.EditorInput
                 Host.Write(options.RejectMessage.TrimStart('\r', '\n') + "\n");
             }
         }
-
-        public PromptEntityResult GetEntity(string message) { return GetEntity(new PromptEntityOptions(message)); }
-
-        public PromptSelectionResult GetSelection() { return GetSelection(new PromptSelectionOptions(), null); }
-
-        public PromptSelectionResult GetSelection(SelectionFilter filter) { return GetSelection(new PromptSelectionOptions(), filter); }
 
         public PromptSelectionResult GetSelection(PromptSelectionOptions options) { return GetSelection(options, null); }
 

@@ -36,8 +36,6 @@ namespace Autodesk.AutoCAD.Geometry
         /// <summary>The point's coordinates in the plane's own X and Y axes.</summary>
         public Point2d Convert2d(Plane plane) { return plane.ToPlane(this); }
 
-        public bool IsEqualTo(Point3d point) { return DistanceTo(point) <= 1e-10; }
-
         public static Point3d operator +(Point3d p, Vector3d v) { return new Point3d(p.X + v.X, p.Y + v.Y, p.Z + v.Z); }
 
         public static Point3d operator -(Point3d p, Vector3d v) { return new Point3d(p.X - v.X, p.Y - v.Y, p.Z - v.Z); }
@@ -89,8 +87,6 @@ namespace Autodesk.AutoCAD.Geometry
         public static Vector3d operator +(Vector3d a, Vector3d b) { return new Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z); }
 
         public static Vector3d operator -(Vector3d a, Vector3d b) { return new Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z); }
-
-        public static Vector3d operator -(Vector3d v) { return new Vector3d(-v.X, -v.Y, -v.Z); }
 
         public double DotProduct(Vector3d v) { return X * v.X + Y * v.Y + Z * v.Z; }
 

@@ -20,13 +20,7 @@ namespace Autodesk.AutoCAD.Geometry
 
         public double GetDistanceTo(Point2d point) { return GetVectorTo(point).Length; }
 
-        public double[] ToArray() { return new[] { X, Y }; }
-
-        public bool IsEqualTo(Point2d point) { return GetDistanceTo(point) <= 1e-10; }
-
         public static Point2d operator +(Point2d p, Vector2d v) { return new Point2d(p.X + v.X, p.Y + v.Y); }
-
-        public static Point2d operator -(Point2d p, Vector2d v) { return new Point2d(p.X - v.X, p.Y - v.Y); }
 
         public static Vector2d operator -(Point2d a, Point2d b) { return b.GetVectorTo(a); }
 
@@ -91,19 +85,9 @@ namespace Autodesk.AutoCAD.Geometry
     {
         private readonly List<Point2d> points = new List<Point2d>();
 
-        public Point2dCollection() { }
-
-        public Point2dCollection(Point2d[] points) { this.points.AddRange(points); }
-
         public int Count { get { return points.Count; } }
 
-        public Point2d this[int index] { get { return points[index]; } set { points[index] = value; } }
-
         public int Add(Point2d value) { points.Add(value); return points.Count - 1; }
-
-        public void Clear() { points.Clear(); }
-
-        public Point2d[] ToArray() { return points.ToArray(); }
 
         public IEnumerator GetEnumerator() { return points.GetEnumerator(); }
     }
@@ -118,11 +102,9 @@ namespace Autodesk.AutoCAD.Geometry
 
         public int Count { get { return points.Count; } }
 
-        public Point3d this[int index] { get { return points[index]; } set { points[index] = value; } }
+        public Point3d this[int index] { get { return points[index]; } }
 
         public int Add(Point3d value) { points.Add(value); return points.Count - 1; }
-
-        public void Clear() { points.Clear(); }
 
         public Point3d[] ToArray() { return points.ToArray(); }
 
@@ -132,29 +114,13 @@ namespace Autodesk.AutoCAD.Geometry
 
 namespace Autodesk.AutoCAD.Geometry
 {
-    public class IntegerCollection : IEnumerable
-    {
-        private readonly List<int> values = new List<int>();
-
-        public IntegerCollection() { }
-
-        public IntegerCollection(int[] values) { this.values.AddRange(values); }
-
-        public int Count { get { return values.Count; } }
-
-        public int this[int index] { get { return values[index]; } }
-
-        public int Add(int value) { values.Add(value); return values.Count - 1; }
-
-        public IEnumerator GetEnumerator() { return values.GetEnumerator(); }
-    }
+    /// <summary>Viewport numbers for transient graphics; the console host has no viewports.</summary>
+    public class IntegerCollection { }
 
     /// <summary>The box around points.</summary>
     public struct Extents3d
     {
         private bool set;
-
-        public Extents3d(Point3d min, Point3d max) : this() { MinPoint = min; MaxPoint = max; set = true; }
 
         public Point3d MinPoint { get; private set; }
         public Point3d MaxPoint { get; private set; }

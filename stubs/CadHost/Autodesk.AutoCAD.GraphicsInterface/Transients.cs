@@ -14,7 +14,7 @@ namespace Autodesk.AutoCAD.GraphicsInterface
         public void Dispose() { }
     }
 
-    public enum TransientDrawingMode { DirectShortTerm = 0, Highlight = 1, DirectTopmost = 2, Main = 3, Contrast = 4 }
+    public enum TransientDrawingMode { DirectShortTerm = 0, DirectTopmost = 2 }
 
     public sealed class TransientManager
     {
@@ -22,9 +22,6 @@ namespace Autodesk.AutoCAD.GraphicsInterface
         private readonly List<Drawable> shown = new List<Drawable>();
 
         public static TransientManager CurrentTransientManager { get { return current; } }
-
-        /// <summary>The drawables shown now.</summary>
-        internal IList<Drawable> Shown { get { return shown; } }
 
         public bool AddTransient(Drawable drawable, TransientDrawingMode mode, int subDrawingMode, IntegerCollection viewportNumbers)
         {

@@ -67,8 +67,6 @@ namespace Autodesk.AutoCAD.Interop.Common
 
         public long ObjectID { get { return Id.Value; } }
 
-        public string Handle { get { return Id.Handle.ToString(); } }
-
         public void Delete() { Object.Erase(true); }
 
         public void Update() { }
@@ -88,10 +86,6 @@ namespace Autodesk.AutoCAD.Interop.Common
     public class QuadatorLine : QuadatorEntity
     {
         internal QuadatorLine(ObjectId id) : base(id) { }
-
-        public double[] StartPoint { get { return ((Line)Object).StartPoint.ToArray(); } }
-
-        public double[] EndPoint { get { return ((Line)Object).EndPoint.ToArray(); } }
     }
 
     /// <summary>A lightweight polyline; its coordinates are x,y pairs.</summary>
@@ -103,11 +97,7 @@ namespace Autodesk.AutoCAD.Interop.Common
 
         public double Area { get { return Polyline.Area; } }
 
-        public double Length { get { return Polyline.Length; } }
-
-        public double Elevation { get { return Polyline.Elevation; } set { Polyline.Elevation = value; } }
-
-        public bool Closed { get { return Polyline.Closed; } set { Polyline.Closed = value; } }
+        public double Elevation { get { return Polyline.Elevation; } }
 
         public object Coordinates
         {
@@ -125,21 +115,12 @@ namespace Autodesk.AutoCAD.Interop.Common
         }
 
         public void SetBulge(int index, double bulge) { Polyline.SetBulgeAt(index, bulge); }
-
-        public double GetBulge(int index) { return Polyline.GetBulgeAt(index); }
     }
 
     /// <summary>A 3D polyline; its coordinates are x,y,z triples.</summary>
     public class Quadator3DPolyline : QuadatorEntity
     {
         internal Quadator3DPolyline(ObjectId id) : base(id) { }
-
-        public object Coordinates
-        {
-            get { return ((Polyline3d)Object).Points.SelectMany(p => p.ToArray()).ToArray(); }
-        }
-
-        public bool Closed { get { return ((Polyline3d)Object).Closed; } set { ((Polyline3d)Object).Closed = value; } }
     }
 
     /// <summary>The model space block: entities added here go straight into the drawing.</summary>
@@ -155,8 +136,6 @@ namespace Autodesk.AutoCAD.Interop.Common
             ((BlockTableRecord)Object).AppendEntity(entity);
             return database.Wrap(entity);
         }
-
-        public int Count { get { return ((BlockTableRecord)Object).Cast<ObjectId>().Count(); } }
 
         public QuadatorLine AddLine(object startPoint, object endPoint)
         {
@@ -196,7 +175,7 @@ namespace Autodesk.AutoCAD.Interop.Common
     {
         internal QuadatorLayer(ObjectId id) : base(id) { }
 
-        public string Name { get { return ((LayerTableRecord)Object).Name; } set { ((LayerTableRecord)Object).Name = value; } }
+        public string Name { get { return ((LayerTableRecord)Object).Name; } }
     }
 
     /// <summary>The layers of a drawing, by index or by name.</summary>

@@ -24,9 +24,7 @@ namespace Autodesk.Windows
     public class RibbonTab
     {
         public string Id { get; set; }
-        public string Title { get; set; }
         public bool IsVisible { get; set; } = true;
-        public bool IsContextualTab { get; set; }
     }
 
     public class RibbonControl

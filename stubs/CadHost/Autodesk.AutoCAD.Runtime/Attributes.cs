@@ -31,10 +31,7 @@ namespace Autodesk.AutoCAD.Runtime
     public enum CommandFlags
     {
         Modal = 0,
-        Transparent = 1,
         UsePickSet = 2,
-        Redraw = 4,
-        Session = 0x200000,
     }
 
     /// <summary>Registers a method as a command under its global name and group.</summary>
@@ -42,8 +39,6 @@ namespace Autodesk.AutoCAD.Runtime
     public sealed class CommandMethodAttribute : Attribute
     {
         public CommandMethodAttribute(string globalName) : this("", globalName, CommandFlags.Modal) { }
-
-        public CommandMethodAttribute(string globalName, CommandFlags flags) : this("", globalName, flags) { }
 
         public CommandMethodAttribute(string groupName, string globalName, CommandFlags flags)
         {

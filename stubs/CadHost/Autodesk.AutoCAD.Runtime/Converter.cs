@@ -9,7 +9,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 
 namespace Autodesk.AutoCAD.Runtime
 {
-    public enum AngularUnitFormat { Current = -1, Degrees = 0, DegreesMinutesSeconds = 1, Grads = 2, Radians = 3, SurveyorUnits = 4, Bearing = SurveyorUnits }
+    public enum AngularUnitFormat { Degrees = 0, DegreesMinutesSeconds = 1, SurveyorUnits = 4, Bearing = SurveyorUnits }
 
     public static class Converter
     {
@@ -20,10 +20,6 @@ namespace Autodesk.AutoCAD.Runtime
             double degrees = value * 180 / Math.PI;
             switch (format)
             {
-                case AngularUnitFormat.Radians:
-                    return value.ToString("F" + precision, CultureInfo.InvariantCulture) + "r";
-                case AngularUnitFormat.Grads:
-                    return (value * 200 / Math.PI).ToString("F" + precision, CultureInfo.InvariantCulture) + "g";
                 case AngularUnitFormat.DegreesMinutesSeconds:
                     return Dms(Normal(degrees), precision);
                 case AngularUnitFormat.SurveyorUnits:
@@ -86,10 +82,6 @@ namespace Autodesk.AutoCAD.Runtime
                 case "E": return 0;
                 case "W": return Math.PI;
             }
-            if (format == AngularUnitFormat.Radians)
-                return double.Parse(text.TrimEnd('R'), CultureInfo.InvariantCulture);
-            if (format == AngularUnitFormat.Grads)
-                return double.Parse(text.TrimEnd('G'), CultureInfo.InvariantCulture) * Math.PI / 200;
             return Degrees(text) * Math.PI / 180;
         }
 
@@ -120,7 +112,6 @@ namespace Autodesk.AutoCAD.Runtime
                 case UnitsValue.Kilometers: return 1000;
                 case UnitsValue.Yards: return 0.9144;
                 case UnitsValue.Decimeters: return 0.1;
-                case UnitsValue.UsSurveyFeet: return 1200.0 / 3937;
                 default: throw new Exception(ErrorStatus.InvalidInput);
             }
         }
@@ -132,5 +123,5 @@ namespace Autodesk.AutoCAD.Runtime
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public enum UnitsValue { Undefined = 0, Inches = 1, Feet = 2, Miles = 3, Millimeters = 4, Centimeters = 5, Meters = 6, Kilometers = 7, Yards = 10, Decimeters = 14, UsSurveyFeet = 21 }
+    public enum UnitsValue { Undefined = 0, Inches = 1, Feet = 2, Miles = 3, Millimeters = 4, Centimeters = 5, Meters = 6, Kilometers = 7, Yards = 10, Decimeters = 14 }
 }

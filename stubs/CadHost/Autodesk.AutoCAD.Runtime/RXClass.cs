@@ -25,12 +25,8 @@ namespace Autodesk.AutoCAD.Runtime
             }
         }
 
-        public string Name { get { return type.Name; } }
-
         /// <summary>The entity name drawing files and selection filters use (LWPOLYLINE, AECC_ALIGNMENT, ...).</summary>
         public string DxfName { get { return DatabaseServices.DBObject.DxfNameOf(type); } }
-
-        public RXClass MyParent { get { return type.BaseType == null ? null : Of(type.BaseType); } }
 
         public bool IsDerivedFrom(RXClass other) { return other != null && other.type.IsAssignableFrom(type); }
     }

@@ -8,7 +8,7 @@ namespace Autodesk.AutoCAD.Windows
     public sealed class ColorDialog : Form
     {
         [Flags]
-        public enum ColorTabs { ACITab = 1, TrueColorTab = 2, ColorBookTab = 4 }
+        public enum ColorTabs { ACITab = 1 }
 
         private readonly NumericUpDown index = new NumericUpDown { Name = "ColorIndex", Minimum = 1, Maximum = 255, Value = 7 };
 

@@ -22,9 +22,6 @@ namespace CadHost
         private static readonly List<IExtensionApplication> applications = new List<IExtensionApplication>();
         private static readonly List<Assembly> plugins = new List<Assembly>();
 
-        /// <summary>The assemblies loaded in this run (add-ons and plug-ins).</summary>
-        internal static IEnumerable<Assembly> Plugins { get { return plugins; } }
-
         /// <summary>A type of a loaded assembly by its full name, of any visibility.</summary>
         internal static Type FindType(string fullName)
         {

@@ -17,16 +17,13 @@ using DBObject = Autodesk.AutoCAD.DatabaseServices.DBObject;
 
 namespace Autodesk.AECC.Interop.Land
 {
-    public enum AeccDisplayOrientation { aeccDispOrientPlan = 0, aeccDispOrientModel = 1, aeccDispOrientProfile = 2, aeccDispOrientSection = 3 }
+    public enum AeccDisplayOrientation { aeccDispOrientPlan = 0 }
 
     public enum AeccSurfaceFilterType { aeccSFMajorContours = 0, aeccSFMinorContours = 1 }
 
     public interface IAeccDatabase
     {
-        AeccSurfaces Surfaces { get; }
         AeccPoints Points { get; }
-        AeccPointGroups PointGroups { get; }
-        AeccSites Sites { get; }
     }
 
     /// <summary>A drawing as the civil add-on automates it; New makes an empty one that Init
@@ -110,12 +107,10 @@ namespace Autodesk.AECC.Interop.Land
         {
             MinElevation = properties.MinimumElevation;
             MaxElevation = properties.MaximumElevation;
-            NumberOfPoints = properties.NumberOfPoints;
         }
 
         public double MinElevation { get; private set; }
         public double MaxElevation { get; private set; }
-        public int NumberOfPoints { get; private set; }
     }
 
     /// <summary>A contour of a surface's definition.</summary>
@@ -128,8 +123,6 @@ namespace Autodesk.AECC.Interop.Land
     /// points only, so there are none.</summary>
     public sealed class AeccSurfaceContours : IEnumerable
     {
-        public int Count { get { return 0; } }
-
         public IEnumerator GetEnumerator() { return new AeccSurfaceContour[0].GetEnumerator(); }
     }
 
@@ -174,8 +167,6 @@ namespace Autodesk.AECC.Interop.Land
         {
             return Surface.SampleElevations(new Point3d(x1, y1, 0), new Point3d(x2, y2, 0)).ToArray().SelectMany(p => p.ToArray()).ToArray();
         }
-
-        public double FindElevationAtXY(double x, double y) { return Surface.FindElevationAtXY(x, y); }
     }
 
     public class AeccPoint : QuadatorEntity
@@ -184,12 +175,8 @@ namespace Autodesk.AECC.Interop.Land
 
         private PointEntity Point { get { return (PointEntity)Object; } }
 
-        public int Number { get { return (int)Point.PointNumber; } }
         public string Name { get { return Point.PointName; } set { Point.PointName = value; } }
         public string RawDescription { get { return Point.RawDescription; } set { Point.RawDescription = value; } }
-        public double Easting { get { return Point.Easting; } }
-        public double Northing { get { return Point.Northing; } }
-        public double Elevation { get { return Point.Elevation; } }
     }
 
     /// <summary>The drawing's COGO points; new points take the next free number.</summary>

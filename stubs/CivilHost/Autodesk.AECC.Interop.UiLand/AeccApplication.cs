@@ -11,16 +11,12 @@ namespace Autodesk.AECC.Interop.UiLand
 {
     public interface IAeccApplication
     {
-        void Init(object quadatorApplication);
         AeccDocument ActiveDocument { get; }
     }
 
     public interface IAeccDocument : IAeccDatabase
     {
         AeccApplication Application { get; }
-        AeccDatabase Database { get; }
-        AeccSettingsRoot Settings { get; }
-        object ObjectIdToObject(long objectID);
     }
 
     /// <summary>The add-on's application object; Init joins it to the CAD program's, whose
@@ -46,8 +42,6 @@ namespace Autodesk.AECC.Interop.UiLand
         internal AeccDocument(AeccApplication application, Database database) : base(database) { this.application = application; }
 
         public AeccApplication Application { get { return application; } }
-
-        AeccDatabase IAeccDocument.Database { get { return new AeccDatabase(base.Database); } }
 
         public new AeccDatabase Database { get { return new AeccDatabase(base.Database); } }
 

@@ -10,10 +10,8 @@ namespace Autodesk.AECC.Interop.UiLand
 {
     public static class AeccShowCommonDialogs
     {
-        /// <summary>Whether the add-on's floating windows take input; the console host has none to show.</summary>
-        public static bool FloatingWindowsEnabled { get; private set; } = true;
-
-        public static void EnableFloatingWindow(bool enable) { FloatingWindowsEnabled = enable; }
+        /// <summary>The console host has no floating windows to keep still.</summary>
+        public static void EnableFloatingWindow(bool enable) { }
 
         /// <summary>The file chosen in an open (or save) dialog with the filter, start folder and
         /// title given; empty when cancelled.</summary>

@@ -17,7 +17,6 @@ namespace Autodesk.Civil.DatabaseServices.Styles
     public sealed class DisplayStyle
     {
         public string Layer { get; set; } = "0";
-        public bool Visible { get; set; } = true;
     }
 
     [Serializable]
@@ -56,8 +55,6 @@ namespace Autodesk.Civil.DatabaseServices.Styles
                 return style.ObjectId;
             }
         }
-
-        public bool Contains(string name) { return Styles.Any(s => s.Name == name); }
 
         public ObjectId Add(string name)
         {

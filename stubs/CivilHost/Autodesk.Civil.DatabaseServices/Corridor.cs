@@ -26,21 +26,15 @@ namespace Autodesk.Civil.DatabaseServices
 
         internal FeatureLineCodeInfoCollection(IEnumerable<string> codes) { items = codes.Select(c => new FeatureLineCodeInfo(c)).ToList(); }
 
-        public int Count { get { return items.Count; } }
-
-        public FeatureLineCodeInfo this[int index] { get { return items[index]; } }
-
         public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
     }
 
     /// <summary>A point of a corridor feature line.</summary>
     public sealed class FeatureLinePoint
     {
-        internal FeatureLinePoint(Point3d xyz, double station, double offset) { XYZ = xyz; Station = station; Offset = offset; }
+        internal FeatureLinePoint(Point3d xyz) { XYZ = xyz; }
 
         public Point3d XYZ { get; private set; }
-        public double Station { get; private set; }
-        public double Offset { get; private set; }
     }
 
     public sealed class FeatureLinePointCollection : IEnumerable
@@ -48,10 +42,6 @@ namespace Autodesk.Civil.DatabaseServices
         private readonly List<FeatureLinePoint> points;
 
         internal FeatureLinePointCollection(List<FeatureLinePoint> points) { this.points = points; }
-
-        public int Count { get { return points.Count; } }
-
-        public FeatureLinePoint this[int index] { get { return points[index]; } }
 
         public IEnumerator GetEnumerator() { return points.GetEnumerator(); }
     }
@@ -68,8 +58,6 @@ namespace Autodesk.Civil.DatabaseServices
             this.code = code;
         }
 
-        public string CodeName { get { return code.Name; } }
-
         public ObjectId StyleId { get { return code.StyleId; } }
 
         public FeatureLinePointCollection FeatureLinePoints
@@ -83,7 +71,7 @@ namespace Autodesk.Civil.DatabaseServices
                 {
                     double x = 0, y = 0;
                     alignment.PointLocation(station, code.Offset, ref x, ref y);
-                    points.Add(new FeatureLinePoint(new Point3d(x, y, profile.ElevationAt(station) + code.Elevation), station, code.Offset));
+                    points.Add(new FeatureLinePoint(new Point3d(x, y, profile.ElevationAt(station) + code.Elevation)));
                 }
                 return new FeatureLinePointCollection(points);
             }
@@ -114,10 +102,6 @@ namespace Autodesk.Civil.DatabaseServices
 
         public FeatureLineCodeInfo FeatureLineCodeInfo { get; private set; }
 
-        public int Count { get { return lines.Count; } }
-
-        public CorridorFeatureLine this[int index] { get { return lines[index]; } }
-
         public IEnumerator GetEnumerator() { return lines.GetEnumerator(); }
     }
 
@@ -127,10 +111,6 @@ namespace Autodesk.Civil.DatabaseServices
         private readonly List<FeatureLineCollection> collections;
 
         internal FeatureLineCollectionMap(List<FeatureLineCollection> collections) { this.collections = collections; }
-
-        public int Count { get { return collections.Count; } }
-
-        public FeatureLineCollection this[string code] { get { return collections.First(c => c.FeatureLineCodeInfo.CodeName == code); } }
 
         public IEnumerator GetEnumerator() { return collections.GetEnumerator(); }
     }
@@ -168,8 +148,6 @@ namespace Autodesk.Civil.DatabaseServices
 
         internal double Frequency { get; private set; }
 
-        public string Name { get { return "Baseline - (" + Objects.Get<Alignment>(AlignmentId).Name + ")"; } }
-
         public ObjectId AlignmentId { get; private set; }
 
         public ObjectId ProfileId { get; private set; }
@@ -205,10 +183,6 @@ namespace Autodesk.Civil.DatabaseServices
 
         internal BaselineCollection(List<Baseline> baselines) { this.baselines = baselines; }
 
-        public int Count { get { return baselines.Count; } }
-
-        public Baseline this[int index] { get { return baselines[index]; } }
-
         public IEnumerator GetEnumerator() { return baselines.GetEnumerator(); }
     }
 
@@ -236,12 +210,6 @@ namespace Autodesk.Civil.DatabaseServices
         private readonly Database database;
 
         internal CorridorCollection(Database database) { this.database = database; }
-
-        public int Count { get { return Objects.All<Corridor>(database).Count(); } }
-
-        public ObjectId this[int index] { get { return Objects.All<Corridor>(database).ElementAt(index).ObjectId; } }
-
-        public ObjectId this[string name] { get { return Objects.All<Corridor>(database).First(c => c.Name == name).ObjectId; } }
 
         public IEnumerator GetEnumerator() { return Objects.Ids<Corridor>(database).GetEnumerator(); }
     }

@@ -1,5 +1,5 @@
 // Stand-in for the civil add-on's base classes of its drawing objects
-// (Autodesk.Civil.DatabaseServices.Entity and DBObject): a name, a description and a style.
+// (Autodesk.Civil.DatabaseServices.Entity and DBObject): a name and a style.
 using System;
 using System.Linq;
 using Autodesk.AutoCAD.Runtime;
@@ -13,8 +13,6 @@ namespace Autodesk.Civil.DatabaseServices
     public abstract class Entity : Autodesk.AutoCAD.DatabaseServices.Entity
     {
         public string Name { get; set; } = "";
-
-        public string Description { get; set; } = "";
 
         public ObjectId StyleId { get; set; }
 
@@ -43,7 +41,5 @@ namespace Autodesk.Civil.DatabaseServices
     public abstract class DBObject : Autodesk.AutoCAD.DatabaseServices.DBObject
     {
         public string Name { get; set; } = "";
-
-        public string Description { get; set; } = "";
     }
 }

@@ -15,11 +15,7 @@ using Entity = Autodesk.Civil.DatabaseServices.Entity;
 
 namespace Autodesk.Civil.Land.DatabaseServices
 {
-    public enum AlignmentType { Centerline = 1, Offset = 2, CurbReturn = 3, Utility = 4, Rail = 5 }
-
-    public enum AlignmentEntityType { Line = 257, Arc = 258 }
-
-    public enum AlignmentSubEntityType { Line = 1, Arc = 2 }
+    public enum AlignmentType { Centerline = 1, Offset = 2, CurbReturn = 3, Utility = 4 }
 
     public enum AlignmentUpdateModeType { Static = 0, Dynamic = 1 }
 
@@ -48,28 +44,9 @@ namespace Autodesk.Civil.Land.DatabaseServices
 
         internal Segment Segment { get; private set; }
 
-        public AlignmentSubEntityType SubEntityType { get { return Segment.IsArc ? AlignmentSubEntityType.Arc : AlignmentSubEntityType.Line; } }
         public Point2d StartPoint { get { return Segment.Start; } }
         public Point2d EndPoint { get { return Segment.End; } }
-        public double Length { get { return Segment.Length; } }
         public double StartStation { get; private set; }
-        public double EndStation { get { return StartStation + Length; } }
-    }
-
-    public sealed class AlignmentSubEntityLine : AlignmentSubEntity
-    {
-        internal AlignmentSubEntityLine(Segment segment, double startStation) : base(segment, startStation) { }
-
-        public double Direction { get { return (StartPoint.GetVectorTo(EndPoint)).Angle; } }
-    }
-
-    public sealed class AlignmentSubEntityArc : AlignmentSubEntity
-    {
-        internal AlignmentSubEntityArc(Segment segment, double startStation) : base(segment, startStation) { }
-
-        public double Radius { get { return Segment.Radius; } }
-        public Point2d CenterPoint { get { return Segment.Center; } }
-        public bool Clockwise { get { return Segment.Clockwise; } }
     }
 
     /// <summary>An entity of an alignment; it keeps its id when the alignment is reversed.</summary>
@@ -77,20 +54,14 @@ namespace Autodesk.Civil.Land.DatabaseServices
     {
         private readonly AlignmentSubEntity sub;
 
-        internal AlignmentEntity(int entityId, Segment segment, double startStation, int before, int after)
+        internal AlignmentEntity(int entityId, Segment segment, double startStation)
         {
             EntityId = entityId;
-            sub = segment.IsArc ? (AlignmentSubEntity)new AlignmentSubEntityArc(segment, startStation) : new AlignmentSubEntityLine(segment, startStation);
-            EntityBefore = before;
-            EntityAfter = after;
+            sub = new AlignmentSubEntity(segment, startStation);
         }
 
         public int EntityId { get; private set; }
-        public AlignmentEntityType EntityType { get { return sub.Segment.IsArc ? AlignmentEntityType.Arc : AlignmentEntityType.Line; } }
-        public int SubEntityCount { get { return 1; } }
         public AlignmentSubEntity this[int index] { get { if (index != 0) throw new ArgumentOutOfRangeException("index"); return sub; } }
-        public int EntityBefore { get; private set; }
-        public int EntityAfter { get; private set; }
     }
 
     /// <summary>The entities in the order they were made (ids from 1); FirstEntity and LastEntity
@@ -105,7 +76,7 @@ namespace Autodesk.Civil.Land.DatabaseServices
             List<Alignment.Part> parts = alignment.Parts;
             for (int i = 0; i < parts.Count; i++)
             {
-                entities.Add(new AlignmentEntity(parts[i].Id, parts[i].Segment, station, i > 0 ? parts[i - 1].Id : 0, i < parts.Count - 1 ? parts[i + 1].Id : 0));
+                entities.Add(new AlignmentEntity(parts[i].Id, parts[i].Segment, station));
                 station += parts[i].Segment.Length;
             }
             FirstEntity = parts.Count == 0 ? 0 : parts[0].Id;
@@ -120,8 +91,6 @@ namespace Autodesk.Civil.Land.DatabaseServices
         public int FirstEntity { get; private set; }
 
         public int LastEntity { get; private set; }
-
-        public AlignmentEntity EntityAtId(int entityId) { return entities.First(e => e.EntityId == entityId); }
 
         public IEnumerator GetEnumerator() { return entities.GetEnumerator(); }
     }
@@ -200,11 +169,6 @@ namespace Autodesk.Civil.Land.DatabaseServices
                 alignment.SiteId = site.ObjectId;
             }
             return alignment;
-        }
-
-        internal void AddSegment(Segment segment)
-        {
-            parts.Add(new Part { Id = parts.Count == 0 ? 1 : parts.Max(p => p.Id) + 1, Segment = segment });
         }
 
         /// <summary>Turns the alignment around: its end becomes station StartingStation.</summary>

@@ -56,11 +56,7 @@ namespace Autodesk.Civil.Land.DatabaseServices
 
         public bool IsNamed { get { return !string.IsNullOrEmpty(PointName); } }
         public string RawDescription { get; set; } = "";
-        public string FullDescription { get { return RawDescription; } }
         public Point3d Location { get; set; }
-        public double Easting { get { return Location.X; } }
-        public double Northing { get { return Location.Y; } }
-        public double Elevation { get { return Location.Z; } }
     }
 
     [Serializable]

@@ -51,8 +51,6 @@ namespace Autodesk.Civil.Land.DatabaseServices
             return pvi;
         }
 
-        public void RemoveAt(int index) { pvis.RemoveAt(index); }
-
         public IEnumerator GetEnumerator() { return pvis.GetEnumerator(); }
     }
 

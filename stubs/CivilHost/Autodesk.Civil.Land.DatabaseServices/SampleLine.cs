@@ -81,11 +81,6 @@ namespace Autodesk.Civil.Land.DatabaseServices
             return Objects.AddToModelSpace(groupId.Database, line);
         }
 
-        public override void IntersectWith(Autodesk.AutoCAD.DatabaseServices.Entity entityPointer, Intersect intersectType, Plane projectionPlane, Point3dCollection points, IntPtr thisGraphicSystemMarker, IntPtr otherGraphicSystemMarker)
-        {
-            Plan.Intersect(this, entityPointer, intersectType, points);
-        }
-
         /// <summary>The section of the surface along this line, made when first asked for; none
         /// (a null id) when the line lies off the surface.</summary>
         public ObjectId GetSectionId(ObjectId sourceId)
@@ -99,7 +94,7 @@ namespace Autodesk.Civil.Land.DatabaseServices
             }
             Surface surface = Objects.Get<Surface>(sourceId);
             Alignment alignment = Objects.Get<Alignment>(Objects.Get<SampleLineGroup>(GroupId).ParentAlignmentId);
-            Section section = new Section { Name = Name + " - " + surface.Name, SampleLineId = ObjectId, SourceId = sourceId };
+            Section section = new Section { Name = Name + " - " + surface.Name, SampleLineId = ObjectId };
             Point3d center = vertices.First(v => v.Side == SampleLineVertexSideType.Center).Location;
             double x = 0, y = 0;
             alignment.PointLocation(Station, 1, ref x, ref y);
@@ -135,8 +130,6 @@ namespace Autodesk.Civil.Land.DatabaseServices
 
         public int Count { get { return points.Count; } }
 
-        public SectionPoint this[int index] { get { return points[index]; } }
-
         public IEnumerator GetEnumerator() { return points.GetEnumerator(); }
     }
 
@@ -150,14 +143,8 @@ namespace Autodesk.Civil.Land.DatabaseServices
         /// <summary>The sample line the section was cut along.</summary>
         public ObjectId ParentId { get { return SampleLineId; } }
 
-        public ObjectId SourceId { get; internal set; }
-
         /// <summary>The points from left to right.</summary>
         public SectionPointCollection SectionPoints { get { return new SectionPointCollection(points); } }
-
-        public double MinmumOffset { get { return points.Count == 0 ? 0 : points.Min(p => p.Location.X); } }
-
-        public double MaximumOffset { get { return points.Count == 0 ? 0 : points.Max(p => p.Location.X); } }
 
         internal void Add(Point3d location)
         {

@@ -15,16 +15,12 @@ namespace Autodesk.Civil.Land.DatabaseServices
     {
         internal GeneralSurfaceProperties(Tin tin)
         {
-            NumberOfPoints = tin.Points.Count;
             MinimumElevation = tin.MinElevation;
             MaximumElevation = tin.MaxElevation;
-            MeanElevation = tin.Points.Count == 0 ? 0 : tin.Points.Average(p => p.Z);
         }
 
-        public int NumberOfPoints { get; private set; }
         public double MinimumElevation { get; private set; }
         public double MaximumElevation { get; private set; }
-        public double MeanElevation { get; private set; }
     }
 
     [Serializable]
@@ -85,22 +81,9 @@ namespace Autodesk.Civil.Land.DatabaseServices
             return Objects.AddToModelSpace(database, surface);
         }
 
-        public static ObjectId Create(string surfaceName, ObjectId styleId)
-        {
-            ObjectId id = Create(HostApplicationServices.WorkingDatabase, surfaceName);
-            Objects.Get<TinSurface>(id).StyleId = styleId;
-            return id;
-        }
-
         public void AddVertex(Point3d location)
         {
             points.Add(location);
-            tin = null;
-        }
-
-        public void AddVertices(Point3dCollection points)
-        {
-            this.points.AddRange(points.ToArray());
             tin = null;
         }
     }

@@ -9,7 +9,7 @@ using Entity = Autodesk.Civil.DatabaseServices.Entity;
 
 namespace Autodesk.Civil.Roadway.DatabaseServices
 {
-    public enum SubassemblyGeometryGenerateMode { UseDotNet = 0, UseVBA = 1, PolylineOnly = 2 }
+    public enum SubassemblyGeometryGenerateMode { UseDotNet = 0, PolylineOnly = 2 }
 
     [Serializable]
     public sealed class Assembly : Entity { }
@@ -50,10 +50,6 @@ namespace Autodesk.Civil.Roadway.DatabaseServices
 
         internal IntersectionRegionCollection(List<IntersectionRegion> items) { this.items = items; }
 
-        public int Count { get { return items.Count; } }
-
-        public IntersectionRegion this[int index] { get { return items[index]; } }
-
         public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
     }
 
@@ -62,10 +58,6 @@ namespace Autodesk.Civil.Roadway.DatabaseServices
         private readonly List<IntersectionRoad> items;
 
         internal IntersectionRoadCollection(List<IntersectionRoad> items) { this.items = items; }
-
-        public int Count { get { return items.Count; } }
-
-        public IntersectionRoad this[int index] { get { return items[index]; } }
 
         public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
     }

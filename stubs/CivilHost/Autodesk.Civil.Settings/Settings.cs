@@ -6,14 +6,14 @@ namespace Autodesk.Civil
 {
     public enum LinearUnitType { Millimeter = 0, Centimeter = 1, Meter = 2, Kilometer = 3, Decimeter = 4, Foot = 30, Inch = 31, Mile = 33, Yard = 34 }
 
-    public enum AngleFormatType { DecimalDegree = 0, DegreeMinuteSecond = 1, DecimalDegreeMinuteSecond = 2, Grad = 3, Radian = 4 }
+    public enum AngleFormatType { DecimalDegree = 0, DecimalDegreeMinuteSecond = 2 }
 
-    public enum ImperialToMetricConversionOptions { InternationalFoot = 0, UsSurveyFoot = 1, UserDefinedFactor = 2 }
+    public enum ImperialToMetricConversionOptions { InternationalFoot = 0, UserDefinedFactor = 2 }
 }
 
 namespace Autodesk.Civil.Settings
 {
-    public enum DrawingUnitType { Feet = 1, Meters = 2 }
+    public enum DrawingUnitType { Feet = 1 }
 
     public sealed class Property<T>
     {
@@ -45,16 +45,14 @@ namespace Autodesk.Civil.Settings
         public SettingsAmbient AmbientSettings { get; private set; }
     }
 
-    public enum SettingsObjectLayerType { Alignment = 0, Profile = 1, Surface = 2, SampleLine = 3, FeatureLine = 4, Point = 5 }
+    public enum SettingsObjectLayerType { Alignment = 0 }
 
     public sealed class SettingsObjectLayer
     {
-        internal SettingsObjectLayer(SettingsObjectLayerType type) { ObjectType = type; }
-
-        public SettingsObjectLayerType ObjectType { get; private set; }
+        internal SettingsObjectLayer() { }
 
         /// <summary>New objects of the kind go on this layer; the stand-in's default is layer 0.</summary>
-        public string LayerName { get; set; } = "0";
+        public string LayerName { get; } = "0";
     }
 
     public sealed class SettingsObjectLayers
@@ -65,16 +63,16 @@ namespace Autodesk.Civil.Settings
         {
             SettingsObjectLayer layer;
             if (!layers.TryGetValue(settingsType, out layer))
-                layers[settingsType] = layer = new SettingsObjectLayer(settingsType);
+                layers[settingsType] = layer = new SettingsObjectLayer();
             return layer;
         }
     }
 
     public sealed class SettingsUnitZone
     {
-        public DrawingUnitType DrawingUnits { get; set; } = DrawingUnitType.Feet;
+        public DrawingUnitType DrawingUnits { get; } = DrawingUnitType.Feet;
 
-        public ImperialToMetricConversionOptions ImperialToMetricConversion { get; set; } = ImperialToMetricConversionOptions.InternationalFoot;
+        public ImperialToMetricConversionOptions ImperialToMetricConversion { get; } = ImperialToMetricConversionOptions.InternationalFoot;
     }
 
     public sealed class SettingsAmbient

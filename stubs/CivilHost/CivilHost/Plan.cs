@@ -1,5 +1,5 @@
 // Stand-in for the civil add-on's plan intersections (Entity.IntersectWith of its alignments and
-// sample lines): where two chains of lines and arcs cross, the end segments extended as asked.
+// sample lines): where two chains of lines and arcs cross, the end segments extended when asked.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -22,19 +22,6 @@ namespace CivilHost
                 for (int i = 0; i < vertices.Count - 1; i++)
                     result.Add(new Segment(Flat(vertices[i].Location), Flat(vertices[i + 1].Location), 0));
             }
-            else if (entity is Polyline)
-            {
-                Polyline p = (Polyline)entity;
-                int count = p.Closed ? p.NumberOfVertices : p.NumberOfVertices - 1;
-                for (int i = 0; i < count; i++)
-                    result.Add(new Segment(p.GetPoint2dAt(i), p.GetPoint2dAt((i + 1) % p.NumberOfVertices), p.GetBulgeAt(i)));
-            }
-            else if (entity is Curve)
-            {
-                Curve c = (Curve)entity;
-                for (int i = 0; i < (int)Math.Ceiling(c.EndParam); i++)
-                    result.Add(new Segment(Flat(c.GetPointAtParameter(i)), Flat(c.GetPointAtParameter(Math.Min(i + 1, c.EndParam))), 0));
-            }
             return result;
         }
 
@@ -43,12 +30,11 @@ namespace CivilHost
         public static void Intersect(Entity a, Entity b, Intersect type, Point3dCollection points)
         {
             List<Segment> first = SegmentsOf(a), second = SegmentsOf(b);
-            bool extendFirst = type == Autodesk.AutoCAD.DatabaseServices.Intersect.ExtendThis || type == Autodesk.AutoCAD.DatabaseServices.Intersect.ExtendBoth;
-            bool extendSecond = type == Autodesk.AutoCAD.DatabaseServices.Intersect.ExtendArgument || type == Autodesk.AutoCAD.DatabaseServices.Intersect.ExtendBoth;
+            bool extend = type == Autodesk.AutoCAD.DatabaseServices.Intersect.ExtendBoth;
             for (int i = 0; i < first.Count; i++)
                 for (int j = 0; j < second.Count; j++)
                     foreach (Point2d p in Cross(first[i], second[j],
-                        extendFirst && i == 0, extendFirst && i == first.Count - 1, extendSecond && j == 0, extendSecond && j == second.Count - 1))
+                        extend && i == 0, extend && i == first.Count - 1, extend && j == 0, extend && j == second.Count - 1))
                         if (!points.ToArray().Any(q => Math.Abs(q.X - p.X) < 1e-9 && Math.Abs(q.Y - p.Y) < 1e-9))
                             points.Add(new Point3d(p.X, p.Y, 0));
         }

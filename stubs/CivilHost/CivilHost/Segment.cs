@@ -29,8 +29,6 @@ namespace CivilHost
             }
         }
 
-        public bool Clockwise { get { return Bulge < 0; } }
-
         public double Length { get { return IsArc ? Radius * Math.Abs(Sweep) : Start.GetDistanceTo(End); } }
 
         public Segment Reversed { get { return new Segment(End, Start, -Bulge); } }

@@ -24,10 +24,6 @@ namespace CivilHost
             Triangulate();
         }
 
-        public IList<Point3d> Points { get { return points; } }
-
-        public IList<int[]> Triangles { get { return triangles; } }
-
         private void Triangulate()
         {
             int n = points.Count;
