@@ -10,7 +10,7 @@ if ! dotnet build Build.sln -nologo -clp:ErrorsOnly -m:2; then
   echo "0 passed, 1 failed"
   exit 1
 fi
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 mkdir -p out/test-results
 for dll in tests/*.Tests/bin/*.Tests.dll; do
   [ -e "$dll" ] || continue
