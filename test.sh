@@ -4,6 +4,8 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+# The registry values a test writes go into out/, so no test needs to write /etc/mono/registry.
+export MONO_REGISTRY_PATH="$PWD/out/registry"
 passed=0 failed=0
 if ! dotnet build Build.sln -nologo -clp:ErrorsOnly -m:2; then
   echo "build failed"

@@ -16,6 +16,7 @@ Friend Class FormScript
     Private failure As Exception
     Public ReadOnly Messages As New List(Of String)
     Public TimedOut As Boolean
+    Private ReadOnly seen As New HashSet(Of Form)
 
     Public Shared ReadOnly Plugin As String = GetType(AeccCoGoEditor.CoGoEditor).Assembly.Location
 
@@ -56,6 +57,11 @@ Friend Class FormScript
             Host.Run({Plugin}, New StringReader(String.Join(vbLf, lines)), output)
         Finally
             timer.Stop()
+            ' Dialogs closed but not disposed are disposed now, while drawing still works: under
+            ' Mono, finalizing them at unload fails in GDI+ and takes the runner down.
+            For Each f As Form In seen
+                If Not f.IsDisposed Then f.Dispose()
+            Next
         End Try
         If failure IsNot Nothing Then Throw New Exception("A step failed; output:" & vbLf & output.ToString(), failure)
         If steps.Count > 0 Then TimedOut = True
@@ -64,6 +70,7 @@ Friend Class FormScript
 
     Private Sub Tick(sender As Object, e As EventArgs) Handles timer.Tick
         Dim shown As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+        seen.UnionWith(shown)
         Dim target As Form = If(steps.Count = 0, Nothing, shown.LastOrDefault(Function(f) f.GetType().Name = steps.Peek().Key))
         Dim box As Form = shown.LastOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
         If target IsNot Nothing Then
