@@ -191,7 +191,7 @@ public class VesperFileTests : IDisposable
         var cut = Assert.Throws<VesperException>(() => read.ReadSelected());
         Assert.Equal(VesperExceptionReason.FileIO, cut.Reason);
         var element = Assert.IsType<VesperException>(cut.InnerException);
-        Assert.Equal("ExceptionReadingElement", element.Message);
+        Assert.Equal("ExceptionReadingElement Civil3DPointGroup", element.Message);
         Assert.IsType<EndOfStreamException>(element.InnerException);
         Assert.False(read.Elements[0].IsRead);
     }

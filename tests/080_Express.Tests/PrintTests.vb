@@ -32,6 +32,8 @@ Public Class PrintTests
                                    End Sub))
             Assert.Single(pages.Pages)
             Assert.True(pages.Inked(0) > 500)
+            ' The date printed right of the title line is left in the page's Text.
+            Assert.Equal(Today.ToString("dddd MMM d, yyyy"), menu.Text)
         End Using
     End Sub
 

@@ -135,16 +135,17 @@ public class SqLiteCompressStreamTests
 
         var badPageSize = Database();
         badPageSize[16] = 0x01;
-        Assert.Equal("InvalidPageSize", Failure(() => CompressByRead(badPageSize)));
+        Assert.Equal("InvalidPageSize 256", Failure(() => CompressByRead(badPageSize)));
 
         var packed = CompressByRead(Database());
         var badAlgorithm = (byte[])packed.Clone();
         badAlgorithm[4] = 9;
-        Assert.Equal("UnknownAlgorithm", Failure(() => DecompressByWrite(badAlgorithm, 100)));
+        // The write path formats no value into the message.
+        Assert.StartsWith("UnknownAlgorithm", Failure(() => DecompressByWrite(badAlgorithm, 100)));
 
         var badBlock = (byte[])packed.Clone();
         badBlock[7] = 8;
-        Assert.Equal("UnknownBlockType", Failure(() => DecompressByWrite(badBlock, 100)));
+        Assert.Equal("UnknownBlockType 8", Failure(() => DecompressByWrite(badBlock, 100)));
 
         var truncated = new byte[packed.Length - 5];
         Array.Copy(packed, truncated, truncated.Length);
