@@ -223,7 +223,9 @@ Partial Friend Class PXYImportForm_FeatureLines
 
                 ' This point starts a new description string. Later points are added only while
                 ' their description matches the first one.
-                If bNewLine = True Then
+                If Trim(readLine) = "-10" Or bEndOfString = True Then
+                    ' A -10 line holds no point, and a line read twice joins on its second pass.
+                ElseIf bNewLine = True Then
                     colVertexs0.Clear()
                     bNewLine = False
                     sNewPointDesc = sDesc

@@ -89,6 +89,15 @@ Public Class PxyImportTests
         AssertSurvey()
     End Sub
 
+    ' strings.pxy closes every string with a -10 line, and its run 5.1-5.4 changes from TALUD to
+    ' PIED at 5.3. Each point is a vertex once; each string is drawn on the layer of the
+    ' description read last, each run on that of the point after it.
+    <Fact>
+    Public Sub StringsClosedByMinusTenLinesHoldEachPointOnce()
+        Import(Path.Combine(Samples, "strings.pxy"))
+        Assert.Equal({"BORD 3", "AXE 3", "AXE 3", "PIED 2", "ARBRE 4", "ARBRE 2"}, FeatureLines().Select(Function(f) f.Layer & " " & f.GetPoints().Count))
+    End Sub
+
     <Fact>
     Public Sub AFileWithDecimalCommasReadsTheSameUnderACommaCulture()
         Dim file As String = Path.Combine(Path.GetTempPath(), "survey-comma.pxy")
