@@ -6,47 +6,61 @@ using C3DFraHelp;
 using CadHost;
 using Xunit;
 
-// C3DFraHelpPdf hands the kit's PDF in the Documents folder to Process.Start. Mono runs an
-// executable file itself, so the test puts a script there under the PDF's name that records its path.
-public class HelpPdfTests
+// C3DFraHelpPdf hands the kit's PDF in the Documents folder ($HOME under Mono) to Process.Start.
+// Mono reads $HOME once, when it starts, so each test starts CadHost with the plug-in and a
+// temporary home of its own. Mono runs an executable file itself, so the test puts a script there
+// under the PDF's name that records its path.
+public class HelpPdfTests : IDisposable
 {
-    static readonly string Kit = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal),
-        "France Content Kit for Autodesk Civil 3D 2024 Documentation");
-    static readonly string Pdf = Path.Combine(Kit, "Country Kit 2024 Documentation France.pdf");
+    readonly string home = Path.Combine(Path.GetTempPath(), "c3dfrahelp-" + Guid.NewGuid().ToString("N"));
+    readonly string kit, pdf;
 
-    static string Run()
+    public HelpPdfTests()
     {
-        var output = new StringWriter();
-        Host.Run(new[] { typeof(Commands).Assembly.Location }, new StringReader("C3DFraHelpPdf\n"), output);
-        return output.ToString();
+        kit = Path.Combine(home, "France Content Kit for Autodesk Civil 3D 2024 Documentation");
+        pdf = Path.Combine(kit, "Country Kit 2024 Documentation France.pdf");
+        Directory.CreateDirectory(home);
+    }
+
+    public void Dispose()
+    {
+        Directory.Delete(home, true);
+    }
+
+    string Run()
+    {
+        var start = new ProcessStartInfo("mono", "\"" + typeof(Host).Assembly.Location + "\" \"" + typeof(Commands).Assembly.Location + "\"")
+        {
+            UseShellExecute = false, RedirectStandardInput = true, RedirectStandardOutput = true
+        };
+        start.EnvironmentVariables["HOME"] = home;
+        using (Process host = Process.Start(start))
+        {
+            host.StandardInput.WriteLine("C3DFraHelpPdf");
+            host.StandardInput.Close();
+            string output = host.StandardOutput.ReadToEnd();
+            host.WaitForExit();
+            return output;
+        }
     }
 
     [Fact]
     public void OpensTheKitPdfInTheDocumentsFolder()
     {
-        string opened = Path.Combine(Path.GetTempPath(), "c3dfrahelp-" + Guid.NewGuid().ToString("N"));
-        Directory.CreateDirectory(Kit);
-        try
-        {
-            File.WriteAllText(Pdf, "#!/bin/sh\necho \"$0\" > '" + opened + "'\n");
-            Process.Start("chmod", "+x '" + Pdf + "'").WaitForExit();
-            Assert.DoesNotContain("error", Run());
-            for (int waited = 0; waited < 10000 && !File.Exists(opened); waited += 100)
-                Thread.Sleep(100);
+        string opened = Path.Combine(home, "opened.txt");
+        Directory.CreateDirectory(kit);
+        File.WriteAllText(pdf, "#!/bin/sh\necho \"$0\" > '" + opened + "'\n");
+        Process.Start("chmod", "+x '" + pdf + "'").WaitForExit();
+        Assert.DoesNotContain("error", Run());
+        for (int waited = 0; waited < 10000 && !File.Exists(opened); waited += 100)
             Thread.Sleep(100);
-            Assert.Equal(Pdf, File.ReadAllText(opened).Trim());
-        }
-        finally
-        {
-            Directory.Delete(Kit, true);
-            File.Delete(opened);
-        }
+        Thread.Sleep(100);
+        Assert.Equal(pdf, File.ReadAllText(opened).Trim());
     }
 
     [Fact]
     public void AMissingPdfEndsTheCommandWithTheFileNotFoundError()
     {
-        Assert.False(File.Exists(Pdf));
         Assert.Contains("; error: System.ComponentModel.Win32Exception", Run());
     }
 }
