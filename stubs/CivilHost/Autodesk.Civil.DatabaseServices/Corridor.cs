@@ -123,7 +123,7 @@ namespace Autodesk.Civil.DatabaseServices
     }
 
     [Serializable]
-    public sealed class Baseline
+    public sealed partial class Baseline
     {
         [Serializable]
         internal sealed class Code

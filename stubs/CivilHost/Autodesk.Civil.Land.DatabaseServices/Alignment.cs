@@ -96,7 +96,7 @@ namespace Autodesk.Civil.Land.DatabaseServices
     }
 
     [Serializable]
-    public sealed class Alignment : Entity
+    public sealed partial class Alignment : Entity
     {
         internal const string DxfName = "AECC_ALIGNMENT";
 
