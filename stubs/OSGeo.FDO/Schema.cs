@@ -1,0 +1,193 @@
+// Stand-in for the feature data access library's schema API (OSGeo.FDO.Schema): feature schemas,
+// classes, data/geometric/raster properties and their collections.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace OSGeo.FDO.Schema
+{
+    public enum DataType
+    {
+        DataType_Boolean = 0, DataType_Byte = 1, DataType_DateTime = 2, DataType_Decimal = 3, DataType_Double = 4,
+        DataType_Int16 = 5, DataType_Int32 = 6, DataType_Int64 = 7, DataType_Single = 8, DataType_String = 9,
+        DataType_BLOB = 10, DataType_CLOB = 11
+    }
+
+    public enum PropertyType
+    {
+        PropertyType_DataProperty = 0, PropertyType_ObjectProperty = 1, PropertyType_GeometricProperty = 2,
+        PropertyType_AssociationProperty = 3, PropertyType_RasterProperty = 4
+    }
+
+    public enum ClassType
+    {
+        ClassType_Class = 0, ClassType_FeatureClass = 1, ClassType_NetworkClass = 2, ClassType_NetworkLayerClass = 3,
+        ClassType_NetworkNodeClass = 4, ClassType_NetworkLinkClass = 5
+    }
+
+    /// <summary>Bit flags of the geometry kinds a geometric property accepts.</summary>
+    [Flags]
+    public enum GeometricType
+    {
+        GeometricType_Point = 1, GeometricType_Curve = 2, GeometricType_Surface = 4, GeometricType_Solid = 8,
+        GeometricType_All = 15
+    }
+
+    public enum SchemaElementState
+    {
+        SchemaElementState_Added, SchemaElementState_Deleted, SchemaElementState_Detached,
+        SchemaElementState_Modified, SchemaElementState_Unchanged
+    }
+
+    public abstract class SchemaElement : IDisposable
+    {
+        protected SchemaElement() { }
+        protected SchemaElement(string name, string description) { Name = name; Description = description; }
+        public string Name { get; set; }
+        public string Description { get; set; }
+        public SchemaElement Parent { get; internal set; }
+        public SchemaElementState ElementState { get; internal set; } = SchemaElementState.SchemaElementState_Added;
+        public virtual string QualifiedName { get { return Parent != null ? Parent.QualifiedName + ":" + Name : Name; } }
+        public void Delete() { ElementState = SchemaElementState.SchemaElementState_Deleted; }
+        public void Dispose() { }
+    }
+
+    /// <summary>A named collection of schema elements whose parent is set on Add.</summary>
+    public class SchemaElementCollectionBase<T> : IEnumerable<T>, IEnumerable where T : SchemaElement
+    {
+        protected readonly List<T> items = new List<T>();
+        private readonly SchemaElement owner;
+        public SchemaElementCollectionBase(SchemaElement parent) { owner = parent; }
+        public int Count { get { return items.Count; } }
+        public T this[int index] { get { return items[index]; } }
+        public T this[string name] { get { return items.Find(i => i.Name == name); } }
+        public int Add(T value) { if (owner != null) value.Parent = owner; items.Add(value); return items.Count - 1; }
+        public void Insert(int index, T value) { if (owner != null) value.Parent = owner; items.Insert(index, value); }
+        public void Remove(T value) { items.Remove(value); }
+        public void RemoveAt(int index) { items.RemoveAt(index); }
+        public void Clear() { items.Clear(); }
+        public bool Contains(T value) { return items.Contains(value); }
+        public bool Contains(string name) { return IndexOf(name) >= 0; }
+        public int IndexOf(T value) { return items.IndexOf(value); }
+        public int IndexOf(string name) { return items.FindIndex(i => i.Name == name); }
+        public T GetItem(int index) { return items[index]; }
+        public T GetItem(string name) { return this[name]; }
+        public T FindItem(string name) { return this[name]; }
+        public IEnumerator<T> GetEnumerator() { return items.GetEnumerator(); }
+        IEnumerator IEnumerable.GetEnumerator() { return items.GetEnumerator(); }
+    }
+
+    public class FeatureSchema : SchemaElement
+    {
+        public FeatureSchema() { Classes = new ClassCollection(this); }
+        public FeatureSchema(string name, string description) : base(name, description) { Classes = new ClassCollection(this); }
+        public ClassCollection Classes { get; private set; }
+        public override string QualifiedName { get { return Name; } }
+        public void AcceptChanges()
+        {
+            ElementState = SchemaElementState.SchemaElementState_Unchanged;
+            foreach (var c in Classes) c.ElementState = SchemaElementState.SchemaElementState_Unchanged;
+        }
+    }
+
+    public class FeatureSchemaCollection : SchemaElementCollectionBase<FeatureSchema>
+    {
+        public FeatureSchemaCollection(SchemaElement parent) : base(parent) { }
+    }
+
+    public class ClassCollection : SchemaElementCollectionBase<ClassDefinition>
+    {
+        public ClassCollection(SchemaElement parent) : base(parent) { }
+    }
+
+    public abstract class ClassDefinition : SchemaElement
+    {
+        protected ClassDefinition() { Init(); }
+        protected ClassDefinition(string name, string description) : base(name, description) { Init(); }
+        private void Init()
+        {
+            Properties = new PropertyDefinitionCollection(this);
+            IdentityProperties = new DataPropertyDefinitionCollection(this);
+        }
+        public abstract ClassType ClassType { get; }
+        public PropertyDefinitionCollection Properties { get; private set; }
+        public DataPropertyDefinitionCollection IdentityProperties { get; private set; }
+        public ClassDefinition BaseClass { get; set; }
+        public bool IsAbstract { get; set; }
+        public bool IsComputed { get; set; }
+        public override string QualifiedName { get { return Parent != null ? Parent.Name + ":" + Name : Name; } }
+    }
+
+    public class Class : ClassDefinition
+    {
+        public Class() { }
+        public Class(string name, string description) : base(name, description) { }
+        public override ClassType ClassType { get { return ClassType.ClassType_Class; } }
+    }
+
+    public class FeatureClass : ClassDefinition
+    {
+        public FeatureClass() { }
+        public FeatureClass(string name, string description) : base(name, description) { }
+        public override ClassType ClassType { get { return ClassType.ClassType_FeatureClass; } }
+        public GeometricPropertyDefinition GeometryProperty { get; set; }
+    }
+
+    public abstract class PropertyDefinition : SchemaElement
+    {
+        protected PropertyDefinition() { }
+        protected PropertyDefinition(string name, string description) : base(name, description) { }
+        public abstract PropertyType PropertyType { get; }
+        public bool IsSystem { get; set; }
+    }
+
+    public class DataPropertyDefinition : PropertyDefinition
+    {
+        public DataPropertyDefinition() { }
+        public DataPropertyDefinition(string name, string description) : base(name, description) { }
+        public override PropertyType PropertyType { get { return PropertyType.PropertyType_DataProperty; } }
+        public DataType DataType { get; set; } = DataType.DataType_String;
+        public int Length { get; set; }
+        public int Precision { get; set; }
+        public int Scale { get; set; }
+        public bool Nullable { get; set; } = true;
+        public bool ReadOnly { get; set; }
+        public bool IsAutoGenerated { get; set; }
+        public string DefaultValue { get; set; }
+    }
+
+    public class GeometricPropertyDefinition : PropertyDefinition
+    {
+        public GeometricPropertyDefinition() { }
+        public GeometricPropertyDefinition(string name, string description) : base(name, description) { }
+        public override PropertyType PropertyType { get { return PropertyType.PropertyType_GeometricProperty; } }
+        public int GeometryTypes { get; set; } = (int)GeometricType.GeometricType_All;
+        public string SpatialContextAssociation { get; set; }
+        public bool HasElevation { get; set; }
+        public bool HasMeasure { get; set; }
+        public bool ReadOnly { get; set; }
+    }
+
+    public class RasterPropertyDefinition : PropertyDefinition
+    {
+        public RasterPropertyDefinition() { }
+        public RasterPropertyDefinition(string name, string description) : base(name, description) { }
+        public override PropertyType PropertyType { get { return PropertyType.PropertyType_RasterProperty; } }
+        public string SpatialContextAssociation { get; set; }
+        public bool Nullable { get; set; } = true;
+        public bool ReadOnly { get; set; }
+        public int DefaultImageXSize { get; set; }
+        public int DefaultImageYSize { get; set; }
+    }
+
+    public class PropertyDefinitionCollection : SchemaElementCollectionBase<PropertyDefinition>
+    {
+        public PropertyDefinitionCollection(SchemaElement parent) : base(parent) { }
+    }
+
+    /// <summary>The identity properties of a class; they belong to the class's Properties too, so Add does not re-parent.</summary>
+    public class DataPropertyDefinitionCollection : SchemaElementCollectionBase<DataPropertyDefinition>
+    {
+        public DataPropertyDefinitionCollection(SchemaElement parent) : base(null) { }
+    }
+}
