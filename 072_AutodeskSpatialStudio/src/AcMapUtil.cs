@@ -1,4 +1,3 @@
-using Autodesk.MapGuide.Studio.Feature;
 
 public partial class AcMapUtil
 {
