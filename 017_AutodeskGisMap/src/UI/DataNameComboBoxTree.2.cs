@@ -18,7 +18,7 @@ namespace Autodesk.Gis.Map.UI
     /// Just like a Treeview control, a DataNameComboBoxTree control 
     /// displays a tree of nodes.
     /// </summary>
-    public class DataNameComboBoxTree : ComboBoxTree
+    public partial class DataNameComboBoxTree : ComboBoxTree
     {
         protected string m_surveyPointsLabel;
         protected string m_surveyAllPointsNodeName;

@@ -1,4 +1,3 @@
-using Autodesk.Gis.Map.Survey;
 using System;
 using System.Runtime.CompilerServices;
 using System.Resources;

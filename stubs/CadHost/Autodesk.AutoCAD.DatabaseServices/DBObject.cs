@@ -219,10 +219,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public enum Intersect { OnBothOperands = 0, ExtendBoth = 3 }
 
-    public struct SubentityId { }
+    public partial struct SubentityId { }
 
     /// <summary>Containers outermost first, then the entity itself.</summary>
-    public struct FullSubentityPath
+    public partial struct FullSubentityPath
     {
         private readonly ObjectId[] ids;
 

@@ -46,7 +46,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     /// <summary>Names one object of one database; only the handle is written to a file.</summary>
     [Serializable]
-    public struct ObjectId : ISerializable
+    public partial struct ObjectId : ISerializable
     {
         private readonly Database database;
         private readonly long handle;
@@ -140,7 +140,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void Dispose() { }
     }
 
-    public sealed class Database : IDisposable
+    public sealed partial class Database : IDisposable
     {
         // A new drawing's own objects take the first handles; objects added later start at 100 (hex),
         // so handles in scripts stay put when more default objects are added here.

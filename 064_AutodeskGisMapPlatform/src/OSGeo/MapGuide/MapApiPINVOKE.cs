@@ -1893,7 +1893,7 @@ internal partial class MapApiPINVOKE {
   /// next native event would jump into freed memory. Replacing the field or letting it go out of
   /// scope would cause exactly that.
   /// </summary>
-  private static AcMapEditingService_FeatureToBeDigitized_Delegate AcMapEditingService_FeatureToBeDigitized_Delegate_inst = new AcMapEditingService_FeatureToBeDigitized_Delegate(AcMapEditingService.AcMapEditingService_FeatureToBeDigitized);
+  private static AcMapEditingService_FeatureToBeDigitized_Delegate AcMapEditingService_FeatureToBeDigitized_Delegate_inst;
 	
   /// <summary>
   /// Registration stubs live in a second native library, AcMapApiEvents, so the two libraries load
@@ -1903,67 +1903,67 @@ internal partial class MapApiPINVOKE {
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_FeatureToBeDigitized")]
   public static extern void SWIGRegisterAcMapEditingService_FeatureToBeDigitized(AcMapEditingService_FeatureToBeDigitized_Delegate eventDelegate);
 
-  private static AcMapEditingService_FeatureDigitized_Delegate AcMapEditingService_FeatureDigitized_Delegate_inst = new AcMapEditingService_FeatureDigitized_Delegate(AcMapEditingService.AcMapEditingService_FeatureDigitized);
+  private static AcMapEditingService_FeatureDigitized_Delegate AcMapEditingService_FeatureDigitized_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_FeatureDigitized")]
   public static extern void SWIGRegisterAcMapEditingService_FeatureDigitized(AcMapEditingService_FeatureDigitized_Delegate eventDelegate);
 
-  private static AcMapEditingService_FeatureDigitizeCanceled_Delegate AcMapEditingService_FeatureDigitizeCanceled_Delegate_inst = new AcMapEditingService_FeatureDigitizeCanceled_Delegate(AcMapEditingService.AcMapEditingService_FeatureDigitizeCanceled);
+  private static AcMapEditingService_FeatureDigitizeCanceled_Delegate AcMapEditingService_FeatureDigitizeCanceled_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_FeatureDigitizeCanceled")]
   public static extern void SWIGRegisterAcMapEditingService_FeatureDigitizeCanceled(AcMapEditingService_FeatureDigitizeCanceled_Delegate eventDelegate);
 
-  private static AcMapEditingService_FeatureDigitizeUpdated_Delegate AcMapEditingService_FeatureDigitizeUpdated_Delegate_inst = new AcMapEditingService_FeatureDigitizeUpdated_Delegate(AcMapEditingService.AcMapEditingService_FeatureDigitizeUpdated);
+  private static AcMapEditingService_FeatureDigitizeUpdated_Delegate AcMapEditingService_FeatureDigitizeUpdated_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_FeatureDigitizeUpdated")]
   public static extern void SWIGRegisterAcMapEditingService_FeatureDigitizeUpdated(AcMapEditingService_FeatureDigitizeUpdated_Delegate eventDelegate);
 
-  private static AcMapEditingService_FeatureToBeGripEdited_Delegate AcMapEditingService_FeatureToBeGripEdited_Delegate_inst = new AcMapEditingService_FeatureToBeGripEdited_Delegate(AcMapEditingService.AcMapEditingService_FeatureToBeGripEdited);
+  private static AcMapEditingService_FeatureToBeGripEdited_Delegate AcMapEditingService_FeatureToBeGripEdited_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_FeatureToBeGripEdited")]
   public static extern void SWIGRegisterAcMapEditingService_FeatureToBeGripEdited(AcMapEditingService_FeatureToBeGripEdited_Delegate eventDelegate);
 
-  private static AcMapEditingService_GripEditBegin_Delegate AcMapEditingService_GripEditBegin_Delegate_inst = new AcMapEditingService_GripEditBegin_Delegate(AcMapEditingService.AcMapEditingService_GripEditBegin);
+  private static AcMapEditingService_GripEditBegin_Delegate AcMapEditingService_GripEditBegin_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_GripEditBegin")]
   public static extern void SWIGRegisterAcMapEditingService_GripEditBegin(AcMapEditingService_GripEditBegin_Delegate eventDelegate);
 
-  private static AcMapEditingService_GripEditDrag_Delegate AcMapEditingService_GripEditDrag_Delegate_inst = new AcMapEditingService_GripEditDrag_Delegate(AcMapEditingService.AcMapEditingService_GripEditDrag);
+  private static AcMapEditingService_GripEditDrag_Delegate AcMapEditingService_GripEditDrag_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_GripEditDrag")]
   public static extern void SWIGRegisterAcMapEditingService_GripEditDrag(AcMapEditingService_GripEditDrag_Delegate eventDelegate);
 
-  private static AcMapEditingService_GripEditEnd_Delegate AcMapEditingService_GripEditEnd_Delegate_inst = new AcMapEditingService_GripEditEnd_Delegate(AcMapEditingService.AcMapEditingService_GripEditEnd);
+  private static AcMapEditingService_GripEditEnd_Delegate AcMapEditingService_GripEditEnd_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_GripEditEnd")]
   public static extern void SWIGRegisterAcMapEditingService_GripEditEnd(AcMapEditingService_GripEditEnd_Delegate eventDelegate);
 
-  private static AcMapEditingService_CreateCommandInvoked_Delegate AcMapEditingService_CreateCommandInvoked_Delegate_inst = new AcMapEditingService_CreateCommandInvoked_Delegate(AcMapEditingService.AcMapEditingService_CreateCommandInvoked);
+  private static AcMapEditingService_CreateCommandInvoked_Delegate AcMapEditingService_CreateCommandInvoked_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_CreateCommandInvoked")]
   public static extern void SWIGRegisterAcMapEditingService_CreateCommandInvoked(AcMapEditingService_CreateCommandInvoked_Delegate eventDelegate);
 
-  private static AcMapEditingService_MapAppendContextMenu_Delegate AcMapEditingService_MapAppendContextMenu_Delegate_inst = new AcMapEditingService_MapAppendContextMenu_Delegate(AcMapEditingService.AcMapEditingService_MapAppendContextMenu);
+  private static AcMapEditingService_MapAppendContextMenu_Delegate AcMapEditingService_MapAppendContextMenu_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_MapAppendContextMenu")]
   public static extern void SWIGRegisterAcMapEditingService_MapAppendContextMenu(AcMapEditingService_MapAppendContextMenu_Delegate eventDelegate);
 
-  private static AcMapEditingService_BulkCommandStarted_Delegate AcMapEditingService_BulkCommandStarted_Delegate_inst = new AcMapEditingService_BulkCommandStarted_Delegate(AcMapEditingService.AcMapEditingService_BulkCommandStarted);
+  private static AcMapEditingService_BulkCommandStarted_Delegate AcMapEditingService_BulkCommandStarted_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_BulkCommandStarted")]
   public static extern void SWIGRegisterAcMapEditingService_BulkCommandStarted(AcMapEditingService_BulkCommandStarted_Delegate eventDelegate);
 
-  private static AcMapEditingService_BulkCommandEndedOrCancelled_Delegate AcMapEditingService_BulkCommandEndedOrCancelled_Delegate_inst = new AcMapEditingService_BulkCommandEndedOrCancelled_Delegate(AcMapEditingService.AcMapEditingService_BulkCommandEndedOrCancelled);
+  private static AcMapEditingService_BulkCommandEndedOrCancelled_Delegate AcMapEditingService_BulkCommandEndedOrCancelled_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_BulkCommandEndedOrCancelled")]
   public static extern void SWIGRegisterAcMapEditingService_BulkCommandEndedOrCancelled(AcMapEditingService_BulkCommandEndedOrCancelled_Delegate eventDelegate);
 
-  private static AcMapEditingService_BulkFeaturesToBeErased_Delegate AcMapEditingService_BulkFeaturesToBeErased_Delegate_inst = new AcMapEditingService_BulkFeaturesToBeErased_Delegate(AcMapEditingService.AcMapEditingService_BulkFeaturesToBeErased);
+  private static AcMapEditingService_BulkFeaturesToBeErased_Delegate AcMapEditingService_BulkFeaturesToBeErased_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_BulkFeaturesToBeErased")]
   public static extern void SWIGRegisterAcMapEditingService_BulkFeaturesToBeErased(AcMapEditingService_BulkFeaturesToBeErased_Delegate eventDelegate);
 
-  private static AcMapEditingService_IsEditingCloningSupported_Delegate AcMapEditingService_IsEditingCloningSupported_Delegate_inst = new AcMapEditingService_IsEditingCloningSupported_Delegate(AcMapEditingService.AcMapEditingService_IsEditingCloningSupported);
+  private static AcMapEditingService_IsEditingCloningSupported_Delegate AcMapEditingService_IsEditingCloningSupported_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapEditingService_IsEditingCloningSupported")]
   public static extern void SWIGRegisterAcMapEditingService_IsEditingCloningSupported(AcMapEditingService_IsEditingCloningSupported_Delegate eventDelegate);
@@ -1972,82 +1972,82 @@ internal partial class MapApiPINVOKE {
   /// Feature-service callbacks follow the same pattern as the editing ones. The static delegate
   /// instance must outlive every native use of the registered pointer.
   /// </summary>
-  private static AcMapFeatureService_FeatureToBeInserted_Delegate AcMapFeatureService_FeatureToBeInserted_Delegate_inst = new AcMapFeatureService_FeatureToBeInserted_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureToBeInserted);
+  private static AcMapFeatureService_FeatureToBeInserted_Delegate AcMapFeatureService_FeatureToBeInserted_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureToBeInserted")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureToBeInserted(AcMapFeatureService_FeatureToBeInserted_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureInserted_Delegate AcMapFeatureService_FeatureInserted_Delegate_inst = new AcMapFeatureService_FeatureInserted_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureInserted);
+  private static AcMapFeatureService_FeatureInserted_Delegate AcMapFeatureService_FeatureInserted_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureInserted")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureInserted(AcMapFeatureService_FeatureInserted_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureInsertCancelled_Delegate AcMapFeatureService_FeatureInsertCancelled_Delegate_inst = new AcMapFeatureService_FeatureInsertCancelled_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureInsertCancelled);
+  private static AcMapFeatureService_FeatureInsertCancelled_Delegate AcMapFeatureService_FeatureInsertCancelled_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureInsertCancelled")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureInsertCancelled(AcMapFeatureService_FeatureInsertCancelled_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureToBeUpdated_Delegate AcMapFeatureService_FeatureToBeUpdated_Delegate_inst = new AcMapFeatureService_FeatureToBeUpdated_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureToBeUpdated);
+  private static AcMapFeatureService_FeatureToBeUpdated_Delegate AcMapFeatureService_FeatureToBeUpdated_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureToBeUpdated")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureToBeUpdated(AcMapFeatureService_FeatureToBeUpdated_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureUpdated_Delegate AcMapFeatureService_FeatureUpdated_Delegate_inst = new AcMapFeatureService_FeatureUpdated_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureUpdated);
+  private static AcMapFeatureService_FeatureUpdated_Delegate AcMapFeatureService_FeatureUpdated_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureUpdated")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureUpdated(AcMapFeatureService_FeatureUpdated_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureUpdateCancelled_Delegate AcMapFeatureService_FeatureUpdateCancelled_Delegate_inst = new AcMapFeatureService_FeatureUpdateCancelled_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureUpdateCancelled);
+  private static AcMapFeatureService_FeatureUpdateCancelled_Delegate AcMapFeatureService_FeatureUpdateCancelled_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureUpdateCancelled")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureUpdateCancelled(AcMapFeatureService_FeatureUpdateCancelled_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureToBeDeleted_Delegate AcMapFeatureService_FeatureToBeDeleted_Delegate_inst = new AcMapFeatureService_FeatureToBeDeleted_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureToBeDeleted);
+  private static AcMapFeatureService_FeatureToBeDeleted_Delegate AcMapFeatureService_FeatureToBeDeleted_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureToBeDeleted")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureToBeDeleted(AcMapFeatureService_FeatureToBeDeleted_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureDeleted_Delegate AcMapFeatureService_FeatureDeleted_Delegate_inst = new AcMapFeatureService_FeatureDeleted_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureDeleted);
+  private static AcMapFeatureService_FeatureDeleted_Delegate AcMapFeatureService_FeatureDeleted_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureDeleted")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureDeleted(AcMapFeatureService_FeatureDeleted_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureDeleteCancelled_Delegate AcMapFeatureService_FeatureDeleteCancelled_Delegate_inst = new AcMapFeatureService_FeatureDeleteCancelled_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureDeleteCancelled);
+  private static AcMapFeatureService_FeatureDeleteCancelled_Delegate AcMapFeatureService_FeatureDeleteCancelled_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureDeleteCancelled")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureDeleteCancelled(AcMapFeatureService_FeatureDeleteCancelled_Delegate eventDelegate);
 
-  private static AcMapFeatureService_LongTransactionToBeActivated_Delegate AcMapFeatureService_LongTransactionToBeActivated_Delegate_inst = new AcMapFeatureService_LongTransactionToBeActivated_Delegate(AcMapFeatureService.AcMapFeatureService_LongTransactionToBeActivated);
+  private static AcMapFeatureService_LongTransactionToBeActivated_Delegate AcMapFeatureService_LongTransactionToBeActivated_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_LongTransactionToBeActivated")]
   public static extern void SWIGRegisterAcMapFeatureService_LongTransactionToBeActivated(AcMapFeatureService_LongTransactionToBeActivated_Delegate eventDelegate);
 
-  private static AcMapFeatureService_LongTransactionActivated_Delegate AcMapFeatureService_LongTransactionActivated_Delegate_inst = new AcMapFeatureService_LongTransactionActivated_Delegate(AcMapFeatureService.AcMapFeatureService_LongTransactionActivated);
+  private static AcMapFeatureService_LongTransactionActivated_Delegate AcMapFeatureService_LongTransactionActivated_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_LongTransactionActivated")]
   public static extern void SWIGRegisterAcMapFeatureService_LongTransactionActivated(AcMapFeatureService_LongTransactionActivated_Delegate eventDelegate);
 
-  private static AcMapFeatureService_LongTransactionActivateCancelled_Delegate AcMapFeatureService_LongTransactionActivateCancelled_Delegate_inst = new AcMapFeatureService_LongTransactionActivateCancelled_Delegate(AcMapFeatureService.AcMapFeatureService_LongTransactionActivateCancelled);
+  private static AcMapFeatureService_LongTransactionActivateCancelled_Delegate AcMapFeatureService_LongTransactionActivateCancelled_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_LongTransactionActivateCancelled")]
   public static extern void SWIGRegisterAcMapFeatureService_LongTransactionActivateCancelled(AcMapFeatureService_LongTransactionActivateCancelled_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureSourceAdded_Delegate AcMapFeatureService_FeatureSourceAdded_Delegate_inst = new AcMapFeatureService_FeatureSourceAdded_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureSourceAdded);
+  private static AcMapFeatureService_FeatureSourceAdded_Delegate AcMapFeatureService_FeatureSourceAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureSourceAdded")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureSourceAdded(AcMapFeatureService_FeatureSourceAdded_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureSourceRemoved_Delegate AcMapFeatureService_FeatureSourceRemoved_Delegate_inst = new AcMapFeatureService_FeatureSourceRemoved_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureSourceRemoved);
+  private static AcMapFeatureService_FeatureSourceRemoved_Delegate AcMapFeatureService_FeatureSourceRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureSourceRemoved")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureSourceRemoved(AcMapFeatureService_FeatureSourceRemoved_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureSourceConnected_Delegate AcMapFeatureService_FeatureSourceConnected_Delegate_inst = new AcMapFeatureService_FeatureSourceConnected_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureSourceConnected);
+  private static AcMapFeatureService_FeatureSourceConnected_Delegate AcMapFeatureService_FeatureSourceConnected_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureSourceConnected")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureSourceConnected(AcMapFeatureService_FeatureSourceConnected_Delegate eventDelegate);
 
-  private static AcMapFeatureService_FeatureSourceDisconnected_Delegate AcMapFeatureService_FeatureSourceDisconnected_Delegate_inst = new AcMapFeatureService_FeatureSourceDisconnected_Delegate(AcMapFeatureService.AcMapFeatureService_FeatureSourceDisconnected);
+  private static AcMapFeatureService_FeatureSourceDisconnected_Delegate AcMapFeatureService_FeatureSourceDisconnected_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapFeatureService_FeatureSourceDisconnected")]
   public static extern void SWIGRegisterAcMapFeatureService_FeatureSourceDisconnected(AcMapFeatureService_FeatureSourceDisconnected_Delegate eventDelegate);
@@ -2056,87 +2056,87 @@ internal partial class MapApiPINVOKE {
   /// Map callbacks go to static methods on AcMapMap. Native code calls them with no managed
   /// instance, so they must pick the target object from their arguments.
   /// </summary>
-  private static AcMapMap_GroupAdded_Delegate AcMapMap_GroupAdded_Delegate_inst = new AcMapMap_GroupAdded_Delegate(AcMapMap.AcMapMap_GroupAdded);
+  private static AcMapMap_GroupAdded_Delegate AcMapMap_GroupAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_GroupAdded")]
   public static extern void SWIGRegisterAcMapMap_GroupAdded(AcMapMap_GroupAdded_Delegate eventDelegate);
 
-  private static AcMapMap_GroupRemoved_Delegate AcMapMap_GroupRemoved_Delegate_inst = new AcMapMap_GroupRemoved_Delegate(AcMapMap.AcMapMap_GroupRemoved);
+  private static AcMapMap_GroupRemoved_Delegate AcMapMap_GroupRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_GroupRemoved")]
   public static extern void SWIGRegisterAcMapMap_GroupRemoved(AcMapMap_GroupRemoved_Delegate eventDelegate);
 
-  private static AcMapMap_GroupModified_Delegate AcMapMap_GroupModified_Delegate_inst = new AcMapMap_GroupModified_Delegate(AcMapMap.AcMapMap_GroupModified);
+  private static AcMapMap_GroupModified_Delegate AcMapMap_GroupModified_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_GroupModified")]
   public static extern void SWIGRegisterAcMapMap_GroupModified(AcMapMap_GroupModified_Delegate eventDelegate);
 
-  private static AcMapMap_LayerAdded_Delegate AcMapMap_LayerAdded_Delegate_inst = new AcMapMap_LayerAdded_Delegate(AcMapMap.AcMapMap_LayerAdded);
+  private static AcMapMap_LayerAdded_Delegate AcMapMap_LayerAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_LayerAdded")]
   public static extern void SWIGRegisterAcMapMap_LayerAdded(AcMapMap_LayerAdded_Delegate eventDelegate);
 
-  private static AcMapMap_LayerRemoved_Delegate AcMapMap_LayerRemoved_Delegate_inst = new AcMapMap_LayerRemoved_Delegate(AcMapMap.AcMapMap_LayerRemoved);
+  private static AcMapMap_LayerRemoved_Delegate AcMapMap_LayerRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_LayerRemoved")]
   public static extern void SWIGRegisterAcMapMap_LayerRemoved(AcMapMap_LayerRemoved_Delegate eventDelegate);
 
-  private static AcMapMap_LayerModified_Delegate AcMapMap_LayerModified_Delegate_inst = new AcMapMap_LayerModified_Delegate(AcMapMap.AcMapMap_LayerModified);
+  private static AcMapMap_LayerModified_Delegate AcMapMap_LayerModified_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_LayerModified")]
   public static extern void SWIGRegisterAcMapMap_LayerModified(AcMapMap_LayerModified_Delegate eventDelegate);
 
-  private static AcMapMap_LayerInitialized_Delegate AcMapMap_LayerInitialized_Delegate_inst = new AcMapMap_LayerInitialized_Delegate(AcMapMap.AcMapMap_LayerInitialized);
+  private static AcMapMap_LayerInitialized_Delegate AcMapMap_LayerInitialized_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_LayerInitialized")]
   public static extern void SWIGRegisterAcMapMap_LayerInitialized(AcMapMap_LayerInitialized_Delegate eventDelegate);
 
-  private static AcMapMap_LayerCacheLoadingStarted_Delegate AcMapMap_LayerCacheLoadingStarted_Delegate_inst = new AcMapMap_LayerCacheLoadingStarted_Delegate(AcMapMap.AcMapMap_LayerCacheLoadingStarted);
+  private static AcMapMap_LayerCacheLoadingStarted_Delegate AcMapMap_LayerCacheLoadingStarted_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_LayerCacheLoadingStarted")]
   public static extern void SWIGRegisterAcMapMap_LayerCacheLoadingStarted(AcMapMap_LayerCacheLoadingStarted_Delegate eventDelegate);
 
-  private static AcMapMap_LayerCacheLoadingEnded_Delegate AcMapMap_LayerCacheLoadingEnded_Delegate_inst = new AcMapMap_LayerCacheLoadingEnded_Delegate(AcMapMap.AcMapMap_LayerCacheLoadingEnded);
+  private static AcMapMap_LayerCacheLoadingEnded_Delegate AcMapMap_LayerCacheLoadingEnded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_LayerCacheLoadingEnded")]
   public static extern void SWIGRegisterAcMapMap_LayerCacheLoadingEnded(AcMapMap_LayerCacheLoadingEnded_Delegate eventDelegate);
 
-  private static AcMapMap_AllLayerLoadingFinished_Delegate AcMapMap_AllLayerLoadingFinished_Delegate_inst = new AcMapMap_AllLayerLoadingFinished_Delegate(AcMapMap.AcMapMap_AllLayerLoadingFinished);
+  private static AcMapMap_AllLayerLoadingFinished_Delegate AcMapMap_AllLayerLoadingFinished_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_AllLayerLoadingFinished")]
   public static extern void SWIGRegisterAcMapMap_AllLayerLoadingFinished(AcMapMap_AllLayerLoadingFinished_Delegate eventDelegate);
 
-  private static AcMapMap_FeatureInstanceToBeAdded_Delegate AcMapMap_FeatureInstanceToBeAdded_Delegate_inst = new AcMapMap_FeatureInstanceToBeAdded_Delegate(AcMapMap.AcMapMap_FeatureInstanceToBeAdded);
+  private static AcMapMap_FeatureInstanceToBeAdded_Delegate AcMapMap_FeatureInstanceToBeAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_FeatureInstanceToBeAdded")]
   public static extern void SWIGRegisterAcMapMap_FeatureInstanceToBeAdded(AcMapMap_FeatureInstanceToBeAdded_Delegate eventDelegate);
 
-  private static AcMapMap_FeatureInstanceAdded_Delegate AcMapMap_FeatureInstanceAdded_Delegate_inst = new AcMapMap_FeatureInstanceAdded_Delegate(AcMapMap.AcMapMap_FeatureInstanceAdded);
+  private static AcMapMap_FeatureInstanceAdded_Delegate AcMapMap_FeatureInstanceAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_FeatureInstanceAdded")]
   public static extern void SWIGRegisterAcMapMap_FeatureInstanceAdded(AcMapMap_FeatureInstanceAdded_Delegate eventDelegate);
 
-  private static AcMapMap_FeatureInstanceToBeModified_Delegate AcMapMap_FeatureInstanceToBeModified_Delegate_inst = new AcMapMap_FeatureInstanceToBeModified_Delegate(AcMapMap.AcMapMap_FeatureInstanceToBeModified);
+  private static AcMapMap_FeatureInstanceToBeModified_Delegate AcMapMap_FeatureInstanceToBeModified_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_FeatureInstanceToBeModified")]
   public static extern void SWIGRegisterAcMapMap_FeatureInstanceToBeModified(AcMapMap_FeatureInstanceToBeModified_Delegate eventDelegate);
 
-  private static AcMapMap_FeatureInstanceModified_Delegate AcMapMap_FeatureInstanceModified_Delegate_inst = new AcMapMap_FeatureInstanceModified_Delegate(AcMapMap.AcMapMap_FeatureInstanceModified);
+  private static AcMapMap_FeatureInstanceModified_Delegate AcMapMap_FeatureInstanceModified_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_FeatureInstanceModified")]
   public static extern void SWIGRegisterAcMapMap_FeatureInstanceModified(AcMapMap_FeatureInstanceModified_Delegate eventDelegate);
 
-  private static AcMapMap_FeatureInstanceToBeRemoved_Delegate AcMapMap_FeatureInstanceToBeRemoved_Delegate_inst = new AcMapMap_FeatureInstanceToBeRemoved_Delegate(AcMapMap.AcMapMap_FeatureInstanceToBeRemoved);
+  private static AcMapMap_FeatureInstanceToBeRemoved_Delegate AcMapMap_FeatureInstanceToBeRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_FeatureInstanceToBeRemoved")]
   public static extern void SWIGRegisterAcMapMap_FeatureInstanceToBeRemoved(AcMapMap_FeatureInstanceToBeRemoved_Delegate eventDelegate);
 
-  private static AcMapMap_FeatureInstanceRemoved_Delegate AcMapMap_FeatureInstanceRemoved_Delegate_inst = new AcMapMap_FeatureInstanceRemoved_Delegate(AcMapMap.AcMapMap_FeatureInstanceRemoved);
+  private static AcMapMap_FeatureInstanceRemoved_Delegate AcMapMap_FeatureInstanceRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_FeatureInstanceRemoved")]
   public static extern void SWIGRegisterAcMapMap_FeatureInstanceRemoved(AcMapMap_FeatureInstanceRemoved_Delegate eventDelegate);
 
-  private static AcMapMap_SchemaEditorOpening_Delegate AcMapMap_SchemaEditorOpening_Delegate_inst = new AcMapMap_SchemaEditorOpening_Delegate(AcMapMap.AcMapMap_SchemaEditorOpening);
+  private static AcMapMap_SchemaEditorOpening_Delegate AcMapMap_SchemaEditorOpening_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMap_SchemaEditorOpening")]
   public static extern void SWIGRegisterAcMapMap_SchemaEditorOpening(AcMapMap_SchemaEditorOpening_Delegate eventDelegate);
@@ -2145,27 +2145,27 @@ internal partial class MapApiPINVOKE {
   /// Map-management events are registered the same way. Each delegate field must stay referenced
   /// for as long as native code may raise the event.
   /// </summary>
-  private static AcMapMapManagementService_MapAdded_Delegate AcMapMapManagementService_MapAdded_Delegate_inst = new AcMapMapManagementService_MapAdded_Delegate(AcMapMapManagementService.AcMapMapManagementService_MapAdded);
+  private static AcMapMapManagementService_MapAdded_Delegate AcMapMapManagementService_MapAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMapManagementService_MapAdded")]
   public static extern void SWIGRegisterAcMapMapManagementService_MapAdded(AcMapMapManagementService_MapAdded_Delegate eventDelegate);
 
-  private static AcMapMapManagementService_MapRemoved_Delegate AcMapMapManagementService_MapRemoved_Delegate_inst = new AcMapMapManagementService_MapRemoved_Delegate(AcMapMapManagementService.AcMapMapManagementService_MapRemoved);
+  private static AcMapMapManagementService_MapRemoved_Delegate AcMapMapManagementService_MapRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMapManagementService_MapRemoved")]
   public static extern void SWIGRegisterAcMapMapManagementService_MapRemoved(AcMapMapManagementService_MapRemoved_Delegate eventDelegate);
 
-  private static AcMapMapManagementService_MapToBecomeCurrent_Delegate AcMapMapManagementService_MapToBecomeCurrent_Delegate_inst = new AcMapMapManagementService_MapToBecomeCurrent_Delegate(AcMapMapManagementService.AcMapMapManagementService_MapToBecomeCurrent);
+  private static AcMapMapManagementService_MapToBecomeCurrent_Delegate AcMapMapManagementService_MapToBecomeCurrent_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMapManagementService_MapToBecomeCurrent")]
   public static extern void SWIGRegisterAcMapMapManagementService_MapToBecomeCurrent(AcMapMapManagementService_MapToBecomeCurrent_Delegate eventDelegate);
 
-  private static AcMapMapManagementService_MapBecameCurrent_Delegate AcMapMapManagementService_MapBecameCurrent_Delegate_inst = new AcMapMapManagementService_MapBecameCurrent_Delegate(AcMapMapManagementService.AcMapMapManagementService_MapBecameCurrent);
+  private static AcMapMapManagementService_MapBecameCurrent_Delegate AcMapMapManagementService_MapBecameCurrent_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMapManagementService_MapBecameCurrent")]
   public static extern void SWIGRegisterAcMapMapManagementService_MapBecameCurrent(AcMapMapManagementService_MapBecameCurrent_Delegate eventDelegate);
 
-  private static AcMapMapManagementService_MapRenamed_Delegate AcMapMapManagementService_MapRenamed_Delegate_inst = new AcMapMapManagementService_MapRenamed_Delegate(AcMapMapManagementService.AcMapMapManagementService_MapRenamed);
+  private static AcMapMapManagementService_MapRenamed_Delegate AcMapMapManagementService_MapRenamed_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapMapManagementService_MapRenamed")]
   public static extern void SWIGRegisterAcMapMapManagementService_MapRenamed(AcMapMapManagementService_MapRenamed_Delegate eventDelegate);
@@ -2174,22 +2174,22 @@ internal partial class MapApiPINVOKE {
   /// Print-layout element events come in pairs, to-be-added or removed and added or removed, each
   /// with its own kept-alive delegate.
   /// </summary>
-  private static AcMapPrintLayout_PrintLayoutElementToBeAdded_Delegate AcMapPrintLayout_PrintLayoutElementToBeAdded_Delegate_inst = new AcMapPrintLayout_PrintLayoutElementToBeAdded_Delegate(AcMapPrintLayout.AcMapPrintLayout_PrintLayoutElementToBeAdded);
+  private static AcMapPrintLayout_PrintLayoutElementToBeAdded_Delegate AcMapPrintLayout_PrintLayoutElementToBeAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapPrintLayout_PrintLayoutElementToBeAdded")]
   public static extern void SWIGRegisterAcMapPrintLayout_PrintLayoutElementToBeAdded(AcMapPrintLayout_PrintLayoutElementToBeAdded_Delegate eventDelegate);
 
-  private static AcMapPrintLayout_PrintLayoutElementToBeRemoved_Delegate AcMapPrintLayout_PrintLayoutElementToBeRemoved_Delegate_inst = new AcMapPrintLayout_PrintLayoutElementToBeRemoved_Delegate(AcMapPrintLayout.AcMapPrintLayout_PrintLayoutElementToBeRemoved);
+  private static AcMapPrintLayout_PrintLayoutElementToBeRemoved_Delegate AcMapPrintLayout_PrintLayoutElementToBeRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapPrintLayout_PrintLayoutElementToBeRemoved")]
   public static extern void SWIGRegisterAcMapPrintLayout_PrintLayoutElementToBeRemoved(AcMapPrintLayout_PrintLayoutElementToBeRemoved_Delegate eventDelegate);
 
-  private static AcMapPrintLayout_PrintLayoutElementAdded_Delegate AcMapPrintLayout_PrintLayoutElementAdded_Delegate_inst = new AcMapPrintLayout_PrintLayoutElementAdded_Delegate(AcMapPrintLayout.AcMapPrintLayout_PrintLayoutElementAdded);
+  private static AcMapPrintLayout_PrintLayoutElementAdded_Delegate AcMapPrintLayout_PrintLayoutElementAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapPrintLayout_PrintLayoutElementAdded")]
   public static extern void SWIGRegisterAcMapPrintLayout_PrintLayoutElementAdded(AcMapPrintLayout_PrintLayoutElementAdded_Delegate eventDelegate);
 
-  private static AcMapPrintLayout_PrintLayoutElementRemoved_Delegate AcMapPrintLayout_PrintLayoutElementRemoved_Delegate_inst = new AcMapPrintLayout_PrintLayoutElementRemoved_Delegate(AcMapPrintLayout.AcMapPrintLayout_PrintLayoutElementRemoved);
+  private static AcMapPrintLayout_PrintLayoutElementRemoved_Delegate AcMapPrintLayout_PrintLayoutElementRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapPrintLayout_PrintLayoutElementRemoved")]
   public static extern void SWIGRegisterAcMapPrintLayout_PrintLayoutElementRemoved(AcMapPrintLayout_PrintLayoutElementRemoved_Delegate eventDelegate);
@@ -2198,47 +2198,47 @@ internal partial class MapApiPINVOKE {
   /// Resource events pair a to-be callback with a cancelled callback and a completed one, each
   /// registered on its own.
   /// </summary>
-  private static AcMapResourceService_ResourceToBeAdded_Delegate AcMapResourceService_ResourceToBeAdded_Delegate_inst = new AcMapResourceService_ResourceToBeAdded_Delegate(AcMapResourceService.AcMapResourceService_ResourceToBeAdded);
+  private static AcMapResourceService_ResourceToBeAdded_Delegate AcMapResourceService_ResourceToBeAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapResourceService_ResourceToBeAdded")]
   public static extern void SWIGRegisterAcMapResourceService_ResourceToBeAdded(AcMapResourceService_ResourceToBeAdded_Delegate eventDelegate);
 
-  private static AcMapResourceService_ResourceAdditionCancelled_Delegate AcMapResourceService_ResourceAdditionCancelled_Delegate_inst = new AcMapResourceService_ResourceAdditionCancelled_Delegate(AcMapResourceService.AcMapResourceService_ResourceAdditionCancelled);
+  private static AcMapResourceService_ResourceAdditionCancelled_Delegate AcMapResourceService_ResourceAdditionCancelled_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapResourceService_ResourceAdditionCancelled")]
   public static extern void SWIGRegisterAcMapResourceService_ResourceAdditionCancelled(AcMapResourceService_ResourceAdditionCancelled_Delegate eventDelegate);
 
-  private static AcMapResourceService_ResourceAdded_Delegate AcMapResourceService_ResourceAdded_Delegate_inst = new AcMapResourceService_ResourceAdded_Delegate(AcMapResourceService.AcMapResourceService_ResourceAdded);
+  private static AcMapResourceService_ResourceAdded_Delegate AcMapResourceService_ResourceAdded_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapResourceService_ResourceAdded")]
   public static extern void SWIGRegisterAcMapResourceService_ResourceAdded(AcMapResourceService_ResourceAdded_Delegate eventDelegate);
 
-  private static AcMapResourceService_ResourceToBeModified_Delegate AcMapResourceService_ResourceToBeModified_Delegate_inst = new AcMapResourceService_ResourceToBeModified_Delegate(AcMapResourceService.AcMapResourceService_ResourceToBeModified);
+  private static AcMapResourceService_ResourceToBeModified_Delegate AcMapResourceService_ResourceToBeModified_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapResourceService_ResourceToBeModified")]
   public static extern void SWIGRegisterAcMapResourceService_ResourceToBeModified(AcMapResourceService_ResourceToBeModified_Delegate eventDelegate);
 
-  private static AcMapResourceService_ResourceModificationCancelled_Delegate AcMapResourceService_ResourceModificationCancelled_Delegate_inst = new AcMapResourceService_ResourceModificationCancelled_Delegate(AcMapResourceService.AcMapResourceService_ResourceModificationCancelled);
+  private static AcMapResourceService_ResourceModificationCancelled_Delegate AcMapResourceService_ResourceModificationCancelled_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapResourceService_ResourceModificationCancelled")]
   public static extern void SWIGRegisterAcMapResourceService_ResourceModificationCancelled(AcMapResourceService_ResourceModificationCancelled_Delegate eventDelegate);
 
-  private static AcMapResourceService_ResourceModified_Delegate AcMapResourceService_ResourceModified_Delegate_inst = new AcMapResourceService_ResourceModified_Delegate(AcMapResourceService.AcMapResourceService_ResourceModified);
+  private static AcMapResourceService_ResourceModified_Delegate AcMapResourceService_ResourceModified_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapResourceService_ResourceModified")]
   public static extern void SWIGRegisterAcMapResourceService_ResourceModified(AcMapResourceService_ResourceModified_Delegate eventDelegate);
 
-  private static AcMapResourceService_ResourceToBeRemoved_Delegate AcMapResourceService_ResourceToBeRemoved_Delegate_inst = new AcMapResourceService_ResourceToBeRemoved_Delegate(AcMapResourceService.AcMapResourceService_ResourceToBeRemoved);
+  private static AcMapResourceService_ResourceToBeRemoved_Delegate AcMapResourceService_ResourceToBeRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapResourceService_ResourceToBeRemoved")]
   public static extern void SWIGRegisterAcMapResourceService_ResourceToBeRemoved(AcMapResourceService_ResourceToBeRemoved_Delegate eventDelegate);
 
-  private static AcMapResourceService_ResourceRemovalCancelled_Delegate AcMapResourceService_ResourceRemovalCancelled_Delegate_inst = new AcMapResourceService_ResourceRemovalCancelled_Delegate(AcMapResourceService.AcMapResourceService_ResourceRemovalCancelled);
+  private static AcMapResourceService_ResourceRemovalCancelled_Delegate AcMapResourceService_ResourceRemovalCancelled_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapResourceService_ResourceRemovalCancelled")]
   public static extern void SWIGRegisterAcMapResourceService_ResourceRemovalCancelled(AcMapResourceService_ResourceRemovalCancelled_Delegate eventDelegate);
 
-  private static AcMapResourceService_ResourceRemoved_Delegate AcMapResourceService_ResourceRemoved_Delegate_inst = new AcMapResourceService_ResourceRemoved_Delegate(AcMapResourceService.AcMapResourceService_ResourceRemoved);
+  private static AcMapResourceService_ResourceRemoved_Delegate AcMapResourceService_ResourceRemoved_Delegate_inst;
 	
   [DllImport("AcMapApiEvents", EntryPoint="CSharp_RegisterAcMapResourceService_ResourceRemoved")]
   public static extern void SWIGRegisterAcMapResourceService_ResourceRemoved(AcMapResourceService_ResourceRemoved_Delegate eventDelegate);

@@ -1,0 +1,146 @@
+// Stand-in for the map server platform API: string, int, property and command collections, and the
+// typed properties feature commands and readers carry.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace OSGeo.MapGuide
+{
+    /// <summary>A list the platform's collections share: Add, Count, GetItem, indexer, enumeration.</summary>
+    public class MgListCollection<T> : MgGuardDisposable, IEnumerable<T>
+    {
+        protected readonly List<T> items = new List<T>();
+
+        public MgListCollection() { }
+        public MgListCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+
+        public int Count { get { return items.Count; } }
+        public int GetCount() { return items.Count; }
+        public T this[int index] { get { return items[index]; } set { items[index] = value; } }
+        public T GetItem(int index) { return items[index]; }
+        public virtual void Add(T value) { items.Add(value); }
+        public void Insert(int index, T value) { items.Insert(index, value); }
+        public bool Remove(T value) { return items.Remove(value); }
+        public void RemoveAt(int index) { items.RemoveAt(index); }
+        public void Clear() { items.Clear(); }
+        public bool Contains(T value) { return items.Contains(value); }
+        public int IndexOf(T value) { return items.IndexOf(value); }
+        public IEnumerator<T> GetEnumerator() { return items.GetEnumerator(); }
+        IEnumerator IEnumerable.GetEnumerator() { return items.GetEnumerator(); }
+    }
+
+    public class MgStringCollection : MgListCollection<string>
+    {
+        public MgStringCollection() { }
+        public MgStringCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+    }
+
+    public class MgIntCollection : MgListCollection<int>
+    {
+        public MgIntCollection() { }
+        public MgIntCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+    }
+
+    public class MgPropertyCollection : MgListCollection<MgProperty>
+    {
+        public MgPropertyCollection() { }
+        public MgPropertyCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+
+        public MgProperty this[string name] { get { return items.Find(p => p.GetName() == name); } }
+        public bool Contains(string name) { return this[name] != null; }
+        public MgProperty GetItem(string name) { return this[name]; }
+    }
+
+    public class MgBatchPropertyCollection : MgListCollection<MgPropertyCollection>
+    {
+        public MgBatchPropertyCollection() { }
+        public MgBatchPropertyCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+    }
+
+    public class MgParameter : MgNamedSerializable
+    {
+        public MgParameter(MgProperty value) { Value = value; }
+        public MgProperty Value { get; set; }
+    }
+
+    public class MgParameterCollection : MgListCollection<MgParameter>
+    {
+        public MgParameterCollection() { }
+        public MgParameterCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+    }
+
+    /// <summary>A property: a name and a typed value.</summary>
+    public abstract class MgProperty : MgNamedSerializable
+    {
+        private string name;
+
+        protected MgProperty(string name) { this.name = name; }
+        protected MgProperty(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+
+        public string GetName() { return name; }
+        public void SetName(string value) { name = value; }
+        public string Name { get { return name; } set { name = value; } }
+        public abstract object ObjectValue { get; }
+    }
+
+    public class MgNullableProperty : MgProperty
+    {
+        private readonly object value;
+        protected MgNullableProperty(string name, object value) : base(name) { this.value = value; }
+        public bool IsNull() { return value == null; }
+        public override object ObjectValue { get { return value; } }
+    }
+
+    public class MgStringProperty : MgNullableProperty
+    {
+        public MgStringProperty(string name, string value) : base(name, value) { }
+        public string GetValue() { return (string)ObjectValue; }
+    }
+
+    public class MgDoubleProperty : MgNullableProperty
+    {
+        public MgDoubleProperty(string name, double value) : base(name, value) { }
+        public double GetValue() { return (double)ObjectValue; }
+    }
+
+    public class MgInt32Property : MgNullableProperty
+    {
+        public MgInt32Property(string name, int value) : base(name, value) { }
+        public int GetValue() { return (int)ObjectValue; }
+    }
+
+    public class MgInt64Property : MgNullableProperty
+    {
+        public MgInt64Property(string name, long value) : base(name, value) { }
+        public long GetValue() { return (long)ObjectValue; }
+    }
+
+    public class MgGeometryProperty : MgNullableProperty
+    {
+        public MgGeometryProperty(string name, MgByteReader value) : base(name, value) { }
+        public MgByteReader GetValue() { return (MgByteReader)ObjectValue; }
+    }
+
+    /// <summary>A feature command of an update batch (insert, update, delete).</summary>
+    public abstract class MgFeatureCommand : MgGuardDisposable
+    {
+    }
+
+    public class MgFeatureCommandCollection : MgListCollection<MgFeatureCommand>
+    {
+        public MgFeatureCommandCollection() { }
+        public MgFeatureCommandCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+    }
+
+    public class MgDateTime : MgSerializable
+    {
+        public MgDateTime(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+        public MgDateTime(DateTime value) { Value = value; }
+        public DateTime Value { get; private set; }
+    }
+
+    public class MgRaster : MgSerializable
+    {
+        public MgRaster(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+    }
+}
