@@ -84,7 +84,7 @@ namespace CadHost
 
         /// <summary>The add-ons the program loads itself, before any drawing opens, when their
         /// assemblies lie beside the host: the civil add-on and the architecture add-on stand-ins.</summary>
-        private static readonly string[] AddOns = { "CivilHost", "AecHost" };
+        private static readonly string[] AddOns = { "CivilHost", "AecHost", "MapHost" };
 
         private static void LoadAddOn(string name)
         {

@@ -1,0 +1,84 @@
+// Stand-in for the map add-on's managed API: the add-on's application object and the map project
+// of each open drawing (made when first asked for, kept as long as its drawing).
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Runtime.CompilerServices;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.Gis.Map.Project;
+
+namespace Autodesk.Gis.Map
+{
+    public static class HostMapApplicationServices
+    {
+        private static readonly MapApplication application = new MapApplication();
+
+        public static MapApplication Application { get { return application; } }
+    }
+
+    public delegate void ProjectOpenedEventHandler(object sender, ProjectOpenedEventArgs e);
+
+    public sealed class ProjectOpenedEventArgs : EventArgs
+    {
+        internal ProjectOpenedEventArgs(ProjectModel project) { Project = project; }
+
+        public ProjectModel Project { get; private set; }
+    }
+
+    public sealed class MapApplication
+    {
+        private readonly ConditionalWeakTable<Database, ProjectModel> projects = new ConditionalWeakTable<Database, ProjectModel>();
+
+        internal MapApplication() { }
+
+        /// <summary>Raised when a drawing's project is made, the first time it is asked for.</summary>
+        public event ProjectOpenedEventHandler ProjectOpened;
+
+        /// <summary>The project of the active drawing.</summary>
+        public ProjectModel ActiveProject
+        {
+            get
+            {
+                Document document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
+                return document == null ? null : GetProject(document.Database);
+            }
+        }
+
+        /// <summary>The projects of the open drawings.</summary>
+        public IEnumerable Projects
+        {
+            get
+            {
+                var list = new List<ProjectModel>();
+                foreach (Document document in Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager)
+                    list.Add(GetProject(document.Database));
+                return list;
+            }
+        }
+
+        private ProjectModel GetProject(Database database)
+        {
+            ProjectModel project;
+            if (projects.TryGetValue(database, out project))
+                return project;
+            project = new ProjectModel(database);
+            projects.Add(database, project);
+            if (ProjectOpened != null)
+                ProjectOpened(this, new ProjectOpenedEventArgs(project));
+            return project;
+        }
+    }
+}
+
+namespace Autodesk.Gis.Map.Project
+{
+    /// <summary>A drawing's map project.</summary>
+    public sealed class ProjectModel
+    {
+        internal ProjectModel(Database database) { Database = database; }
+
+        /// <summary>The drawing the project belongs to.</summary>
+        public Database Database { get; private set; }
+    }
+}
