@@ -16,6 +16,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         Operator = -4,
         Start = 0,
+        Text = 1,
+        Bool = 290,
         BinaryChunk = 310,
         ExtendedDataAsciiString = 1000,
         ExtendedDataRegAppName = 1001,

@@ -373,7 +373,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal void Set(string name, object value) { variables[name] = new SystemVariable(value); }
     }
 
-    public static class SystemObjects
+    public static partial class SystemObjects
     {
         private static readonly SystemVariableCollection variables = new SystemVariableCollection();
 

@@ -20,7 +20,7 @@ using Autodesk.Windows;
 
 namespace CadHost
 {
-    internal class HostCommands
+    internal partial class HostCommands
     {
         /// <summary>Adds a point to model space and shows its handle.</summary>
         [CommandMethod("CADHOST", "POINT", CommandFlags.Modal)]
