@@ -4,6 +4,7 @@ using System.Resources;
 using System.Globalization;
 using System.Text;
 using Autodesk.AutoCAD.Runtime;
+using Autodesk.AutoCAD.DatabaseServices;
 
 namespace Autodesk.Aec.UI.Ribbon
 {

@@ -140,7 +140,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void Dispose() { }
     }
 
-    public sealed class Database : IDisposable
+    public sealed partial class Database : IDisposable
     {
         // A new drawing's own objects take the first handles; objects added later start at 100 (hex),
         // so handles in scripts stay put when more default objects are added here.

@@ -264,7 +264,7 @@ namespace Autodesk.AutoCAD.EditorInput
 
     /// <summary>An empty answer takes a prompt's default (or gives None), the end of input cancels,
     /// an answer a prompt cannot take is reported and asked again.</summary>
-    public sealed class Editor
+    public sealed partial class Editor
     {
         private readonly Document document;
 

@@ -6,7 +6,7 @@ using Autodesk.Windows;
 
 namespace Autodesk.AutoCAD.Ribbon
 {
-    public sealed class RibbonPaletteSet
+    public sealed partial class RibbonPaletteSet
     {
         internal RibbonPaletteSet() { RibbonControl = new RibbonControl(); }
 
@@ -21,13 +21,13 @@ namespace Autodesk.AutoCAD.Ribbon
 
 namespace Autodesk.Windows
 {
-    public class RibbonTab
+    public partial class RibbonTab
     {
         public string Id { get; set; }
         public bool IsVisible { get; set; } = true;
     }
 
-    public class RibbonControl
+    public partial class RibbonControl
     {
         public Collection<RibbonTab> Tabs { get; } = new Collection<RibbonTab>();
 

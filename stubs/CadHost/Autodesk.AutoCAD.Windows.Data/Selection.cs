@@ -21,7 +21,7 @@ namespace Autodesk.AutoCAD.Windows.Data
         public ObjectId ObjectId { get; private set; }
     }
 
-    public sealed class Selection : IEnumerable
+    public sealed partial class Selection : IEnumerable
     {
         private readonly List<DataItem> items;
 
