@@ -128,4 +128,18 @@ public class RibbonTests
         Assert.False(AecRibbonUtils.GetDispRepId("Plan").IsNull);
         Assert.True(AecRibbonUtils.GetDispRepId("Elevation").IsNull);
     }
+
+    [Fact]
+    public void ARibbonMacroRunsItsCommandWithTheOtherWordsAnsweringItsPrompts()
+    {
+        Drawing("AECID_ContextualWallTab", "AECID_Split");
+        Database db = Application.DocumentManager.MdiActiveDocument.Database;
+        AecRibbonUtils.SendStringToExecute("_POINT 7,8 ", true, true, false, true, "Panel");
+        using (Transaction tr = db.TransactionManager.StartTransaction())
+        {
+            BlockTableRecord modelSpace = (BlockTableRecord)tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForRead);
+            DBPoint point = modelSpace.Cast<ObjectId>().Select(id => tr.GetObject(id, OpenMode.ForRead)).OfType<DBPoint>().Single();
+            Assert.Equal("(7,8,0)", point.Position.ToString());
+        }
+    }
 }

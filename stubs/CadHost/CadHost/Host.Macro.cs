@@ -1,5 +1,5 @@
 // Stand-in for the CAD program's command line taking a macro (a ribbon button's or a menu's).
-using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 
@@ -14,15 +14,29 @@ namespace CadHost
             if (words[0].Trim('_', '.', '\'').Length == 0)
                 return;
             TextReader rest = input;
-            input = new StringReader(string.Join("\n", words.Skip(1)) + "\n" + rest.ReadToEnd());
+            input = new MacroReader(words.Skip(1), rest);
             try
             {
                 Execute(words[0].Trim('_', '.', '\''));
             }
             finally
             {
-                input = new StringReader(input.ReadToEnd());
+                input = rest;
             }
+        }
+
+        private sealed class MacroReader : TextReader
+        {
+            private readonly Queue<string> words;
+            private readonly TextReader rest;
+
+            public MacroReader(IEnumerable<string> words, TextReader rest)
+            {
+                this.words = new Queue<string>(words);
+                this.rest = rest;
+            }
+
+            public override string ReadLine() { return words.Count > 0 ? words.Dequeue() : rest.ReadLine(); }
         }
     }
 }
