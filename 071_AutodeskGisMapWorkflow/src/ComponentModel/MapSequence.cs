@@ -653,7 +653,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
 
         private bool AreRequiredParamsSpecified()
         {
-            List<string> missingParams = ActivityHelper.GetMissingRequiredParamInfo(this);
+            var missingParams = ActivityHelper.GetMissingRequiredParamInfo(this);
             // Valid only when nothing is reported missing.
             return (missingParams.Count == 0);
         }

@@ -20,7 +20,6 @@ using Autodesk.Gis.Map.Workflow.Services.Resources;
 using Autodesk.Gis.Map.Workflow.Activities;
 using Autodesk.Gis.Map.Workflow.Resource;
 
-using System.Workflow.ComponentModel.Design.Serialization;
 
 using System.Windows;
 using Autodesk.Windows;

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Text;
 using System.Workflow.Runtime;
 using System.Workflow.Runtime.Tracking;
+using System.Workflow.ComponentModel;
 using System.Xml.Serialization;
 using System.IO;
 
