@@ -1,6 +1,6 @@
 namespace Renritor.License
 {
-    internal class LicenseUtilities
+    internal partial class LicenseUtilities
     {
         /// <summary>
         /// Private constructor keeps this class from being instantiated.

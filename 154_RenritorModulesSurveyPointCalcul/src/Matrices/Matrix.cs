@@ -69,7 +69,7 @@ namespace Renritor.Modules.Survey.PointCalculation.Matrices
 						result = false;
 					}
 
-					for (ulong i = 0; i < rows; i++)
+					for (ulong i = 0; result && i < rows; i++)
 					{
 						for (ulong j = 0; j < columns; j++)
 						{
@@ -143,8 +143,7 @@ namespace Renritor.Modules.Survey.PointCalculation.Matrices
 			return matrix;
 		}
 
-		[System.Runtime.CompilerServices.SpecialName]
-		public bool op_Equality(object obj)
+		public override bool Equals(object obj)
 		{
 			bool result;
 			Matrix matrix;

@@ -108,7 +108,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     /// <summary>The lightweight polyline: 2D vertices with bulges at one elevation.</summary>
     [Serializable]
-    public sealed class Polyline : Curve
+    public sealed partial class Polyline : Curve
     {
         internal const string DxfName = "LWPOLYLINE";
 

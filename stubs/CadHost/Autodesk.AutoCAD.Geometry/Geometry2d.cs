@@ -28,7 +28,7 @@ namespace Autodesk.AutoCAD.Geometry
     }
 
     [Serializable]
-    public struct Vector2d
+    public partial struct Vector2d
     {
         public Vector2d(double x, double y) { X = x; Y = y; }
 

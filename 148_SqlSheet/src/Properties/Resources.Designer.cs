@@ -1,0 +1,23 @@
+namespace SqlSheet.Properties {
+    using System.Globalization;
+    using System.Resources;
+
+    /// <summary>The program's string resources (Properties/Resources.resx).</summary>
+    internal static class Resources {
+        private static ResourceManager resourceMan;
+
+        internal static ResourceManager ResourceManager {
+            get {
+                if (resourceMan == null)
+                    resourceMan = new ResourceManager("SqlSheet.Properties.Resources", typeof(Resources).Assembly);
+                return resourceMan;
+            }
+        }
+
+        internal static CultureInfo Culture { get; set; }
+
+        internal static string UpdateMetricsExpMsg {
+            get { return ResourceManager.GetString("UpdateMetricsExpMsg", Culture); }
+        }
+    }
+}

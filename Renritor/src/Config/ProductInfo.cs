@@ -1,0 +1,36 @@
+namespace Renritor.Config
+{
+    /// <summary>The product's programs.</summary>
+    public enum Product
+    {
+        Client,
+        SqlSheet
+    }
+
+    /// <summary>
+    /// Names of the product's programs and which of them runs in this process (the client
+    /// unless a program says otherwise).
+    /// </summary>
+    public static class ProductInfo
+    {
+        public const string ClientProductName = "Renritor";
+        public const string SqlSheetProductName = "Renritor SqlSheet";
+
+        private static Product currentlyRunning = Product.Client;
+
+        public static Product CurrentlyRunning
+        {
+            get { return currentlyRunning; }
+        }
+
+        public static void SetCurrentlyRunningProduct(Product product)
+        {
+            currentlyRunning = product;
+        }
+
+        public static string CurrentlyRunningProductName
+        {
+            get { return currentlyRunning == Product.SqlSheet ? SqlSheetProductName : ClientProductName; }
+        }
+    }
+}

@@ -1,0 +1,82 @@
+using System;
+using System.Data.Common;
+using Mono.Data.Sqlite;
+
+namespace Renritor.Data.Provider
+{
+    /// <summary>
+    /// Identifies a database the product connects to and opens connections to it. The product
+    /// names Oracle and SQLite; SQLite runs on Mono's Mono.Data.Sqlite, Oracle's client is not
+    /// here.
+    /// </summary>
+    public abstract class ConnectionIdentifier
+    {
+        /// <summary>The database type's name, as handed to other programs.</summary>
+        public abstract string DatabaseType { get; }
+
+        /// <summary>The connection string without the password.</summary>
+        public abstract string SafeConnectionString { get; }
+
+        /// <summary>A new, closed connection to the database.</summary>
+        public abstract DbConnection CreateConnection();
+
+        public override string ToString()
+        {
+            return DatabaseType + ": " + SafeConnectionString;
+        }
+
+        /// <summary>An Oracle service reached with a user name and password.</summary>
+        public class Oracle : ConnectionIdentifier
+        {
+            public string UserName { get; set; }
+            public string Password { get; set; }
+            public string ServiceName { get; set; }
+
+            public override string DatabaseType
+            {
+                get { return "Oracle"; }
+            }
+
+            public override string SafeConnectionString
+            {
+                get { return "Data Source=" + ServiceName + ";User Id=" + UserName; }
+            }
+
+            public override DbConnection CreateConnection()
+            {
+                throw new NotSupportedException("The Oracle client is not installed.");
+            }
+        }
+
+        /// <summary>A SQLite database file.</summary>
+        public class SQLite : ConnectionIdentifier
+        {
+            public SQLite()
+            {
+            }
+
+            public SQLite(string fileName)
+            {
+                FileName = fileName;
+            }
+
+            public string FileName { get; set; }
+
+            public override string DatabaseType
+            {
+                get { return "SQLite"; }
+            }
+
+            public override string SafeConnectionString
+            {
+                get { return "Data Source=" + FileName; }
+            }
+
+            /// <summary>A connection to the existing file (a missing file is an error, not a new database).</summary>
+            public override DbConnection CreateConnection()
+            {
+                return new SqliteConnection(SafeConnectionString + ";FailIfMissing=True");
+            }
+        }
+    }
+}

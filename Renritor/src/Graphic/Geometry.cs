@@ -1,0 +1,99 @@
+using System;
+using System.Collections.Generic;
+
+namespace Renritor.Graphic
+{
+    /// <summary>Base of the product's geometries.</summary>
+    [Serializable]
+    public abstract class Geometry
+    {
+    }
+
+    /// <summary>How the line runs from a point to the next: straight, through an arc's middle point, or ending an arc.</summary>
+    public enum Interpretations
+    {
+        Line,
+        Arc,
+        End
+    }
+
+    /// <summary>A vertex of a line string.</summary>
+    [Serializable]
+    public class LinePoint
+    {
+        public LinePoint(double x, double y)
+            : this(x, y, Interpretations.Line)
+        {
+        }
+
+        public LinePoint(double x, double y, Interpretations interpretation)
+        {
+            X = x;
+            Y = y;
+            Interpretation = interpretation;
+        }
+
+        public LinePoint(double x, double y, double z)
+            : this(x, y)
+        {
+            Z = z;
+        }
+
+        public double X { get; set; }
+        public double Y { get; set; }
+        public double Z { get; set; }
+        public Interpretations Interpretation { get; set; }
+
+        public override string ToString()
+        {
+            return X + " " + Y + " " + Z + " " + Interpretation;
+        }
+    }
+
+    /// <summary>A line of vertices; arc middle points are marked by their interpretation.</summary>
+    [Serializable]
+    public class LineString : Geometry
+    {
+        private readonly List<LinePoint> points = new List<LinePoint>();
+
+        public LineString()
+        {
+        }
+
+        public int Count
+        {
+            get { return points.Count; }
+        }
+
+        public LinePoint this[int index]
+        {
+            get { return points[index]; }
+        }
+
+        public void Add(LinePoint point)
+        {
+            points.Add(point);
+        }
+
+        public LinePoint GetVertexAt(int index)
+        {
+            return points[index];
+        }
+    }
+
+    /// <summary>A closed line string (its ring).</summary>
+    [Serializable]
+    public class Polygon : LineString
+    {
+        public Polygon()
+        {
+        }
+
+        /// <summary>A polygon over the vertices of the line string.</summary>
+        public Polygon(LineString ring)
+        {
+            for (int i = 0; i < ring.Count; i++)
+                Add(ring[i]);
+        }
+    }
+}
