@@ -40,7 +40,7 @@ namespace Renritor.SqlSheet
             top.Controls.Add(databaseTextBox);
             top.Controls.Add(connectButton);
 
-            SplitContainer split = new SplitContainer { Dock = DockStyle.Fill, Orientation = Orientation.Horizontal, SplitterDistance = 160 };
+            SplitContainer split = new SplitContainer { Dock = DockStyle.Fill, Orientation = Orientation.Horizontal };
             FlowLayoutPanel runPanel = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 34 };
             runPanel.Controls.Add(runButton);
             split.Panel1.Controls.Add(sqlTextBox);
@@ -50,6 +50,7 @@ namespace Renritor.SqlSheet
             Controls.Add(split);
             Controls.Add(top);
             Controls.Add(statusLabel);
+            split.SplitterDistance = 160;
 
             connectButton.Click += delegate { Connect(); };
             runButton.Click += delegate { Run(); };

@@ -101,9 +101,11 @@ namespace Renritor.Forms
             Document.Commands.Unregister(this);
         }
 
-        /// <summary>Leaves the exception unhandled unless a subclass handles it.</summary>
+        /// <summary>Shows the exception in the exception dialog; a subclass may handle it otherwise.</summary>
         protected virtual void UnhandledException(UnhandledExceptionEventArgs args)
         {
+            Renritor.ExceptionDialog.Dialog.ShowExceptionDialog(args.Exception);
+            args.Handled = true;
         }
     }
 }

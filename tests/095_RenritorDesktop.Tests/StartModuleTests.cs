@@ -52,6 +52,8 @@ namespace Renritor.Desktop.Tests
                     f.Close();
                 })
                 .On("Application", f => f.Close());
+            string metrics = Path.Combine(DataHome, "Renritor", "metrics.xml");
+            int runs = File.Exists(metrics) ? (int)XDocument.Load(metrics).Root.Element("Product").Attribute("runs") : 0;
             int exitCode = -1;
             script.Run(() => exitCode = StartModule.Main(new string[0]));
 
@@ -59,9 +61,9 @@ namespace Renritor.Desktop.Tests
             Assert.Equal(0, exitCode);
             Assert.Equal("Overview,Wastewater", workspaces);
             Assert.Equal("Overview", title);
-            XElement product = XDocument.Load(Path.Combine(DataHome, "Renritor", "metrics.xml")).Root.Element("Product");
+            XElement product = XDocument.Load(metrics).Root.Element("Product");
             Assert.Equal("Renritor", (string)product.Attribute("name"));
-            Assert.Equal(1, (int)product.Attribute("runs"));
+            Assert.Equal(runs + 1, (int)product.Attribute("runs"));
         }
 
         [Fact]

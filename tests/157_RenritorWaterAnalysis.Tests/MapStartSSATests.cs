@@ -68,5 +68,22 @@ namespace Renritor.WaterAnalysis.Tests
             FormScript.Execute(database, "DELETE FROM TB_DATAMODEL");
             Assert.Equal(new[] { "WarnMessage_NotValidDocument" }, RunCommand(database).Messages);
         }
+
+        [Fact]
+        public void ACommandErrorGoesToTheExceptionDialogAndNotToTheCaller()
+        {
+            string database = FormScript.SampleDatabase("157-broken");
+            FormScript.Execute(database, "DROP TABLE TB_DATAMODEL");
+            string shown = null;
+            FormScript script = new FormScript();
+            script.On("Dialog", f =>
+            {
+                shown = FormScript.Find<System.Windows.Forms.Label>(f, "MessageLabel").Text;
+                FormScript.Click(f, "ContinueButton");
+            });
+            script.Run(() => RunCommand(database));
+
+            Assert.Contains("no such table: TB_DATAMODEL", shown);
+        }
     }
 }

@@ -28,10 +28,12 @@ namespace Renritor.CommandRegistry.API
     /// <summary>
     /// The commands of a document by name: registered from the [TBCommand] methods of commands
     /// objects, run by name with their parameters. An exception a command throws goes to its
-    /// object's handler and on to the caller unless the handler marks it handled.
+    /// object's handler (and to the log unless the handler marks it handled); a command
+    /// registered without a handler throws it on to the caller.
     /// </summary>
     public class CommandRegistry
     {
+        private static readonly log4net.ILog logger = log4net.LogManager.GetLogger(typeof(CommandRegistry));
         private readonly List<RegisteredCommand> commands = new List<RegisteredCommand>();
 
         public event EventHandler Changed;
@@ -74,11 +76,12 @@ namespace Renritor.CommandRegistry.API
             }
             catch (TargetInvocationException e)
             {
-                UnhandledExceptionEventArgs args = new UnhandledExceptionEventArgs(e.InnerException);
-                if (command.ExceptionHandler != null)
-                    command.ExceptionHandler(args);
-                if (!args.Handled)
+                if (command.ExceptionHandler == null)
                     throw e.InnerException;
+                UnhandledExceptionEventArgs args = new UnhandledExceptionEventArgs(e.InnerException);
+                command.ExceptionHandler(args);
+                if (!args.Handled)
+                    logger.Error("Command " + name + " failed", e.InnerException);
             }
         }
 
