@@ -63,7 +63,8 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
 		Feet,
 		Yards,
 		Miles,
-		Points
+		Points,
+		Millimeter, Meter, Inch, Foot
 	}
 	#endregion
 

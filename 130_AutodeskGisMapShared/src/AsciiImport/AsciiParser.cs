@@ -240,12 +240,13 @@ namespace Autodesk.Gis.Map.Shared.AsciiImport
                 {
                     MethodInfo method = arMethods[m];
                     string name = method.Name;
-                    // Any public method named TryParse with two parameters qualifies. If several
-                    // do, the last one GetMethods returns is used.
+                    // Any public method named TryParse(string, out T) qualifies (Mono's runtime
+                    // also has TryParse(ReadOnlySpan<char>, out T)). If several do, the last one
+                    // GetMethods returns is used.
                     if (name == "TryParse")
                     {
                         ParameterInfo[] pars = method.GetParameters();
-                        if (pars.GetLength(0) == 2)
+                        if (pars.GetLength(0) == 2 && pars[0].ParameterType == typeof(string))
                         {
                             parseMethod = method;
                         }

@@ -9,7 +9,7 @@ using System.Windows.Forms;
 
 namespace Autodesk.AutoCAD.ApplicationServices
 {
-    public static class Application
+    public static partial class Application
     {
         private static Interop.QuadatorApplication quadatorApplication;
 

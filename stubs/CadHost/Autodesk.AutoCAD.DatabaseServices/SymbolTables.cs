@@ -86,7 +86,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public sealed class LayerTableRecord : SymbolTableRecord { }
+    public sealed partial class LayerTableRecord : SymbolTableRecord { }
 
     [Serializable]
     public sealed class RegAppTableRecord : SymbolTableRecord { }
