@@ -53,7 +53,7 @@ namespace OSGeo.FDO.Schema
     }
 
     /// <summary>A named collection of schema elements whose parent is set on Add.</summary>
-    public class SchemaElementCollectionBase<T> : IEnumerable<T>, IEnumerable where T : SchemaElement
+    public class SchemaElementCollectionBase<T> : IEnumerable<T>, IList where T : SchemaElement
     {
         protected readonly List<T> items = new List<T>();
         private readonly SchemaElement owner;
@@ -75,6 +75,17 @@ namespace OSGeo.FDO.Schema
         public T FindItem(string name) { return this[name]; }
         public IEnumerator<T> GetEnumerator() { return items.GetEnumerator(); }
         IEnumerator IEnumerable.GetEnumerator() { return items.GetEnumerator(); }
+        object IList.this[int index] { get { return items[index]; } set { items[index] = (T)value; } }
+        bool IList.IsReadOnly { get { return false; } }
+        bool IList.IsFixedSize { get { return false; } }
+        int IList.Add(object value) { return Add((T)value); }
+        bool IList.Contains(object value) { return items.Contains(value as T); }
+        int IList.IndexOf(object value) { return items.IndexOf(value as T); }
+        void IList.Insert(int index, object value) { Insert(index, (T)value); }
+        void IList.Remove(object value) { items.Remove(value as T); }
+        object ICollection.SyncRoot { get { return items; } }
+        bool ICollection.IsSynchronized { get { return false; } }
+        void ICollection.CopyTo(Array array, int index) { ((ICollection)items).CopyTo(array, index); }
     }
 
     public class FeatureSchema : SchemaElement
