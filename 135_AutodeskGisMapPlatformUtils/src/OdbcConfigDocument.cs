@@ -1,5 +1,4 @@
 using System;
-using OSGeo.FDO.ConnectionManagement; 
 using OSGeo.FDO.Commands.Schema;
 using OSGeo.FDO.Commands.SpatialContext;
 using OSGeo.FDO.Geometry;

@@ -8,7 +8,6 @@ using OSGeo.FDO.Schema;
 using OSGeo.FDO.Runtime;
 using OSGeo.FDO.Common.Io;
 using OSGeo.FDO.Common.Xml;
-using OSGeo.FDO.Xml.Readers;
 using OSGeo.FDO.Commands.Schema;
 using OSGeo.FDO.Commands.SpatialContext;
 

@@ -213,6 +213,8 @@ namespace OSGeo.FDO.Geometry
             return p;
         }
 
+        public IEnvelope CreateEnvelopeXY(double minX, double minY, double maxX, double maxY) { return new EnvelopeImpl(minX, minY, maxX, maxY); }
+
         public IPoint CreatePoint(IDirectPosition position) { return new PointImpl { Position = position, Dimensionality = position.Dimensionality }; }
 
         public ILineString CreateLineString(DirectPositionCollection positions)

@@ -240,7 +240,7 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>The spatial contexts of a feature source, one at a time.</summary>
-    public class MgSpatialContextReader : MgGuardDisposable
+    public partial class MgSpatialContextReader : MgGuardDisposable
     {
         private readonly List<string[]> contexts = new List<string[]>();
         private int index = -1;
@@ -250,7 +250,10 @@ namespace OSGeo.MapGuide
         internal MgSpatialContextReader(ISpatialContextReader reader)
         {
             while (reader.ReadNext())
+            {
                 contexts.Add(new[] { reader.GetName(), reader.GetCoordinateSystem(), reader.GetCoordinateSystemWkt() });
+                Keep(reader);
+            }
             reader.Close();
         }
 

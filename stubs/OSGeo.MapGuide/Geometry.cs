@@ -19,7 +19,7 @@ namespace OSGeo.MapGuide
         public double GetZ() { return Z; }
     }
 
-    public class MgEnvelope : MgSerializable
+    public partial class MgEnvelope : MgSerializable
     {
         public MgEnvelope(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
 

@@ -1,0 +1,73 @@
+// Stand-in for the map server platform API: the members the platform utilities (135) call beyond the
+// rest of this stand-in: envelope corners, the spatial context's description, extent type and extent,
+// and coordinate systems made from WKT.
+using System;
+using System.Collections.Generic;
+using System.Text.RegularExpressions;
+using OSGeo.FDO.Commands.SpatialContext;
+
+namespace OSGeo.MapGuide
+{
+    public partial class MgEnvelope
+    {
+        public MgCoordinate LowerLeftCoordinate { get { return LowerLeft; } }
+        public MgCoordinate UpperRightCoordinate { get { return UpperRight; } }
+    }
+
+    public partial class MgSpatialContextReader
+    {
+        private readonly List<Tuple<string, int, byte[]>> more = new List<Tuple<string, int, byte[]>>();
+
+        /// <summary>Keeps the description, extent type and extent (FGF) of the context just read.</summary>
+        private void Keep(ISpatialContextReader reader)
+        {
+            more.Add(Tuple.Create(reader.GetDescription(), (int)reader.GetExtentType(), reader.GetExtent()));
+        }
+
+        public string Description { get { return more[index].Item1; } }
+        public string CoordinateSystem { get { return GetCoordinateSystem(); } }
+        public int ExtentType { get { return more[index].Item2; } }
+
+        /// <summary>The extent as AGF bytes, or null when the context has none.</summary>
+        public MgByteReader Extent
+        {
+            get { return more[index].Item3 == null ? null : new MgByteReader(more[index].Item3, MgMimeType.Agf); }
+        }
+    }
+
+    public class MgCoordinateSystemFactory : MgGuardDisposable
+    {
+        public MgCoordinateSystemFactory() { }
+
+        /// <summary>A coordinate system from its WKT; text that is not a PROJCS/GEOGCS/LOCAL_CS definition is refused.</summary>
+        public MgCoordinateSystem Create(string wkt)
+        {
+            Match m = Regex.Match(wkt ?? "", @"^\s*(PROJCS|GEOGCS|LOCAL_CS)\s*\[\s*""([^""]*)""");
+            if (!m.Success) throw new ArgumentException("'" + wkt + "' is not a coordinate system WKT.");
+            return new MgCoordinateSystem(m.Groups[2].Value, m.Groups[1].Value == "GEOGCS");
+        }
+    }
+
+    /// <summary>
+    /// A coordinate system known by its WKT name: the name serves as code and description. A
+    /// geographic system spans the longitudes and latitudes; others the square of 10,000 km around
+    /// the origin.
+    /// </summary>
+    public class MgCoordinateSystem : MgGuardDisposable
+    {
+        internal MgCoordinateSystem(string name, bool geographic)
+        {
+            CsCode = name;
+            Description = name;
+            double x = geographic ? 180 : 1e7, y = geographic ? 90 : 1e7;
+            MinX = -x; MaxX = x; MinY = -y; MaxY = y;
+        }
+
+        public string CsCode { get; private set; }
+        public string Description { get; private set; }
+        public double MinX { get; private set; }
+        public double MinY { get; private set; }
+        public double MaxX { get; private set; }
+        public double MaxY { get; private set; }
+    }
+}
