@@ -91,7 +91,7 @@ namespace Autodesk.Gis.Map.Platform.DataExchange
     /// <summary>
     /// Wraps the native arguments of a finished or cancelled insert, update or delete.
     /// </summary>
-    public class FeatureEventArgs : Disposable, IFeatureEventArgs
+    public partial class FeatureEventArgs : Disposable, IFeatureEventArgs
     {
         internal FeatureEventArgs(IntPtr unmanaged, bool autoDelete)
             : base(unmanaged, autoDelete)

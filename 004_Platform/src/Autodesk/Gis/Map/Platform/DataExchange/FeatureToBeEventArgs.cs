@@ -15,7 +15,7 @@ namespace Autodesk.Gis.Map.Platform.DataExchange
     /// Managed wrapper over a native feature-to-be event object; the base class holds the native
     /// pointer and whether it is released on disposal.
     /// </summary>
-    public class FeatureToBeEventArgs : FeatureEventArgs, IFeatureToBeEventArgs
+    public partial class FeatureToBeEventArgs : FeatureEventArgs, IFeatureToBeEventArgs
     {
         internal FeatureToBeEventArgs(IntPtr unmanaged, [Runtime.MarshalAs(Runtime.UnmanagedType.U1)] bool autoDelete) : base(unmanaged, autoDelete)
         {
