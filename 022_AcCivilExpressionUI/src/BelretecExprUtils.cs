@@ -366,7 +366,7 @@ namespace AcCivilExpressionUI
 		private StringHolder mPropName;
 	}
 
-	internal class AcCivilSimpleFeatReaderDataImpl : BelretecSimpleReaderDataImpl
+	internal partial class AcCivilSimpleFeatReaderDataImpl : BelretecSimpleReaderDataImpl
 	{
 		[return: MarshalAs(UnmanagedType.U1)]
 		public override bool ReadNext()
