@@ -453,6 +453,8 @@ namespace OSGeo.FDO.Connections
             var existing = store.Schemas[given.Name];
             if (existing == null)
             {
+                foreach (var c in given.Classes)
+                    if (c.ElementState == SchemaElementState.SchemaElementState_Deleted) copy.Classes.Remove(copy.Classes[c.Name]);
                 store.Schemas.Add(copy);
             }
             else
@@ -576,7 +578,7 @@ namespace OSGeo.FDO.Connections
             {
                 var row = new Dictionary<string, object>();
                 foreach (var id in PropertyNames)
-                    row[id.Text] = Evaluator.Value(id is ComputedIdentifier ? id : (Expression.Expression)id, n => r.TryGetValue(n, out var v) ? v : null);
+                    row[id.Text] = Evaluator.Value(id, n => r.TryGetValue(n, out var v) ? v : null);
                 result.Add(row);
             }
             var names = new HashSet<string>(PropertyNames.Select(p => p.Text));
