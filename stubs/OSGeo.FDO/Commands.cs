@@ -67,8 +67,6 @@ namespace OSGeo.FDO.Commands
     {
         public Identifier this[string name] { get { return Find(p => p.Text == name); } }
     }
-
-    public enum OrderingOption { OrderingOption_Ascending, OrderingOption_Descending }
 }
 
 namespace OSGeo.FDO.Commands.Feature
@@ -96,15 +94,9 @@ namespace OSGeo.FDO.Commands.Feature
         int GetDepth();
     }
 
-    public interface IBaseSelect : IFeatureCommand
+    public interface ISelect : IFeatureCommand
     {
         IdentifierCollection PropertyNames { get; }
-        IdentifierCollection Ordering { get; }
-        OrderingOption OrderingOption { get; set; }
-    }
-
-    public interface ISelect : IBaseSelect
-    {
         IFeatureReader Execute();
     }
 
@@ -139,15 +131,9 @@ namespace OSGeo.FDO.Commands.Schema
     public interface IApplySchema : ICommand
     {
         FeatureSchema FeatureSchema { get; set; }
-        bool IgnoreStates { get; set; }
         void Execute();
     }
 
-    public interface IDestroySchema : ICommand
-    {
-        string SchemaName { get; set; }
-        void Execute();
-    }
 }
 
 namespace OSGeo.FDO.Commands.DataStore
@@ -175,7 +161,6 @@ namespace OSGeo.FDO.Commands.SpatialContext
         byte[] Extent { get; set; }
         double XYTolerance { get; set; }
         double ZTolerance { get; set; }
-        bool UpdateExisting { get; set; }
         void Execute();
     }
 

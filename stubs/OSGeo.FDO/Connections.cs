@@ -27,15 +27,12 @@ namespace OSGeo.FDO.ClientServices
         internal Provider(string name, string displayName, string description)
         {
             Name = name; DisplayName = displayName; Description = description;
-            Version = "3.6.0.0"; FeatureDataObjectsVersion = "3.6.0.0"; IsManaged = true;
+            Version = "3.6.0.0";
         }
         public string Name { get; private set; }
         public string DisplayName { get; private set; }
         public string Description { get; private set; }
         public string Version { get; private set; }
-        public string FeatureDataObjectsVersion { get; private set; }
-        public string LibraryPath { get { return typeof(Provider).Assembly.Location; } }
-        public bool IsManaged { get; private set; }
     }
 
     public class ProviderCollection : List<Provider> { }
@@ -92,16 +89,12 @@ namespace OSGeo.FDO.Connections
         void SetProperty(string name, string value);
         string GetPropertyDefault(string name);
         bool IsPropertyRequired(string name);
-        bool IsPropertyFileName(string name);
-        bool IsPropertyFilePath(string name);
     }
 
     public interface IConnectionInfo
     {
         string ProviderName { get; }
         string ProviderDisplayName { get; }
-        string ProviderDescription { get; }
-        string ProviderVersion { get; }
         IConnectionPropertyDictionary ConnectionProperties { get; }
     }
 
@@ -136,8 +129,6 @@ namespace OSGeo.FDO.Connections
         }
         public string GetPropertyDefault(string name) { return string.Equals(name, "ReadOnly", StringComparison.OrdinalIgnoreCase) ? "FALSE" : ""; }
         public bool IsPropertyRequired(string name) { return string.Equals(name, known.FirstOrDefault(), StringComparison.OrdinalIgnoreCase); }
-        public bool IsPropertyFileName(string name) { return string.Equals(name, "File", StringComparison.OrdinalIgnoreCase); }
-        public bool IsPropertyFilePath(string name) { return string.Equals(name, "DefaultFileLocation", StringComparison.OrdinalIgnoreCase); }
 
         internal string Text
         {

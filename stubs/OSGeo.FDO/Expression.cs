@@ -38,15 +38,6 @@ namespace OSGeo.FDO.Expression
         public override string ToString() { return Regex.IsMatch(Text ?? "", @"^[A-Za-z_][A-Za-z0-9_]*$") ? Text : "\"" + Text + "\""; }
     }
 
-    public class ComputedIdentifier : Identifier
-    {
-        public ComputedIdentifier() { }
-        public ComputedIdentifier(string name, Expression expression) : base(name) { Expression = expression; }
-        public Expression Expression { get; set; }
-        public override ExpressionItemType ExpressionType { get { return ExpressionItemType.ExpressionItemType_ComputedIdentifier; } }
-        public override string ToString() { return "(" + Expression + ") AS " + base.ToString(); }
-    }
-
     public class Parameter : ValueExpression
     {
         public Parameter() { }
@@ -109,29 +100,6 @@ namespace OSGeo.FDO.Expression
             if (v is DateTime d) return "TIMESTAMP '" + d.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "'";
             if (v is double dv) return dv.ToString("0.0##############", CultureInfo.InvariantCulture);
             return Convert.ToString(v, CultureInfo.InvariantCulture);
-        }
-
-        /// <summary>The data value of the given type holding the given object (null gives a null value).</summary>
-        internal static DataValue Create(DataType type, object value)
-        {
-            DataValue dv;
-            switch (type)
-            {
-                case DataType.DataType_Boolean: dv = new BooleanValue(); break;
-                case DataType.DataType_Byte: dv = new ByteValue(); break;
-                case DataType.DataType_DateTime: dv = new DateTimeValue(); break;
-                case DataType.DataType_Decimal: dv = new DecimalValue(); break;
-                case DataType.DataType_Double: dv = new DoubleValue(); break;
-                case DataType.DataType_Int16: dv = new Int16Value(); break;
-                case DataType.DataType_Int32: dv = new Int32Value(); break;
-                case DataType.DataType_Int64: dv = new Int64Value(); break;
-                case DataType.DataType_Single: dv = new SingleValue(); break;
-                case DataType.DataType_BLOB: dv = new BLOBValue(); break;
-                case DataType.DataType_CLOB: dv = new CLOBValue(); break;
-                default: dv = new StringValue(); break;
-            }
-            dv.SetRaw(value);
-            return dv;
         }
     }
 
@@ -226,23 +194,6 @@ namespace OSGeo.FDO.Expression
         internal override object Raw { get { return value; } }
         internal override void SetRaw(object v) { value = v == null || v is DBNull ? null : Convert.ToString(v, CultureInfo.InvariantCulture); }
         public override DataType DataType { get { return DataType.DataType_String; } }
-    }
-
-    public class CLOBValue : StringValue
-    {
-        public override DataType DataType { get { return DataType.DataType_CLOB; } }
-    }
-
-    public class BLOBValue : DataValue
-    {
-        private byte[] value;
-        public BLOBValue() { }
-        public BLOBValue(byte[] value) { this.value = value; }
-        public byte[] Data { get { return value; } set { this.value = value; } }
-        internal override object Raw { get { return value; } }
-        internal override void SetRaw(object v) { value = v as byte[]; }
-        public override DataType DataType { get { return DataType.DataType_BLOB; } }
-        public override string ToString() { return value == null ? "NULL" : "{" + Convert.ToBase64String(value) + "}"; }
     }
 
     /// <summary>A geometry as FGF bytes.</summary>

@@ -352,7 +352,6 @@ namespace OSGeo.FDO.Parsing
         {
             switch (e)
             {
-                case ComputedIdentifier ci: return Value(ci.Expression, row);
                 case Identifier id: return row(id.Text);
                 case DataValue dv: return dv.Raw;
                 case GeometryValue gv: return gv.Geometry;

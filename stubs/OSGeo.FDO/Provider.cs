@@ -54,8 +54,6 @@ namespace OSGeo.FDO.Connections
         public ConnectionState ConnectionState { get { return state; } }
         public string ProviderName { get { return provider.Name; } }
         public string ProviderDisplayName { get { return provider.DisplayName; } }
-        public string ProviderDescription { get { return provider.Description; } }
-        public string ProviderVersion { get { return provider.Version; } }
         public IConnectionPropertyDictionary ConnectionProperties { get { return properties; } }
 
         internal bool ReadOnly { get { return string.Equals(properties.GetProperty("ReadOnly"), "TRUE", StringComparison.OrdinalIgnoreCase); } }
@@ -441,7 +439,6 @@ namespace OSGeo.FDO.Connections
     {
         public ApplySchemaCommand(IConnectionImp c) : base(c) { }
         public FeatureSchema FeatureSchema { get; set; }
-        public bool IgnoreStates { get; set; }
 
         /// <summary>Adds the schema, or merges it into the one of its name: deleted classes go, the others replace theirs (features kept).</summary>
         public void Execute()
@@ -504,19 +501,18 @@ namespace OSGeo.FDO.Connections
         public byte[] Extent { get; set; }
         public double XYTolerance { get; set; }
         public double ZTolerance { get; set; }
-        public bool UpdateExisting { get; set; }
         public void Execute()
         {
             conn.CheckWritable();
             var list = Store.Contexts;
             int i = list.FindIndex(s => s.Name == Name);
-            if (i >= 0 && !UpdateExisting) throw new Exception("Spatial context '" + Name + "' already exists.");
+            if (i >= 0) throw new Exception("Spatial context '" + Name + "' already exists.");
             var data = new SpatialContextData
             {
                 Name = Name, Description = Description, CoordinateSystem = CoordinateSystem, CoordinateSystemWkt = CoordinateSystemWkt,
                 ExtentType = ExtentType, Extent = Extent, XYTolerance = XYTolerance, ZTolerance = ZTolerance
             };
-            if (i >= 0) list[i] = data; else list.Add(data);
+            list.Add(data);
             Store.Save();
         }
     }
@@ -557,20 +553,11 @@ namespace OSGeo.FDO.Connections
     {
         public SelectCommand(IConnectionImp c) : base(c) { }
         public IdentifierCollection PropertyNames { get; } = new IdentifierCollection();
-        public IdentifierCollection Ordering { get; } = new IdentifierCollection();
-        public OrderingOption OrderingOption { get; set; }
 
         public IFeatureReader Execute()
         {
             var c = Class;
             IEnumerable<Dictionary<string, object>> rows = Matching(c);
-            foreach (var o in Ordering.AsEnumerable().Reverse())
-            {
-                string n = o.Text;
-                Func<Dictionary<string, object>, object> key = r => r.TryGetValue(n, out var v) ? v : null;
-                var cmp = Comparer<object>.Create((a, b) => a == null ? (b == null ? 0 : -1) : b == null ? 1 : Evaluator.Compare(a, b));
-                rows = OrderingOption == OrderingOption.OrderingOption_Descending ? rows.OrderByDescending(key, cmp).ToList() : rows.OrderBy(key, cmp).ToList();
-            }
             var classCopy = SchemaXml.Copy(c.Parent as FeatureSchema).Classes[c.Name];
             if (PropertyNames.Count == 0) return new FeatureReader(classCopy, rows.Select(r => new Dictionary<string, object>(r)).ToList());
             var result = new List<Dictionary<string, object>>();
