@@ -48,7 +48,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public void Dispose() { }
     }
 
-    public sealed class Document
+    public sealed partial class Document
     {
         internal Document(Database database, string name)
         {

@@ -10,7 +10,7 @@ namespace Autodesk.AutoCAD.Interop
         void ZoomExtents();
     }
 
-    public class QuadatorApplication : IQuadatorApplication
+    public partial class QuadatorApplication : IQuadatorApplication
     {
         private readonly QuadatorPreferences preferences = new QuadatorPreferences();
 

@@ -13,7 +13,7 @@ using Autodesk.Windows;
 
 namespace CadHost
 {
-    public static class Host
+    public static partial class Host
     {
         private static TextReader input = TextReader.Null;
         private static TextWriter output = TextWriter.Null;
@@ -65,7 +65,7 @@ namespace CadHost
             try
             {
                 string line;
-                while ((line = input.ReadLine()) != null)
+                while ((line = Host.input.ReadLine()) != null)
                 {
                     line = line.Trim();
                     if (line.Length > 0)
@@ -149,7 +149,9 @@ namespace CadHost
             object target = null;
             if (!method.IsStatic && !commandObjects.TryGetValue(method.DeclaringType, out target))
                 commandObjects[method.DeclaringType] = target = Activator.CreateInstance(method.DeclaringType, true);
-            Report(() => method.Invoke(target, null));
+            CommandInProgress = name;
+            try { Report(() => method.Invoke(target, null)); }
+            finally { CommandInProgress = ""; }
         }
 
         /// <summary>Windows the plug-ins left open (palettes, modeless forms) stay up, working,

@@ -126,7 +126,7 @@ namespace Autodesk.AECC.Interop.Land
         public IEnumerator GetEnumerator() { return new AeccSurfaceContour[0].GetEnumerator(); }
     }
 
-    public class AeccSurface : QuadatorEntity
+    public partial class AeccSurface : QuadatorEntity
     {
         /// <summary>The contour intervals of the surface's style.</summary>
         internal const double MinorInterval = 1, MajorInterval = 5;
@@ -169,7 +169,7 @@ namespace Autodesk.AECC.Interop.Land
         }
     }
 
-    public class AeccPoint : QuadatorEntity
+    public partial class AeccPoint : QuadatorEntity
     {
         internal AeccPoint(ObjectId id) : base(id) { }
 
@@ -180,7 +180,7 @@ namespace Autodesk.AECC.Interop.Land
     }
 
     /// <summary>The drawing's COGO points; new points take the next free number.</summary>
-    public sealed class AeccPoints : AeccCollection<AeccPoint>
+    public sealed partial class AeccPoints : AeccCollection<AeccPoint>
     {
         internal AeccPoints(AeccDatabase database) : base(database) { }
 
@@ -208,7 +208,7 @@ namespace Autodesk.AECC.Interop.Land
         }
     }
 
-    public class AeccPointGroup : QuadatorObject
+    public partial class AeccPointGroup : QuadatorObject
     {
         internal AeccPointGroup(ObjectId id) : base(id) { }
 
@@ -219,7 +219,7 @@ namespace Autodesk.AECC.Interop.Land
         public new void Update() { ((PointGroup)Object).Update(); }
     }
 
-    public sealed class AeccPointGroups : AeccCollection<AeccPointGroup>
+    public sealed partial class AeccPointGroups : AeccCollection<AeccPointGroup>
     {
         internal AeccPointGroups(AeccDatabase database) : base(database) { }
 
@@ -230,7 +230,7 @@ namespace Autodesk.AECC.Interop.Land
         public AeccPointGroup Add(string name) { return new AeccPointGroup(Database.Database.AddObject(new PointGroup { Name = name })); }
     }
 
-    public class AeccLandFeatureLine : QuadatorEntity
+    public partial class AeccLandFeatureLine : QuadatorEntity
     {
         internal AeccLandFeatureLine(ObjectId id) : base(id) { }
 
@@ -238,7 +238,7 @@ namespace Autodesk.AECC.Interop.Land
     }
 
     /// <summary>The feature lines of a site.</summary>
-    public sealed class AeccLandFeatureLines : AeccCollection<AeccLandFeatureLine>
+    public sealed partial class AeccLandFeatureLines : AeccCollection<AeccLandFeatureLine>
     {
         private readonly ObjectId siteId;
 
@@ -259,7 +259,7 @@ namespace Autodesk.AECC.Interop.Land
         }
     }
 
-    public class AeccSite : QuadatorObject
+    public partial class AeccSite : QuadatorObject
     {
         private readonly AeccDatabase database;
 
@@ -270,7 +270,7 @@ namespace Autodesk.AECC.Interop.Land
         public AeccLandFeatureLines FeatureLines { get { return new AeccLandFeatureLines(database, Id); } }
     }
 
-    public sealed class AeccSites : AeccCollection<AeccSite>
+    public sealed partial class AeccSites : AeccCollection<AeccSite>
     {
         internal AeccSites(AeccDatabase database) : base(database) { }
 

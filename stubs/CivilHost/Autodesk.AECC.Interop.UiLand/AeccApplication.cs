@@ -21,7 +21,7 @@ namespace Autodesk.AECC.Interop.UiLand
 
     /// <summary>The add-on's application object; Init joins it to the CAD program's, whose
     /// active drawing is its active document.</summary>
-    public class AeccApplication : IAeccApplication
+    public partial class AeccApplication : IAeccApplication
     {
         public void Init(object quadatorApplication) { QuadatorApplication = (IQuadatorApplication)quadatorApplication; }
 
@@ -35,7 +35,7 @@ namespace Autodesk.AECC.Interop.UiLand
 
     public class AeccApplicationClass : AeccApplication { }
 
-    public class AeccDocument : AeccDatabase, IAeccDocument
+    public partial class AeccDocument : AeccDatabase, IAeccDocument
     {
         private readonly AeccApplication application;
 

@@ -8,7 +8,7 @@ using Autodesk.AutoCAD.Geometry;
 
 namespace CivilHost
 {
-    internal sealed class Tin
+    internal sealed partial class Tin
     {
         private readonly List<Point3d> points;
         private readonly List<int[]> triangles = new List<int[]>();

@@ -1,0 +1,173 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using CadHost;
+using ObreRel.Civil3D.Export;
+using ObreRel.Data.Vesper;
+using Xunit;
+
+// Drawing.txt makes surface Ground (five points, four triangles), corridor Road (CL, and EOP 3.5 to
+// either side, every 25 along a 100-long baseline), COGO points P1 and P2 (TREE) and P3 (POLE) and
+// point group Trees (TREE*). The commands run through CadHost's loading and dispatch; each test
+// drives the windows as a user would.
+public class ExportTests
+{
+    static readonly string Plugin = typeof(Commands).Assembly.Location;
+    static readonly string Bin = Path.GetDirectoryName(Plugin);
+    static readonly string File3D = Path.Combine(Path.GetTempPath(), "vsp3dexport-test.vsp3d");
+
+    static string Sample(string name)
+    {
+        return File.ReadAllText(Path.Combine(Bin, "samples", "Drawing.txt")) + File.ReadAllText(Path.Combine(Bin, "samples", name));
+    }
+
+    static T Find<T>(Control form, string name) where T : Control { return (T)form.Controls.Find(name, true).Single(); }
+
+    /// <summary>Clicks once the current idle handling is over, as a user's click arrives.</summary>
+    static void Click(Button button) { button.BeginInvoke(new Action(button.PerformClick)); }
+
+    /// <summary>Runs the script; while it runs, drive sees each visible form. Returns the output.</summary>
+    static string Run(string script, Action<Form> drive)
+    {
+        StringWriter output = new StringWriter();
+        EventHandler user = (s, e) =>
+        {
+            foreach (Form form in System.Windows.Forms.Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList())
+                drive(form);
+        };
+        System.Windows.Forms.Application.Idle += user;
+        try { Host.Run(new[] { Plugin }, new StringReader(script), output); }
+        finally { System.Windows.Forms.Application.Idle -= user; }
+        return output.ToString();
+    }
+
+    /// <summary>Sets the tree's texts aside, clicks Export, answers the save dialog with the file
+    /// and closes the window once the export is over; message boxes are counted and closed.</summary>
+    static Action<Form> Exporter(List<string> tree, Action<Form> setUp, List<string> messages)
+    {
+        bool clicked = false;
+        return form =>
+        {
+            if (form is ExportForm && !clicked)
+            {
+                clicked = true;
+                foreach (TreeNode node in Find<TreeView>(form, "tvSelector").Nodes)
+                    Flatten(node, tree);
+                setUp(form);
+                Click(Find<Button>(form, "btnExport"));
+            }
+            else if (form is ExportForm && (Find<Button>(form, "btnCancel").Text == "ExpFormBtnClose" || messages.Count > 0))
+                form.Close();
+            else if (form.Text == "OFDExportFile")
+            {
+                form.Controls.OfType<ComboBox>().Single(c => c.Text.EndsWith(".vsp3d")).Text = File3D;
+                Click(form.Controls.OfType<Button>().Single(b => b.Text == "Save"));
+            }
+            else if (form.GetType().Name == "MessageBoxForm")
+            {
+                messages.Add(form.Text);
+                form.Close();
+            }
+        };
+    }
+
+    static void Flatten(TreeNode node, List<string> names)
+    {
+        names.Add(node.Text);
+        foreach (TreeNode child in node.Nodes)
+            Flatten(child, names);
+    }
+
+    [Fact]
+    public void ExportWritesTheSurfaceTheCorridorAndThePointGroupToTheFile()
+    {
+        File.Delete(File3D);
+        List<string> tree = new List<string>(), messages = new List<string>();
+        try
+        {
+            Run(Sample("VSP3DExport.txt"), Exporter(tree, form => { }, messages));
+            Assert.Equal(new[] { "Drawing1", "TreeNodeCorridorsName", "Road", "TreeNodePointGroupsName", "Trees", "TreeNodeSurfacesName", "Ground" }, tree);
+            Assert.Empty(messages);
+
+            VesperData data = new VesperData();
+            data.Scan(File3D);
+            data.ReadSelected();
+
+            VesperTriangleMesh ground = data.Elements.OfType<VesperTriangleMesh>().Single(m => m.Name == "Ground");
+            Assert.Equal(4, ground.Faces.Count);
+            Assert.Equal(1, ground.Faces[0].MaterialId);
+
+            VesperCivil3DPointGroup trees = data.Elements.OfType<VesperCivil3DPointGroup>().Single();
+            Assert.Equal("Trees", trees.Name);
+            Assert.Equal(new[] { "P1", "P2" }, trees.Points.Select(p => p.Name));
+
+            Assert.Equal(5, data.Elements.OfType<VesperShape>().Single(s => s.Name == "Road,BL0").Splines.Single().Knots.Count);
+            // Four intervals of two lanes, two triangles each, in the Top link's material.
+            VesperTriangleMesh road = data.Elements.OfType<VesperTriangleMesh>().Single(m => m.Name.StartsWith("Road"));
+            Assert.Equal(16, road.Faces.Count);
+            Assert.All(road.Faces, f => Assert.Equal(2, f.MaterialId));
+        }
+        finally { File.Delete(File3D); }
+    }
+
+    [Fact]
+    public void ExportWithoutALinkCodeFilterWarnsAndWritesNothing()
+    {
+        File.Delete(File3D);
+        List<string> messages = new List<string>();
+        Run(Sample("VSP3DExport.txt"), Exporter(new List<string>(), form => Find<TextBox>(form, "tbTopCorridorCode").Text = "", messages));
+        Assert.Equal(new[] { "ErrMissingCorridorCodeCaption" }, messages);
+        Assert.False(File.Exists(File3D));
+    }
+
+    [Fact]
+    public void TheMacroSendsTheExportCommandToTheCommandLine()
+    {
+        bool shown = false;
+        string output = Run(Sample("NETRUN.txt"), form =>
+        {
+            if (form is ExportForm)
+            {
+                shown = true;
+                form.Close();
+            }
+        });
+        Assert.True(shown);
+        Assert.Contains("Command: NETRUN\nMethod: ObreRel.Civil3D.Export.Commands.VSP3DExportMacro\nCommand: VSP3DExport\n", output.Replace("\r", ""));
+    }
+
+    /// <summary>Runs VSP3DDigger with the debug switches set as given; true when the digger opened.</summary>
+    static bool Digger(string debugMode, string debugDigger)
+    {
+        string config = Plugin + ".config";
+        string original = File.ReadAllText(config);
+        bool shown = false;
+        try
+        {
+            File.WriteAllText(config, original
+                .Replace("\"DebugMode\" value=\"false\"", "\"DebugMode\" value=\"" + debugMode + "\"")
+                .Replace("\"DebugDigger\" value=\"false\"", "\"DebugDigger\" value=\"" + debugDigger + "\""));
+            Run(Sample("VSP3DDigger.txt"), form =>
+            {
+                if (form is DebugForm)
+                {
+                    shown = true;
+                    form.Close();
+                }
+            });
+        }
+        finally { File.WriteAllText(config, original); }
+        return shown;
+    }
+
+    [Fact]
+    public void TheDiggerOpensOnlyWhenDebugModeAndDebugDiggerAreSet()
+    {
+        Assert.False(Digger("false", "false"));
+        Assert.False(Digger("true", "false"));
+        Assert.False(Digger("false", "true"));
+        Assert.True(Digger("true", "true"));
+    }
+}
