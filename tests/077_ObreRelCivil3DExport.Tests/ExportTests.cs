@@ -138,27 +138,34 @@ public class ExportTests
         Assert.Contains("Command: NETRUN\nMethod: ObreRel.Civil3D.Export.Commands.VSP3DExportMacro\nCommand: VSP3DExport\n", output.Replace("\r", ""));
     }
 
-    /// <summary>Runs VSP3DDigger with the debug switches set as given; true when the digger opened.</summary>
-    static bool Digger(string debugMode, string debugDigger)
+    /// <summary>Runs the script with the exporter's settings changed as given (key, value).</summary>
+    static string RunWithSettings(string script, Action<Form> drive, params string[] settings)
     {
         string config = Plugin + ".config";
         string original = File.ReadAllText(config);
-        bool shown = false;
         try
         {
-            File.WriteAllText(config, original
-                .Replace("\"DebugMode\" value=\"false\"", "\"DebugMode\" value=\"" + debugMode + "\"")
-                .Replace("\"DebugDigger\" value=\"false\"", "\"DebugDigger\" value=\"" + debugDigger + "\""));
-            Run(Sample("VSP3DDigger.txt"), form =>
-            {
-                if (form is DebugForm)
-                {
-                    shown = true;
-                    form.Close();
-                }
-            });
+            string changed = original;
+            for (int i = 0; i < settings.Length; i += 2)
+                changed = changed.Replace("\"" + settings[i] + "\" value=\"false\"", "\"" + settings[i] + "\" value=\"" + settings[i + 1] + "\"");
+            File.WriteAllText(config, changed);
+            return Run(script, drive);
         }
         finally { File.WriteAllText(config, original); }
+    }
+
+    /// <summary>Runs VSP3DDigger with the debug switches set as given; true when the digger opened.</summary>
+    static bool Digger(string debugMode, string debugDigger)
+    {
+        bool shown = false;
+        RunWithSettings(Sample("VSP3DDigger.txt"), form =>
+        {
+            if (form is DebugForm)
+            {
+                shown = true;
+                form.Close();
+            }
+        }, "DebugMode", debugMode, "DebugDigger", debugDigger);
         return shown;
     }
 
@@ -169,5 +176,75 @@ public class ExportTests
         Assert.False(Digger("true", "false"));
         Assert.False(Digger("false", "true"));
         Assert.True(Digger("true", "true"));
+    }
+
+    /// <summary>Types the file into a file dialog's name box and presses its button.</summary>
+    static void Answer(Form dialog, string file)
+    {
+        dialog.Controls.OfType<ComboBox>().Where(c => c.GetType() == typeof(ComboBox)).ElementAt(1).Text = file;
+        Click(dialog.Controls.OfType<Button>().Single(b => b.Text == "Save" || b.Text == "Open"));
+    }
+
+    [Fact]
+    public void TheDiggerShownByAnExportSavesTheExtractedDataAndLoadsItBack()
+    {
+        string container = Path.Combine(Path.GetTempPath(), "vsp3dexport-test.exco");
+        File.Delete(File3D);
+        File.Delete(container);
+        List<string> messages = new List<string>();
+        List<object> extracted = new List<object>(), loaded = new List<object>();
+        Action<Form> export = Exporter(new List<string>(), form => { }, messages);
+        int step = 0;
+        try
+        {
+            RunWithSettings(Sample("VSP3DExport.txt"), form =>
+            {
+                DebugForm digger = form as DebugForm;
+                if (digger != null && step == 0)
+                {
+                    step = 1;
+                    extracted.AddRange(Find<TreeView>(digger, "tvElements").Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Tag));
+                    ToolStripMenuItem save = (ToolStripMenuItem)typeof(DebugForm).GetField("tsmiSaveExportContainer", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(digger);
+                    digger.BeginInvoke(new Action(save.PerformClick));
+                }
+                else if (form.Text == "Save Export Container")
+                    Answer(form, container);
+                else if (digger != null && step == 1 && File.Exists(container))
+                {
+                    step = 2;
+                    ToolStripMenuItem load = (ToolStripMenuItem)typeof(DebugForm).GetField("tsmiLoadExportContainer", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(digger);
+                    digger.BeginInvoke(new Action(load.PerformClick));
+                }
+                else if (form.Text == "Load Export Container")
+                {
+                    step = 3;
+                    Answer(form, container);
+                }
+                else if (digger != null && step == 3 && !extracted.Contains(Find<TreeView>(digger, "tvElements").Nodes[0].Nodes[0].Tag))
+                {
+                    // The tree now shows the elements read from the file.
+                    step = 4;
+                    loaded.AddRange(Find<TreeView>(digger, "tvElements").Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Tag));
+                    digger.Close();
+                }
+                else
+                    export(form);
+            }, "DebugMode", "true", "DebugDigger", "true", "DebugDiggerModal", "true");
+            Assert.Equal(4, step);
+            Assert.Equal(new[] { "Road", "Ground", "Trees" }, loaded.Cast<ExportElement>().Select(e => e.Name));
+            ExportCorridor road = (ExportCorridor)loaded[0];
+            ExportBaseLineRegion region = road.BaseLines.Single().Regions.Single();
+            Assert.Equal(new[] { 0.0, 25, 50, 75, 100 }, region.SortedStations);
+            ExportAppliedSubAssembly left = region.AppliedAssemblies.AppliedAssemblies[1].AppliedSubassemblies.AppliedSubAssemblies[1];
+            Assert.Equal("Road Assembly - (Left)", left.SubAssemblyDbEntity.Name);
+            Assert.Same(road.BaseLines[0], left.BaselineHookedTo);
+            Assert.Equal(new[] { 25, -3.5, -0.07 }, left.CalculatedLinks.Single().CalculatedPoints[1].StationOffsetElevationToBaseline);
+            Assert.True(File.Exists(File3D));
+        }
+        finally
+        {
+            File.Delete(File3D);
+            File.Delete(container);
+        }
     }
 }
