@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using System.Drawing;
 using System.Collections;
-using Autodesk.Utility.MultiSelectTreeview;
 using System.ComponentModel;
 
 namespace Autodesk.Gis.Map.MapPublish.UI

@@ -32,11 +32,12 @@ namespace Autodesk.AutoCAD.Runtime
     {
         Modal = 0,
         UsePickSet = 2,
+        Session = 0x20000,
     }
 
     /// <summary>Registers a method as a command under its global name and group.</summary>
     [AttributeUsage(AttributeTargets.Method, AllowMultiple = true)]
-    public sealed class CommandMethodAttribute : Attribute
+    public sealed partial class CommandMethodAttribute : Attribute
     {
         public CommandMethodAttribute(string globalName) : this("", globalName, CommandFlags.Modal) { }
 

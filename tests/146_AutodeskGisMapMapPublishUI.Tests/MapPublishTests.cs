@@ -1,0 +1,174 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Windows.Forms;
+using Autodesk.Gis.Map.MapPublish;
+using Autodesk.MapGuide.Studio.Site;
+using OSGeo.MapGuide;
+using Xunit;
+
+public class MapPublishTests
+{
+    const string Site = "http://localhost/mapguide/mapagent/mapagent.fcgi";
+    static readonly string Folder = Path.GetDirectoryName(typeof(MapPublishTests).Assembly.Location);
+    static readonly MgResourceService Repository = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
+
+    static void Put(string id, string xml)
+    {
+        Repository.SetResource(new MgResourceIdentifier(id), new MgByteReader(xml, MgMimeType.Xml), null);
+    }
+
+    // The add-on's map: map definition -> layer definition -> feature source (with its SDF data).
+    static MgResourceIdentifier MakeMap(string name)
+    {
+        string fs = "Library://Work/" + name + "/Roads.FeatureSource";
+        Put(fs, "<FeatureSource><Provider>OSGeo.SDF</Provider></FeatureSource>");
+        Repository.SetResourceData(new MgResourceIdentifier(fs), "roads.sdf", "File", new MgByteSource(new byte[] { 1, 2, 3 }, 3).GetReader());
+        string layer = "Library://Work/" + name + "/Roads.LayerDefinition";
+        Put(layer, "<LayerDefinition><VectorLayerDefinition><ResourceId>" + fs + "</ResourceId></VectorLayerDefinition></LayerDefinition>");
+        string map = "Library://Work/" + name + "/" + name + ".MapDefinition";
+        Put(map, "<MapDefinition><MapLayer><Name>Roads</Name><ResourceId>" + layer + "</ResourceId></MapLayer></MapDefinition>");
+        return new MgResourceIdentifier(map);
+    }
+
+    [Fact]
+    public void PublishingCopiesTheMapItsLayersAndFeatureSourcesIntoTheSiteFolder()
+    {
+        MapPublisher publisher = MapPublisher.GetMapPublisher();
+        publisher.Connect(Site, "author", "");
+        var layers = new List<string>();
+        MapPublisher.LayerToBeAddedEventHandler renameLayer = (url, xml) => { layers.Add(url); return xml.Replace("<LayerDefinition>", "<LayerDefinition version=\"published\">"); };
+        publisher.OnLayerToBeAdded += renameLayer;
+        try
+        {
+            var log = new AcMapMgpLog();
+            publisher.UploadMap("Library://Published/", PublishingOptions.Overwrite, log, Repository, MakeMap("Town"), "Town");
+            string layer = Repository.GetResourceContent(new MgResourceIdentifier("Library://Published/Town/Roads.LayerDefinition")).ToString();
+            Assert.Equal(new[] { "Library://Published/Town/Roads.LayerDefinition" }, layers);
+            Assert.Contains("version=\"published\"", layer);
+            Assert.Contains("<ResourceId>Library://Published/Town/Roads.FeatureSource</ResourceId>", layer);
+            Assert.Contains("Library://Published/Town/Roads.LayerDefinition", Repository.GetResourceContent(new MgResourceIdentifier("Library://Published/Town/Town.MapDefinition")).ToString());
+            Assert.Equal(3, Repository.GetResourceData(new MgResourceIdentifier("Library://Published/Town/Roads.FeatureSource"), "roads.sdf").GetLength());
+            Assert.Equal("Library://Published/Town/Town.MapDefinition", publisher.BrowserTargetResourceId);
+            Assert.Equal(3, log.Entries.Length);
+
+            // Published again as a new copy, it goes into a numbered folder beside the first.
+            publisher.UploadMap("Library://Published/", PublishingOptions.NewCopy, log, Repository, MakeMap("Town"), "Town");
+            Assert.True(Repository.ResourceExists(new MgResourceIdentifier("Library://Published/Town (1)/Town.MapDefinition")));
+        }
+        finally
+        {
+            publisher.OnLayerToBeAdded -= renameLayer;
+        }
+    }
+
+    [Fact]
+    public void ASiteOnAnotherMachineDoesNotConnect()
+    {
+        MapPublisher publisher = MapPublisher.GetMapPublisher();
+        var error = Assert.Throws<WebException>(() => publisher.Connect("http://mapserver.example.invalid/mapguide", "author", ""));
+        Assert.Equal(WebExceptionStatus.ConnectFailure, error.Status);
+        Assert.False(publisher.IsValid());
+        Assert.Throws<MapPublishException>(() => publisher.GetFolders("Library://"));
+    }
+
+    static T Find<T>(Control parent, string name) where T : Control
+    {
+        return (T)parent.Controls.Find(name, true).FirstOrDefault();
+    }
+
+    // MAPPUBLISHTOMAPGUIDE through CadHost: log in, make a folder, delete a referenced feature source
+    // (confirmed), publish the current map (which ends at the native map engine), close. Each step
+    // waits for its window; the clicks that open a modal window are posted.
+    [Fact]
+    public void MapPublishToMapGuideLogsInBrowsesAndEditsTheSiteLibrary()
+    {
+        MakeMap("Harbour");
+        var steps = new Queue<Func<Form[], bool>>();
+        var shown = new List<string>();
+        string[] rootNodes = null;
+        steps.Enqueue(forms =>
+        {
+            Form main = forms.FirstOrDefault(f => f.Name == "FormMapPublish");
+            if (main == null) return false;
+            Find<ComboBox>(main, "comboBoxSite").Text = Site;
+            main.BeginInvoke((Action)(() => Find<Button>(main, "buttonLogin").PerformClick()));
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form login = forms.FirstOrDefault(f => f.Name == "FormLogin");
+            if (login == null) return false;
+            Find<TextBox>(login, "textBox1").Text = "author";
+            Find<Button>(login, "buttonOK").PerformClick();
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form main = forms.First(f => f.Name == "FormMapPublish");
+            TreeView tree = Find<TreeView>(main, "treeViewLibrary");
+            if (tree.Nodes.Count == 0) return false;
+            rootNodes = tree.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text).ToArray();
+            Find<Button>(main, "buttonNewFolder").PerformClick();
+            TreeNode work = tree.Nodes[0].Nodes.Cast<TreeNode>().First(n => n.Text == "Work");
+            work.Expand();
+            TreeNode harbour = work.Nodes.Cast<TreeNode>().First(n => n.Text == "Harbour");
+            harbour.Expand();
+            tree.SelectedNode = harbour.Nodes.Cast<TreeNode>().First(n => n.Text == "Roads.FeatureSource");
+            main.BeginInvoke((Action)(() => Find<Button>(main, "buttonDelete").PerformClick()));
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form confirm = forms.FirstOrDefault(f => f.Name == "ConfirmationDialog");
+            if (confirm == null) return false;
+            shown.Add(confirm.Text);
+            Find<Button>(confirm, "buttonYes").PerformClick();
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form main = forms.First(f => f.Name == "FormMapPublish");
+            main.BeginInvoke((Action)(() => Find<Button>(main, "buttonPublish").PerformClick()));
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form box = forms.FirstOrDefault(f => f.Text == "Map Publish");
+            if (box == null) return false;
+            shown.Add(box.Text);
+            box.Close();
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form main = forms.First(f => f.Name == "FormMapPublish");
+            if (forms.Any(f => f.Text == "Map Publish")) return false;
+            main.Close();
+            return true;
+        });
+        EventHandler drive = (s, e) =>
+        {
+            Form[] forms = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToArray();
+            if (steps.Count > 0 && steps.Peek()(forms)) steps.Dequeue();
+        };
+        Application.Idle += drive;
+        try
+        {
+            CadHost.Host.Run(new[] { Path.Combine(Folder, "AutodeskGisMapMapPublishUI.dll") }, new StringReader(File.ReadAllText(Path.Combine(Folder, "samples", "MAPPUBLISHTOMAPGUIDE.txt"))), new StringWriter());
+        }
+        finally
+        {
+            Application.Idle -= drive;
+        }
+        Assert.Empty(steps);
+        Assert.Contains("Work", rootNodes);
+        Assert.True(Repository.ResourceExists(new MgResourceIdentifier("Library://New Folder/")));
+        Assert.Equal("ConfirmationDialog.ReferencedResource", shown[0]);
+        Assert.False(Repository.ResourceExists(new MgResourceIdentifier("Library://Work/Harbour/Roads.FeatureSource")));
+        // Publishing reads the current map from the native map engine, which is not here: its error is shown.
+        Assert.Equal("Map Publish", shown[1]);
+    }
+}
