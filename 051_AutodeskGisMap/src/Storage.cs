@@ -9,7 +9,7 @@ namespace Autodesk.Gis.Map
     /// Owns one native storage object through m_pStorage. Both constructors are private and leave
     /// the pointer null, so every method here checks it before use.
     /// </summary>
-    public class Storage : IDisposable
+    public partial class Storage : IDisposable
     {
       /// <summary>
       /// Flush all parameters stored in per-session/per-win-user-persist into the registry table.

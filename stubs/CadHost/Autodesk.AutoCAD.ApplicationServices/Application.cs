@@ -34,10 +34,10 @@ namespace Autodesk.AutoCAD.ApplicationServices
         {
             if (string.Equals(name, "VIEWSIZE", StringComparison.OrdinalIgnoreCase))
                 return DocumentManager.MdiActiveDocument.Editor.GetCurrentView().Height;
-            return SystemObjects.Variables[name].Value;
+            return Runtime.SystemObjects.Variables[name].Value;
         }
 
-        public static void SetSystemVariable(string name, object value) { SystemObjects.Variables.Set(name, value); }
+        public static void SetSystemVariable(string name, object value) { Runtime.SystemObjects.Variables.Set(name, value); }
     }
 
     public enum DocumentLockMode { NotLocked = 0, AutoWrite = 1 }
@@ -48,7 +48,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public void Dispose() { }
     }
 
-    public sealed class Document
+    public sealed partial class Document
     {
         internal Document(Database database, string name)
         {
@@ -88,7 +88,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
     public delegate void DocumentCollectionEventHandler(object sender, DocumentCollectionEventArgs e);
 
     /// <summary>The console host opens one drawing; its events are there for plug-ins to hook.</summary>
-    public sealed class DocumentCollection : IEnumerable
+    public sealed partial class DocumentCollection : IEnumerable
     {
         private readonly List<Document> documents = new List<Document>();
 

@@ -372,11 +372,4 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         internal void Set(string name, object value) { variables[name] = new SystemVariable(value); }
     }
-
-    public static class SystemObjects
-    {
-        private static readonly SystemVariableCollection variables = new SystemVariableCollection();
-
-        public static SystemVariableCollection Variables { get { return variables; } }
-    }
 }

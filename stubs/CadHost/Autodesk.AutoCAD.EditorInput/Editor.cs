@@ -240,7 +240,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public KeywordCollection Keywords { get; private set; }
     }
 
-    public sealed class InputPointContext
+    public sealed partial class InputPointContext
     {
         private readonly FullSubentityPath[] picked;
 

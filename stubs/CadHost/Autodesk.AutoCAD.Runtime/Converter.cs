@@ -11,7 +11,7 @@ namespace Autodesk.AutoCAD.Runtime
 {
     public enum AngularUnitFormat { Degrees = 0, DegreesMinutesSeconds = 1, SurveyorUnits = 4, Bearing = SurveyorUnits }
 
-    public static class Converter
+    public static partial class Converter
     {
         /// <summary>Precision counts decimals for degrees; for minutes and seconds 0 shows degrees,
         /// 1-2 minutes, 3-4 seconds and more gives decimals of seconds.</summary>

@@ -13,7 +13,7 @@ using Autodesk.Windows;
 
 namespace CadHost
 {
-    public static class Host
+    public static partial class Host
     {
         private static TextReader input = TextReader.Null;
         private static TextWriter output = TextWriter.Null;

@@ -80,5 +80,47 @@ namespace Autodesk.Gis.Map.Project
 
         /// <summary>The drawing the project belongs to.</summary>
         public Database Database { get; private set; }
+
+        private string projection = "";
+
+        /// <summary>The code of the drawing's coordinate system ("" for none); a change raises EndCSChange.</summary>
+        public string Projection
+        {
+            get { return projection; }
+            set
+            {
+                string old = projection;
+                projection = value ?? "";
+                if (old != projection && EndCSChange != null)
+                    EndCSChange(this, new CSChangeEventArgs(old, projection));
+            }
+        }
+
+        public event CSChangeEventHandler EndCSChange;
+    }
+
+    public delegate void CSChangeEventHandler(object sender, CSChangeEventArgs e);
+
+    public sealed class CSChangeEventArgs : EventArgs
+    {
+        internal CSChangeEventArgs(string oldCS, string newCS)
+        {
+            OldCS = oldCS;
+            NewCS = newCS;
+        }
+
+        public string OldCS { get; private set; }
+        public string NewCS { get; private set; }
+    }
+}
+
+namespace Autodesk.Gis.Map
+{
+    /// <summary>An error of the map add-on's API, with its error code.</summary>
+    public class MapException : Exception
+    {
+        public MapException(int errorCode) : base("Map error " + errorCode) { ErrorCode = errorCode; }
+
+        public int ErrorCode { get; private set; }
     }
 }

@@ -1,0 +1,108 @@
+// Stand-in for the CAD program: the application's quit and document events, WPF modal windows, text
+// sent to the command line, its system objects (variables, native module loader) and drawing
+// coordinate systems.
+using System;
+using System.Linq;
+
+namespace Autodesk.AutoCAD.ApplicationServices
+{
+    public static partial class Application
+    {
+#pragma warning disable 67 // The console host does not quit while plug-ins run.
+        public static event EventHandler BeginQuit;
+#pragma warning restore 67
+
+        /// <summary>Shows a WPF window modally (the window's own ShowDialog).</summary>
+        public static bool? ShowModalWindow(object window)
+        {
+            return (bool?)window.GetType().GetMethod("ShowDialog", Type.EmptyTypes).Invoke(window, null);
+        }
+    }
+
+    public sealed class DocumentDestroyedEventArgs : EventArgs
+    {
+        public DocumentDestroyedEventArgs(string fileName) { FileName = fileName; }
+        public string FileName { get; private set; }
+    }
+
+    public delegate void DocumentDestroyedEventHandler(object sender, DocumentDestroyedEventArgs e);
+
+    public sealed partial class DocumentCollection
+    {
+#pragma warning disable 67 // The host opens drawings without switching or closing them.
+        public event DocumentCollectionEventHandler DocumentCreateStarted;
+        public event DocumentCollectionEventHandler DocumentActivated;
+        public event DocumentDestroyedEventHandler DocumentDestroyed;
+#pragma warning restore 67
+    }
+
+    public sealed partial class Document
+    {
+        /// <summary>Typed on the command line: the text's lines answer the prompts before the input's next lines.</summary>
+        public void SendStringToExecute(string command, bool activate, bool wrapUpInactiveDoc, bool echoCommand)
+        {
+            CadHost.Host.SendInput(command);
+        }
+    }
+}
+
+namespace CadHost
+{
+    public static partial class Host
+    {
+        internal static void SendInput(string text)
+        {
+            string rest = input.ReadToEnd();
+            input = new System.IO.StringReader(string.Join(Environment.NewLine, text.Split(new[] { '\n' }).Select(l => l.TrimEnd('\r', ' '))) + Environment.NewLine + rest);
+        }
+    }
+}
+
+namespace Autodesk.AutoCAD.Runtime
+{
+    /// <summary>The program's system objects: its system variables and its loader of native modules.</summary>
+    public static class SystemObjects
+    {
+        private static readonly DatabaseServices.SystemVariableCollection variables = new DatabaseServices.SystemVariableCollection();
+
+        public static DatabaseServices.SystemVariableCollection Variables { get { return variables; } }
+
+        public static DynamicLinker DynamicLinker { get; } = new DynamicLinker();
+    }
+
+    /// <summary>The CAD program's loader of native modules (ARX applications): none of them is here.</summary>
+    public sealed class DynamicLinker
+    {
+        internal DynamicLinker() { }
+
+        public bool IsModuleLoaded(string name) { return false; }
+
+        /// <summary>A native module cannot be loaded by the stand-in; it stays not loaded.</summary>
+        public bool LoadModule(string fileName, bool printErrors, bool loadAsDependency)
+        {
+            if (printErrors)
+                CadHost.Host.Show("Unable to load " + fileName + ": native modules are not here.");
+            return false;
+        }
+
+        public bool UnloadModule(string fileName, bool forceUnload) { return false; }
+    }
+}
+
+namespace Autodesk.AutoCAD.DatabaseServices
+{
+    /// <summary>A coordinate system in the drawing: origin and axes.</summary>
+    public struct CoordinateSystem3d
+    {
+        public CoordinateSystem3d(Geometry.Point3d origin, Geometry.Vector3d xAxis, Geometry.Vector3d yAxis)
+        {
+            Origin = origin;
+            Xaxis = xAxis;
+            Yaxis = yAxis;
+        }
+
+        public Geometry.Point3d Origin { get; private set; }
+        public Geometry.Vector3d Xaxis { get; private set; }
+        public Geometry.Vector3d Yaxis { get; private set; }
+    }
+}
