@@ -4,7 +4,6 @@ using System.Resources;
 using System.Globalization;
 using System.Text;
 using Autodesk.AutoCAD.Runtime;
-using Autodesk.AutoCAD.DatabaseServices;
 
 namespace Autodesk.Aec.UI.Ribbon
 {

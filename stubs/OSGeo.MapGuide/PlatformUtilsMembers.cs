@@ -35,39 +35,30 @@ namespace OSGeo.MapGuide
         }
     }
 
-    public class MgCoordinateSystemFactory : MgGuardDisposable
+    public partial class MgCoordinateSystemFactory
     {
-        public MgCoordinateSystemFactory() { }
-
         /// <summary>A coordinate system from its WKT; text that is not a PROJCS/GEOGCS/LOCAL_CS definition is refused.</summary>
         public MgCoordinateSystem Create(string wkt)
         {
             Match m = Regex.Match(wkt ?? "", @"^\s*(PROJCS|GEOGCS|LOCAL_CS)\s*\[\s*""([^""]*)""");
             if (!m.Success) throw new ArgumentException("'" + wkt + "' is not a coordinate system WKT.");
-            return new MgCoordinateSystem(m.Groups[2].Value, m.Groups[1].Value == "GEOGCS");
+            int projection = m.Groups[1].Value == "GEOGCS" ? MgCoordinateSystemProjectionCode.LL
+                : m.Groups[1].Value == "LOCAL_CS" ? MgCoordinateSystemProjectionCode.Nerth : MgCoordinateSystemProjectionCode.Unknown;
+            return new MgCoordinateSystem(m.Groups[2].Value, m.Groups[2].Value, projection, 0, false);
         }
     }
 
     /// <summary>
-    /// A coordinate system known by its WKT name: the name serves as code and description. A
-    /// geographic system spans the longitudes and latitudes; others the square of 10,000 km around
-    /// the origin.
+    /// The extent of a coordinate system: a geographic system spans the longitudes and latitudes;
+    /// others the square of 10,000 km around the origin.
     /// </summary>
-    public class MgCoordinateSystem : MgGuardDisposable
+    public partial class MgCoordinateSystem
     {
-        internal MgCoordinateSystem(string name, bool geographic)
-        {
-            CsCode = name;
-            Description = name;
-            double x = geographic ? 180 : 1e7, y = geographic ? 90 : 1e7;
-            MinX = -x; MaxX = x; MinY = -y; MaxY = y;
-        }
+        private double Half(double geographic) { return GetProjectionCode() == MgCoordinateSystemProjectionCode.LL ? geographic : 1e7; }
 
-        public string CsCode { get; private set; }
-        public string Description { get; private set; }
-        public double MinX { get; private set; }
-        public double MinY { get; private set; }
-        public double MaxX { get; private set; }
-        public double MaxY { get; private set; }
+        public double MinX { get { return -Half(180); } }
+        public double MinY { get { return -Half(90); } }
+        public double MaxX { get { return Half(180); } }
+        public double MaxY { get { return Half(90); } }
     }
 }
