@@ -11,6 +11,7 @@ namespace Autodesk.AutoCAD.Customization
 	{
 		BUTTONS,
 		AUX,
+		BUTTONPREFIX_DIGITIZER,
 	}
 
 	/// <summary>

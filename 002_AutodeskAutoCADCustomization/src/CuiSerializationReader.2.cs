@@ -5,7 +5,6 @@ using System.ComponentModel;
 using System.Security.Permissions;
 namespace Autodesk.AutoCAD.Customization {
     internal partial class CuiSerializationReader : XmlSerializationReader {
-        readonly FileVersion PostRioFileVer;
         
     /// <summary>
     /// Any value other than "on" or "off", including null or an empty string, is read as on.

@@ -6,14 +6,6 @@ namespace Autodesk.AutoCAD.Customization;
 
 internal partial class CuiSerializationReader : XmlSerializationReader
 {
-  /// <summary>
-  /// Version threshold that decides which field a Revision element feeds. It is compared with
-  /// CUIParser.currentFileVersion in every Read method that accepts a Revision child.
-  /// </summary>
-  private readonly FileVersion PostRioFileVer = new FileVersion(new char[1]
-  {
-    'C'
-  });
 
   /// <summary>
   /// Reads a MenuItem element and returns the macro id from its single MacroRef child. It returns
@@ -414,7 +406,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     // The prefix is set before any group is added, in case Add depends on it.
     switch (buttonType)
     {
-      case CuiSerializationReader.ButtonType.AuxiliaryButtons:
+      case CuiSerializationReader.ButtonType.MouseButton:
         o._internalPrefix = BUTTONPREFIX.AUX;
         break;
       case CuiSerializationReader.ButtonType.DigitizerButton:

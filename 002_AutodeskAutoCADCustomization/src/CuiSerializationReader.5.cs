@@ -4,7 +4,6 @@ using System.Xml.Serialization;
 using System.Security;
 namespace Autodesk.AutoCAD.Customization {
     internal partial class CuiSerializationReader : System.Xml.Serialization.XmlSerializationReader {
-        private readonly FileVersion PostRioFileVer;
 
         /// <summary>
         /// Reads one QuickAccessToolbar element: the UID attribute, then the revision, aliases,

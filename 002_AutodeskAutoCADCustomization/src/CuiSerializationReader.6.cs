@@ -4,7 +4,6 @@ using System.Xml.Serialization;
 namespace Autodesk.AutoCAD.Customization {
   internal partial class CuiSerializationReader : XmlSerializationReader
   {
-        private readonly FileVersion PostRioFileVer;
 
         /// <summary>
         /// Builds a row panel from its attributes and its Revision, ModifiedRev and RibbonRow

@@ -10,23 +10,6 @@ namespace Autodesk.AutoCAD.Customization
 
     internal partial class CuiSerializationReader : XmlSerializationReader
     {
-        /// <summary>
-        /// Files whose version is below this value store the element Revision as the serialized
-        /// revision; at or above it, the same element is read as the compatibility revision. Every
-        /// reader in this class branches on this comparison.
-        /// </summary>
-        private readonly FileVersion PostRioFileVer = new FileVersion("00B01", "00C00");
-        private Dictionary<string, string> mRenamedPanelIds;
-
-        /// <summary>
-        /// Dictionary of legacy ribbon meta dats items keyed by the item's ID. 
-        /// </summary>
-        Dictionary<string, RibbonItem> mLegacyRibbonMetaDataItems;
-
-        /// <summary>
-        /// Collection of ribbon controls. 
-        /// </summary>
-        Collection<RibbonItem> mRibbonControlItems;
 
         private RibbonToggleButton Read_RibbonToggleButton(bool isNullable, bool checkType, MenuGroup menugroup)
         {

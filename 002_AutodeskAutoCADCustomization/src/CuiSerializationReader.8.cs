@@ -8,8 +8,6 @@ namespace Autodesk.AutoCAD.Customization
 {
 	internal partial class CuiSerializationReader : XmlSerializationReader
 	{
-		private readonly FileVersion PostRioFileVer;
-		private Collection<RibbonItem> mRibbonControlItems;
 		/// <summary>
 		/// This reads a legacy ribbon control element and turns it into either a RibbonToggleButton
 		/// or a RibbonControl, depending on its source item name. Each attribute is honoured once.

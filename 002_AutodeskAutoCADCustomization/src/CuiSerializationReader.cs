@@ -10,7 +10,6 @@ namespace Autodesk.AutoCAD.Customization
         /// Threshold version used to decide how a Revision element in CommonItems is interpreted;
         /// see Read7_CommonItems.
         /// </summary>
-        private readonly FileVersion PostRioFileVer = new PostRio378();
 
         /// <summary>
         /// Entry point that dispatches on the document's root element name. A full customization

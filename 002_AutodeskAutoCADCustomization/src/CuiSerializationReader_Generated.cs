@@ -9,9 +9,7 @@ namespace Autodesk.AutoCAD.Customization
 
     internal partial class CuiSerializationReader : System.Xml.Serialization.XmlSerializationReader
     {
-        private readonly FileVersion PostRioFileVer = new FileVersion(2010, 3);
 
-        private Dictionary<string, string> mRenamedPanelIds;
 
         private void Read_LegacyRibbonTabSourceCollection(string name, bool isNullable, bool checkType, RibbonRoot ribbonRoot)
         {

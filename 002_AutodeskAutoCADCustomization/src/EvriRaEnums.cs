@@ -84,7 +84,9 @@ namespace Autodesk.AutoCAD.Customization
       [DescriptionAttribute("PROP_Value_SmallWithText")]
       SmallWithText = 2,
       [DescriptionAttribute("PROP_Value_SmallWithoutText")]
-      SmallWithoutText = 3 
+      SmallWithoutText = 3,
+      [DescriptionAttribute("PROP_Value_LargeWithoutText")]
+      LargeWithoutText = 4
    #endregion
    }
    
@@ -445,7 +447,9 @@ namespace Autodesk.AutoCAD.Customization
       /// <summary>
       /// NOCONVERTER is the last value, so new converters inserted before it renumber it.
       /// </summary>
-      NOCONVERTER = 28
+      NOCONVERTER = 28,
+      DockedOrientationConverter = 29,
+      DockableOrientationConverter = 30
    }
    
    //This is to change the shortcutkeychanged to reflect not only 

@@ -867,6 +867,12 @@ namespace Autodesk.AutoCAD.Customization {
 
     public abstract int state { get; set; }
 
+    /// <summary>The check states of a quick property (0 unchecked, 1 checked).</summary>
+    public static class ObjectPropertyState {
+      public const int Unmarked = 0;
+      public const int Marked = 1;
+    }
+
     internal override void PostProcess(ElementBase mr) {
       base.PostProcess(mr);
     }

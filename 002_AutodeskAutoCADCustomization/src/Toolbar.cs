@@ -2,7 +2,6 @@ using System;
 using System.Xml.Serialization;
 using System.Windows;
 using System.Xml;
-using DefaultShowFlags = Autodesk.AutoCAD.Customization.DockShowFlags;
 
 namespace Autodesk.AutoCAD.Customization
 {

@@ -1,0 +1,97 @@
+using System;
+using System.IO;
+using System.Linq;
+using Autodesk.AutoCAD.Customization;
+using Xunit;
+
+// The file jobs of the customization model: a file is opened, a command, a toolbar, a menu and a
+// workspace are changed, the file is saved (a .cui as a package, a .cuix in place) and opened again.
+public class CustomizationFileTests : IDisposable
+{
+    static readonly string Samples = Path.Combine(Path.GetDirectoryName(typeof(CustomizationFileTests).Assembly.Location), "..", "samples");
+    readonly string dir = Path.Combine(Path.GetTempPath(), "cui-" + Guid.NewGuid().ToString("N"));
+
+    public CustomizationFileTests() { Directory.CreateDirectory(dir); }
+
+    public void Dispose() { Directory.Delete(dir, true); }
+
+    string Copy(string sample)
+    {
+        string file = Path.Combine(dir, sample);
+        File.Copy(Path.Combine(Samples, sample), file);
+        return file;
+    }
+
+    static MenuMacro Macro(CustomizationSection cs, string id)
+    {
+        return cs.MenuGroup.MacroGroups.Cast<MacroGroup>().SelectMany(g => g.MenuMacros.Cast<MenuMacro>()).Single(m => m.ElementID == id);
+    }
+
+    /// <summary>Changes the line command, renames the toolbar and adds a circle button, adds a menu
+    /// item and docks the workspace's toolbar at the top.</summary>
+    static void Change(CustomizationSection cs)
+    {
+        Macro(cs, "ID_Line").macro.Command = "^C^C_pline";
+        Toolbar toolbar = cs.MenuGroup.Toolbars[0];
+        toolbar.Name = "Drawing";
+        new ToolbarButton(Macro(cs, "ID_Circle").ElementID, "Circle", toolbar, -1);
+        PopMenu menu = cs.MenuGroup.PopMenus[0];
+        new PopMenuItem(Macro(cs, "ID_Circle"), "Circle &again", menu, -1);
+        cs.Workspaces[0].WorkspaceToolbars[0].ToolbarOrient = ToolbarOrient.top;
+    }
+
+    static void AssertChanged(CustomizationSection cs, params string[] buttons)
+    {
+        Assert.Equal("^C^C_pline", Macro(cs, "ID_Line").macro.Command);
+        Toolbar toolbar = cs.MenuGroup.Toolbars[0];
+        Assert.Equal("Drawing", toolbar.Name);
+        Assert.Equal(buttons, toolbar.ToolbarItems.Cast<ToolbarButton>().Select(b => b.Name));
+        Assert.Equal("ID_Circle", ((ToolbarButton)toolbar.ToolbarItems[buttons.Length - 1]).MacroID);
+        PopMenuItem item = (PopMenuItem)cs.MenuGroup.PopMenus[0].PopMenuItems[2];
+        Assert.Equal("Circle &again", item.Name);
+        Assert.Equal("ID_Circle", item.MacroID);
+        Workspace ws = cs.Workspaces[0];
+        Assert.Equal("Drafting", ws.Name);
+        Assert.Equal(ToolbarOrient.top, ws.WorkspaceToolbars[0].ToolbarOrient);
+        Assert.Equal(toolbar.ElementID, ws.WorkspaceToolbars[0].ToolbarId);
+    }
+
+    [Fact]
+    public void ACuiFileIsChangedAndSavedAsAPackage()
+    {
+        CustomizationSection cs = new CustomizationSection(Copy("sample.cui"));
+        Assert.Equal("SAMPLE", cs.MenuGroupName);
+        Assert.Equal("Creates straight line segments", Macro(cs, "ID_Line").macro.HelpString);
+        Change(cs);
+        string saved = Path.Combine(dir, "saved.cuix");
+        Assert.True(cs.SaveAs(saved));
+        AssertChanged(new CustomizationSection(saved), "Line", "Circle");
+    }
+
+    [Fact]
+    public void APackageIsChangedAndSavedInPlace()
+    {
+        string file = Copy("sample.cuix");
+        CustomizationSection cs = new CustomizationSection(file);
+        Change(cs);
+        Assert.True(cs.Save());
+        AssertChanged(new CustomizationSection(file), "Line", "Circle", "Circle");
+    }
+
+    [Fact]
+    public void ALegacyMenuSourceIsConvertedThroughTheMenuParser()
+    {
+        CustomizationSection cs = new CustomizationSection(Copy("sample.mnu"));
+        Assert.Equal("LEGACY", cs.MenuGroupName);
+        Assert.Equal(Path.Combine(dir, "sample.cuix"), cs.CUIFileName);
+        PopMenu file = cs.MenuGroup.PopMenus[0];
+        Assert.Equal("&File", file.Name);
+        Assert.Equal(new[] { "&New", "&Open...", null, "E&xit" },
+            file.PopMenuItems.Cast<PopMenuItemBase>().Select(i => (i as PopMenuItem)?.Name));
+        Toolbar draw = cs.MenuGroup.Toolbars[0];
+        Assert.Equal("Draw", draw.Name);
+        Assert.Equal(3, draw.ToolbarItems.Count);
+        Assert.Equal("^C^C_circle", ((ToolbarButton)draw.ToolbarItems[2]).MenuMacroReference.macro.Command);
+        Assert.Equal("^C^C_new", cs.MenuGroup.Accelerators[0].MenuMacroReference.macro.Command);
+    }
+}
