@@ -79,6 +79,18 @@ public class CustomizationFileTests : IDisposable
     }
 
     [Fact]
+    public void ElementsOfANewerReleaseAreLeftOutWhenAFileIsRead()
+    {
+        string file = Copy("sample.cui");
+        File.WriteAllText(file, File.ReadAllText(file).Replace(
+            "<Name xlate=\"true\" UID=\"XLS_0003\">Circle</Name>",
+            "<Revision MajorVersion=\"99\" MinorVersion=\"0\" UserVersion=\"0\" /><Name xlate=\"true\" UID=\"XLS_0003\">Circle</Name>"));
+        CustomizationSection cs = new CustomizationSection(file);
+        Assert.Null(cs.LookupElement("ID_Circle"));
+        Assert.NotNull(cs.LookupElement("ID_Line"));
+    }
+
+    [Fact]
     public void ALegacyMenuSourceIsConvertedThroughTheMenuParser()
     {
         CustomizationSection cs = new CustomizationSection(Copy("sample.mnu"));
