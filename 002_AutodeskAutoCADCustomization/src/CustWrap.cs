@@ -130,7 +130,8 @@ namespace Autodesk.AutoCAD.Customization
 			public enum ActionType
 			{
 				Add,
-				Remove
+				Remove,
+				Delete = Remove
 			}
 
 			public CachedImage( string name, string fullPathName, ActionType action )

@@ -5,32 +5,123 @@ using System.Xml.Serialization;
 namespace Autodesk.AutoCAD.Customization
 {
     /// <summary>
+    /// An element that keeps the revision of its last change and the oldest program revision that
+    /// understands it.
+    /// </summary>
+    public abstract class VersionableElement : ElementBase
+    {
+        private Revision _revision;
+
+        /// <summary>An element made with a parent takes the current revision; one made for reading gets it from the file.</summary>
+        protected VersionableElement(ElementBase parent) : base(parent)
+        {
+            if (parent != null)
+                _revision = CustomizationSection.GetRev();
+        }
+
+        protected VersionableElement(ElementBase parent, Revision revision) : this(parent)
+        {
+            if (revision != null)
+                _revision = new Revision(revision);
+        }
+
+        /// <summary>The revision of the element's last change.</summary>
+        [XmlIgnore]
+        public Revision Revision
+        {
+            get { return _revision; }
+        }
+
+        /// <summary>The revision as read from or written to the file.</summary>
+        [XmlElement("ModifiedRev")]
+        internal Revision SerializedRevision
+        {
+            get { return _revision; }
+            set { _revision = value; }
+        }
+
+        /// <summary>Sets the revision to the current program version (user version outside the build environment).</summary>
+        public virtual void SetRevision()
+        {
+            _revision = CustomizationSection.GetRev();
+        }
+
+        /// <summary>Called on each change: the element takes the current revision and is marked modified.</summary>
+        internal virtual void UpdateRevision()
+        {
+            SetRevision();
+            SetIsModified();
+        }
+
+        /// <summary>The oldest program version that understands the element (the file's Revision element).</summary>
+        [XmlIgnore]
+        public Revision CompatibilityRevision { get; set; }
+
+        /// <summary>
+        /// Whether this program version can use the element: its compatibility revision is not
+        /// newer than the running version.
+        /// </summary>
+        [XmlIgnore]
+        public bool IsCompatible
+        {
+            get
+            {
+                Revision rev = CompatibilityRevision;
+                if (rev == null)
+                    return true;
+                if (rev.MajorVersion != CustomizationSection.CurrMajorVer)
+                    return rev.MajorVersion < CustomizationSection.CurrMajorVer;
+                return rev.MinorVersion <= CustomizationSection.CurrMinorVer;
+            }
+        }
+
+        /// <summary>The revision of the last change (as Revision).</summary>
+        [XmlIgnore]
+        public Revision ModifiedRevision
+        {
+            get { return _revision; }
+        }
+
+        /// <summary>Whether the user changed the element (its revision has a user version).</summary>
+        public bool UserModified()
+        {
+            return _revision != null && _revision.UserVersion > 0;
+        }
+
+        /// <summary>Raised when the element or one of its collections changed.</summary>
+        public event EventHandler Modified;
+
+        public void FireModifiedEvent()
+        {
+            if (Modified != null)
+                Modified(this, EventArgs.Empty);
+            SetIsModified();
+        }
+    }
+
+    /// <summary>
     /// An element of a customization file with its own identifier (UID) in the section's UID table
     /// and the revision of the last change made to it.
     /// </summary>
-    public abstract class CustomizationElement : ElementBase
+    public abstract class CustomizationElement : VersionableElement
     {
         private string prvtUID;
-        private Revision _revision;
 
         /// <summary>
-        /// An element made with a parent that belongs to a section gets a new UID at once and the
-        /// current revision; an element made for reading (no parent) gets both from the file.
+        /// An element made with a parent that belongs to a section gets a new UID at once; an
+        /// element made for reading (no parent) gets it from the file.
         /// </summary>
         protected CustomizationElement(ElementBase parent) : base(parent)
         {
             if (parent != null)
-            {
-                _revision = CustomizationSection.GetRev();
                 IssueUID();
-            }
         }
 
         /// <summary>An element made with a parent, keeping a given revision instead of the current one.</summary>
-        protected CustomizationElement(ElementBase parent, Revision revision) : this(parent)
+        protected CustomizationElement(ElementBase parent, Revision revision) : base(parent, revision)
         {
-            if (revision != null)
-                _revision = new Revision(revision);
+            if (parent != null)
+                IssueUID();
         }
 
         /// <summary>
@@ -85,33 +176,6 @@ namespace Autodesk.AutoCAD.Customization
             return CustomizationSection.IsBldEnv() ? "" : "U";
         }
 
-        /// <summary>The revision of the element's last change.</summary>
-        [XmlIgnore]
-        public Revision Revision
-        {
-            get { return _revision; }
-        }
-
-        /// <summary>The revision as read from or written to the file.</summary>
-        [XmlElement("ModifiedRev")]
-        internal Revision SerializedRevision
-        {
-            get { return _revision; }
-            set { _revision = value; }
-        }
-
-        /// <summary>Sets the revision to the current program version (user version outside the build environment).</summary>
-        public virtual void SetRevision()
-        {
-            _revision = CustomizationSection.GetRev();
-        }
-
-        /// <summary>Called on each change: the element takes the current revision and is marked modified.</summary>
-        internal virtual void UpdateRevision()
-        {
-            SetRevision();
-            SetIsModified();
-        }
 
         /// <summary>After reading (or after NullifyUID) the element's UID is registered, or a new one issued.</summary>
         internal override void PostProcess(ElementBase parent)
@@ -132,50 +196,6 @@ namespace Autodesk.AutoCAD.Customization
             prvtUID = null;
         }
 
-        /// <summary>The oldest program version that understands the element (the file's Revision element).</summary>
-        [XmlIgnore]
-        public Revision CompatibilityRevision { get; set; }
-
-        /// <summary>
-        /// Whether this program version can use the element: its compatibility revision is not
-        /// newer than the running version.
-        /// </summary>
-        [XmlIgnore]
-        public bool IsCompatible
-        {
-            get
-            {
-                Revision rev = CompatibilityRevision;
-                if (rev == null)
-                    return true;
-                if (rev.MajorVersion != CustomizationSection.CurrMajorVer)
-                    return rev.MajorVersion < CustomizationSection.CurrMajorVer;
-                return rev.MinorVersion <= CustomizationSection.CurrMinorVer;
-            }
-        }
-
-        /// <summary>The revision of the last change (as Revision).</summary>
-        [XmlIgnore]
-        public Revision ModifiedRevision
-        {
-            get { return _revision; }
-        }
-
-        /// <summary>Whether the user changed the element (its revision has a user version).</summary>
-        public bool UserModified()
-        {
-            return _revision != null && _revision.UserVersion > 0;
-        }
-
-        /// <summary>Raised when the element or one of its collections changed.</summary>
-        public event EventHandler Modified;
-
-        public void FireModifiedEvent()
-        {
-            if (Modified != null)
-                Modified(this, EventArgs.Empty);
-            SetIsModified();
-        }
 
         /// <summary>Adds the element's properties to a property bag for the editor's grid.</summary>
         public virtual void FillPropertyBag(IPropertyBag bag)
@@ -187,10 +207,23 @@ namespace Autodesk.AutoCAD.Customization
         {
         }
 
+        [NonSerialized]
+        private System.Collections.Generic.Dictionary<string, bool> _verticalSupport;
+
         /// <summary>Marks the element as supported (or not) by the vertical product named.</summary>
         internal virtual void SetVerticalSupport(string str, bool value)
         {
+            if (_verticalSupport == null)
+                _verticalSupport = new System.Collections.Generic.Dictionary<string, bool>(StringComparer.OrdinalIgnoreCase);
+            _verticalSupport[str] = value;
             SetIsModified();
+        }
+
+        /// <summary>Whether the vertical product named supports the element (all do unless marked otherwise).</summary>
+        public bool GetVerticalSupport(string str)
+        {
+            bool value;
+            return _verticalSupport == null || !_verticalSupport.TryGetValue(str, out value) || value;
         }
 
         /// <summary>Collects the menu macros the element refers to.</summary>
@@ -202,14 +235,6 @@ namespace Autodesk.AutoCAD.Customization
         {
             return ElementID ?? base.ToString();
         }
-    }
-
-    /// <summary>An element whose revision may be kept when it is copied.</summary>
-    public abstract class VersionableElement : CustomizationElement
-    {
-        protected VersionableElement(ElementBase parent) : base(parent) { }
-
-        protected VersionableElement(ElementBase parent, Revision revision) : base(parent, revision) { }
     }
 
     /// <summary>An element that refers to a menu macro by its UID.</summary>

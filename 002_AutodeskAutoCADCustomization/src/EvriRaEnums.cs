@@ -230,7 +230,8 @@ namespace Autodesk.AutoCAD.Customization
       [DescriptionAttribute("PROP_Value_IconText")]
       IconText = 2,
       [DescriptionAttribute("PROP_Value_Descriptive")]
-      Descriptive = 3 
+      Descriptive = 3,
+      IconAndText = IconText
    #endregion
    }
 
@@ -289,7 +290,9 @@ namespace Autodesk.AutoCAD.Customization
       [DescriptionAttribute("PROP_Value_Hide")]
       hide = 0,
       [DescriptionAttribute("PROP_Value_Show")]
-      show = 1 
+      show = 1,
+      Hide = hide,
+      Show = show
    #endregion
    }
 
@@ -368,7 +371,8 @@ namespace Autodesk.AutoCAD.Customization
       [DescriptionAttribute("PROP_Value_Yes")]
       yes = 1,
       [DescriptionAttribute("PROP_Value_Ignore")]
-      ignore = 2 
+      ignore = 2,
+      yntYes = yes
       #endregion
    }
    
@@ -405,7 +409,20 @@ namespace Autodesk.AutoCAD.Customization
       [DescriptionAttribute("PROP_Value_Overrides")]
       Overrides = 12,
       [DescriptionAttribute("PROP_Value_Legacy")]
-      Legacy = 13 
+      Legacy = 13,
+      // The kinds the editor's command list filters by.
+      AnyMacro = Any,
+      MenuBarMenu = Legacy,
+      BuiltIn = 100,
+      Enterprise = 101,
+      CustomCui = 102,
+      CoreFlyout = 103,
+      EntFlyout = 104,
+      CustomFlyout = 105,
+      CoreToolbar = 106,
+      EntToolbar = 107,
+      CustomToolbar = 108,
+      PartialFileMacro = 109
    }
 
  
@@ -449,7 +466,8 @@ namespace Autodesk.AutoCAD.Customization
       /// </summary>
       NOCONVERTER = 28,
       DockedOrientationConverter = 29,
-      DockableOrientationConverter = 30
+      DockableOrientationConverter = 30,
+      YesNoIgnoreConverter = YesNoIgnoreToggleConverter
    }
    
    //This is to change the shortcutkeychanged to reflect not only 
@@ -462,7 +480,9 @@ namespace Autodesk.AutoCAD.Customization
       /// NameChanged is the zero value, so a default-constructed action reads as a name change.
       /// </summary>
       NameChanged = 0,
-      KeyChanged = 1
+      KeyChanged = 1,
+      ChangeShortcutName = NameChanged,
+      ChangeShortcutKey = KeyChanged
    }
 
    //Used for the overrides for whether a given key is up or down according to implicit overrides
@@ -479,6 +499,8 @@ namespace Autodesk.AutoCAD.Customization
    public enum PanelPosition
    {
       Upper = 0,
-      Lower = 1
+      Lower = 1,
+      Default = Upper,
+      kLower = Lower
    }
 }

@@ -505,6 +505,11 @@ namespace Autodesk.AutoCAD.Customization
             eResourceImage      = 1,
             ePackageLooseFile   = 2,
             eFSLooseFile        = 3,
+            // The editor's names for these kinds.
+            eResId = eResourceImage,
+            Package = ePackageLooseFile,
+            kPackageLoose = ePackageLooseFile,
+            File = eFSLooseFile,
         }
 
         public static ImageType GetImageType(string imgMoniker)

@@ -147,6 +147,9 @@ namespace Autodesk.AutoCAD.Customization
     {
         internal TabletMenuItem() : base(null) { }
 
+        /// <summary>A blank cell at the end of the menu.</summary>
+        public TabletMenuItem(TabletMenu parent) : this(parent, (MenuMacro)null) { }
+
         public TabletMenuItem(TabletMenu parent, MenuMacro menuMacro) : this(parent, menuMacro, -1) { }
 
         public TabletMenuItem(TabletMenu parent, MenuMacro menuMacro, int index)

@@ -2,13 +2,6 @@ using System.Windows.Forms;
 using Microsoft.Win32;
 
 namespace Autodesk.AutoCAD.Customization {
-    # region Public Delegates
-    /// <summary>
-    /// Raised by the button control to report what the user did.
-    /// </summary>
-    public delegate void ButtonControlEventHandler(object sender, ButtonControlEventArgs bcea);
-    #endregion
-
     # region Public Enums
     //The type of action the user has interacted with in the control
     public enum ButtonControlAction {

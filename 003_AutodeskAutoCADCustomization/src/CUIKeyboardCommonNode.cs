@@ -18,11 +18,11 @@ namespace Autodesk.AutoCAD.Customization
 
 		protected override void addContextMenuItems(ContextMenu cm)
 		{
-			CUITreeNode.addMenuItemSeparator(cm);
+			base.addMenuItemSeparator(cm);
 			addEditMenuItem(cm, "CM_NewTemporaryOverride", new System.EventHandler(cm_NewTemporaryOverride_Click));
 
 			addContextMenuRenameDelete(cm, null, null, false);
-			CUITreeNode.addContextMenuDuplicateCopyPaste(cm);
+			base.addContextMenuDuplicateCopyPaste(cm);
 		}
 
 		private void cm_NewTemporaryOverride_Click(object sender, System.EventArgs e)
@@ -37,7 +37,7 @@ namespace Autodesk.AutoCAD.Customization
 
 		public static void CreateTemporaryOverride(CustomizationSection cui, CUITreeNode parentNode)
 		{
-			CustomizationGroup cg = cui.MenuGroup;
+			MenuGroup cg = cui.MenuGroup;
 
 			// Create a new temp override
 			TemporaryOverride newTemp = new TemporaryOverride(cg, cui.CreateNewMenuMacro());
@@ -298,7 +298,7 @@ namespace Autodesk.AutoCAD.Customization
 		protected override void addContextMenuItems(ContextMenu cm)
 		{
 			addContextMenuRenameDelete(cm, new System.EventHandler(cm_Rename_Click), new System.EventHandler(cm_Remove_Click), true);
-			CUITreeNode.addContextMenuDuplicateCopyPaste(cm);
+			base.addContextMenuDuplicateCopyPaste(cm);
 		}
 
 		internal override void cm_Paste_Click(object sender, System.EventArgs e)

@@ -118,7 +118,7 @@ namespace Autodesk.AutoCAD.Customization
                     if (pm.PopAlias != null)
                     {
                         // won't include popup & context menu
-                        CUIMenuNode newnode = new CUIMenuNode(pm, mCUIFile);
+                        CUIMenuNode newnode = new CUIMenuNode(pm, mCUIFile, null);
                         newnode.PopulateChildNodes();
                         Nodes.Add(newnode);
                     }
@@ -132,7 +132,7 @@ namespace Autodesk.AutoCAD.Customization
 
 			addEditMenuItem(cm, "CM_NewMenu", new EventHandler(cm_NewMenu_Click));
 
-            addContextMenuRenameDelete(cm);
+            addContextMenuRenameDelete(cm, null, null, false);
 
 			addContextMenuDuplicateCopyPaste(cm); // PopMenu can be copped and pasted as item in a menu
 

@@ -304,9 +304,9 @@ namespace Autodesk.AutoCAD.Customization {
 			// Pasting a panel onto a panel asks for a name change, so the copy does not clash with
 			// an existing panel name.
 			if (MainForm.mainTab.mCopiedItems[0] is CUIPanelNode)
-				DoPaste(sender, e, changeName: true);
+				DoPaste(sender, e, bOnParent: true);
 			else
-				DoPaste(sender, e, changeName: false);
+				DoPaste(sender, e, bOnParent: false);
 		}
 		void appendNewRow(object sender, EventArgs e) {
 			Panel pnl = this.Tag as Panel;

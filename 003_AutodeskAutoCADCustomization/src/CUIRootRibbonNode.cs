@@ -5,7 +5,7 @@ using System.Windows.Forms;
 using Autodesk.AutoCAD.Customization;
 using Autodesk.AutoCAD.Internal;
 using Autodesk.Windows;
-using MSTreeview = Autodesk.AutoCAD.Windows.MultiSelectTreeview;
+using MSTreeview = Autodesk.AutoCAD.Customization.MultiSelectTreeview;
 
 
 namespace Autodesk.AutoCAD.Customization

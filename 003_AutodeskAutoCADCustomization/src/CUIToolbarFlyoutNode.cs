@@ -111,18 +111,18 @@ namespace Autodesk.AutoCAD.Customization
 		protected override void addContextMenuItems(ContextMenu cm)
 		{
 			addEditMenuItem(cm, "CM_InsertSeparator", new System.EventHandler(appendToolbarItemSeparator));
-			CUITreeNode.addMenuItemSeparator(cm);
+			base.addMenuItemSeparator(cm);
 
 			addEditMenuItem(cm, "CM_NewToolbar", new System.EventHandler(cm_NewToolbar_Click));
 			addEditMenuItem(cm, "CM_NewFlyout", new System.EventHandler(appendNewFlyout));
 
 			addContextMenuRenameDelete(cm, new System.EventHandler(cm_Rename_Click), new System.EventHandler(cm_Remove_Click), false);
-			CUITreeNode.addContextMenuDuplicateCopyPaste(cm);
+			base.addContextMenuDuplicateCopyPaste(cm);
 		}
 
 		private void appendToolbarItemSeparator(object sender, EventArgs e)
 		{
-			CUIToolbarItemNode.addToolbarItemSeparator(this, LastNode);
+			addToolbarItemSeparator(this, LastNode);
 		}
 
 		private void appendNewFlyout(object sender, EventArgs e)

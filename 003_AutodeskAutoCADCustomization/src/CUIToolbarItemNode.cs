@@ -123,14 +123,14 @@ namespace Autodesk.AutoCAD.Customization
 
 		protected override void addContextMenuItems(ContextMenu cm)
 		{
-			CUITreeNode.addEditMenuItem(cm, "CM_InsertSeparator", new System.EventHandler(insertToolbarItemSeparator));
-			CUITreeNode.addMenuItemSeparator(cm);
+			base.addEditMenuItem(cm, "CM_InsertSeparator", new System.EventHandler(insertToolbarItemSeparator));
+			base.addMenuItemSeparator(cm);
 
-			CUITreeNode.addEditMenuItem(cm, "CM_NewToolbar", new System.EventHandler(cm_NewToolbar_Click));
-			CUITreeNode.addEditMenuItem(cm, "CM_NewFlyout", new System.EventHandler(insertNewFlyout));
+			base.addEditMenuItem(cm, "CM_NewToolbar", new System.EventHandler(cm_NewToolbar_Click));
+			base.addEditMenuItem(cm, "CM_NewFlyout", new System.EventHandler(insertNewFlyout));
 
 			addContextMenuRenameDelete(cm, null, new System.EventHandler(cm_Remove_Click), true);
-			CUITreeNode.addContextMenuDuplicateCopyPaste(cm);
+			base.addContextMenuDuplicateCopyPaste(cm);
 		}
 
 		internal override void cm_Paste_Click(object sender, System.EventArgs e)

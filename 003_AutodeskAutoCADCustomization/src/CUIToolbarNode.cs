@@ -198,7 +198,7 @@ namespace Autodesk.AutoCAD.Customization
 				}
 			}
 			sourceNode.CUIFile.SetIsModified();
-			sourceNode.CUIFile.FireElementModifiedEvent(toolbar);
+			toolbar.FireModifiedEvent();
 			return clone;
 		}
         /// <summary>

@@ -1,5 +1,5 @@
 using System.Windows.Forms;
-using MultiSelectTreeview = AcUiMtv.MultiSelectTreeview;
+using MultiSelectTreeview = Autodesk.AutoCAD.Customization.MultiSelectTreeview;
 
 namespace Autodesk.AutoCAD.Customization
 {

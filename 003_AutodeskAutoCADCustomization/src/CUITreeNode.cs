@@ -988,7 +988,7 @@ namespace Autodesk.AutoCAD.Customization
                 // Only pull-down menus are added to the workspaces. Shortcut menus are not added
                 // here.
                 addToWorkspaces(newMenu);
-                newMenuNode = new CUIMenuNode(newMenu, cui);
+                newMenuNode = new CUIMenuNode(newMenu, cui, null);
             }
 
             parent.Expand();

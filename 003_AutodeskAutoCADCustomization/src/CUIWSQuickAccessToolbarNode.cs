@@ -2,7 +2,7 @@ using System;
 using System.Collections;
 using System.Windows.Forms;
 using Autodesk.AutoCAD.Windows;
-using MultiSelectTreeview = AcUiMtv.MultiSelectTreeview;
+using MultiSelectTreeview = Autodesk.AutoCAD.Customization.MultiSelectTreeview;
 
 namespace Autodesk.AutoCAD.Customization
 {

@@ -1,7 +1,7 @@
 using System;
 using Autodesk.AutoCAD.Customization;
 using System.Windows.Forms;
-using MultiSelectTreeview = AcUiMtv.MultiSelectTreeview;
+using MultiSelectTreeview = Autodesk.AutoCAD.Customization.MultiSelectTreeview;
 
 namespace Autodesk.AutoCAD.Customization
 {

@@ -136,7 +136,7 @@ namespace Autodesk.AutoCAD.Customization
 
             // Only the model list is reordered here; the child nodes are then rebuilt from it, not
             // moved one by one.
-            CUITreeNode.ReOrderingNodes(WorkspaceRibbonRoot.WorkspaceTabs, nodes, insertionNode, insertAfter);
+            base.ReOrderingNodes(WorkspaceRibbonRoot.WorkspaceTabs, nodes, insertionNode, insertAfter);
 
             FireWorkspaceModifiedEvent();
             rePopulateChildNodes();

@@ -107,13 +107,13 @@ namespace Autodesk.AutoCAD.Customization
 			if (MSTreeView.OverrideContextMenu)
 			{
 				ContextMenu cm = new ContextMenu();
-				CUITreeNode.addMenuItem(cm, "CM_ExitPopulateWorkspace", new System.EventHandler(this.cm_ExitWorkspaceMode));
+				base.addMenuItem(cm, "CM_ExitPopulateWorkspace", new System.EventHandler(this.cm_ExitWorkspaceMode));
 				cm.Show(TreeView, loc);
 				return;
 			}
 
 			ContextMenu cm2 = new ContextMenu();
-			CUITreeNode.addEditMenuItem(cm2, "CM_Remove", new System.EventHandler(removeFromWS));
+			base.addEditMenuItem(cm2, "CM_Remove", new System.EventHandler(removeFromWS));
 			cm2.Show(TreeView, loc);
 		}
 

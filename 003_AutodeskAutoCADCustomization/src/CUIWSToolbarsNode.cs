@@ -1,4 +1,4 @@
-using MultiSelectTreeview = AcUiMtv.MultiSelectTreeview;
+using MultiSelectTreeview = Autodesk.AutoCAD.Customization.MultiSelectTreeview;
 
 namespace Autodesk.AutoCAD.Customization
 {

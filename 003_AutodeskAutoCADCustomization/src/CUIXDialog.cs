@@ -6,13 +6,6 @@ using Autodesk.AutoCAD.PlottingServices;
 using Autodesk.AutoCAD.Windows;
 
 namespace Autodesk.AutoCAD.Customization {
-    # region Public Delegates
-    /// <summary>
-    /// Raised by the image selector to report the user's choice.
-    /// </summary>
-    public delegate void ImageSelectorEventHandler(object sender, ImageSelectorEventArgs isea);
-    #endregion
-
     #region Public Enums
     //The type of action the user wants to perform inside the dialog
     public enum EventAction {

@@ -101,7 +101,7 @@ namespace Autodesk.AutoCAD.Customization
                     {
                         MacroGroupsPopulateHelper(grps, clc, cui, commandList);
                     }
-                    ICollection<CustomizationSection> partials = cui.getPartialCUIs();
+                    System.Collections.ICollection partials = cui.getPartialCUIs();
                     foreach (CustomizationSection partial in partials)
                     {
                         MacroGroupCollection ptGrps = partial.MenuGroup.MacroGroups;

@@ -340,7 +340,7 @@ namespace Autodesk.AutoCAD.Customization
 			menuItem = cm.MenuItems.Add(
 				cmLabel(ContextMenuEntry.New),
 				new EventHandler(this.contextMenuNew));
-            menuItem.Enabled = !this.Document.MainCuiFile.ReadOnly;
+            menuItem.Enabled = !Document.MainCuiFile.ReadOnly;
 
             if (isSomethingSelected)
 			{

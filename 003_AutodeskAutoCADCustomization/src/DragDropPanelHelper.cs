@@ -321,7 +321,7 @@ namespace Autodesk.AutoCAD.Customization
 					return;
 				}
 
-				IList items = new ArrayList();
+				ArrayList items = new ArrayList();
 				items.Add(sourceItem.ToolbarItem);
 				srcToolPanel = DragDropPanelHelper.FindToolPanelByItem(dlg.Panel, sourceItem.ToolbarItem);
 

@@ -558,6 +558,9 @@ namespace Autodesk.AutoCAD.Customization
         /// </summary>
         internal static CustomizationHostServices customizationHostServices = new CustomizationHostServices();
 
+        /// <summary>Fills a quick-properties object type with the properties the program shows for its class.</summary>
+        private readonly QuickPropertyControl quickPropertyControl = new QuickPropertyControl();
+
         public static CustomizationHostServices Instance()
         {
             return customizationHostServices;

@@ -11,5 +11,5 @@ namespace Autodesk.AutoCAD.Customization {
     /// <summary>
     /// How a cloned macro is handled when it meets an existing one.
     /// </summary>
-    internal enum MacroCloneAction { Replace, Rename, UseExist, Check }
+    internal enum MacroCloneAction { Replace, Rename, UseExist, Check, UseExist_UseAll }
 }

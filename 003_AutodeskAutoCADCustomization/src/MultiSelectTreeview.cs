@@ -20,6 +20,12 @@ namespace Autodesk.AutoCAD.Customization
         public const int Checked = 2;
         public const int Indeterminate = 3;
 
+        /// <summary>The state that hides a node's check box.</summary>
+        public static class CheckboxState
+        {
+            public const int Invisible = NoCheck;
+        }
+
         /// <summary>
         /// This selects the state image list (check boxes) rather than the normal icon list in
         /// TVM_SETIMAGELIST.

@@ -189,7 +189,12 @@ namespace Autodesk.AutoCAD.Customization {
         /// <summary>
         /// Highest index; the image list needs at least 65 images for every value to resolve.
         /// </summary>
-        AutoCAD                         = 64
+        AutoCAD                         = 64,
+
+        // The names the quick-property and double-click nodes use for these images.
+        QuickProperty = QuickProperties,
+        RolloverTooltip = RolloverTooltips,
+        DoubleClickActionMixed = DoubleClickActionDup
     }
 
     //Action on the dialog

@@ -53,6 +53,14 @@ namespace Autodesk.AutoCAD.Customization
       get { return treeView; }
     }
 
+    /// <summary>The check box states the tree's nodes take: shown unchecked, or checked.</summary>
+    public static class CheckedStatus
+    {
+      public const int Visible = MultiSelectTreeview.Unchecked;
+      public const int Unchecked = MultiSelectTreeview.Unchecked;
+      public const int Checked = MultiSelectTreeview.Checked;
+    }
+
     public void SetCheckboxState(int state)
     {
       foreach ( TreeNode node in treeView.Nodes )

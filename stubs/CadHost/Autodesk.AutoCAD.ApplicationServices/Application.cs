@@ -34,10 +34,20 @@ namespace Autodesk.AutoCAD.ApplicationServices
         {
             if (string.Equals(name, "VIEWSIZE", StringComparison.OrdinalIgnoreCase))
                 return DocumentManager.MdiActiveDocument.Editor.GetCurrentView().Height;
-            return SystemObjects.Variables[name].Value;
+            return Runtime.SystemObjects.Variables[name].Value;
         }
 
-        public static void SetSystemVariable(string name, object value) { SystemObjects.Variables.Set(name, value); }
+        public static void SetSystemVariable(string name, object value) { Runtime.SystemObjects.Variables.Set(name, value); }
+
+        /// <summary>The program's options (COM Preferences object).</summary>
+        public static object Preferences { get { return ((Interop.QuadatorApplication)QuadatorApplication).Preferences; } }
+
+        /// <summary>The program's main window: the console host has none, so dialogs have no owner.</summary>
+        public static Window MainWindow { get; } = new Window();
+
+        public static UserConfigurationManager UserConfigurationManager { get; } = new UserConfigurationManager();
+
+        public static DialogResult ShowModalDialog(IntPtr owner, Form formToShow) { return formToShow.ShowDialog(); }
     }
 
     public enum DocumentLockMode { NotLocked = 0, AutoWrite = 1 }

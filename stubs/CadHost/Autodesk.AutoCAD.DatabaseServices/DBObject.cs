@@ -153,9 +153,18 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public enum LineWeight { ByLayer = -1, LineWeight000 = 0, LineWeight035 = 35 }
 
+    /// <summary>A vertex of a polyline, polygon mesh or face mesh.</summary>
+    [Serializable]
+    public abstract class Vertex : Entity
+    {
+    }
+
     [Serializable]
     public abstract class Entity : DBObject
     {
+        /// <summary>Opens the entity for read only; the stand-in does not track open modes.</summary>
+        public void DowngradeOpen() { }
+
         private string layer = "0";
 
         /// <summary>A new entity takes the working drawing's current layer, as in the CAD program.</summary>

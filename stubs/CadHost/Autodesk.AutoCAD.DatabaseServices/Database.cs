@@ -151,6 +151,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         private long nextHandle = 1;
         private FileStream file;
 
+        public Database() : this(true, true) { }
+
         public Database(bool buildDefaultDrawing, bool noDocument)
         {
             TransactionManager = new TransactionManager(this);
@@ -329,8 +331,11 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     /// <summary>The services of the program hosting the drawing engine.</summary>
-    public abstract class HostApplicationServices
+    public abstract class HostApplicationServices : Runtime.DisposableWrapper
     {
+        /// <summary>The program's name ("acad" for the full program, "acadlt" for the light one).</summary>
+        public virtual string Program { get { return "acad"; } }
+
         public static HostApplicationServices Current { get; internal set; }
 
         public static Database WorkingDatabase { get; set; }
@@ -366,17 +371,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
             { "WBHELPONLINE", new SystemVariable((short)0) },
             { "FILEDIA", new SystemVariable((short)1) },
             { "CPROFILE", new SystemVariable("<<Unnamed Profile>>") },
+            { "MENUNAME", new SystemVariable(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "support", "quadator")) },
+            { "WSCURRENT", new SystemVariable("Drafting") },
         };
 
         public SystemVariable this[string name] { get { return variables[name]; } }
 
         internal void Set(string name, object value) { variables[name] = new SystemVariable(value); }
-    }
-
-    public static class SystemObjects
-    {
-        private static readonly SystemVariableCollection variables = new SystemVariableCollection();
-
-        public static SystemVariableCollection Variables { get { return variables; } }
     }
 }

@@ -18,7 +18,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             BlockTableRecord = blockTableRecord;
         }
 
-        public ObjectId BlockTableRecord { get; private set; }
+        public ObjectId BlockTableRecord { get; set; }
 
         public string Name
         {

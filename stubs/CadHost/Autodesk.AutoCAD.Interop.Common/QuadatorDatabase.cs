@@ -220,5 +220,14 @@ namespace Autodesk.AutoCAD.Interop.Common
     public class QuadatorPreferencesFiles
     {
         public string HelpFilePath { get; set; } = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Help", "help.chm");
+
+        /// <summary>The enterprise customization file ("." when none is set).</summary>
+        public string EnterpriseMenuFile { get; set; } = ".";
+
+        /// <summary>The folder of the user's button images.</summary>
+        public string CustomIconPath { get; set; } = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Icons");
+
+        /// <summary>The main customization file (MENUNAME), support\quadator.cuix beside the host.</summary>
+        public string MenuFile { get { return (string)ApplicationServices.Application.GetSystemVariable("MENUNAME"); } }
     }
 }

@@ -6,7 +6,7 @@ namespace Autodesk.AutoCAD.Interop
 {
     public interface IQuadatorApplication
     {
-        QuadatorPreferences Preferences { get; }
+        Common.QuadatorPreferences Preferences { get; }
         void ZoomExtents();
     }
 
@@ -14,9 +14,14 @@ namespace Autodesk.AutoCAD.Interop
     {
         private readonly QuadatorPreferences preferences = new QuadatorPreferences();
 
-        public QuadatorPreferences Preferences { get { return preferences; } }
+        public Common.QuadatorPreferences Preferences { get { return preferences; } }
 
         /// <summary>The console host has no screen to zoom.</summary>
         public void ZoomExtents() { }
+    }
+
+    /// <summary>The program's options as the Preferences object of the application gives them.</summary>
+    public class QuadatorPreferences : Common.QuadatorPreferences
+    {
     }
 }

@@ -32,6 +32,8 @@ namespace Autodesk.AutoCAD.Runtime
     {
         Modal = 0,
         UsePickSet = 2,
+        Session = 4,
+        NoUndoMarker = 8,
     }
 
     /// <summary>Registers a method as a command under its global name and group.</summary>

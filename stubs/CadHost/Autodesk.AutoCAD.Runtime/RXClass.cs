@@ -29,11 +29,24 @@ namespace Autodesk.AutoCAD.Runtime
         public string DxfName { get { return DatabaseServices.DBObject.DxfNameOf(type); } }
 
         public bool IsDerivedFrom(RXClass other) { return other != null && other.type.IsAssignableFrom(type); }
+
+        /// <summary>The class name the program knows the type by (AcDbLine, AcDbBlockReference, ...).</summary>
+        public string Name { get { return "AcDb" + type.Name; } }
+
+        /// <summary>A new object of the class.</summary>
+        public RXObject Create() { return (RXObject)Activator.CreateInstance(type, true); }
+    }
+
+    /// <summary>A managed object standing for a native one; disposing releases nothing in the stand-in.</summary>
+    [Serializable]
+    public abstract class DisposableWrapper : IDisposable
+    {
+        public void Dispose() { }
     }
 
     /// <summary>Objects compare by identity, with = and == as well (VB code compares them so).</summary>
     [Serializable]
-    public abstract class RXObject
+    public abstract class RXObject : DisposableWrapper
     {
         public static RXClass GetClass(Type type) { return RXClass.Of(type); }
 

@@ -31,3 +31,12 @@ namespace Autodesk.AutoCAD.Windows
         }
     }
 }
+
+namespace Autodesk.AutoCAD.Windows
+{
+    /// <summary>The program's shared visuals: its icon.</summary>
+    public static class Visuals
+    {
+        public static System.Drawing.Icon ApplicationIcon { get { return System.Drawing.SystemIcons.Application; } }
+    }
+}

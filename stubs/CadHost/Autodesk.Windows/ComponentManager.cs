@@ -9,5 +9,8 @@ namespace Autodesk.Windows
 
         /// <summary>The InfoCenter toolbar; the host's INFOCENTERSEARCH command searches from it.</summary>
         public static InfoToolbar InfoCenterToolBar { get; internal set; }
+
+        /// <summary>The clipboard format of ribbon items being dragged.</summary>
+        public const string RibbonItemDragFormat = "Autodesk.Windows.RibbonItems";
     }
 }

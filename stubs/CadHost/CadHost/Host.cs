@@ -54,6 +54,7 @@ namespace CadHost
             RegisterCommands(typeof(HostCommands));
             foreach (string addOn in AddOns)
                 LoadAddOn(addOn);
+            CreateUserProfile();
             Database database = new Database(true, false);
             Application.DocumentManager = new DocumentCollection(new Document(database));
             HostApplicationServices.WorkingDatabase = database;
@@ -82,6 +83,19 @@ namespace CadHost
             }
         }
 
+        /// <summary>
+        /// As the program does on its first start for a user: the user's profiles key under the
+        /// product key, whose default value names the current profile.
+        /// </summary>
+        private static void CreateUserProfile()
+        {
+            using (Microsoft.Win32.RegistryKey profiles = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(HostApplicationServices.Current.RegistryProductRootKey + "\\Profiles"))
+            {
+                if (profiles.GetValue(null) == null)
+                    profiles.SetValue(null, (string)SystemObjects.Variables["CPROFILE"].Value);
+            }
+        }
+
         /// <summary>The add-ons the program loads itself, before any drawing opens, when their
         /// assemblies lie beside the host: the civil add-on and the architecture add-on stand-ins.</summary>
         private static readonly string[] AddOns = { "CivilHost", "AecHost" };
@@ -106,7 +120,17 @@ namespace CadHost
         private static void Load(Assembly assembly)
         {
             plugins.Add(assembly);
-            Type[] types = assembly.GetTypes();
+            Type[] types;
+            try
+            {
+                types = assembly.GetTypes();
+            }
+            catch (ReflectionTypeLoadException e)
+            {
+                // Types built on libraries this machine lacks (WPF under Mono) cannot load; the
+                // plug-in's other classes and commands still do.
+                types = e.Types.Where(t => t != null).ToArray();
+            }
             Type[] applicationTypes = assembly.GetCustomAttributes(typeof(ExtensionApplicationAttribute), false)
                 .Select(a => ((ExtensionApplicationAttribute)a).Type).ToArray();
             if (applicationTypes.Length == 0)
@@ -121,7 +145,16 @@ namespace CadHost
             Type[] commandTypes = assembly.GetCustomAttributes(typeof(CommandClassAttribute), false)
                 .Select(a => ((CommandClassAttribute)a).Type).ToArray();
             foreach (Type type in commandTypes.Length > 0 ? commandTypes : types)
-                RegisterCommands(type);
+            {
+                try
+                {
+                    RegisterCommands(type);
+                }
+                catch (System.Exception e) when (e is FileNotFoundException || e is TypeLoadException)
+                {
+                    // A class whose methods name types of a missing library has no commands to offer.
+                }
+            }
         }
 
         /// <summary>Registers each command under its global name and under GROUP.NAME.</summary>

@@ -1,0 +1,213 @@
+using System;
+using System.Collections;
+using System.ComponentModel;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Autodesk.AutoCAD.Customization;
+using CadHost;
+using Xunit;
+
+// The customization commands run through CadHost's loading and dispatch, with the model (AcCui)
+// and the editor (AcCustomize) as the program loads them. Each dialog is answered in-process by a
+// handler that runs while the command's dialog is up, as a user would answer it.
+public class CommandTests : IDisposable
+{
+    static readonly string Bin = Path.GetDirectoryName(typeof(CommandTests).Assembly.Location);
+    readonly string dir = Path.Combine(Path.GetTempPath(), "cuicmd-" + Guid.NewGuid().ToString("N"));
+
+    public CommandTests()
+    {
+        Directory.CreateDirectory(dir);
+        // The main customization file the program starts with, copied so the tests can change it.
+        File.Copy(Path.Combine(Bin, "support", "quadator.cuix"), Path.Combine(dir, "quadator.cuix"));
+    }
+
+    public void Dispose() { Directory.Delete(dir, true); }
+
+    string MainFile { get { return Path.Combine(dir, "quadator.cuix"); } }
+
+    /// <summary>Runs the input with MENUNAME on the copy of the main file and FILEDIA 0; each open form goes to the handler.</summary>
+    string Run(string input, Action<Form> onForm = null)
+    {
+        EventHandler idle = (s, e) =>
+        {
+            // A form is answered once it and its controls are on screen.
+            foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.Visible && All(f).OfType<Button>().Any(b => b.Visible)).ToList())
+                if (onForm != null)
+                    onForm(f);
+        };
+        Application.Idle += idle;
+        try
+        {
+            var output = new StringWriter();
+            string script = "SETVAR\nMENUNAME\n" + Path.Combine(dir, "quadator") + "\nSETVAR\nFILEDIA\n0\n" + input;
+            Host.Run(new[] { Path.Combine(Bin, "AcCui.dll"), Path.Combine(Bin, "AcCustomize.dll") }, new StringReader(script), output);
+            return output.ToString();
+        }
+        finally
+        {
+            Application.Idle -= idle;
+        }
+    }
+
+    static TreeNode Child(TreeNode parent, Func<TreeNode, bool> match)
+    {
+        parent.Expand();
+        return parent.Nodes.Cast<TreeNode>().First(match);
+    }
+
+    /// <summary>A collection's node: at the top of a transfer tree, under the file's node in the customize tree.</summary>
+    static TreeNode Collection(TreeView tree, Type collectionType)
+    {
+        return tree.Nodes.Cast<TreeNode>().FirstOrDefault(n => collectionType.IsInstanceOfType(n.Tag))
+            ?? Child(tree.Nodes[0], n => collectionType.IsInstanceOfType(n.Tag));
+    }
+
+    static void Click(Form form, string buttonText)
+    {
+        All(form).OfType<Button>().First(b => b.Text == buttonText).PerformClick();
+    }
+
+    static System.Collections.Generic.IEnumerable<Control> All(Control c)
+    {
+        foreach (Control child in c.Controls)
+        {
+            yield return child;
+            foreach (Control d in All(child))
+                yield return d;
+        }
+    }
+
+    [Fact]
+    public void CuiEditsTheMainFileAndOkSavesTheEdit()
+    {
+        bool done = false;
+        Run("cui\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            TreeView tree = form.TreeViewControl.TreeView;
+            Assert.Equal("QUADATOR", tree.Nodes[0].Text);
+            TreeNode draw = Child(Collection(tree, typeof(ToolbarCollection)), n => n.Tag is Toolbar && ((Toolbar)n.Tag).Name == "Draw");
+            // Selecting the toolbar shows its properties; its name is changed in the grid.
+            tree.SelectedNode = draw;
+            form.CustPagePropertyControl.SetProperties((Toolbar)draw.Tag, (CUITreeNode)draw);
+            PropertyGrid grid = form.CustPagePropertyControl.PropertyGrid;
+            PropertyDescriptor name = TypeDescriptor.GetProperties(grid.SelectedObject).Cast<PropertyDescriptor>().First(p => p.Name == "PROP_Name_Name");
+            name.SetValue(grid.SelectedObject, "Drawing");
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.True(done);
+        CustomizationSection saved = new CustomizationSection(MainFile);
+        Assert.Equal("Drawing", saved.MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.ElementID == "ID_TbDraw").Name);
+    }
+
+    [Fact]
+    public void QuickCuiOpensTheDialogWithTheCommandsAndPropertiesOnly()
+    {
+        bool treeShown = true;
+        int commands = -1;
+        Run("quickcui\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || commands >= 0)
+                return;
+            treeShown = form.TheCustomizeTreeView.Visible;
+            commands = form.CommandListControl.ListView.Items.Count;
+            form.BeginInvoke((Action)form.Close);
+        });
+        Assert.False(treeShown);
+        Assert.Equal(3, commands);
+    }
+
+    [Fact]
+    public void CuiExportCopiesAToolbarToANewFile()
+    {
+        string target = Path.Combine(dir, "exported.cuix");
+        bool done = false;
+        Run("cuiexport\n" + target + "\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            Assert.Equal(MainForm.TabPageIndex.TransferTab, form.SelectedTab);
+            TransferTreeView left = form.getLeftTransferTreeView, right = form.getRightTransferTreeView;
+            TreeNode draw = Child(Collection(left.TreeViewControl.TreeView, typeof(ToolbarCollection)), n => n.Tag is Toolbar);
+            TreeNode toolbars = Collection(right.TreeViewControl.TreeView, typeof(ToolbarCollection));
+            // Dropping the toolbar on the right-hand file's toolbars (the tree's paste of a dragged node).
+            typeof(MultiSelectTreeview).GetMethod("pasteTreeNode", BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { typeof(ArrayList), typeof(CUITreeNode) }, null)
+                .Invoke(right.TreeViewControl.TreeView, new object[] { new ArrayList { draw }, toolbars });
+            // Saving the new file asks for its name on the command line (FILEDIA 0): the next input line.
+            Assert.True(MainForm.SaveDocument(right.Document, false));
+            form.DialogResult = DialogResult.Cancel;
+        });
+        Assert.True(done);
+        CustomizationSection exported = new CustomizationSection(target);
+        Toolbar copy = exported.MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.Name == "Draw");
+        Assert.Equal(new[] { "^C^C_line", "^C^C_circle" }, copy.ToolbarItems.Cast<ToolbarButton>().Select(b => b.MenuMacroReference.macro.Command));
+    }
+
+    [Fact]
+    public void CuiImportCopiesAToolbarOfAnotherFileIntoTheMainFile()
+    {
+        string source = Path.Combine(Bin, "..", "samples", "dimtools.cuix");
+        bool done = false;
+        Run("cuiimport\n", f =>
+        {
+            // The file dialog of the right-hand tree's Open takes the file to import from.
+            if (f.Text != "DLG_CustomizeUserInterface" && f.Text != "")
+            {
+                ComboBox fileName = All(f).OfType<ComboBox>().FirstOrDefault(c => c.GetType() == typeof(ComboBox) && !c.Text.Contains("(*."));
+                if (fileName != null)
+                {
+                    fileName.Text = Path.GetFullPath(source);
+                    Click(f, "Open");
+                }
+                return;
+            }
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            TransferTreeView left = form.getLeftTransferTreeView, right = form.getRightTransferTreeView;
+            typeof(TransferTreeView).GetMethod("OnOpen", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(right, null);
+            Application.DoEvents();
+            TreeNode dimension = Child(Collection(right.TreeViewControl.TreeView, typeof(ToolbarCollection)), n => n.Tag is Toolbar);
+            TreeNode toolbars = Collection(left.TreeViewControl.TreeView, typeof(ToolbarCollection));
+            typeof(MultiSelectTreeview).GetMethod("pasteTreeNode", BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { typeof(ArrayList), typeof(CUITreeNode) }, null)
+                .Invoke(left.TreeViewControl.TreeView, new object[] { new ArrayList { dimension }, toolbars });
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.True(done);
+        Toolbar copy = new CustomizationSection(MainFile).MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.Name == "Dimension");
+        Assert.Equal(new[] { "^C^C_dimlinear", "^C^C_dimaligned" }, copy.ToolbarItems.Cast<ToolbarButton>().Select(b => b.MenuMacroReference.macro.Command));
+    }
+
+    [Fact]
+    public void CuixListListsThePartsOfAPackage()
+    {
+        string output = Run("cuixlist\n", f =>
+        {
+            if (f.Text != "Select Menu Package to List")
+                return;
+            ComboBox fileName = All(f).OfType<ComboBox>().First(c => !c.Text.Contains("(*."));
+            fileName.Text = MainFile;
+            Click(f, "Open");
+        });
+        Assert.Contains("All parts in this package file:", output);
+        Assert.Contains("/Header.cui", output);
+        Assert.Contains("/ToolbarRoot.cui", output);
+        Assert.Contains("Images only, in this package file:", output);
+    }
+
+    [Fact]
+    public void InitialSetupWithoutTheSetupToolSaysItIsNotInstalled()
+    {
+        Assert.Contains("INITIALSETUP_CommandNotIntalled", Run("INITIALSETUP\n"));
+    }
+}
