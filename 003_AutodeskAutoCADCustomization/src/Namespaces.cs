@@ -6,6 +6,11 @@ namespace Autodesk.AutoCAD.Cui { }
 namespace Autodesk.AutoCAD.Customization.Converter { }
 namespace Autodesk.AutoCAD.Customization.Properties { }
 namespace Autodesk.AutoCAD.ApplicationServices.Customization { }
+namespace Autodesk.AutoCAD.Internal.Customization { }
+namespace Autodesk.AutoCAD.Interop.Customization { }
+namespace Autodesk.AutoCAD.PlottingServices { }
+namespace Autodesk.AutoCAD.Windows.ToolPalette { }
+namespace AcQuery { }
 namespace AcCui
 {
     /// <summary>The state images of the tree's check boxes (0 none, 1 unchecked, 2 checked, 3 indeterminate).</summary>
