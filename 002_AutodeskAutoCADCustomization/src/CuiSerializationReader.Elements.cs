@@ -259,7 +259,12 @@ namespace Autodesk.AutoCAD.Customization
 
         private Toolbar Read49_Toolbar(bool isNullable, bool checkType)
         {
-            Toolbar o = new Toolbar();
+            return ReadToolbarInto(new Toolbar());
+        }
+
+        /// <summary>A toolbar or tool panel: its aliases and its buttons, flyouts and controls.</summary>
+        private T ReadToolbarInto<T>(T o) where T : Toolbar
+        {
             ReadElementInto(o, null, name =>
             {
                 CustomizationElement item = null;
@@ -439,7 +444,24 @@ namespace Autodesk.AutoCAD.Customization
                 if (name != "Panel")
                     return false;
                 Panel panel = new Panel();
-                ReadElementInto(panel, null, null);
+                ReadElementInto(panel, null, child =>
+                {
+                    if (child == "Alias")
+                    {
+                        panel.Aliases.Add(Reader.ReadElementString());
+                        return true;
+                    }
+                    if (child != "PanelItemRef")
+                        return false;
+                    // The writer writes the upper tool panel's reference, then the lower one's.
+                    ToolPanelRef reference = new ToolPanelRef();
+                    ReadElementInto(reference, PanelRefNames, null);
+                    if (panel.UpperPanel == null)
+                        panel.UpperPanel = reference;
+                    else
+                        panel.LowerPanel = reference;
+                    return true;
+                });
                 if (panel.IsCompatible)
                     o.Panels.Add(panel);
                 return true;
@@ -449,12 +471,79 @@ namespace Autodesk.AutoCAD.Customization
 
         private void Read_ToolPanelRoot(bool isNullable, bool checkType, ToolPanelCollection o)
         {
-            ReadList(o, "ToolPanel", () => ReadPlain(new ToolPanel()), p => o.Add((ToolPanel)p));
+            ReadList(o, "ToolPanel", () => ReadToolbarInto(new ToolPanel()), p => o.Add((ToolPanel)p));
         }
 
         private void Read_QuickPropertiesRoot(bool isNullable, bool checkType, ObjectTypeCollection o)
         {
-            ReadList(o, "QuickObjectType", () => ReadPlain(new ObjectType()), t => o.Add((ObjectType)t));
+            ReadList(o, "QuickObjectType", () => ReadObjectType(new ObjectType()), t => o.Add((ObjectType)t));
+        }
+
+        private static readonly Dictionary<string, string> PanelRefNames = new Dictionary<string, string> { { "UID", "PanelReference" } };
+
+        private static readonly Dictionary<string, string> ObjectTypeNames = new Dictionary<string, string> { { "SubtypeGUID", "GUID" } };
+        private static readonly Dictionary<string, string> PropertyNames = new Dictionary<string, string>
+        {
+            { "Dispid", "dispid" }, { "Guid", "guid" }, { "CompareByGuid", "compareByGuid" }, { "CategoryId", "categoryId" },
+        };
+
+        /// <summary>A quick-properties object type: its class, name, properties (the marked ones) and subtypes.</summary>
+        private ObjectType ReadObjectType(ObjectType o)
+        {
+            ReadElementInto(o, ObjectTypeNames, name =>
+            {
+                switch (name)
+                {
+                    case "QuickClassName":
+                        SetMember(o, "ClassName", Reader.ReadElementString());
+                        return true;
+                    case "Name":
+                        SetMember(o, "SerializedDisplayName", Read11_XlateString(false, true));
+                        return true;
+                    case "QuickProperties":
+                        ReadProperties(o.GetPropertyCollection());
+                        return true;
+                    case "Subtypes":
+                        ReadElementInto(o.SubtypeList, null, child =>
+                        {
+                            if (child != "QuickObjectType")
+                                return false;
+                            o.SubtypeList.Add((ObjectSubtype)ReadObjectType(new ObjectSubtype()));
+                            return true;
+                        });
+                        return true;
+                }
+                return false;
+            });
+            return o;
+        }
+
+        private void ReadProperties(PropertyCollection list)
+        {
+            ReadElementInto(list, null, name =>
+            {
+                if (name == "QuickObjectProperty")
+                {
+                    ObjectProperty property = new ObjectProperty();
+                    ReadElementInto(property, PropertyNames, null);
+                    list.Add(property);
+                    return true;
+                }
+                if (name == "QuickObjectPropertyCategory")
+                {
+                    ObjectPropertyCategory category = new ObjectPropertyCategory();
+                    ReadElementInto(category, PropertyNames, child =>
+                    {
+                        if (child != "QuickProperties")
+                            return false;
+                        ReadProperties(category.PropertyList);
+                        return true;
+                    });
+                    list.Add(category);
+                    return true;
+                }
+                return false;
+            });
         }
     }
 }

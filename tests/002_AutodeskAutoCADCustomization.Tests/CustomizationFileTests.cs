@@ -65,7 +65,11 @@ public class CustomizationFileTests : IDisposable
         Change(cs);
         string saved = Path.Combine(dir, "saved.cuix");
         Assert.True(cs.SaveAs(saved));
-        AssertChanged(new CustomizationSection(saved), "Line", "Circle");
+        CustomizationSection back = new CustomizationSection(saved);
+        AssertChanged(back, "Line", "Circle");
+        // The quick properties of lines come back with their two properties.
+        ObjectType line = back.MenuGroup.QuickPropertiesObjectTypes.FindWithName("AcDbLine");
+        Assert.Equal(new[] { "Layer", "Length" }, line.PropCollection.Cast<ObjectPropertyBase>().Select(p => p.Name));
     }
 
     [Fact]
