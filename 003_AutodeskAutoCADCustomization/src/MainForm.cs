@@ -576,12 +576,22 @@ namespace Autodesk.AutoCAD.Customization
             ShowDialog(TabPageIndex.CustomizeTab, form => form.SetObjectTypeAsCurrentSelection(Document.MainCuiFile == null ? null : Document.MainCuiFile.MenuGroup.QuickPropertiesObjectTypes.FindWithName(objectClassName)));
         }
 
-        /// <summary>Dropping command buttons on a toolbar: the toolbar is saved with its file.</summary>
+        /// <summary>
+        /// The program reports that the commands dragged from the command list were dropped on one
+        /// of its toolbars: each becomes a button of that toolbar at the drop position.
+        /// </summary>
         public static void HandleDropToolbarButtons(string groupName, string toolbarId, int index)
         {
             Toolbar toolbar = FindToolbar(groupName, toolbarId);
-            if (toolbar != null)
-                updateToolbarPreview(toolbar);
+            if (toolbar == null || mainTab == null)
+                return;
+            foreach (UidPair uid in mainTab.commandList.ListView.SelectedUids)
+            {
+                MenuMacro macro = uid.Cui.getMenuMacro(uid.Uid);
+                if (macro != null)
+                    new ToolbarButton(macro.ElementID, macro.macro.Name, toolbar, index < 0 ? -1 : index++);
+            }
+            updateToolbarPreview(toolbar);
         }
 
         /// <summary>Gives a workspace of a file a quick access toolbar of its own; its UID.</summary>
@@ -598,9 +608,23 @@ namespace Autodesk.AutoCAD.Customization
             return qat.ElementID;
         }
 
+        /// <summary>
+        /// Gives a workspace the quick access toolbar of another workspace of the same file (the
+        /// file by the handle the program got for it); the toolbar's UID, or null when the source
+        /// workspace has none.
+        /// </summary>
         public static string CopyQATForWorkSpace(IntPtr customization, string sourceWorkspace, string destinationWorkspace)
         {
-            return null;
+            CustomizationSection cs = System.Runtime.InteropServices.GCHandle.FromIntPtr(customization).Target as CustomizationSection;
+            if (cs == null || cs.Workspaces == null)
+                return null;
+            int source = cs.Workspaces.IndexOfWorkspaceName(sourceWorkspace);
+            int destination = cs.Workspaces.IndexOfWorkspaceName(destinationWorkspace);
+            if (source < 0 || destination < 0 || cs.Workspaces[source].WorkspaceQuickAccessToolbar == null)
+                return null;
+            Workspace target = cs.Workspaces[destination];
+            target.WorkspaceQuickAccessToolbar = new WorkspaceQuickAccessToolbar(target, cs.Workspaces[source].WorkspaceQuickAccessToolbar);
+            return target.WorkspaceQuickAccessToolbar.ToolbarId;
         }
 
         private static void ShowDialog(TabPageIndex tab, Action<MainForm> prepare)
