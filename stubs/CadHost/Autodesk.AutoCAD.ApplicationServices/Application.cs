@@ -38,6 +38,11 @@ namespace Autodesk.AutoCAD.ApplicationServices
         }
 
         public static void SetSystemVariable(string name, object value) { Runtime.SystemObjects.Variables.Set(name, value); }
+
+        /// <summary>The program's options (COM Preferences object).</summary>
+        public static object Preferences { get { return ((Interop.QuadatorApplication)QuadatorApplication).Preferences; } }
+
+        public static DialogResult ShowModalDialog(IntPtr owner, Form formToShow) { return formToShow.ShowDialog(); }
     }
 
     public enum DocumentLockMode { NotLocked = 0, AutoWrite = 1 }

@@ -1,6 +1,5 @@
 // Stand-in for the CAD program: the application's quit and document events, WPF modal windows, text
-// sent to the command line, its system objects (variables, native module loader) and drawing
-// coordinate systems.
+// sent to the command line and drawing coordinate systems.
 using System;
 using System.Linq;
 
@@ -34,37 +33,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public event DocumentCollectionEventHandler DocumentActivated;
         public event DocumentDestroyedEventHandler DocumentDestroyed;
 #pragma warning restore 67
-    }
-}
-
-namespace Autodesk.AutoCAD.Runtime
-{
-    /// <summary>The program's system objects: its system variables and its loader of native modules.</summary>
-    public static partial class SystemObjects
-    {
-        private static readonly DatabaseServices.SystemVariableCollection variables = new DatabaseServices.SystemVariableCollection();
-
-        public static DatabaseServices.SystemVariableCollection Variables { get { return variables; } }
-
-        public static DynamicLinker DynamicLinker { get; } = new DynamicLinker();
-    }
-
-    /// <summary>The CAD program's loader of native modules (ARX applications): none of them is here.</summary>
-    public sealed partial class DynamicLinker
-    {
-        internal DynamicLinker() { }
-
-        public bool IsModuleLoaded(string name) { return false; }
-
-        /// <summary>A native module cannot be loaded by the stand-in; it stays not loaded.</summary>
-        public bool LoadModule(string fileName, bool printErrors, bool loadAsDependency)
-        {
-            if (printErrors)
-                CadHost.Host.Show("Unable to load " + fileName + ": native modules are not here.");
-            return false;
-        }
-
-        public bool UnloadModule(string fileName, bool forceUnload) { return false; }
     }
 }
 

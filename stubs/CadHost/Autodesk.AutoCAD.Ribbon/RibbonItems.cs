@@ -1,6 +1,5 @@
-// Stand-in for the CAD program's ribbon contents (Autodesk.Windows.RibbonPanel, RibbonItem,
-// RibbonButton, RibbonSplitButton; Autodesk.AutoCAD.Ribbon.RibbonCommandButton): a tab's panels
-// hold items, a split button holds more; the active tab and where the ribbon is docked.
+// Stand-in for the CAD program's ribbon contents (Autodesk.Windows.RibbonPanel, RibbonPanelSource):
+// a tab's panels hold items, a split button holds more; the active tab and where the ribbon is docked.
 using System;
 using System.Collections.ObjectModel;
 using System.Linq;
@@ -12,9 +11,6 @@ namespace Autodesk.AutoCAD.Ribbon
     {
         public RibbonDock DockState { get; set; } = RibbonDock.Top;
     }
-
-    /// <summary>A button that runs a command of the program.</summary>
-    public class RibbonCommandButton : Autodesk.Windows.RibbonButton { }
 }
 
 namespace Autodesk.Windows
@@ -53,23 +49,5 @@ namespace Autodesk.Windows
     public class RibbonPanelSource
     {
         public Collection<RibbonItem> Items { get; } = new Collection<RibbonItem>();
-    }
-
-    public class RibbonItem
-    {
-        public string Id { get; set; }
-        public string Text { get; set; }
-        public bool IsEnabled { get; set; } = true;
-    }
-
-    public class RibbonButton : RibbonItem { }
-
-    public class RibbonSplitButton : RibbonButton
-    {
-        public Collection<RibbonItem> Items { get; } = new Collection<RibbonItem>();
-
-#pragma warning disable 67 // The console host has no ribbon on screen whose drop-down a user opens.
-        public event EventHandler DropDownOpened;
-#pragma warning restore 67
     }
 }

@@ -33,6 +33,7 @@ namespace Autodesk.AutoCAD.Runtime
         Modal = 0,
         UsePickSet = 2,
         Session = 0x20000,
+        NoUndoMarker = 8,
     }
 
     /// <summary>Registers a method as a command under its global name and group.</summary>

@@ -1,13 +1,40 @@
-// Stand-in for the CAD program's task dialog (Autodesk.Windows.TaskDialog of its user-interface
-// assembly): a Windows Forms window with the instruction, the content text and one button per
-// common or custom button; Show answers the id of the button pressed.
+// Stand-in for the CAD program's task dialogs (Autodesk.Windows.TaskDialog) and the ribbon enums
+// of Autodesk.Windows that plug-ins convert from. A task dialog shows on the command line: its id
+// (or title and instruction) and texts, then the next input line answers it with a button number
+// (empty: the default button, else 1).
 using System;
 using System.Collections.Generic;
-using System.Drawing;
-using System.Windows.Forms;
+using System.Linq;
 
 namespace Autodesk.Windows
 {
+    public enum RibbonItemSize { Standard, Large }
+
+    public enum GalleryDisplayMode { Window, ComboBox, LargeButton, StandardButton }
+
+    public enum TaskDialogNotification { Created, ButtonClicked, VerificationClicked }
+
+    public class TaskDialogCallbackArgs : EventArgs
+    {
+        public TaskDialogNotification Notification { get; internal set; }
+        public bool VerificationFlagChecked { get; internal set; }
+    }
+
+    public class ActiveTaskDialog
+    {
+        private readonly HashSet<int> disabled = new HashSet<int>();
+
+        public void EnableButton(int buttonId, bool enable)
+        {
+            if (enable)
+                disabled.Remove(buttonId);
+            else
+                disabled.Add(buttonId);
+        }
+
+        internal bool IsEnabled(int buttonId) { return !disabled.Contains(buttonId); }
+    }
+
     public enum TaskDialogIcon { None = 0, Warning = 1, Error = 2, Information = 3, Shield = 4 }
 
     [Flags]
@@ -18,6 +45,8 @@ namespace Autodesk.Windows
 
     public class TaskDialogButton
     {
+        public TaskDialogButton() { }
+
         public TaskDialogButton(int id, string text)
         {
             ButtonId = id;
@@ -28,16 +57,22 @@ namespace Autodesk.Windows
         public string ButtonText { get; set; }
     }
 
+    public delegate bool TaskDialogCallback(ActiveTaskDialog taskDialog, TaskDialogCallbackArgs args, object callbackData);
+
     public class TaskDialog
     {
-        // The ids the common buttons answer, as the callers compare them (Yes is 6, Close 8).
-        private static readonly int[,] CommonIds = { { 1, 1 }, { 2, 6 }, { 4, 7 }, { 8, 2 }, { 16, 4 }, { 32, 8 } };
+        private readonly string id;
+        private readonly IDictionary<string, string> substitutions;
 
-        public TaskDialog()
+        private TaskDialog(string id, IDictionary<string, string> substitutions)
         {
-            Buttons = new List<TaskDialogButton>();
+            this.id = id;
+            this.substitutions = substitutions ?? new Dictionary<string, string>();
         }
 
+        public TaskDialog() : this(null, null) { }
+
+        public TaskDialogCallback Callback { get; set; }
         public string WindowTitle { get; set; }
         public string MainInstruction { get; set; }
         public string ContentText { get; set; }
@@ -47,54 +82,40 @@ namespace Autodesk.Windows
         public bool AllowDialogCancellation { get; set; }
         public bool UseCommandLinks { get; set; }
         public bool ShowProgressBar { get; set; }
-        public Icon WindowIcon { get; set; }
-        public List<TaskDialogButton> Buttons { get; private set; }
+        public System.Drawing.Icon WindowIcon { get; set; }
+        public List<TaskDialogButton> Buttons { get; } = new List<TaskDialogButton>();
 
-        /// <summary>
-        /// A dialog described in a task-dialog file of the CAD program; those files are not here,
-        /// so the dialog has the id as its title and the two buttons ids 1001 and 1002.
-        /// </summary>
-        public static TaskDialog CreateFromFile(Uri uri, string id, object owner)
+        /// <summary>A dialog of a task-dialog resource of the program; those resources are not here, so it has only its id.</summary>
+        public static TaskDialog CreateFromFile(Uri uri, string id, object owner) { return new TaskDialog(id, null); }
+
+        public static TaskDialog CreateFromFile(string source, string id) { return new TaskDialog(id, null); }
+
+        public static TaskDialog CreateFromFile(string source, string id, IDictionary<string, string> substitutions)
         {
-            TaskDialog dialog = new TaskDialog();
-            dialog.WindowTitle = id;
-            dialog.Buttons.Add(new TaskDialogButton(1001, "1001"));
-            dialog.Buttons.Add(new TaskDialogButton(1002, "1002"));
-            dialog.CommonButtons = TaskDialogCommonButtons.Cancel;
-            return dialog;
+            return new TaskDialog(id, substitutions);
         }
 
-        public int Show()
+        public int Show() { return Show(IntPtr.Zero); }
+
+        /// <summary>Asks for a button number; a "v" before it ticks the verification box first.</summary>
+        public int Show(IntPtr owner)
         {
-            using (Form form = new Form())
+            ActiveTaskDialog active = new ActiveTaskDialog();
+            string texts = string.Join(", ", substitutions.Select(s => s.Key + "=" + s.Value));
+            int byDefault = DefaultButton != 0 ? DefaultButton : 1;
+            string name = id ?? WindowTitle + ": " + MainInstruction;
+            string answer = CadHost.Host.Ask("Task dialog " + name + (texts.Length > 0 ? " (" + texts + ")" : "") + " <" + byDefault + ">: ") ?? "";
+            answer = answer.Trim();
+            if (answer.StartsWith("v", StringComparison.OrdinalIgnoreCase))
             {
-                form.Text = WindowTitle;
-                form.Icon = WindowIcon;
-                form.AutoSize = true;
-                form.AutoSizeMode = AutoSizeMode.GrowAndShrink;
-                form.StartPosition = FormStartPosition.CenterScreen;
-                FlowLayoutPanel panel = new FlowLayoutPanel { FlowDirection = FlowDirection.TopDown, AutoSize = true };
-                panel.Controls.Add(new Label { Text = MainInstruction, AutoSize = true, Font = new Font(form.Font, FontStyle.Bold) });
-                panel.Controls.Add(new Label { Text = ContentText, AutoSize = true });
-                int result = AllowDialogCancellation ? 2 : 0;
-                List<TaskDialogButton> all = new List<TaskDialogButton>(Buttons);
-                for (int i = 0; i < CommonIds.GetLength(0); i++)
-                {
-                    if (((int)CommonButtons & CommonIds[i, 0]) != 0)
-                        all.Add(new TaskDialogButton(CommonIds[i, 1], ((TaskDialogCommonButtons)CommonIds[i, 0]).ToString()));
-                }
-                foreach (TaskDialogButton b in all)
-                {
-                    Button button = new Button { Text = b.ButtonText, AutoSize = true, Tag = b.ButtonId };
-                    button.Click += (s, e) => { result = (int)((Button)s).Tag; form.Close(); };
-                    panel.Controls.Add(button);
-                    if (b.ButtonId == DefaultButton)
-                        form.AcceptButton = button;
-                }
-                form.Controls.Add(panel);
-                form.ShowDialog();
-                return result;
+                if (Callback != null)
+                    Callback(active, new TaskDialogCallbackArgs { Notification = TaskDialogNotification.VerificationClicked, VerificationFlagChecked = true }, null);
+                answer = answer.Substring(1).Trim();
             }
+            int button;
+            if (!int.TryParse(answer, out button))
+                button = byDefault;
+            return active.IsEnabled(button) ? button : byDefault;
         }
     }
 }
