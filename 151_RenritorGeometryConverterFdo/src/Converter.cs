@@ -3,6 +3,7 @@ using System;
 using System.Runtime.InteropServices;
 using Renritor.GeometryConverter.API;
 using Renritor.Graphic;
+using Dimensionality = Renritor.GeometryConverter.API.Dimensionality;
 
 namespace Renritor.GeometryConverter.Fdo
 {

@@ -8,7 +8,7 @@ namespace Renritor.GeometryConverter.Fdo
     /// Splits a polygon ring into straight runs and three-point arcs and converts geometries to the
     /// spatial library's forms.
     /// </summary>
-    class PolygonRingReader
+    partial class PolygonRingReader
     {
         private Renritor.GeometryConverter.API.Dimensionality _dimensionality = Renritor.GeometryConverter.API.Dimensionality.ALL;
 

@@ -10,7 +10,7 @@ namespace Renritor.Data
     /// The data connection of an open workspace, over the system connection's database: the
     /// data models the database holds (TB_DATAMODEL), jobs, and the map logic attached to it.
     /// </summary>
-    public class TBConnection
+    public partial class TBConnection
     {
         private Dictionary<DMCodeNumber, string> dataModelCodes;
 

@@ -8,7 +8,8 @@ namespace Renritor.GeometryConverter.API
     public enum Dimensionality
     {
         Dimension2d,
-        Dimension3d
+        Dimension3d,
+        ALL
     }
 
     /// <summary>

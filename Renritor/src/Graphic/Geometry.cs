@@ -14,7 +14,10 @@ namespace Renritor.Graphic
     {
         Line,
         Arc,
-        End
+        End,
+        Straight,
+        ArcBegin,
+        CircularArc
     }
 
     /// <summary>A vertex of a line string.</summary>

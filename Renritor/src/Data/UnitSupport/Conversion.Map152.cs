@@ -1,0 +1,51 @@
+using System;
+
+namespace Renritor.Data.UnitSupport
+{
+    /// <summary>The units a connection's values are kept in.</summary>
+    public enum MeasuringUnit
+    {
+        Undefined,
+        Radian,
+        Degree,
+        Grad,
+        Meter
+    }
+
+    /// <summary>What a unit measures.</summary>
+    public enum MeasuringUnitType
+    {
+        Azimuth,
+        Length
+    }
+
+    /// <summary>Conversions between the units and angle conventions of the data and the CAD program.</summary>
+    public static class Conversion
+    {
+        /// <summary>An angle in unit as radians; an undefined unit is taken as radians.</summary>
+        public static double ToRadians(double angle, MeasuringUnit unit)
+        {
+            switch (unit)
+            {
+                case MeasuringUnit.Degree:
+                    return angle * Math.PI / 180.0;
+                case MeasuringUnit.Grad:
+                    return angle * Math.PI / 200.0;
+                default:
+                    return angle;
+            }
+        }
+
+        /// <summary>
+        /// Turns an azimuth of the data (clockwise from north, in unit, or in defaultUnit when unit is
+        /// undefined) into a CAD angle (counter-clockwise in radians): north lies at northAngle, and
+        /// offset is added.
+        /// </summary>
+        public static double BetweenAzimuths(double azimuth, MeasuringUnit unit, double northAngle, MeasuringUnit defaultUnit, double offset)
+        {
+            if (unit == MeasuringUnit.Undefined)
+                unit = defaultUnit;
+            return northAngle - ToRadians(azimuth, unit) + offset;
+        }
+    }
+}
