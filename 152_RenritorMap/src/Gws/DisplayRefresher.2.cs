@@ -4,11 +4,11 @@ namespace Renritor.Map.Gws
     using System;
     using System.Runtime.InteropServices;
 
-    internal class DisplayRefresher : IEquatable<DisplayRefresher>, IDisposable
+    internal class ResourceIdWrapper : IEquatable<ResourceIdWrapper>, IDisposable
     {
         private MgResourceIdentifier _deleted;
 
-        public DisplayRefresher(string resourceIdentifierString)
+        public ResourceIdWrapper(string resourceIdentifierString)
         {
             this._deleted = null;
             if (null == resourceIdentifierString)
@@ -28,7 +28,7 @@ namespace Renritor.Map.Gws
         /// The wrapper takes over the given identifier, so disposing the wrapper disposes that
         /// identifier too.
         /// </summary>
-        public DisplayRefresher(MgResourceIdentifier resourceIdentifier)
+        public ResourceIdWrapper(MgResourceIdentifier resourceIdentifier)
         {
             this._deleted = null;
             this._SetResourceIdentifier(resourceIdentifier);
@@ -45,15 +45,15 @@ namespace Renritor.Map.Gws
         [return: MarshalAs(UnmanagedType.U1)]
         public override bool Equals(object otherObject)
         {
-            DisplayRefresher wrapper = null;
+            ResourceIdWrapper wrapper = null;
             // Null or any other type becomes null here and compares unequal.
-            wrapper = otherObject as DisplayRefresher;
+            wrapper = otherObject as ResourceIdWrapper;
             bool flag = this.Equals(wrapper);
             return flag;
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
-        public virtual bool Equals(DisplayRefresher otherResourceIdWrapper)
+        public virtual bool Equals(ResourceIdWrapper otherResourceIdWrapper)
         {
             MgResourceIdentifier identifier;
             MgResourceIdentifier identifier2 = null;

@@ -9,7 +9,7 @@ namespace Renritor.Map.Gws
     /// <summary>
     /// Holds information about geodata connection, renritor featre classes and FIDs for AutoCAD picked entities.
     /// </summary>
-    public class GwsRenritorFeatureInfo
+    public partial class GwsRenritorFeatureInfo
     {
         /// <summary>
         /// The feature's ID in the current data store.

@@ -86,7 +86,7 @@ namespace Renritor.Graphic
 
     /// <summary>A closed line string (its ring).</summary>
     [Serializable]
-    public class Polygon : LineString
+    public partial class Polygon : LineString
     {
         public Polygon()
         {

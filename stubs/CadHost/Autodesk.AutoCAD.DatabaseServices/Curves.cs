@@ -243,7 +243,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     /// <summary>A 3D polyline of straight segments.</summary>
     [Serializable]
-    public sealed class Polyline3d : Curve
+    public sealed partial class Polyline3d : Curve
     {
         internal const string DxfName = "POLYLINE";
 

@@ -21,6 +21,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         BinaryChunk = 310,
         ExtendedDataAsciiString = 1000,
         ExtendedDataRegAppName = 1001,
+        ExtendedDataInteger16 = 1070,
+        ExtendedDataInteger32 = 1071,
     }
 
     [Serializable]
@@ -51,7 +53,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public abstract class DBObject : Drawable
+    public abstract partial class DBObject : Drawable
     {
         [NonSerialized]
         private Database database;

@@ -8,7 +8,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     /// <summary>An insert of a block definition, placed by its block transform.</summary>
     [Serializable]
-    public sealed class BlockReference : Entity
+    public sealed partial class BlockReference : Entity
     {
         private Matrix3d blockTransform;
 
@@ -48,7 +48,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public sealed class DBPoint : Entity
+    public sealed partial class DBPoint : Entity
     {
         public DBPoint(Point3d position) { Position = position; }
 

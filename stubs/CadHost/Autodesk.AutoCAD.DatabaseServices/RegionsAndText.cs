@@ -10,7 +10,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public class DBText : Entity
+    public partial class DBText : Entity
     {
     }
 

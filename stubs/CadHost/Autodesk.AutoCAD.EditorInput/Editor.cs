@@ -39,7 +39,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public ObjectId[] GetContainers() { return new ObjectId[0]; }
     }
 
-    public sealed class SelectedObject
+    public sealed partial class SelectedObject
     {
         internal SelectedObject(ObjectId objectId) { ObjectId = objectId; }
 
@@ -302,7 +302,7 @@ namespace Autodesk.AutoCAD.EditorInput
             return implied.Length == 0 ? new PromptSelectionResult(PromptStatus.Error, null) : new PromptSelectionResult(PromptStatus.OK, new SelectionSet(implied));
         }
 
-        public void SetImpliedSelection(ObjectId[] selectedObjects) { implied = selectedObjects ?? new ObjectId[0]; }
+        public void SetImpliedSelection(ObjectId[] selectedObjects) { implied = selectedObjects ?? new ObjectId[0]; document.OnImpliedSelectionChanged(); }
 
         public PromptResult GetString(PromptStringOptions options)
         {

@@ -9,13 +9,13 @@ namespace Renritor.Data.Provider
     /// names Oracle and SQLite; SQLite runs on Mono's Mono.Data.Sqlite, Oracle's client is not
     /// here.
     /// </summary>
-    public abstract class ConnectionIdentifier
+    public abstract partial class ConnectionIdentifier
     {
         /// <summary>The database type's name, as handed to other programs.</summary>
         public abstract string DatabaseType { get; }
 
         /// <summary>The connection string without the password.</summary>
-        public abstract string SafeConnectionString { get; }
+        public abstract string SafeConnectionString { get; set; }
 
         /// <summary>A new, closed connection to the database.</summary>
         public abstract DbConnection CreateConnection();
@@ -40,6 +40,7 @@ namespace Renritor.Data.Provider
             public override string SafeConnectionString
             {
                 get { return "Data Source=" + ServiceName + ";User Id=" + UserName; }
+                set { ServiceName = Part(value, "Data Source"); UserName = Part(value, "User Id"); }
             }
 
             public override DbConnection CreateConnection()
@@ -70,6 +71,7 @@ namespace Renritor.Data.Provider
             public override string SafeConnectionString
             {
                 get { return "Data Source=" + FileName; }
+                set { FileName = Part(value, "Data Source"); }
             }
 
             /// <summary>A connection to the existing file (a missing file is an error, not a new database).</summary>
