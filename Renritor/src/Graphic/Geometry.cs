@@ -14,7 +14,10 @@ namespace Renritor.Graphic
     {
         Line,
         Arc,
-        End
+        End,
+        Straight,
+        ArcBegin,
+        CircularArc
     }
 
     /// <summary>A vertex of a line string.</summary>
@@ -83,7 +86,7 @@ namespace Renritor.Graphic
 
     /// <summary>A closed line string (its ring).</summary>
     [Serializable]
-    public class Polygon : LineString
+    public partial class Polygon : LineString
     {
         public Polygon()
         {
