@@ -3,11 +3,12 @@ Imports System.Runtime.InteropServices
 Public Class LocalizationUtilities
     ''' <summary>
     ''' The culture is captured once from the user's default locale. It only changes through
-    ''' UpdateCachedCultureInfo.
+    ''' UpdateCachedCultureInfo. kernel32 is not there under Mono, so the start value is the
+    ''' thread's culture, which Mono takes from the user's locale.
     ''' </summary>
     Private Shared m_ciOld As Globalization.CultureInfo _
     = New Globalization.CultureInfo( _
-        LocalizationUtilities.GetUserDefaultLCID())
+        Globalization.CultureInfo.CurrentCulture.LCID)
     <DllImportAttribute("kernel32.dll", ExactSpelling:=True)> _
     Public Shared Function GetUserDefaultLCID() As Integer
     End Function

@@ -52,7 +52,7 @@ namespace BreakingToolsWrap
 		public string problem;
 	}
 
-	public class BreakingTools
+	public partial class BreakingTools
 	{
 		/// <summary>
 		/// Reads the first pointer-sized field of the handle as a pointer to a null-terminated

@@ -4,13 +4,13 @@ using Autodesk.AutoCAD.Interop.Common;
 
 namespace Autodesk.AutoCAD.Interop
 {
-    public interface IQuadatorApplication
+    public partial interface IQuadatorApplication
     {
         QuadatorPreferences Preferences { get; }
         void ZoomExtents();
     }
 
-    public class QuadatorApplication : IQuadatorApplication
+    public partial class QuadatorApplication : IQuadatorApplication
     {
         private readonly QuadatorPreferences preferences = new QuadatorPreferences();
 

@@ -21,14 +21,14 @@ namespace Autodesk.AECC.Interop.Land
 
     public enum AeccSurfaceFilterType { aeccSFMajorContours = 0, aeccSFMinorContours = 1 }
 
-    public interface IAeccDatabase
+    public partial interface IAeccDatabase
     {
         AeccPoints Points { get; }
     }
 
     /// <summary>A drawing as the civil add-on automates it; New makes an empty one that Init
     /// joins to the CAD program's automation database.</summary>
-    public class AeccDatabase : QuadatorDatabase, IAeccDatabase
+    public partial class AeccDatabase : QuadatorDatabase, IAeccDatabase
     {
         public AeccDatabase() { }
 
@@ -126,7 +126,7 @@ namespace Autodesk.AECC.Interop.Land
         public IEnumerator GetEnumerator() { return new AeccSurfaceContour[0].GetEnumerator(); }
     }
 
-    public class AeccSurface : QuadatorEntity
+    public partial class AeccSurface : QuadatorEntity
     {
         /// <summary>The contour intervals of the surface's style.</summary>
         internal const double MinorInterval = 1, MajorInterval = 5;
@@ -259,7 +259,7 @@ namespace Autodesk.AECC.Interop.Land
         }
     }
 
-    public class AeccSite : QuadatorObject
+    public partial class AeccSite : QuadatorObject
     {
         private readonly AeccDatabase database;
 

@@ -14,7 +14,7 @@ namespace Autodesk.AECC.Interop.UiLand
         AeccDocument ActiveDocument { get; }
     }
 
-    public interface IAeccDocument : IAeccDatabase
+    public partial interface IAeccDocument : IAeccDatabase
     {
         AeccApplication Application { get; }
     }
@@ -35,7 +35,7 @@ namespace Autodesk.AECC.Interop.UiLand
 
     public class AeccApplicationClass : AeccApplication { }
 
-    public class AeccDocument : AeccDatabase, IAeccDocument
+    public partial class AeccDocument : AeccDatabase, IAeccDocument
     {
         private readonly AeccApplication application;
 

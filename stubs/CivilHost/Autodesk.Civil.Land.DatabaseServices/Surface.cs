@@ -64,7 +64,7 @@ namespace Autodesk.Civil.Land.DatabaseServices
     }
 
     [Serializable]
-    public sealed class TinSurface : Surface
+    public sealed partial class TinSurface : Surface
     {
         internal const string DxfName = "AECC_TIN_SURFACE";
 
