@@ -1,4 +1,5 @@
 using Autodesk.AECC.Interop.Land;
+using Autodesk.AECC.Interop.Roadway;
 using Autodesk.AECC.Interop.UiLand;
 using Autodesk.AutoCAD.Interop;
 
@@ -24,5 +25,10 @@ namespace Autodesk.ADSK.LandXDEHtml
 		public static AeccDocument AeccXDocument { get { return AeccXApplication.ActiveDocument; } }
 
 		public static AeccDatabase AeccXDatabase { get { return AeccXDocument.Database; } }
+
+		/// <summary>The active document as the roadway automation gives it, with its corridors.</summary>
+		public static AeccRoadwayDocument AeccXRoadwayDocument { get { return AeccRoadwayDocument.Of(Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.QuadatorDatabase); } }
+
+		public static AeccRoadwayDatabase AeccXRoadwayDatabase { get { return AeccXRoadwayDocument.Database; } }
 	}
 }

@@ -127,7 +127,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
 namespace Autodesk.AutoCAD.ApplicationServices.Core
 {
     /// <summary>The application object's core members, as the drawing engine's own assembly has them.</summary>
-    public static class Application
+    public static partial class Application
     {
         public static DocumentCollection DocumentManager { get { return ApplicationServices.Application.DocumentManager; } }
 

@@ -356,7 +356,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public object Value { get; private set; }
     }
 
-    public sealed class SystemVariableCollection
+    public sealed partial class SystemVariableCollection
     {
         // The system variables the plug-ins read, with the stand-in's values: help opens in the
         // local browser path, not online, and not through the shell's file association.

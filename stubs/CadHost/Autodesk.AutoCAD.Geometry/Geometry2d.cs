@@ -81,7 +81,7 @@ namespace Autodesk.AutoCAD.Geometry
         }
     }
 
-    public class Point2dCollection : IEnumerable
+    public partial class Point2dCollection : IEnumerable
     {
         private readonly List<Point2d> points = new List<Point2d>();
 

@@ -72,7 +72,7 @@ namespace Autodesk.AutoCAD.Interop.Common
         public void Update() { }
     }
 
-    public class QuadatorEntity : QuadatorObject
+    public partial class QuadatorEntity : QuadatorObject
     {
         protected internal QuadatorEntity(ObjectId id) : base(id) { }
 
@@ -124,7 +124,7 @@ namespace Autodesk.AutoCAD.Interop.Common
     }
 
     /// <summary>The model space block: entities added here go straight into the drawing.</summary>
-    public class QuadatorModelSpace : QuadatorObject, IEnumerable
+    public partial class QuadatorModelSpace : QuadatorObject, IEnumerable
     {
         private readonly QuadatorDatabase database;
 

@@ -9,11 +9,25 @@ namespace Autodesk.AutoCAD.Interop
     {
         string[] ListArx();
         void LoadArx(string name);
+        IQuadatorDocument ActiveDocument { get; }
+    }
+
+    /// <summary>The active drawing as the automation gives it.</summary>
+    public interface IQuadatorDocument
+    {
+        Common.QuadatorModelSpace ModelSpace { get; }
+    }
+
+    public class QuadatorDocument : Common.QuadatorDatabase, IQuadatorDocument
+    {
+        internal QuadatorDocument(Autodesk.AutoCAD.DatabaseServices.Database database) : base(database) { }
     }
 
     public partial class QuadatorApplication
     {
         private readonly List<string> loadedArx = new List<string>();
+
+        public IQuadatorDocument ActiveDocument { get { return new QuadatorDocument(ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database); } }
 
         public string[] ListArx() { return loadedArx.ToArray(); }
 

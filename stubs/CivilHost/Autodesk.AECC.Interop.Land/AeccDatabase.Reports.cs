@@ -148,7 +148,7 @@ namespace Autodesk.AECC.Interop.Land
 
     public sealed class AeccSettingsElevation : AeccSettingsDistance { internal AeccSettingsElevation(int precision) : base(precision) { } }
 
-    public sealed class AeccSettingsStation : AeccSettingsDistance { internal AeccSettingsStation(int precision) : base(precision) { } }
+    public sealed partial class AeccSettingsStation : AeccSettingsDistance { internal AeccSettingsStation(int precision) : base(precision) { } }
 
     public sealed class AeccSettingsGradeSlope : AeccSettingsDistance
     {
@@ -165,17 +165,23 @@ namespace Autodesk.AECC.Interop.Land
         public AeccGeometryPointType GeometryPointType { get; private set; }
     }
 
-    public sealed class AeccAlignmentStations : IEnumerable
+    /// <summary>A list of automation objects, read by index or in a loop.</summary>
+    public abstract class AeccList<T> : IEnumerable
     {
-        private readonly List<AeccAlignmentStation> stations;
+        internal AeccList(IEnumerable<T> items) { Items = items.ToList(); }
 
-        internal AeccAlignmentStations(List<AeccAlignmentStation> stations) { this.stations = stations; }
+        internal List<T> Items { get; private set; }
 
-        public int Count { get { return stations.Count; } }
+        public int Count { get { return Items.Count; } }
 
-        public AeccAlignmentStation Item(int index) { return stations[index]; }
+        public T Item(int index) { return Items[index]; }
 
-        public IEnumerator GetEnumerator() { return stations.GetEnumerator(); }
+        public IEnumerator GetEnumerator() { return Items.GetEnumerator(); }
+    }
+
+    public sealed class AeccAlignmentStations : AeccList<AeccAlignmentStation>
+    {
+        internal AeccAlignmentStations(List<AeccAlignmentStation> stations) : base(stations) { }
     }
 
     public interface IAeccAlignment
@@ -184,6 +190,10 @@ namespace Autodesk.AECC.Interop.Land
         string Description { get; }
         double StartingStation { get; }
         double EndingStation { get; }
+        double StationIndexIncrement { get; }
+        AeccSampleLineGroups SampleLineGroups { get; }
+        AeccProfiles Profiles { get; }
+        string GetStationStringWithEquations(double station);
     }
 
     public partial class AeccAlignment : QuadatorEntity, IAeccAlignment
@@ -281,12 +291,15 @@ namespace Autodesk.AECC.Interop.Land
         }
     }
 
+    /// <summary>A PVI with the grades of the tangents before and after it (0 at the ends).</summary>
     public class AeccProfilePVI
     {
         internal AeccProfilePVI(ProfilePVI pvi) { Station = pvi.Station; Elevation = pvi.Elevation; }
 
         public double Station { get; private set; }
         public double Elevation { get; private set; }
+        public double GradeIn { get; internal set; }
+        public double GradeOut { get; internal set; }
     }
 
     /// <summary>A PVI with a vertical curve; the stand-in's profiles have none.</summary>
@@ -294,24 +307,27 @@ namespace Autodesk.AECC.Interop.Land
     {
         internal AeccProfilePVICurve(ProfilePVI pvi) : base(pvi) { }
 
+        public AeccProfilePVICurveType EntityType { get; internal set; }
         public double BeginStation { get; internal set; }
         public double EndStation { get; internal set; }
+        public double BeginElevation { get; internal set; }
+        public double EndElevation { get; internal set; }
         public double HighPointStation { get; internal set; }
         public double LowPointStation { get; internal set; }
+        public double HighPointElevation { get; internal set; }
+        public double LowPointElevation { get; internal set; }
+        public double GradeChange { get; internal set; }
+        public double CurveLength { get; internal set; }
         public AeccProfileVerticalCurveType VerticalCurveType { get; internal set; }
     }
 
-    public sealed class AeccProfilePVIs : IEnumerable
+    public sealed class AeccProfilePVIs : AeccList<AeccProfilePVI>
     {
-        private readonly List<AeccProfilePVI> pvis;
-
-        internal AeccProfilePVIs(Profile profile) { pvis = profile.PVIs.Cast<ProfilePVI>().Select(p => new AeccProfilePVI(p)).ToList(); }
-
-        public int Count { get { return pvis.Count; } }
-
-        public AeccProfilePVI Item(int index) { return pvis[index]; }
-
-        public IEnumerator GetEnumerator() { return pvis.GetEnumerator(); }
+        internal AeccProfilePVIs(Profile profile) : base(profile.PVIs.Cast<ProfilePVI>().Select(p => new AeccProfilePVI(p)))
+        {
+            for (int i = 1; i < Items.Count; i++)
+                Items[i - 1].GradeOut = Items[i].GradeIn = (Items[i].Elevation - Items[i - 1].Elevation) / (Items[i].Station - Items[i - 1].Station);
+        }
     }
 
     public interface IAeccProfile
@@ -338,11 +354,11 @@ namespace Autodesk.AECC.Interop.Land
 namespace Autodesk.AECC.Interop.Land
 {
     /// <summary>The alignments of a site, or (siteless) those in no site.</summary>
-    public class AeccAlignments : AeccCollection<AeccAlignment>
+    public class AeccAlignmentsSite : AeccCollection<AeccAlignment>
     {
         private readonly ObjectId siteId;
 
-        internal AeccAlignments(AeccDatabase database, ObjectId siteId) : base(database) { this.siteId = siteId; }
+        internal AeccAlignmentsSite(AeccDatabase database, ObjectId siteId) : base(database) { this.siteId = siteId; }
 
         internal override IList<AeccAlignment> Members
         {
@@ -352,14 +368,14 @@ namespace Autodesk.AECC.Interop.Land
         internal override string NameOf(AeccAlignment member) { return member.Name; }
     }
 
-    public sealed class AeccAlignmentsSiteless : AeccAlignments
+    public sealed class AeccAlignmentsSiteless : AeccAlignmentsSite
     {
         internal AeccAlignmentsSiteless(AeccDatabase database) : base(database, ObjectId.Null) { }
     }
 
     public partial class AeccSite
     {
-        public AeccAlignments Alignments { get { return new AeccAlignments(database, Id); } }
+        public AeccAlignmentsSite Alignments { get { return new AeccAlignmentsSite(database, Id); } }
     }
 
     public sealed class AeccProfiles : AeccCollection<AeccProfile>

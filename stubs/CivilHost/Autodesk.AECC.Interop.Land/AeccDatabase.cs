@@ -230,7 +230,7 @@ namespace Autodesk.AECC.Interop.Land
         public AeccPointGroup Add(string name) { return new AeccPointGroup(Database.Database.AddObject(new PointGroup { Name = name })); }
     }
 
-    public class AeccLandFeatureLine : QuadatorEntity
+    public partial class AeccLandFeatureLine : QuadatorEntity
     {
         internal AeccLandFeatureLine(ObjectId id) : base(id) { }
 

@@ -55,7 +55,7 @@ namespace Autodesk.Civil.Land.DatabaseServices
     }
 
     [Serializable]
-    public sealed class Profile : Entity
+    public sealed partial class Profile : Entity
     {
         internal const string DxfName = "AECC_PROFILE";
 

@@ -22,6 +22,8 @@ namespace Autodesk.Civil.Land.DatabaseServices
 
         public string Description { get; set; } = "";
 
+        internal IEnumerable<Point3d> Vertices { get { return points; } }
+
         public IList<SurfaceBreakline> Breaklines { get { return breaklines.AsReadOnly(); } }
 
         public void AddBreakline(string name, IEnumerable<Point3d> vertices) { breaklines.Add(new SurfaceBreakline(name, vertices)); }

@@ -1,0 +1,105 @@
+Imports System.Windows.Forms
+Imports CadHost
+
+' The reports run through CadHost: road.txt draws surface Ground (handle 100, the plane rising
+' from 100 at y = -50 to 130 at y = 250, with a knoll of 110 at 100,100), alignment Axis (102:
+' 0,0 - 100,0 - 100,100), its layout profile Design (103) and existing-ground profile Terrain (104)
+' and sample lines at 0, 50 and 150 (group Stations); NETRUN starts a report, whose dialog is
+' filled in as it shows, as a user would.
+Public Class ReportTests
+    Private Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(ReportTests).Assembly.Location)
+    Private Shared ReadOnly Plugin As String = Path.Combine(Folder, "Report.dll")
+    Private Shared ReadOnly Samples As String = Path.Combine(Folder, "samples")
+
+    ''' <summary>The titles of the message boxes a run showed (each is closed as it shows).</summary>
+    Friend Shared ReadOnly Messages As New List(Of String)
+
+    ''' <summary>Runs the report on the drawing of the script; when its dialog (formName) shows,
+    ''' fill prepares it, then it saves to a file, Create and Quit are pressed. Returns the file's text.</summary>
+    Friend Shared Function RunReport(ByVal method As String, ByVal formName As String, Optional ByVal fill As Action(Of Form) = Nothing, Optional ByVal script As String = "road.txt") As String
+        Dim target As String = Path.Combine(Path.GetTempPath(), "civil-report.html")
+        File.Delete(target)
+        Messages.Clear()
+        Dim done As Boolean = False
+        Dim handler As EventHandler =
+            Sub(s, e)
+                For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm").ToList()
+                    Messages.Add(box.Text)
+                    box.Close()
+                Next
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = formName)
+                If dialog Is Nothing OrElse done Then Exit Sub
+                done = True
+                If fill IsNot Nothing Then fill(dialog)
+                dialog.Controls.Find("tbxReportName", True)(0).Text = target
+                CType(dialog.Controls.Find("butCreate", True)(0), Button).PerformClick()
+                CType(dialog.Controls.Find("butQuit", True)(0), Button).PerformClick()
+            End Sub
+        AddHandler Application.Idle, handler
+        Try
+            Dim input As String = File.ReadAllText(Path.Combine(Samples, script)) & "NETRUN" & vbLf & method & vbLf
+            Host.Run({Plugin}, New StringReader(input), New StringWriter())
+        Finally
+            RemoveHandler Application.Idle, handler
+        End Try
+        Assert.True(done, String.Join(", ", Messages))
+        Return File.ReadAllText(target)
+    End Function
+
+    <Fact>
+    Public Sub PlanReportListsTheTangentsOfTheAlignment()
+        Dim html As String = RunReport("Report.Dlg_InfoAxe.AxePlan_RunReport", "Dlg_InfoAxe")
+        Assert.Contains("AxePlan_Html_Align_Name Road - Baseline<br>", html)
+        ' The start point, then each tangent (direction, length) and its end station and X, Y.
+        Assert.Contains("<td align=""left"">0+00.000</td><td align=""left"">0.000</td><td align=""left"">0.000</td></tr>" & vbCrLf &
+                        "<tr><td align=""left"">DR1</td><td align=""left"">ANG=90.0000</td><td align=""left"">100.000</td>", html.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf))
+        Assert.Contains("<td align=""left"">DR2</td><td align=""left"">ANG=0.0000</td>", html)
+        Assert.Contains("<td align=""left"">2+00.000</td><td align=""left"">100.000</td><td align=""left"">100.000</td>", html)
+    End Sub
+
+    <Fact>
+    Public Sub ProfileReportListsTheGradesBetweenPVIs()
+        Dim html As String = RunReport("Report.Dlg_InfoProfil.InfoProfil_RunReport", "Dlg_InfoProfil")
+        Assert.Contains("Profil_Fra_Html_Profil_Name Road - Profile<br>", html)
+        Assert.Contains("<td align=""left"">D1</td><td align=""left"">PENTE= 10.00%</td><td align=""right"">100.000</td>", html)
+        Assert.Contains("<td align=""left"">D2</td><td align=""left"">PENTE= 5.00%</td>", html)
+        Assert.Contains("<td align=""right"">2+00.000</td><td align=""right"">116.000</td>", html)
+    End Sub
+
+    <Fact>
+    Public Sub GroundTableGivesEachSampleLinesSectionOfTheSurface()
+        Dim html As String = RunReport("Report.Dlg_TabulTN.TabulTN_RunReport", "Dlg_TabulTN")
+        Assert.Contains("PROFIL N° SL-3 : S=1+50.000 ZTN=106.667  X=100.000 Y=50.000", html)
+        Assert.Contains("<td align=""left"">COTE</td><td align=""right"">104.333</td><td align=""right"">103.333</td><td align=""right"">102.667</td>", html)
+        Assert.Equal(3, html.Split({" / TERRAIN 3 POINTS"}, StringSplitOptions.None).Length - 1)
+    End Sub
+
+    <Fact>
+    Public Sub AStationTypedForTheSelectedRowLimitsItsRange()
+        Dim html As String = RunReport("Report.Dlg_TabulTN.TabulTN_RunReport", "Dlg_TabulTN",
+            Sub(d)
+                Dim box As Control = d.Controls.Find("StartStaEdit", True)(0)
+                box.Focus()
+                box.Text = "0+40"
+                d.Controls.Find("ListView", True)(0).Focus()
+            End Sub)
+        Assert.Contains("TabulTN_Html_Plage_Abscisse 0+40.000 2+00.000", html)
+        Assert.DoesNotContain("SL-1", html)
+        Assert.Contains("SL-2", html)
+    End Sub
+
+    <Fact>
+    Public Sub DesignTableGivesGroundDesignAndCrossfalls()
+        ' At 0+50 the ground profile is 103.333 and the corridor's 106; the edges are 0.07 below
+        ' the axis 3.5 away: 2.0% (edge to axis) both sides.
+        Dim html As String = RunReport("Report.Dlg_TabulPR.TabulPR_RunReport", "Dlg_TabulPR")
+        Assert.Contains("<td align=""right"">SL-2</td><td align=""right"">0+50.000</td><td align=""right"">103.333</td><td align=""right"">106.000</td><td align=""right"">50.000</td><td align=""right"">0.000</td><td align=""right"">2.0%</td><td align=""right"">2.0%</td>", html)
+    End Sub
+
+    <Fact>
+    Public Sub DaylightReportGivesWhereTheCorridorMeetsTheGround()
+        ' The daylight points are 8 either side; their level is the surface's there.
+        Dim html As String = RunReport("Report.Dlg_Daylight.Daylight_RunReport", "Dlg_Daylight")
+        Assert.Contains("<td align=""right"">SL-1</td><td align=""right"">-8.000</td><td align=""right"">0.000</td><td align=""right"">8.000</td><td align=""right"">104.133</td><td align=""right"">8.000</td><td align=""right"">0.000</td><td align=""right"">-8.000</td><td align=""right"">102.800</td>", html)
+    End Sub
+End Class
