@@ -221,8 +221,10 @@ Public Class dlgPTrav
         ' The width is the sum of distances between consecutive vertices. Vertices at x = 10, 14
         ' and 20 on one line give 4 + 6 = 10.
         Dim oPt0 As Autodesk.AutoCAD.Geometry.Point3d = Autodesk.AutoCAD.Geometry.Point3d.Origin
+        Dim bFirst As Boolean = True
         For Each slv As Autodesk.AECC.Interop.Land.AeccSampleLineVertex In oSl.Vertices
-            If oPt0 = Autodesk.AutoCAD.Geometry.Point3d.Origin Then
+            If bFirst Then
+                bFirst = False
                 oPt0 = New Autodesk.AutoCAD.Geometry.Point3d(CType(slv.Location, Double()))
             Else
                 Dim oPt1 As New Autodesk.AutoCAD.Geometry.Point3d(CType(slv.Location, Double()))

@@ -1,11 +1,12 @@
 Imports System.Windows.Forms
 Imports CadHost
 
-' The reports run through CadHost: road.txt draws surface Ground (handle 100, the plane rising
-' from 100 at y = -50 to 130 at y = 250, with a knoll of 110 at 100,100), alignment Axis (102:
-' 0,0 - 100,0 - 100,100), its layout profile Design (103) and existing-ground profile Terrain (104)
-' and sample lines at 0, 50 and 150 (group Stations); NETRUN starts a report, whose dialog is
-' filled in as it shows, as a user would.
+' The reports run through CadHost: road.txt draws surface Ground (handle 100: the plane rising from
+' 100 at y = -50 to 130 at y = 250, with a knoll of 110 at 100,100), corridor Road (104) along the
+' alignment Road - Baseline (102: 0,0 - 100,0 - 100,100) and its profile (103: 101, 111, 116 at
+' 0, 100, 200) with edge points at 3.5 and daylight points at 8 either side, the ground profile
+' Terrain (105) and sample lines SL-1 to SL-3 at 0, 50 and 150, 10 either side (group Stations);
+' NETRUN starts a report, whose dialog is worked as it shows, as a user would.
 Public Class ReportTests
     Private Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(ReportTests).Assembly.Location)
     Private Shared ReadOnly Plugin As String = Path.Combine(Folder, "Report.dll")
@@ -14,11 +15,10 @@ Public Class ReportTests
     ''' <summary>The titles of the message boxes a run showed (each is closed as it shows).</summary>
     Friend Shared ReadOnly Messages As New List(Of String)
 
-    ''' <summary>Runs the report on the drawing of the script; when its dialog (formName) shows,
-    ''' fill prepares it, then it saves to a file, Create and Quit are pressed. Returns the file's text.</summary>
-    Friend Shared Function RunReport(ByVal method As String, ByVal formName As String, Optional ByVal fill As Action(Of Form) = Nothing, Optional ByVal script As String = "road.txt") As String
-        Dim target As String = Path.Combine(Path.GetTempPath(), "civil-report.html")
-        File.Delete(target)
+    ''' <summary>Runs a report's start on the drawing of road.txt (after the commands in before);
+    ''' when its dialog (formName) shows, act works it as a user would and closes it. Message boxes
+    ''' are noted and closed.</summary>
+    Friend Shared Sub WithDialog(ByVal method As String, ByVal formName As String, ByVal act As Action(Of Form), Optional ByVal before As String = "")
         Messages.Clear()
         Dim done As Boolean = False
         Dim handler As EventHandler =
@@ -30,19 +30,34 @@ Public Class ReportTests
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = formName)
                 If dialog Is Nothing OrElse done Then Exit Sub
                 done = True
-                If fill IsNot Nothing Then fill(dialog)
-                dialog.Controls.Find("tbxReportName", True)(0).Text = target
-                CType(dialog.Controls.Find("butCreate", True)(0), Button).PerformClick()
-                CType(dialog.Controls.Find("butQuit", True)(0), Button).PerformClick()
+                act(dialog)
             End Sub
         AddHandler Application.Idle, handler
         Try
-            Dim input As String = File.ReadAllText(Path.Combine(Samples, script)) & "NETRUN" & vbLf & method & vbLf
+            Dim input As String = before & File.ReadAllText(Path.Combine(Samples, "road.txt")) & "NETRUN" & vbLf & method & vbLf
             Host.Run({Plugin}, New StringReader(input), New StringWriter())
         Finally
             RemoveHandler Application.Idle, handler
         End Try
         Assert.True(done, String.Join(", ", Messages))
+    End Sub
+
+    Private Shared Sub Click(ByVal dialog As Form, ByVal button As String)
+        CType(dialog.Controls.Find(button, True)(0), Button).PerformClick()
+    End Sub
+
+    ''' <summary>Runs a report whose dialog saves to a file: fill prepares the dialog, then the
+    ''' file is set, Create and Quit are pressed. Returns the file's text.</summary>
+    Friend Shared Function RunReport(ByVal method As String, ByVal formName As String, Optional ByVal fill As Action(Of Form) = Nothing, Optional ByVal before As String = "") As String
+        Dim target As String = Path.Combine(Path.GetTempPath(), "civil-report.html")
+        File.Delete(target)
+        WithDialog(method, formName,
+            Sub(dialog)
+                If fill IsNot Nothing Then fill(dialog)
+                dialog.Controls.Find("tbxReportName", True)(0).Text = target
+                Click(dialog, "butCreate")
+                Click(dialog, "butQuit")
+            End Sub, before)
         Return File.ReadAllText(target)
     End Function
 
@@ -101,5 +116,33 @@ Public Class ReportTests
         ' The daylight points are 8 either side; their level is the surface's there.
         Dim html As String = RunReport("Report.Dlg_Daylight.Daylight_RunReport", "Dlg_Daylight")
         Assert.Contains("<td align=""right"">SL-1</td><td align=""right"">-8.000</td><td align=""right"">0.000</td><td align=""right"">8.000</td><td align=""right"">104.133</td><td align=""right"">8.000</td><td align=""right"">0.000</td><td align=""right"">-8.000</td><td align=""right"">102.800</td>", html)
+    End Sub
+
+    <Fact>
+    Public Sub SectionBookAnalysisSaysWhichLayoutsASampleLineFits()
+        ' Each sample line is 20 wide (SL-1 crosses the drawing's origin); an A4 sheet at 1:100
+        ' takes 17, at 1:200 33.
+        Dim rows As New List(Of String)
+        WithDialog("Report.dlgPTrav.CahierPTrav_RunReport", "dlgPTrav",
+            Sub(d)
+                Click(d, "butAnalyse")
+                For Each row As DataGridViewRow In CType(d.Controls.Find("dgvSampleLine", True)(0), DataGridView).Rows
+                    rows.Add(String.Join(" ", row.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value))))
+                Next
+                Click(d, "butQuit")
+            End Sub)
+        Assert.Equal({"SL-1 0.00 20.00 NON OK OK OK OK OK OK OK", "SL-2 50.00 20.00 NON OK OK OK OK OK OK OK", "SL-3 150.00 20.00 NON OK OK OK OK OK OK OK"}, rows)
+    End Sub
+    <Fact>
+    Public Sub QuantityReportPricesTheMaterialsOfItsSettingsFile()
+        ' The materials come from C3D_Fra.cqm in the roamable folder: curbs, counted at the
+        ' corridor's two edge points and carried over each sample line's length (25, 75 and 50).
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "quantity-roaming") & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(folder & "C3D_Fra.cqm", "[Quantity_File_Ini_Section]" & vbLf & "NbMateriau=1" & vbLf & "[Quantity_File_Ini_Section_Material 1]" & vbLf &
+                          "Nom=Bordure" & vbLf & "Code=Point : Bord de chaussée" & vbLf & "Type=0" & vbLf & "PrixU=10" & vbLf)
+        Dim html As String = RunReport("Report.Dlg_Quantity.Quantity_RunReport", "Dlg_Quantity", before:="SETVAR" & vbLf & "ROAMABLEROOTPREFIX" & vbLf & folder & vbLf)
+        Assert.Contains("<td align=""left"">Bordure</td><td align=""right"">ml</td><td align=""right"">---</td><td align=""right"">300.000</td><td align=""right"">10.00</td><td align=""right"">3000.00</td>", html)
+        Assert.Contains("<td align=""left"">Bordure</td><td align=""right"">ml</td><td align=""right"">2.000</td><td align=""right"">150.000</td><td align=""right"">10.00</td><td align=""right"">1500.00</td>", html)
     End Sub
 End Class
