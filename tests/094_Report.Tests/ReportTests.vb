@@ -145,4 +145,34 @@ Public Class ReportTests
         Assert.Contains("<td align=""left"">Bordure</td><td align=""right"">ml</td><td align=""right"">---</td><td align=""right"">300.000</td><td align=""right"">10.00</td><td align=""right"">3000.00</td>", html)
         Assert.Contains("<td align=""left"">Bordure</td><td align=""right"">ml</td><td align=""right"">2.000</td><td align=""right"">150.000</td><td align=""right"">10.00</td><td align=""right"">1500.00</td>", html)
     End Sub
+
+    <Fact>
+    Public Sub SectionBookSettingsShowTheLayoutsOfTheSettingsFile()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "ptrav-roaming") & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(folder & "PTrav_File_DefaultName", "[PTrav_Ini_Section]" & vbLf & "PTrav_Ini_NbLayout=1" & vbLf & "[PTrav_Ini_Layout 1]" & vbLf &
+                          "PTrav_Ini_Name=A1 50e" & vbLf & "PTrav_Ini_Width=800" & vbLf & "PTrav_Ini_Scale=50" & vbLf)
+        Dim rows As New List(Of String)
+        Dim settings As EventHandler =
+            Sub(s, e)
+                Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = "dlgPTravParam")
+                If dialog Is Nothing OrElse rows.Count > 0 Then Exit Sub
+                For Each row As DataGridViewRow In CType(dialog.Controls.Find("dgvParam", True)(0), DataGridView).Rows
+                    rows.Add(String.Join(" ", row.Cells.Cast(Of DataGridViewCell)().Take(8).Select(Function(c) Convert.ToString(c.Value))))
+                Next
+                Click(dialog, "butCancel")
+            End Sub
+        AddHandler Application.Idle, settings
+        Try
+            WithDialog("Report.dlgPTrav.CahierPTrav_RunReport", "dlgPTrav",
+                Sub(d)
+                    Click(d, "butParam")
+                    Click(d, "butQuit")
+                End Sub, "SETVAR" & vbLf & "ROAMABLEROOTPREFIX" & vbLf & folder & vbLf)
+        Finally
+            RemoveHandler Application.Idle, settings
+        End Try
+        ' Keys missing from the layout take the A3 1:100 values.
+        Assert.Equal("A1 50e 256 800 50 87 15 20 65", rows(0))
+    End Sub
 End Class

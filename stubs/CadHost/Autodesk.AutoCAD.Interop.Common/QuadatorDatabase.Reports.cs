@@ -71,7 +71,7 @@ namespace Autodesk.AutoCAD.Interop
         /// <summary>A new automation object of a loaded assembly's class with this ProgId.</summary>
         public object GetInterfaceObject(string progId)
         {
-            Type type = AppDomain.CurrentDomain.GetAssemblies().SelectMany(a => a.GetTypes())
+            Type type = AppDomain.CurrentDomain.GetAssemblies().Where(a => !a.IsDynamic).SelectMany(a => a.GetTypes())
                 .FirstOrDefault(t => t.GetCustomAttributes(typeof(ProgIdAttribute), false).Cast<ProgIdAttribute>().Any(p => string.Equals(p.Value, progId, StringComparison.OrdinalIgnoreCase)));
             if (type == null)
                 throw new COMException("Problem in loading application", unchecked((int)0x800401F3));
