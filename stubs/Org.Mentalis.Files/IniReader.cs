@@ -19,8 +19,6 @@ namespace Report.Org.Mentalis.Files
 			fileName = file;
 		}
 
-		public string Filename { get { return fileName; } }
-
 		private List<string> Lines()
 		{
 			return File.Exists(fileName) ? File.ReadAllLines(fileName).ToList() : new List<string>();

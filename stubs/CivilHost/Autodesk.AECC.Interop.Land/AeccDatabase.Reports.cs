@@ -206,15 +206,13 @@ namespace Autodesk.AECC.Interop.Land
 
         public AeccProfiles Profiles { get { return new AeccProfiles(Database, Id); } }
 
-        public string Name { get { return Alignment.Name; } set { Alignment.Name = value; } }
+        public string Name { get { return Alignment.Name; } }
 
         public string Description { get; set; } = "";
 
         public double StartingStation { get { return Alignment.StartingStation; } }
 
         public double EndingStation { get { return Alignment.EndingStation; } }
-
-        public double Length { get { return Alignment.Length; } }
 
         /// <summary>Stations at each multiple of the increment, or at the geometry points
         /// (start, end, and where two entities meet).</summary>
@@ -341,7 +339,7 @@ namespace Autodesk.AECC.Interop.Land
 
         internal Profile Profile { get { return (Profile)Object; } }
 
-        public string Name { get { return Profile.Name; } set { Profile.Name = value; } }
+        public string Name { get { return Profile.Name; } }
 
         public AeccProfilePVIs PVIs { get { return new AeccProfilePVIs(Profile); } }
 

@@ -153,8 +153,6 @@ namespace Autodesk.AECC.Interop.Land
 
         public double EndingStation { get { return Profile.EndingStation; } }
 
-        public double Length { get { return EndingStation - StartingStation; } }
-
         /// <summary>The grade at a station: of the tangent after it (before it at the end).</summary>
         public void InstantGrade(double station, ref double grade)
         {
@@ -224,8 +222,6 @@ namespace Autodesk.AECC.Interop.Land
 
         private Section Section { get { return (Section)Object; } }
 
-        public string Name { get { return Section.Name; } }
-
         public AeccSectionLinks Links { get { return new AeccSectionLinks(Section); } }
 
         private List<Point3d> Points() { return Section.SectionPoints.Cast<SectionPoint>().Select(p => p.Location).ToList(); }
@@ -283,11 +279,9 @@ namespace Autodesk.AECC.Interop.Land
 
         private SampleLine SampleLine { get { return (SampleLine)Object; } }
 
-        public string Name { get { return SampleLine.Name; } set { SampleLine.Name = value; } }
+        public string Name { get { return SampleLine.Name; } }
 
         public double Station { get { return SampleLine.Station; } }
-
-        public int Number { get; internal set; }
 
         public AeccSampleLineGroup Parent { get { return new AeccSampleLineGroup(SampleLine.GroupId); } }
 
@@ -314,7 +308,7 @@ namespace Autodesk.AECC.Interop.Land
     {
         internal AeccSampleLines(ObjectId groupId)
             : base(Objects.All<SampleLine>(groupId.Database).Where(l => l.GroupId == groupId).OrderBy(l => l.Station)
-                .Select((l, i) => new AeccSampleLine(l.ObjectId) { Number = i + 1 }))
+                .Select(l => new AeccSampleLine(l.ObjectId)))
         {
         }
     }
@@ -325,7 +319,7 @@ namespace Autodesk.AECC.Interop.Land
 
         private SampleLineGroup Group { get { return (SampleLineGroup)Object; } }
 
-        public string Name { get { return Group.Name; } set { Group.Name = value; } }
+        public string Name { get { return Group.Name; } }
 
         public AeccAlignment Parent { get { return new AeccAlignment(Group.ParentAlignmentId); } }
 

@@ -46,7 +46,7 @@ namespace Autodesk.AECC.Interop.Roadway
 
         private Corridor Corridor { get { return (Corridor)Object; } }
 
-        public string Name { get { return Corridor.Name; } set { Corridor.Name = value; } }
+        public string Name { get { return Corridor.Name; } }
 
         public AeccBaselines Baselines { get { return new AeccBaselines(Corridor.BaselineList.Select(b => new AeccBaseline(b)).ToList()); } }
     }
@@ -84,7 +84,7 @@ namespace Autodesk.AECC.Interop.Roadway
 
         public double EndStation { get { return baseline.EndStation; } }
 
-        public AeccBaselineRegions BaselineRegions { get { return new AeccBaselineRegions(new List<AeccBaselineRegion> { new AeccBaselineRegion(this, baseline) }); } }
+        public AeccBaselineRegions BaselineRegions { get { return new AeccBaselineRegions(new List<AeccBaselineRegion> { new AeccBaselineRegion(baseline) }); } }
 
         /// <summary>The assembly applied at a station of the baseline.</summary>
         public AeccAppliedAssembly this[double station] { get { return new AeccAppliedAssembly(baseline, station); } }
@@ -100,11 +100,7 @@ namespace Autodesk.AECC.Interop.Roadway
     {
         private readonly Baseline baseline;
 
-        internal AeccBaselineRegion(AeccBaseline owner, Baseline baseline) { this.baseline = baseline; }
-
-        public double StartStation { get { return baseline.StartStation; } }
-
-        public double EndStation { get { return baseline.EndStation; } }
+        internal AeccBaselineRegion(Baseline baseline) { this.baseline = baseline; }
 
         public IEnumerable AppliedAssemblies { get { return baseline.Stations().Select(s => new AeccAppliedAssembly(baseline, s)).ToList(); } }
     }
