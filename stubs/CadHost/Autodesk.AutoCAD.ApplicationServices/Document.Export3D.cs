@@ -8,7 +8,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         /// <summary>The name of the command running in the document; empty when none.</summary>
         public string CommandInProgress { get { return CadHost.Host.CommandInProgress; } }
 
-        public object QuadatorDocument { get { return new Interop.QuadatorDocument(); } }
+        public object QuadatorDocument { get { return new Interop.QuadatorDocument(Database); } }
 
         /// <summary>Queues the text on the command line; it runs once the current command ends.</summary>
         public void SendStringToExecute(string command, bool activate, bool wrapUpInactiveDoc, bool echoCommand)

@@ -4,7 +4,7 @@ using Autodesk.AutoCAD.Interop.Common;
 
 namespace Autodesk.AutoCAD.Interop
 {
-    public interface IQuadatorApplication
+    public partial interface IQuadatorApplication
     {
         Common.QuadatorPreferences Preferences { get; }
         void ZoomExtents();
