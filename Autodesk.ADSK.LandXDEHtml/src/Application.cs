@@ -1,6 +1,7 @@
 using Autodesk.AECC.Interop.Land;
 using Autodesk.AECC.Interop.Roadway;
 using Autodesk.AECC.Interop.UiLand;
+using Autodesk.AECC.Interop.UiRoadway;
 using Autodesk.AutoCAD.Interop;
 
 namespace Autodesk.ADSK.LandXDEHtml
@@ -27,7 +28,7 @@ namespace Autodesk.ADSK.LandXDEHtml
 		public static AeccDatabase AeccXDatabase { get { return AeccXDocument.Database; } }
 
 		/// <summary>The active document as the roadway automation gives it, with its corridors.</summary>
-		public static AeccRoadwayDocument AeccXRoadwayDocument { get { return AeccRoadwayDocument.Of(Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase.QuadatorDatabase); } }
+		public static AeccRoadwayDocument AeccXRoadwayDocument { get { return new AeccRoadwayApplication().ActiveDocument; } }
 
 		public static AeccRoadwayDatabase AeccXRoadwayDatabase { get { return AeccXRoadwayDocument.Database; } }
 	}

@@ -1,7 +1,8 @@
-// Stand-in for the civil add-on's COM automation of a drawing, as its 3D exporter walks it
-// (Autodesk.AECC.Interop.Land IAeccSurface, IAeccTinSurface, IAeccPoint, IAeccPointGroup, IAeccSite,
-// IAeccLandFeatureLine): the surfaces' triangles, the points of a point group, the sites' feature
-// lines and their figures, all read from the managed objects of the civil stand-in.
+// Stand-in for the civil add-on's COM automation of a drawing, as its 3D exporter walks it and its
+// reports read it (Autodesk.AECC.Interop.Land IAeccSurface, IAeccTinSurface, IAeccPoint,
+// IAeccPointGroup, IAeccSite, IAeccLandFeatureLine): the surfaces' triangles, the points of a point
+// group, the sites' feature lines and their figures, all read from the managed objects of the civil
+// stand-in.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -12,7 +13,8 @@ using CivilHost;
 
 namespace Autodesk.AECC.Interop.Land
 {
-    public enum AeccSurfaceType { aeccTinSurface = 1, aeccGridSurface = 2, aeccTinVolumeSurface = 3, aeccGridVolumeSurface = 4 }
+    /// <summary>The breakline reports name the TIN type aeccSurfaceTypeTin.</summary>
+    public enum AeccSurfaceType { aeccTinSurface = 1, aeccGridSurface = 2, aeccTinVolumeSurface = 3, aeccGridVolumeSurface = 4, aeccSurfaceTypeTin = aeccTinSurface }
 
     public enum AeccLandFeatureLinePointType { aeccLandFeatureLinePointPI = 1, aeccLandFeatureLinePointElevation = 2, aeccLandFeatureLinePointAll = 3 }
 
@@ -26,6 +28,7 @@ namespace Autodesk.AECC.Interop.Land
         string Material { get; }
         string StyleName { get; }
         AeccSurfaceType Type { get; }
+        long ObjectID { get; }
     }
 
     public interface IAeccTinSurface : IAeccSurface
@@ -101,7 +104,6 @@ namespace Autodesk.AECC.Interop.Land
     {
         public string DisplayName { get { return Name; } }
         public string Handle { get { return Id.Handle.ToString(); } }
-        public string Description { get { return ""; } }
         /// <summary>The stand-in's drawings have no materials: entities show their layer's.</summary>
         public string Material { get { return "ByLayer"; } }
         public string StyleName { get { return ((Surface)Object).StyleName; } }

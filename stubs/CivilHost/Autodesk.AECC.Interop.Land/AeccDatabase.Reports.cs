@@ -1,5 +1,5 @@
 // Stand-in for the civil add-on's COM automation as its reports read it (Autodesk.AECC.Interop.Land):
-// surfaces with description and type, the drawing's ambient settings by object kind, alignments
+// surfaces' descriptions, the drawing's ambient settings by object kind, alignments
 // with their stations, geometry points and locations, profiles with their PVIs. Each object wraps
 // a managed object of the civil stand-in.
 using System;
@@ -16,8 +16,6 @@ using DBObject = Autodesk.AutoCAD.DatabaseServices.DBObject;
 
 namespace Autodesk.AECC.Interop.Land
 {
-    public enum AeccSurfaceType { aeccSurfaceTypeTin = 1 }
-
     public enum AeccRoundingType { aeccRoundingNormal = 0, aeccRoundingUp = 1, aeccRoundingTruncate = 2, aeccRoundToNearestWhole = 3 }
 
     public enum AeccSignType { aeccSignTypeNegativeSign = 0, aeccSignTypeAlwaysSign = 1, aeccSignTypeNoSign = 2 }
@@ -58,22 +56,9 @@ namespace Autodesk.AECC.Interop.Land
         public AeccDatabaseSettings Settings { get { return new AeccDatabaseSettings(CivilDocument.Settings.DrawingSettings.AmbientSettings); } }
     }
 
-    public interface IAeccSurface
-    {
-        string Name { get; }
-        string Description { get; }
-        string DisplayName { get; }
-        AeccSurfaceType Type { get; }
-        long ObjectID { get; }
-    }
-
-    public partial class AeccSurface : IAeccSurface
+    public partial class AeccSurface
     {
         public string Description { get { return ((TinSurface)Object).Description; } set { ((TinSurface)Object).Description = value; } }
-
-        public string DisplayName { get { return Name; } }
-
-        public AeccSurfaceType Type { get { return AeccSurfaceType.aeccSurfaceTypeTin; } }
     }
 
     /// <summary>A value of a setting, as COM properties hand them out.</summary>

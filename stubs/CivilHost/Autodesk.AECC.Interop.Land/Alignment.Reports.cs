@@ -32,8 +32,6 @@ namespace Autodesk.AECC.Interop.Land
 
     public enum AeccSectionDataType { aeccSectionDataTIN = 0, aeccSectionDataCorridorSurface = 1 }
 
-    public enum AeccLandFeatureLinePointType { aeccLandFeatureLinePointPI = 1, aeccLandFeatureLinePointElevation = 2 }
-
     /// <summary>An entity of an alignment: a tangent or an arc of the managed alignment.</summary>
     public class AeccAlignmentEntity
     {

@@ -1,7 +1,7 @@
 // Stand-in for more of the civil add-on's COM automation read by its reports
 // (Autodesk.AECC.Interop.Land): the surface of an existing-ground profile, elevations and sight
-// rays on a surface, an alignment's radius by station, feature line points, a sample line
-// crossing another entity, the station settings interface.
+// rays on a surface, an alignment's radius by station, a sample line crossing another entity, the
+// station settings interface.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -63,20 +63,6 @@ namespace Autodesk.AECC.Interop.Land
                 previousD = d;
             }
             return null;
-        }
-    }
-
-    public interface IAeccLandFeatureLine
-    {
-        object GetPoints(AeccLandFeatureLinePointType pointType);
-    }
-
-    public partial class AeccLandFeatureLine : IAeccLandFeatureLine
-    {
-        /// <summary>The feature line's vertices as x, y, z triples.</summary>
-        public object GetPoints(AeccLandFeatureLinePointType pointType)
-        {
-            return ((FeatureLine)Object).GetPoints().ToArray().SelectMany(p => new[] { p.X, p.Y, p.Z }).ToArray();
         }
     }
 

@@ -5,11 +5,13 @@
 // coded points. The points at offsets of 0 and more make the subassembly "(Right)", those at 0
 // and less "(Left)", each from the baseline outward; neighbouring points are joined by links coded
 // Top (the assembly's finished surface). At each sampled station the assembly is applied once.
-// The stand-in's corridors have no offset baselines and no shapes.
+// The stand-in's corridors have no offset baselines and no shapes. A baseline's alignment and
+// profile are the land automation's; the reports' views of the same objects are in Roadway.Reports.cs.
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
+using Autodesk.AECC.Interop.Land;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.Civil.DatabaseServices;
 using Autodesk.Civil.Land.DatabaseServices;
@@ -40,9 +42,9 @@ namespace Autodesk.AECC.Interop.Roadway
         public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
     }
 
-    public interface IAeccCalculatedPoints { int Count { get; } IAeccCalculatedPoint Item(int index); }
-    public interface IAeccCalculatedLinks { int Count { get; } IAeccCalculatedLink Item(int index); }
-    public interface IAeccCalculatedShapes { int Count { get; } IAeccCalculatedShape Item(int index); }
+    public interface IAeccCalculatedPoints : IEnumerable { int Count { get; } IAeccCalculatedPoint Item(int index); }
+    public interface IAeccCalculatedLinks : IEnumerable { int Count { get; } IAeccCalculatedLink Item(int index); }
+    public interface IAeccCalculatedShapes : IEnumerable { int Count { get; } IAeccCalculatedShape Item(int index); }
 
     public sealed class AeccCalculatedPoints : AeccItems<IAeccCalculatedPoint>, IAeccCalculatedPoints
     {
@@ -70,7 +72,7 @@ namespace Autodesk.AECC.Interop.Roadway
         string CodeSetStyleName { get; }
         double MaximumTriangleSideLength { get; }
         AeccItems<IAeccFeatureLineCodeInfo> FeatureLineCodeInfos { get; }
-        AeccItems<IAeccBaseline> Baselines { get; }
+        AeccBaselines Baselines { get; }
     }
 
     public interface IAeccFeatureLineCodeInfo
@@ -83,8 +85,8 @@ namespace Autodesk.AECC.Interop.Roadway
     public interface IAeccBaseBaseline
     {
         AeccCorridorBaselineType Type { get; }
-        AeccBaselineAlignment Alignment { get; }
-        AeccBaselineProfile Profile { get; }
+        AeccAlignment Alignment { get; }
+        AeccProfile Profile { get; }
         double StartStation { get; }
         double EndStation { get; }
         double[] GetSortedStations();
@@ -92,7 +94,7 @@ namespace Autodesk.AECC.Interop.Roadway
         object StationOffsetElevationToXYZ(double[] stationOffsetElevation);
     }
 
-    public interface IAeccBaseline : IAeccBaseBaseline
+    public partial interface IAeccBaseline : IAeccBaseBaseline
     {
         bool IsProcessed { get; }
         AeccItems<IAeccBaselineRegion> BaselineRegions { get; }
@@ -259,23 +261,6 @@ namespace Autodesk.AECC.Interop.Roadway
         double GetArea();
     }
 
-    public sealed class AeccBaselineAlignment
-    {
-        internal AeccBaselineAlignment(Alignment alignment) { Name = alignment.Name; }
-
-        public string Name { get; private set; }
-
-        /// <summary>The stand-in's alignments have no description.</summary>
-        public string Description { get { return ""; } }
-    }
-
-    public sealed class AeccBaselineProfile
-    {
-        internal AeccBaselineProfile(Profile profile) { Name = profile.Name; }
-
-        public string Name { get; private set; }
-    }
-
     public sealed class AeccBaseBaselines : AeccItems<IAeccBaseBaseline>
     {
         internal AeccBaseBaselines() : base(new IAeccBaseBaseline[0]) { }
@@ -328,9 +313,9 @@ namespace Autodesk.AECC.Interop.Roadway
             get { return new AeccItems<IAeccFeatureLineCodeInfo>(Corridor.BaselineList.SelectMany(b => b.Codes).Select(c => c.Name).Distinct().Select(n => new AeccFeatureLineCodeInfo(n))); }
         }
 
-        public AeccItems<IAeccBaseline> Baselines
+        public AeccBaselines Baselines
         {
-            get { return new AeccItems<IAeccBaseline>(Corridor.BaselineList.Select((b, i) => new AeccBaseline(this, i))); }
+            get { return new AeccBaselines(Corridor.BaselineList.Select((b, i) => new AeccBaseline(this, i))); }
         }
 
         internal AeccAssembly Assembly { get { return new AeccAssembly(this); } }
@@ -459,7 +444,7 @@ namespace Autodesk.AECC.Interop.Roadway
         public AeccItems<IAeccRoadwayPoint> Points { get { return new AeccItems<IAeccRoadwayPoint>(points); } }
     }
 
-    public class AeccBaseline : IAeccBaseline
+    public partial class AeccBaseline : IAeccBaseline
     {
         private readonly AeccCorridor corridor;
         private readonly int index;
@@ -475,8 +460,8 @@ namespace Autodesk.AECC.Interop.Roadway
         internal Baseline Baseline { get { return corridor.Corridor.BaselineList[index]; } }
 
         public AeccCorridorBaselineType Type { get { return AeccCorridorBaselineType.aeccCorridorBaselineTypeBaseline; } }
-        public AeccBaselineAlignment Alignment { get { return new AeccBaselineAlignment(Objects.Get<Alignment>(Baseline.AlignmentId)); } }
-        public AeccBaselineProfile Profile { get { return new AeccBaselineProfile(Objects.Get<Profile>(Baseline.ProfileId)); } }
+        public AeccAlignment Alignment { get { return new AeccAlignment(Baseline.AlignmentId); } }
+        public AeccProfile Profile { get { return new AeccProfile(Baseline.ProfileId); } }
         public double StartStation { get { return Baseline.StartStation; } }
         public double EndStation { get { return Baseline.EndStation; } }
         public double[] GetSortedStations() { return Baseline.Stations().ToArray(); }
@@ -530,7 +515,7 @@ namespace Autodesk.AECC.Interop.Roadway
         }
     }
 
-    public sealed class AeccAppliedAssembly : IAeccAppliedAssembly
+    public sealed partial class AeccAppliedAssembly : IAeccAppliedAssembly
     {
         private readonly AeccBaseline baseline;
 

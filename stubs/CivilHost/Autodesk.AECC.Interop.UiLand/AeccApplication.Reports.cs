@@ -1,23 +1,11 @@
-// Stand-in for the civil add-on's COM document name (Autodesk.AECC.Interop.UiLand AeccDocument.Name):
-// the name of the CAD program's document that holds the drawing.
-using AcadApplication = Autodesk.AutoCAD.ApplicationServices.Application;
+// Stand-in for the civil add-on's COM document name as its reports read it through the document's
+// interface (Autodesk.AECC.Interop.UiLand IAeccDocument.Name); AeccDocument.Name is in
+// AeccApplication.Export3D.cs.
 
 namespace Autodesk.AECC.Interop.UiLand
 {
     public partial interface IAeccDocument
     {
         string Name { get; }
-    }
-
-    public partial class AeccDocument
-    {
-        public string Name
-        {
-            get
-            {
-                Autodesk.AutoCAD.ApplicationServices.Document document = AcadApplication.DocumentManager.MdiActiveDocument;
-                return document != null && document.Database == base.Database ? document.Name : "";
-            }
-        }
     }
 }

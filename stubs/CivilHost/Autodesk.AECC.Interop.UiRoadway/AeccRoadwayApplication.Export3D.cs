@@ -1,6 +1,7 @@
 // Stand-in for the civil add-on's roadway COM automation application and document
 // (Autodesk.AECC.Interop.UiRoadway AeccRoadwayApplication, ProgId AeccXUiRoadway.AeccRoadwayApplication,
-// and AeccRoadwayDocument): the active drawing with its corridors, their assemblies and subassemblies.
+// and AeccRoadwayDocument): the active drawing with its corridors, their assemblies and subassemblies,
+// and its roadway database.
 using System.Linq;
 using System.Runtime.InteropServices;
 using Autodesk.AECC.Interop.Roadway;
@@ -25,10 +26,9 @@ namespace Autodesk.AECC.Interop.UiRoadway
     {
         internal AeccRoadwayDocument(AeccApplication application, Database database) : base(application, database) { }
 
-        public AeccItems<IAeccCorridor> Corridors
-        {
-            get { return new AeccItems<IAeccCorridor>(Objects.All<Corridor>(base.Database.Database).Select(c => new AeccCorridor(c.ObjectId))); }
-        }
+        public AeccCorridors Corridors { get { return Database.Corridors; } }
+
+        public new AeccRoadwayDatabase Database { get { return new AeccRoadwayDatabase(base.Database.Database); } }
 
         /// <summary>The assembly of each corridor.</summary>
         public AeccItems<IAeccAssembly> Assemblies
