@@ -23,6 +23,7 @@ using OSGeo.FDO.Connections;
 using OSGeo.FDO.Runtime;
 using OSGeo.FDO.Schema;
 using OSGeo.MapGuide;
+using FdoGeometryType = OSGeo.MapGuide.MgFeatureGeometricType;
 
 namespace Autodesk.Gis.Map.Platform.Utils
 {
@@ -1998,7 +1999,7 @@ namespace Autodesk.Gis.Map.Platform.Utils
         {
             get
             {
-                MgResourceService resSrvc = AcMapServiceFactory.GetService((int)ServiceType.Resource) as MgResourceService;
+                MgResourceService resSrvc = AcMapServiceFactory.GetService(MgServiceType.ResourceService) as MgResourceService;
                 return resSrvc;
             }
         }
@@ -2007,13 +2008,13 @@ namespace Autodesk.Gis.Map.Platform.Utils
         {
             get
             {
-                return AcMapServiceFactory.GetService((int)ServiceType.Feature) as MgFeatureService;
+                return AcMapServiceFactory.GetService(MgServiceType.FeatureService) as MgFeatureService;
             }
         }
 
         public static T GetResource<T>(string strResId)
         {
-            MgResourceService resSrvc = AcMapServiceFactory.GetService((int)ServiceType.Resource) as MgResourceService;
+            MgResourceService resSrvc = AcMapServiceFactory.GetService(MgServiceType.ResourceService) as MgResourceService;
             MgResourceIdentifier fsResId = new MgResourceIdentifier(strResId);
             MgByteReader contentReader = resSrvc.GetResourceContent(fsResId);
             string content = contentReader.ToString();

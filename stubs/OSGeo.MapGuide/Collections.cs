@@ -33,6 +33,14 @@ namespace OSGeo.MapGuide
     {
         public MgStringCollection() { }
         public MgStringCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+
+        public static implicit operator System.Collections.Specialized.StringCollection(MgStringCollection strings)
+        {
+            var result = new System.Collections.Specialized.StringCollection();
+            foreach (string s in strings)
+                result.Add(s);
+            return result;
+        }
     }
 
     public class MgIntCollection : MgListCollection<int>
@@ -107,6 +115,52 @@ namespace OSGeo.MapGuide
     {
         public MgInt32Property(string name, int value) : base(name, value) { }
         public int GetValue() { return (int)ObjectValue; }
+        public int Value { get { return GetValue(); } }
+    }
+
+    public class MgBooleanProperty : MgNullableProperty
+    {
+        public MgBooleanProperty(string name, bool value) : base(name, value) { }
+        public bool GetValue() { return (bool)ObjectValue; }
+    }
+
+    public class MgByteProperty : MgNullableProperty
+    {
+        public MgByteProperty(string name, byte value) : base(name, value) { }
+        public byte GetValue() { return (byte)ObjectValue; }
+    }
+
+    public class MgInt16Property : MgNullableProperty
+    {
+        public MgInt16Property(string name, short value) : base(name, value) { }
+        public short GetValue() { return (short)ObjectValue; }
+    }
+
+    public class MgSingleProperty : MgNullableProperty
+    {
+        public MgSingleProperty(string name, float value) : base(name, value) { }
+        public float GetValue() { return (float)ObjectValue; }
+    }
+
+    public class MgDateTimeProperty : MgNullableProperty
+    {
+        public MgDateTimeProperty(string name, MgDateTime value) : base(name, value) { }
+        public MgDateTime GetValue() { return (MgDateTime)ObjectValue; }
+    }
+
+    public class MgBlobProperty : MgNullableProperty
+    {
+        public MgBlobProperty(string name, MgByteReader value) : base(name, value) { }
+    }
+
+    public class MgClobProperty : MgNullableProperty
+    {
+        public MgClobProperty(string name, MgByteReader value) : base(name, value) { }
+    }
+
+    public class MgFeatureProperty : MgNullableProperty
+    {
+        public MgFeatureProperty(string name, MgFeatureReader value) : base(name, value) { }
     }
 
     public class MgInt64Property : MgNullableProperty
@@ -124,6 +178,19 @@ namespace OSGeo.MapGuide
     /// <summary>A feature command of an update batch (insert, update, delete).</summary>
     public abstract class MgFeatureCommand : MgGuardDisposable
     {
+    }
+
+    /// <summary>Inserts the rows of a batch into a feature class.</summary>
+    public class MgInsertFeatures : MgFeatureCommand
+    {
+        public MgInsertFeatures(string featureClassName, MgBatchPropertyCollection propertyValues)
+        {
+            FeatureClassName = featureClassName;
+            PropertyValues = propertyValues;
+        }
+
+        public string FeatureClassName { get; private set; }
+        public MgBatchPropertyCollection PropertyValues { get; private set; }
     }
 
     public class MgFeatureCommandCollection : MgListCollection<MgFeatureCommand>

@@ -1,8 +1,9 @@
-// Stand-in for the map server platform API: maps, layers, layer groups and selections. These bases are abstract in the platform;
-// the map add-on's wrappers (Autodesk.Gis.Map.Platform) derive from them and do the work.
+// Stand-in for the map server platform API: maps, layers, layer groups and selections. The map and layer bases are abstract in the
+// platform; the map add-on's wrappers (Autodesk.Gis.Map.Platform) derive from them and do the work.
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Linq;
 
 namespace OSGeo.MapGuide
 {
@@ -49,6 +50,30 @@ namespace OSGeo.MapGuide
         public abstract MgPropertyCollection UpdateFeatures(MgFeatureCommandCollection commands);
         public abstract bool GetExpandInLegend();
         public abstract void SetLayerDefinition(MgResourceIdentifier layerDefinition, MgResourceService resourceService);
+
+        private MgLayerGroup group;
+        protected MgResourceIdentifier layerDefinition;
+        protected string featureSourceId, featureClassName;
+
+        /// <summary>A layer of the given layer definition: its feature source and class are read from the document.</summary>
+        protected MgLayerBase(MgResourceIdentifier layerDefinition, MgResourceService resourceService)
+        {
+            this.layerDefinition = layerDefinition;
+            var vector = System.Xml.Linq.XDocument.Parse(resourceService.GetResourceContent(layerDefinition).ToString()).Root.Elements().First();
+            featureSourceId = (string)vector.Element("ResourceId");
+            featureClassName = (string)vector.Element("FeatureName");
+        }
+
+        public string Name { get { return GetName(); } set { SetName(value); } }
+        public bool Selectable { get; set; }
+        public virtual MgResourceIdentifier GetLayerDefinition() { return layerDefinition; }
+        public MgResourceIdentifier LayerDefinition { get { return GetLayerDefinition(); } }
+        public virtual string GetFeatureSourceId() { return featureSourceId; }
+        public string FeatureSourceId { get { return GetFeatureSourceId(); } }
+        public virtual string GetFeatureClassName() { return featureClassName; }
+        public string FeatureClassName { get { return GetFeatureClassName(); } }
+        public virtual MgLayerGroup GetGroup() { return group; }
+        public virtual void SetGroup(MgLayerGroup group) { this.group = group; }
     }
 
     public abstract class MgLayerGroup : MgNamedSerializable
@@ -58,15 +83,47 @@ namespace OSGeo.MapGuide
 
         public abstract string GetName();
         public abstract void SetVisible(bool visible);
+        public string Name { get { return GetName(); } }
     }
 
-    public abstract class MgSelectionBase : MgResource
+    /// <summary>A selection of a map: feature ids per layer and class; the selected features are read through the layer.</summary>
+    public class MgSelectionBase : MgResource
     {
+        private readonly List<Tuple<MgLayerBase, string, int>> ids = new List<Tuple<MgLayerBase, string, int>>();
+
         protected MgSelectionBase(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected MgSelectionBase() { }
+        public MgSelectionBase(MgMapBase map) { Map = map; }
 
-        public abstract MgFeatureReader GetSelectedFeatures(MgLayerBase layer, string featureClass, bool mappedOnly);
-        public abstract MgFeatureReader GetSelectedFeatures(MgLayerBase layer, string featureClass, MgStringCollection propertyNames);
+        public MgMapBase Map { get; private set; }
+
+        public virtual void AddFeatureIdInt32(MgLayerBase layer, string className, int identifier)
+        {
+            ids.Add(Tuple.Create(layer, className, identifier));
+        }
+
+        /// <summary>The filter on the layer's identity property that matches the selected ids of the class.</summary>
+        public virtual string GenerateFilter(MgLayerBase layer, string className)
+        {
+            string identity = layer.GetClassDefinition().GetIdentityProperties()[0].Name;
+            var terms = ids.Where(i => i.Item1 == layer && i.Item2 == className).Select(i => identity + " = " + i.Item3).ToArray();
+            return terms.Length == 0 ? null : string.Join(" OR ", terms);
+        }
+
+        public virtual MgFeatureReader GetSelectedFeatures(MgLayerBase layer, string featureClass, bool mappedOnly)
+        {
+            return GetSelectedFeatures(layer, featureClass, (MgStringCollection)null);
+        }
+
+        public virtual MgFeatureReader GetSelectedFeatures(MgLayerBase layer, string featureClass, MgStringCollection propertyNames)
+        {
+            var options = new MgFeatureQueryOptions();
+            options.SetFilter(GenerateFilter(layer, featureClass) ?? "1 = 0");
+            if (propertyNames != null)
+                foreach (string name in propertyNames)
+                    options.AddFeatureProperty(name);
+            return layer.SelectFeatures(options);
+        }
     }
 
     public class MgLayerCollection : MgListCollection<MgLayerBase>

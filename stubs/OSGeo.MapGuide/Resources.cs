@@ -68,6 +68,7 @@ namespace OSGeo.MapGuide
         public string GetRepositoryName() { return repositoryName; }
         public string GetPath() { return path; }
         public string GetName() { return name; }
+        public string Name { get { return name; } set { name = value; } }
         public string GetResourceType() { return resourceType; }
         public bool IsFolder() { return resourceType == MgResourceType.Folder; }
 

@@ -1,0 +1,53 @@
+using System.IO;
+using Autodesk.Gis.Map.Platform.Utils;
+using OSGeo.FDO.ClientServices;
+using OSGeo.FDO.Commands;
+using OSGeo.FDO.Commands.Feature;
+using OSGeo.FDO.Connections;
+using OSGeo.FDO.Expression;
+using OSGeo.FDO.Schema;
+using OSGeo.MapGuide;
+using Xunit;
+
+public class UtilTests
+{
+    const string LL84 = "GEOGCS[\"LL84\",DATUM[\"WGS84\",SPHEROID[\"WGS84\",6378137.000,298.25722293]],PRIMEM[\"Greenwich\",0],UNIT[\"Degree\",0.01745329251994]]";
+
+    // The results file of an analysis: made with its schema, filled, published as a feature source
+    // and read back into the feature table.
+    [Fact]
+    public void ResultsFileIsReadBackIntoTheFeatureTable()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "util135-results.sdf");
+        FeatureSchema schema = Util.CreateResultsFdoSchema("Results", "Buffers", MgFeatureGeometricType.Surface, "Name", DataType.DataType_String);
+        Util.CreateSdfFile(file, schema, LL84);
+
+        IConnection connection = FeatureAccessManager.GetConnectionManager().CreateConnection(Util.SDFProviderName);
+        connection.ConnectionString = "File=" + file;
+        connection.Open();
+        foreach (string name in new[] { "Lake", "Road" })
+        {
+            var insert = (IInsert)connection.CreateCommand(CommandType.CommandType_Insert);
+            insert.SetFeatureClassName("Results:Buffers");
+            insert.PropertyValues.Add(new PropertyValue("Name", new StringValue(name)));
+            insert.Execute().Close();
+        }
+        connection.Close();
+
+        var id = new MgResourceIdentifier("Library://Util135/Results.FeatureSource");
+        var site = new MgSiteConnection();
+        var resources = (MgResourceService)site.CreateService(MgServiceType.ResourceService);
+        resources.SetResource(id, new MgByteReader(Util.CreateSdfFeatureSourceDefinition(file, true), MgMimeType.Xml), null);
+        var features = (MgFeatureService)site.CreateService(MgServiceType.FeatureService);
+
+        MgClassDefinition cls = features.GetClassDefinition(id, "Results", "Buffers");
+        MgBatchPropertyCollection batch = Features.GetFeatures(cls, features.SelectFeatures(id, "Results:Buffers", new MgFeatureQueryOptions()));
+        var table = new Features(cls, batch, null);
+
+        Assert.Equal(new[] { "Id", "Name" }, new[] { table.Columns[0].ColumnName, table.Columns[1].ColumnName });
+        Assert.Equal("Id", table.PrimaryKey[0].ColumnName);
+        Assert.Equal(2, table.Rows.Count);
+        Assert.Equal("Road", table.Rows.Find(2)["Name"]);
+        Assert.Equal(MgFeatureGeometricType.Surface, ((MgGeometricPropertyDefinition)cls.GetProperties()["geometry"]).GeometryTypes);
+    }
+}
