@@ -60,8 +60,8 @@ namespace OSGeo.MapGuide
         {
             this.layerDefinition = layerDefinition;
             var vector = System.Xml.Linq.XDocument.Parse(resourceService.GetResourceContent(layerDefinition).ToString()).Root.Elements().First();
-            featureSourceId = (string)vector.Element("ResourceId");
-            featureClassName = (string)vector.Element("FeatureName");
+            featureSourceId = (string)vector.Elements().FirstOrDefault(e => e.Name.LocalName == "ResourceId");
+            featureClassName = (string)vector.Elements().FirstOrDefault(e => e.Name.LocalName == "FeatureName");
         }
 
         public string Name { get { return GetName(); } set { SetName(value); } }
