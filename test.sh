@@ -14,12 +14,15 @@ if ! dotnet build Build.sln -nologo -clp:ErrorsOnly -m:2; then
 fi
 runner=$(ls "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 mkdir -p out/test-results
+# The tests run with a home and a temporary folder of their own in out/, so Mono's file-dialog history
+# and the files other programs leave in /tmp do not reach them.
+rm -rf out/home out/tmp && mkdir -p out/home out/tmp
 for dll in tests/*.Tests/bin/*.Tests.dll; do
   [ -e "$dll" ] || continue
   name=$(basename "$dll" .dll)
   xml="out/test-results/$name.xml"
   rm -f "$xml"
-  timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$xml"
+  HOME="$PWD/out/home" TMPDIR="$PWD/out/tmp" timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$xml"
   if [ -s "$xml" ]; then
     p=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*')
     f=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*')
