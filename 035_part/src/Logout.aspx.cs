@@ -9,7 +9,7 @@ using Renritor.Genuine;
 using Renritor.Web.App;
 using Renritor.Web.App.URLInvoking;
 
-public partial class Logout : Renritor.Web.App.BasePage
+public partial class Logout : BasePage
 {
     protected void Page_Load(object sender, EventArgs e)
     {

@@ -194,13 +194,9 @@ namespace Renritor.Web.App
         {
             get
             {
-                String codeBase = Assembly.GetExecutingAssembly().CodeBase;
-                codeBase = codeBase.Replace("/", "\\");
-                codeBase = codeBase.Substring(8);
-                // InStrRev is 1-based, so its result is the length to keep that includes the final
-                // backslash.
-                codeBase = codeBase.Substring(0, Microsoft.VisualBasic.Strings.InStrRev(codeBase, "\\", -1, Microsoft.VisualBasic.CompareMethod.Text));
-                return codeBase;
+                // The folder of the code base's local path (the bin folder, not a shadow copy), with
+                // the separator of this system at its end.
+                return Path.GetDirectoryName(new Uri(Assembly.GetExecutingAssembly().CodeBase).LocalPath) + Path.DirectorySeparatorChar;
             }
         }
 
@@ -506,7 +502,7 @@ namespace Renritor.Web.App
             if (!opener.IsWorkspaceReady)
             {
                 // The opening is started only once; later requests only wait.
-                if (opener.Status == WorkspaceOpenStatus.NotStarted) opener.OpenWorkspace(GetSharedValue("TBWorkspace"));
+                if (opener.Status == WorkspaceOpenStatus.NoWorkspace) opener.OpenWorkspace(GetSharedValue("TBWorkspace"));
                 if (IsTargetScript(target))
                 {
                     page.Response.Write(WorkspaceOpener.GetWaitScript());

@@ -14,12 +14,7 @@ namespace Renritor.Web.App
                 if (string.IsNullOrEmpty(mTBWebLocalFolder))
                 {
                     Assembly exeAssembly = Assembly.GetExecutingAssembly();
-                    var tbWebDll = exeAssembly.CodeBase;
-                    tbWebDll = tbWebDll.Replace("/", "\\");
-                    tbWebDll = tbWebDll.Substring(CODE_BASE_PREFIX_LENGTH);
-                    // Caches the folder part, e.g. "C:\x\bin". An empty result is recomputed on
-                    // the next call.
-                    mTBWebLocalFolder = tbWebDll.Substring(0, tbWebDll.LastIndexOf('\\'));
+                    mTBWebLocalFolder = System.IO.Path.GetDirectoryName(new System.Uri(exeAssembly.CodeBase).LocalPath);
                 }
 
                 return mTBWebLocalFolder;

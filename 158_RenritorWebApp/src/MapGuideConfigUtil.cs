@@ -8,6 +8,7 @@ using OSGeo.MapGuide;
 
 namespace Renritor.Web.App
 {
+    using Exception = System.Exception; // System's, not the namespace Renritor.Exception
     static class MapGuideConfigUtil
     {
         private static readonly ILog logger = LogManager.GetLogger(typeof(MapGuideConfigUtil));

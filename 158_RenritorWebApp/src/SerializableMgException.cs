@@ -5,6 +5,7 @@ using System.Runtime.Serialization;
 
 namespace Renritor.Web.App
 {
+    using Exception = System.Exception; // System's, not the namespace Renritor.Exception
     [Serializable()]
     public class SerializableMgException : Exception
     {

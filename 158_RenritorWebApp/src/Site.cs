@@ -4,7 +4,6 @@ using System.Linq;
 using System.Web;
 using System.Xml.XPath;
 using OSGeo.MapGuide;
-using Renritor.Display.Web;
 using Renritor.Forms;
 using Renritor.Forms.Web;
 

@@ -108,3 +108,21 @@ namespace Renritor.Exception
         }
     }
 }
+
+namespace Renritor.Exception
+{
+    /// <summary>An error of the product's data and system layer, shown to the user with its message.</summary>
+    [System.Serializable]
+    public class TBException : RenritorException
+    {
+        public TBException(string message)
+            : base(message)
+        {
+        }
+
+        protected TBException(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
+            : base(info, context)
+        {
+        }
+    }
+}

@@ -9,7 +9,7 @@ namespace Renritor.Forms
     /// The product's application logic of one session: signs a user in on the system
     /// connection, opens one of its workspaces as the document and closes it again.
     /// </summary>
-    public class Application : IDisposable
+    public partial class Application : IDisposable
     {
         private static readonly log4net.ILog logger = log4net.LogManager.GetLogger(typeof(Application));
 

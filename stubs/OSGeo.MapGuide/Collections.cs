@@ -132,7 +132,7 @@ namespace OSGeo.MapGuide
         public MgFeatureCommandCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
     }
 
-    public class MgDateTime : MgSerializable
+    public partial class MgDateTime : MgSerializable
     {
         public MgDateTime(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         public MgDateTime(DateTime value) { Value = value; }

@@ -19,7 +19,7 @@ namespace OSGeo.MapGuide
         public double GetZ() { return Z; }
     }
 
-    public class MgEnvelope : MgSerializable
+    public partial class MgEnvelope : MgSerializable
     {
         public MgEnvelope(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
 
@@ -63,7 +63,7 @@ namespace OSGeo.MapGuide
         public override string ToString() { return Fdo.Text; }
     }
 
-    public class MgPoint : MgGeometry
+    public partial class MgPoint : MgGeometry
     {
         internal MgPoint(IGeometry geometry) : base(geometry) { }
         public MgPoint(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }

@@ -6,7 +6,7 @@ using System.Collections.Generic;
 
 namespace OSGeo.MapGuide
 {
-    public abstract class MgMapBase : MgResource
+    public abstract partial class MgMapBase : MgResource
     {
         protected MgMapBase(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected MgMapBase() { }

@@ -5,7 +5,7 @@ using System;
 
 namespace OSGeo.MapGuide
 {
-    public class MgUserInformation : MgDisposable
+    public partial class MgUserInformation : MgDisposable
     {
         public MgUserInformation() { }
         public MgUserInformation(string userName, string password) { UserName = userName; }

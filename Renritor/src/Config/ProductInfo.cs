@@ -4,7 +4,10 @@ namespace Renritor.Config
     public enum Product
     {
         Client,
-        SqlSheet
+        SqlSheet,
+        /// <summary>No program has said yet which it is (the web site sets itself in each session domain).</summary>
+        None,
+        Web
     }
 
     /// <summary>
@@ -15,6 +18,7 @@ namespace Renritor.Config
     {
         public const string ClientProductName = "Renritor";
         public const string SqlSheetProductName = "Renritor SqlSheet";
+        public const string WebProductName = "Renritor Web";
 
         private static Product currentlyRunning = Product.Client;
 
@@ -30,7 +34,7 @@ namespace Renritor.Config
 
         public static string CurrentlyRunningProductName
         {
-            get { return currentlyRunning == Product.SqlSheet ? SqlSheetProductName : ClientProductName; }
+            get { return currentlyRunning == Product.SqlSheet ? SqlSheetProductName : currentlyRunning == Product.Web ? WebProductName : ClientProductName; }
         }
     }
 }

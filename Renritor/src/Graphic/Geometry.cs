@@ -95,5 +95,39 @@ namespace Renritor.Graphic
             for (int i = 0; i < ring.Count; i++)
                 Add(ring[i]);
         }
+
+        /// <summary>A polygon over the points.</summary>
+        public Polygon(IEnumerable<LinePoint> ring)
+        {
+            foreach (LinePoint point in ring)
+                Add(point);
+        }
+
+        /// <summary>The smallest box round the vertices.</summary>
+        public BoundingCube Bounds
+        {
+            get
+            {
+                BoundingCube box = new BoundingCube { MinX = double.MaxValue, MinY = double.MaxValue, MaxX = double.MinValue, MaxY = double.MinValue };
+                for (int i = 0; i < Count; i++)
+                {
+                    box.MinX = Math.Min(box.MinX, this[i].X);
+                    box.MinY = Math.Min(box.MinY, this[i].Y);
+                    box.MaxX = Math.Max(box.MaxX, this[i].X);
+                    box.MaxY = Math.Max(box.MaxY, this[i].Y);
+                }
+                return box;
+            }
+        }
+    }
+
+    /// <summary>An axis-aligned box.</summary>
+    [Serializable]
+    public class BoundingCube
+    {
+        public double MinX { get; set; }
+        public double MinY { get; set; }
+        public double MaxX { get; set; }
+        public double MaxY { get; set; }
     }
 }

@@ -1,4 +1,6 @@
 using System;
+using System.Configuration;
+using System.IO;
 using System.Data.Common;
 using Mono.Data.Sqlite;
 
@@ -9,8 +11,18 @@ namespace Renritor.Data.Provider
     /// names Oracle and SQLite; SQLite runs on Mono's Mono.Data.Sqlite, Oracle's client is not
     /// here.
     /// </summary>
+    [Serializable]
     public abstract class ConnectionIdentifier
     {
+        /// <summary>
+        /// A new identifier of the given kind (the database plug-ins are loaded through
+        /// Renritor.TbpReader.PlugInSupport first).
+        /// </summary>
+        public static T Create<T>() where T : ConnectionIdentifier, new()
+        {
+            return new T();
+        }
+
         /// <summary>The database type's name, as handed to other programs.</summary>
         public abstract string DatabaseType { get; }
 
@@ -26,6 +38,7 @@ namespace Renritor.Data.Provider
         }
 
         /// <summary>An Oracle service reached with a user name and password.</summary>
+        [Serializable]
         public class Oracle : ConnectionIdentifier
         {
             public string UserName { get; set; }
@@ -42,13 +55,25 @@ namespace Renritor.Data.Provider
                 get { return "Data Source=" + ServiceName + ";User Id=" + UserName; }
             }
 
+            /// <summary>
+            /// The Oracle client is not here. Where the setting OracleServiceDirectory names a folder,
+            /// a service stands in as the SQLite file ServiceName.db in it (the web site's
+            /// configuration sets it; a relative folder is taken from the configuration file's);
+            /// otherwise there is no Oracle client.
+            /// </summary>
             public override DbConnection CreateConnection()
             {
-                throw new NotSupportedException("The Oracle client is not installed.");
+                string directory = ConfigurationManager.AppSettings["OracleServiceDirectory"];
+                if (string.IsNullOrEmpty(directory) || string.IsNullOrEmpty(ServiceName))
+                    throw new NotSupportedException("The Oracle client is not installed.");
+                string configuration = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile;
+                directory = Path.Combine(Path.GetDirectoryName(Path.GetFullPath(configuration)), directory);
+                return new SQLite(Path.Combine(directory, ServiceName + ".db")).CreateConnection();
             }
         }
 
         /// <summary>A SQLite database file.</summary>
+        [Serializable]
         public class SQLite : ConnectionIdentifier
         {
             public SQLite()

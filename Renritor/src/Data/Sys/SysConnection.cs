@@ -62,11 +62,48 @@ namespace Renritor.Data.Sys
             using (IDbCommand command = CreateCommand("SELECT ID, NAME, PASSWORD FROM TB_USER WHERE NAME = @name", "@name", userName))
             using (IDataReader reader = command.ExecuteReader())
             {
-                if (!reader.Read() || Cryptography.Decrypt(reader.GetString(2)) != (password ?? string.Empty))
-                    throw new LoginException("Unknown user name or wrong password: {0}", new[] { userName });
+                if (!reader.Read())
+                    throw new InvalidUsernameException(userName);
+                if (Cryptography.Decrypt(reader.GetString(2)) != (password ?? string.Empty))
+                    throw new InvalidPasswordException(userName);
                 SelectedUser = new User(reader.GetInt64(0), reader.GetString(1));
             }
             workspaces = null;
+        }
+
+        /// <summary>Signs in the user the operating system (or the web server) names.</summary>
+        public void SetSelectedUserToOSUser(System.Security.Principal.IPrincipal user)
+        {
+            using (IDbCommand command = CreateCommand("SELECT ID, NAME FROM TB_USER WHERE NAME = @name", "@name", user.Identity.Name))
+            using (IDataReader reader = command.ExecuteReader())
+            {
+                if (!reader.Read())
+                    throw new InvalidUsernameException(user.Identity.Name);
+                SelectedUser = new User(reader.GetInt64(0), reader.GetString(1));
+            }
+            workspaces = null;
+        }
+
+        /// <summary>0 when the system tables this version reads are there; otherwise 1 with the database's message.</summary>
+        public int CheckStructureVersion(ref string errorText)
+        {
+            try
+            {
+                using (IDbCommand command = CreateCommand("SELECT ID, NAME, DESCRIPTION, WEB_LAYOUT, WEB_VIEWER_MODE FROM TB_WORKSPACE WHERE 1 = 0"))
+                    command.ExecuteNonQuery();
+                return 0;
+            }
+            catch (DbException e)
+            {
+                errorText = e.Message;
+                return 1;
+            }
+        }
+
+        /// <summary>Reads the signed-in user's system tables (the workspaces) now.</summary>
+        public void LoadMetaTables()
+        {
+            workspaces = ReadWorkspaces();
         }
 
         /// <summary>The workspaces, read once a user is signed in.</summary>
@@ -101,11 +138,16 @@ namespace Renritor.Data.Sys
         private WorkspaceCollection ReadWorkspaces()
         {
             List<Workspace> list = new List<Workspace>();
-            using (IDbCommand command = CreateCommand("SELECT ID, NAME, DESCRIPTION FROM TB_WORKSPACE ORDER BY NAME"))
+            using (IDbCommand command = CreateCommand("SELECT ID, NAME, DESCRIPTION, WEB_LAYOUT, WEB_VIEWER_MODE FROM TB_WORKSPACE ORDER BY NAME"))
             using (IDataReader reader = command.ExecuteReader())
             {
                 while (reader.Read())
-                    list.Add(new Workspace(reader.GetInt64(0), reader.GetString(1), reader.IsDBNull(2) ? string.Empty : reader.GetString(2)));
+                {
+                    Workspace workspace = new Workspace(reader.GetInt64(0), reader.GetString(1), reader.IsDBNull(2) ? string.Empty : reader.GetString(2));
+                    workspace.WebLayout = reader.IsDBNull(3) ? string.Empty : reader.GetString(3);
+                    workspace.WebViewerMode = reader.IsDBNull(4) ? -1 : reader.GetInt32(4);
+                    list.Add(workspace);
+                }
             }
             foreach (Workspace workspace in list)
             {
@@ -148,6 +190,12 @@ namespace Renritor.Data.Sys
         public string Name { get; private set; }
         public string Description { get; private set; }
         public IList<string> PlugIns { get; private set; }
+
+        /// <summary>The map server web layout (or application definition) the web site shows; empty where the workspace has none.</summary>
+        public string WebLayout { get; set; }
+
+        /// <summary>The web viewer: 0 the DWF viewer, 1 the AJAX viewer, 2 the flexible (Fusion) layout; -1 none.</summary>
+        public int WebViewerMode { get; set; }
 
         public override string ToString()
         {
@@ -200,4 +248,5 @@ namespace Renritor.Data.Sys
         {
         }
     }
+
 }

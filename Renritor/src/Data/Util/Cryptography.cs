@@ -34,10 +34,11 @@ namespace Renritor.Data.Util
             }
         }
 
+        /// <summary>The text; null stays null and empty stays empty (nothing was stored).</summary>
         public static string Decrypt(string encrypted)
         {
-            if (encrypted == null)
-                return null;
+            if (string.IsNullOrEmpty(encrypted))
+                return encrypted;
             byte[] data = Convert.FromBase64String(encrypted);
             using (Aes aes = Aes.Create())
             {

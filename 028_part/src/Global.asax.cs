@@ -1,0 +1,22 @@
+using System;
+using System.Web;
+using Renritor.Web.App;
+
+namespace ASP
+{
+    /// <summary>
+    /// The site's application (Global.asax, precompiled): when a session ends (Logout.aspx abandons
+    /// it, or it times out) its Renritor client is logged out.
+    /// </summary>
+    public class global_asax : HttpApplication
+    {
+        protected void Session_End(object sender, EventArgs e)
+        {
+            Client client = Session["TBWeb"] as Client;
+            if (client != null)
+            {
+                client.LogOut(this);
+            }
+        }
+    }
+}

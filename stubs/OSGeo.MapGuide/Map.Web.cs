@@ -1,0 +1,231 @@
+// Stand-in for the map server's web tier: the runtime map (MgMap, made from a map definition in the
+// repository, kept by name for the session as the server keeps it in the session repository), its
+// selection, the coordinate system factory for map definitions' systems, the localizer, and the
+// property forms of the platform's getters the web code reads.
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.Xml.Linq;
+
+namespace OSGeo.MapGuide
+{
+    public abstract partial class MgMapBase
+    {
+        public string MapSRS { get { return GetMapSRS(); } }
+        public MgEnvelope MapExtent { get { return GetMapExtent(); } }
+        public MgPoint ViewCenter { get { return GetViewCenter(); } }
+        public double ViewScale { get { return GetViewScale(); } }
+        public int DisplayDpi { get { return GetDisplayDpi(); } }
+        public int DisplayWidth { get { return GetDisplayWidth(); } }
+        public int DisplayHeight { get { return GetDisplayHeight(); } }
+        public MgResourceIdentifier MapDefinition { get { return GetMapDefinition(); } }
+    }
+
+    public partial class MgEnvelope
+    {
+        public MgCoordinate LowerLeftCoordinate { get { return GetLowerLeftCoordinate(); } }
+        public MgCoordinate UpperRightCoordinate { get { return GetUpperRightCoordinate(); } }
+    }
+
+    public partial class MgPoint
+    {
+        public MgCoordinate Coordinate { get { return GetCoordinate(); } }
+    }
+
+    /// <summary>A runtime map: made from a map definition, saved and opened again by name.</summary>
+    public class MgMap : MgMapBase
+    {
+        private static readonly Dictionary<string, MgMap> Saved = new Dictionary<string, MgMap>(StringComparer.Ordinal);
+        private readonly MgLayerCollection layers = new MgLayerCollection();
+        private readonly MgLayerGroupCollection groups = new MgLayerGroupCollection();
+        private MgResourceIdentifier mapDefinition;
+        private string name = string.Empty;
+        private string srs = string.Empty;
+        private string backgroundColor = "FFFFFFFF";
+        private MgEnvelope extent;
+        private MgPoint center;
+        private double scale;
+        private int dpi = 96, width, height;
+
+        public override string GetObjectId() { return name; }
+        public override MgResourceIdentifier GetMapDefinition() { return mapDefinition; }
+        public override string GetMapSRS() { return srs; }
+        public override MgEnvelope GetMapExtent() { return extent; }
+        public override MgLayerCollection GetLayers() { return layers; }
+        public override MgLayerGroupCollection GetLayerGroups() { return groups; }
+        public override MgPoint GetViewCenter() { return center; }
+        public override double GetViewScale() { return scale; }
+        public override MgEnvelope GetDataExtent() { return extent; }
+        public override int GetDisplayDpi() { return dpi; }
+        public override int GetDisplayWidth() { return width; }
+        public override int GetDisplayHeight() { return height; }
+        public override int GetFiniteDisplayScaleCount() { return 0; }
+        public override double GetFiniteDisplayScaleAt(int index) { throw new ArgumentOutOfRangeException("index"); }
+        public override string GetBackgroundColor() { return backgroundColor; }
+        public override string GetName() { return name; }
+
+        /// <summary>Reads the map definition's coordinate system, extents and background colour.</summary>
+        public override void Create(MgResourceService resourceService, MgResourceIdentifier mapDefinition, string mapName)
+        {
+            XElement root = XDocument.Parse(resourceService.GetResourceContent(mapDefinition).ToString()).Root;
+            this.mapDefinition = mapDefinition;
+            srs = (string)root.Element("CoordinateSystem") ?? string.Empty;
+            backgroundColor = (string)root.Element("BackgroundColor") ?? backgroundColor;
+            XElement e = root.Element("Extents");
+            Create(srs, e == null ? new MgEnvelope(0, 0, 0, 0) : new MgEnvelope(Number(e, "MinX"), Number(e, "MinY"), Number(e, "MaxX"), Number(e, "MaxY")), mapName);
+        }
+
+        public override void Create(string mapSRS, MgEnvelope mapExtent, string mapName)
+        {
+            srs = mapSRS;
+            extent = mapExtent;
+            name = mapName;
+            MgCoordinate ll = mapExtent.GetLowerLeftCoordinate(), ur = mapExtent.GetUpperRightCoordinate();
+            center = new MgGeometryFactory().CreatePoint(new MgGeometryFactory().CreateCoordinateXY((ll.X + ur.X) / 2, (ll.Y + ur.Y) / 2));
+        }
+
+        /// <summary>Opens the map saved under the name in this session.</summary>
+        public override void Open(MgResourceService resourceService, string mapName)
+        {
+            MgMap saved;
+            lock (Saved)
+                if (mapName == null || !Saved.TryGetValue(mapName, out saved))
+                    throw new MgResourceNotFoundException("Session map " + mapName);
+            mapDefinition = saved.mapDefinition;
+            srs = saved.srs;
+            backgroundColor = saved.backgroundColor;
+            extent = saved.extent;
+            center = saved.center;
+            scale = saved.scale;
+            dpi = saved.dpi;
+            width = saved.width;
+            height = saved.height;
+            name = saved.name;
+        }
+
+        public void Save(MgResourceService resourceService)
+        {
+            lock (Saved)
+                Saved[name] = (MgMap)MemberwiseClone();
+        }
+
+        /// <summary>Saves the map; it opens again under the resource's name.</summary>
+        public void Save(MgResourceService resourceService, MgResourceIdentifier resourceId)
+        {
+            lock (Saved)
+                Saved[resourceId.GetName()] = (MgMap)MemberwiseClone();
+        }
+
+        /// <summary>The viewer's view of the map: its centre, scale and display size.</summary>
+        public void SetViewCenterXY(double x, double y)
+        {
+            center = new MgGeometryFactory().CreatePoint(new MgGeometryFactory().CreateCoordinateXY(x, y));
+        }
+
+        public void SetViewScale(double viewScale) { scale = viewScale; }
+
+        public void SetDisplaySize(int displayWidth, int displayHeight)
+        {
+            width = displayWidth;
+            height = displayHeight;
+        }
+
+        private static double Number(XElement parent, string name)
+        {
+            return double.Parse((string)parent.Element(name) ?? "0", CultureInfo.InvariantCulture);
+        }
+    }
+
+    /// <summary>The selection of a runtime map, saved with it.</summary>
+    public class MgSelection : MgSelectionBase
+    {
+        private readonly MgMap map;
+
+        public MgSelection(MgMap map)
+        {
+            this.map = map;
+        }
+
+        public void Save(MgResourceService resourceService, string mapName)
+        {
+        }
+
+        public override MgFeatureReader GetSelectedFeatures(MgLayerBase layer, string featureClass, bool mappedOnly)
+        {
+            throw new MgException("Nothing is selected on " + map.GetName());
+        }
+
+        public override MgFeatureReader GetSelectedFeatures(MgLayerBase layer, string featureClass, MgStringCollection propertyNames)
+        {
+            throw new MgException("Nothing is selected on " + map.GetName());
+        }
+    }
+
+    /// <summary>Makes coordinate systems from their well-known text.</summary>
+    public class MgCoordinateSystemFactory : MgGuardDisposable
+    {
+        public MgCoordinateSystem Create(string wkt)
+        {
+            return new MgCoordinateSystem(wkt);
+        }
+    }
+
+    /// <summary>A coordinate system given as well-known text: its unit (UNIT["name", metres per unit]) in metres.</summary>
+    public class MgCoordinateSystem : MgGuardDisposable
+    {
+        private readonly double metersPerUnit = 1.0;
+        private readonly string units = "Meter";
+
+        internal MgCoordinateSystem(string wkt)
+        {
+            Wkt = wkt ?? string.Empty;
+            int unit = Wkt.LastIndexOf("UNIT[", StringComparison.OrdinalIgnoreCase);
+            if (unit >= 0)
+            {
+                string[] parts = Wkt.Substring(unit + 5).Split(',', ']');
+                double value;
+                if (parts.Length > 1 && double.TryParse(parts[1], NumberStyles.Float, CultureInfo.InvariantCulture, out value))
+                    metersPerUnit = value;
+                units = parts[0].Trim().Trim('"');
+            }
+        }
+
+        public string Wkt { get; private set; }
+
+        public string GetUnits()
+        {
+            return units;
+        }
+
+        public double ConvertCoordinateSystemUnitsToMeters(double units)
+        {
+            return units * metersPerUnit;
+        }
+    }
+
+    /// <summary>The web tier's strings by key and locale: the files under the localized path, else the key.</summary>
+    public static class MgLocalizer
+    {
+        private static string path;
+
+        public static void SetLocalizedFilesPath(string localizedFilesPath)
+        {
+            path = localizedFilesPath;
+        }
+
+        public static string GetString(string id, string locale)
+        {
+            return id;
+        }
+    }
+
+    public class MgApplicationException : MgException
+    {
+        public MgApplicationException(string message) : base(message) { }
+    }
+
+    public class MgSessionExpiredException : MgException
+    {
+        public MgSessionExpiredException(string message) : base(message) { }
+    }
+}

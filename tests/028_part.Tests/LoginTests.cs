@@ -1,0 +1,57 @@
+using System.Collections.Generic;
+using Xunit;
+
+namespace Renritor.Web.Site.Tests
+{
+    /// <summary>The site's sign-in path: login.aspx, OpenProject.aspx, Main.aspx with LoadTBWebJS.aspx and map.aspx, Logout.aspx.</summary>
+    public class LoginTests : IClassFixture<Site>
+    {
+        private readonly Site site;
+
+        public LoginTests(Site site)
+        {
+            this.site = site;
+        }
+
+        private static string SignIn(Browser browser, string password)
+        {
+            string login = browser.Get("login.aspx");
+            return browser.Post("login.aspx", login, new Dictionary<string, string>
+            {
+                { "Txt_Username", "admin" }, { "Txt_Password", password },
+                { "Txt_SystemUser", "system" }, { "Txt_SystemPassword", "system" }, { "Txt_ServiceName", Site.Service },
+                { "ButtonLogin", "OK" }
+            });
+        }
+
+        [Fact]
+        public void SignsInOpensTheWorkspaceInTheMapViewerAndLogsOut()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string open = SignIn(browser, "renritor");
+            Assert.EndsWith("/OpenProject.aspx", browser.Url);
+            // Only workspaces with a web layout are offered.
+            Assert.Contains("Wastewater</a>", open);
+            Assert.DoesNotContain("Overview</a>", open);
+
+            string main = browser.Post("OpenProject.aspx", open, new Dictionary<string, string> { { "selectedWorkspace", "Wastewater" }, { "ButtonOpen", "Open" } });
+            Assert.EndsWith("/Main.aspx?Project=Wastewater", browser.Url);
+            Assert.Contains("mapviewerajax/renritor.aspx?LOCALE=en&SESSION=", main);
+            Assert.Contains("WEBLAYOUT=Library://Renritor/Wastewater.WebLayout&MapInterface=MapGuide", main);
+            Assert.Contains("<frame src='LoadTBWebJS.aspx?AppName=LoadTBWebJS'", main);
+            Assert.Contains("id=\"IsAJAXViewer\" type=\"hidden\" value=\"true\"", browser.Get("LoadTBWebJS.aspx?AppName=LoadTBWebJS"));
+
+            browser.Get("Logout.aspx");
+            Assert.Contains("MainSessionHasAbandoned", browser.Get("Main.aspx?Project=Wastewater"));
+        }
+
+        [Fact]
+        public void AWrongPasswordStaysOnTheLoginPageWithTheReason()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string page = SignIn(browser, "wrong");
+            Assert.EndsWith("/login.aspx", browser.Url);
+            Assert.Contains("Unknown user name or wrong password: admin", page);
+        }
+    }
+}

@@ -1,0 +1,126 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Threading;
+
+namespace Renritor.Web.Site.Tests
+{
+    /// <summary>
+    /// The built site (out/web) served on a free loopback port for the test class, with the sample
+    /// system database under the service name "sitetest" (out/sitetest.db).
+    /// </summary>
+    public sealed class Site : IDisposable
+    {
+        public const string Service = "sitetest";
+        private readonly Process host;
+
+        public Site()
+        {
+            string repo = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", ".."));
+            string out_ = Path.Combine(repo, "out");
+            string database = Path.Combine(out_, Service + ".db");
+            File.Copy(Renritor.TestSupport.FormScript.SampleDatabase(Service), database, true);
+
+            TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+            probe.Start();
+            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+            probe.Stop();
+            BaseUrl = string.Format("http://127.0.0.1:{0}/", port);
+
+            ProcessStartInfo start = new ProcessStartInfo("mono", string.Format("\"{0}\" --root \"{1}\" --port {2}", Path.Combine(out_, "WebHost.exe"), Path.Combine(out_, "web"), port))
+            {
+                UseShellExecute = false,
+                RedirectStandardOutput = true,
+                RedirectStandardError = true
+            };
+            start.EnvironmentVariables["MONO_IOMAP"] = "all";
+            host = Process.Start(start);
+            host.OutputDataReceived += (s, e) => { };
+            host.ErrorDataReceived += (s, e) => { };
+            host.BeginOutputReadLine();
+            host.BeginErrorReadLine();
+            for (int i = 0; i < 100; i++)
+            {
+                try
+                {
+                    using (TcpClient client = new TcpClient("127.0.0.1", port))
+                        return;
+                }
+                catch (SocketException)
+                {
+                    Thread.Sleep(200);
+                }
+            }
+            throw new InvalidOperationException("The site host did not start.");
+        }
+
+        public string BaseUrl { get; private set; }
+
+        public void Dispose()
+        {
+            if (!host.HasExited)
+                host.Kill();
+            host.Dispose();
+        }
+    }
+
+    /// <summary>A browser: keeps its cookies, follows redirects, posts forms back with their hidden fields.</summary>
+    public class Browser
+    {
+        private readonly CookieContainer cookies = new CookieContainer();
+        private readonly string baseUrl;
+
+        public Browser(string baseUrl)
+        {
+            this.baseUrl = baseUrl;
+        }
+
+        /// <summary>The address the last answer came from.</summary>
+        public string Url { get; private set; }
+
+        public string Get(string page)
+        {
+            return Send(page, null);
+        }
+
+        /// <summary>Posts the form of the page's HTML back with the given fields.</summary>
+        public string Post(string page, string html, IDictionary<string, string> fields)
+        {
+            Dictionary<string, string> values = new Dictionary<string, string>();
+            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
+                values[m.Groups[1].Value] = WebUtility.HtmlDecode(m.Groups[2].Value);
+            foreach (KeyValuePair<string, string> field in fields)
+                values[field.Key] = field.Value;
+            StringBuilder body = new StringBuilder();
+            foreach (KeyValuePair<string, string> value in values)
+                body.Append(body.Length == 0 ? "" : "&").Append(Uri.EscapeDataString(value.Key)).Append('=').Append(Uri.EscapeDataString(value.Value));
+            return Send(page, body.ToString());
+        }
+
+        private string Send(string page, string form)
+        {
+            HttpWebRequest request = (HttpWebRequest)WebRequest.Create(baseUrl + page);
+            request.CookieContainer = cookies;
+            request.Timeout = 120000;
+            if (form != null)
+            {
+                request.Method = "POST";
+                request.ContentType = "application/x-www-form-urlencoded";
+                byte[] data = Encoding.UTF8.GetBytes(form);
+                using (Stream stream = request.GetRequestStream())
+                    stream.Write(data, 0, data.Length);
+            }
+            using (HttpWebResponse response = (HttpWebResponse)request.GetResponse())
+            using (StreamReader reader = new StreamReader(response.GetResponseStream()))
+            {
+                Url = response.ResponseUri.ToString();
+                return reader.ReadToEnd();
+            }
+        }
+    }
+}
