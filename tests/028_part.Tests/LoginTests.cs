@@ -46,6 +46,37 @@ namespace Renritor.Web.Site.Tests
         }
 
         [Fact]
+        public void InfoShowsTheSignedInClients()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            SignIn(browser, "renritor");
+            browser.Get("Main.aspx?Project=Wastewater");
+            string info = browser.Get("info.aspx");
+            Assert.Contains("User: admin<br>Workspace: Wastewater<br>", info);
+            Assert.Contains("InfoTBClientsInMemory", info);
+        }
+
+        [Fact]
+        public void WorkspaceOpenStatusAnswersNotSignedInThenNotOpen()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            Assert.Equal("ExecuteNotLogIn", browser.Get("workspaceopenstatus.aspx"));
+            SignIn(browser, "renritor");
+            Assert.Equal("fail", browser.Get("workspaceopenstatus.aspx"));
+            Assert.Contains(">DocumentLoadLabel</span>", browser.Get("waitdocument.aspx"));
+        }
+
+        [Fact]
+        public void ErrorLogWritesThePostedClientErrorToTheLog()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string error = "TypeError: " + System.Guid.NewGuid();
+            browser.PostBody("errorlog.aspx?Time=now", error);
+            string log = System.IO.File.ReadAllText(System.IO.Path.Combine(site.OutFolder, "renritor-web.log"));
+            Assert.Contains("Time:now" + System.Environment.NewLine + "ErrorCode:" + System.Environment.NewLine + error, log);
+        }
+
+        [Fact]
         public void AWrongPasswordStaysOnTheLoginPageWithTheReason()
         {
             Browser browser = new Browser(site.BaseUrl);

@@ -23,6 +23,7 @@ namespace Renritor.Web.Site.Tests
         {
             string repo = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", ".."));
             string out_ = Path.Combine(repo, "out");
+            OutFolder = out_;
             string database = Path.Combine(out_, Service + ".db");
             File.Copy(Renritor.TestSupport.FormScript.SampleDatabase(Service), database, true);
 
@@ -61,6 +62,9 @@ namespace Renritor.Web.Site.Tests
 
         public string BaseUrl { get; private set; }
 
+        /// <summary>The build's out/ folder (the site is out/web).</summary>
+        public string OutFolder { get; private set; }
+
         public void Dispose()
         {
             if (!host.HasExited)
@@ -86,6 +90,12 @@ namespace Renritor.Web.Site.Tests
         public string Get(string page)
         {
             return Send(page, null);
+        }
+
+        /// <summary>Posts a raw body, as the pages' scripts do.</summary>
+        public string PostBody(string page, string body)
+        {
+            return Send(page, body);
         }
 
         /// <summary>Posts the form of the page's HTML back with the given fields.</summary>
