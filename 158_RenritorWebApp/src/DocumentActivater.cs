@@ -4,6 +4,7 @@ using Renritor.Forms.Web;
 
 namespace Renritor.Web.App
 {
+    using Exception = System.Exception; // System's, not the namespace Renritor.Exception
     public class DocumentActivater : PageLogic
     {
         public DocumentActivater(Application application) : base(application)

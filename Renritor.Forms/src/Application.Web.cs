@@ -33,6 +33,12 @@ namespace Renritor.Forms
             get { return web; }
         }
 
+        /// <summary>The application's open documents (the open workspace's).</summary>
+        public Documents Documents
+        {
+            get { return new Documents(this); }
+        }
+
         /// <summary>The session's map interface; null until one is loaded.</summary>
         public Renritor.Map.MapInterface MapInterface { get; set; }
 
@@ -40,6 +46,51 @@ namespace Renritor.Forms
         public string RootDirectory
         {
             get { return System.IO.Path.GetDirectoryName(AppDomain.CurrentDomain.BaseDirectory.TrimEnd(System.IO.Path.DirectorySeparatorChar)) + System.IO.Path.DirectorySeparatorChar; }
+        }
+    }
+
+    /// <summary>The open documents of an application by name, and the active one.</summary>
+    public class Documents : IEnumerable<Document>
+    {
+        private readonly Application application;
+
+        public Documents(Application application)
+        {
+            this.application = application;
+        }
+
+        /// <summary>The document the user works in; null when none is open.</summary>
+        public Document Active
+        {
+            get { return application.Document; }
+            set
+            {
+                if (value == null || value != application.Document)
+                    throw new ArgumentException("The document is not open in this application.");
+            }
+        }
+
+        /// <summary>The open document of the name; null when none.</summary>
+        public Document this[string name]
+        {
+            get { return application.Document != null && string.Equals(application.Document.Name, name, StringComparison.OrdinalIgnoreCase) ? application.Document : null; }
+        }
+
+        /// <summary>Has the web page show the active document's map again.</summary>
+        public void Refresh()
+        {
+            application.Web.AddJavaScriptCode("if (typeof(Refresh) == 'function') { Refresh(); }");
+        }
+
+        public IEnumerator<Document> GetEnumerator()
+        {
+            if (application.Document != null)
+                yield return application.Document;
+        }
+
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()
+        {
+            return GetEnumerator();
         }
     }
 

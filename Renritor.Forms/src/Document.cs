@@ -37,6 +37,9 @@ namespace Renritor.Forms
 
         public TBConnection Connection { get; private set; }
 
+        /// <summary>The open document's own id, new each time a workspace is opened (the web pages name documents by it).</summary>
+        public string Guid { get; } = System.Guid.NewGuid().ToString();
+
         public Renritor.CommandRegistry.API.CommandRegistry Commands { get; private set; }
 
         public IList<DocumentPlugIn> PlugIns

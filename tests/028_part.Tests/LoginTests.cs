@@ -77,6 +77,39 @@ namespace Renritor.Web.Site.Tests
         }
 
         [Fact]
+        public void ActivateDocumentWantsTheDocumentParameter()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            SignIn(browser, "renritor");
+            Assert.Equal("Exception_NoDocumentGUID", browser.Get("activatedocument.aspx"));
+        }
+
+        [Fact]
+        public void UrlActionWaitsForTheMapAndLogsOut()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            Assert.Equal("Success", browser.Get("urlaction.aspx?ACTION=WAITFORMAP"));
+            SignIn(browser, "renritor");
+            string logout = browser.Get("urlaction.aspx?ACTION=LOGOUT");
+            Assert.Contains("MainWindow.location = 'Login.aspx';", logout);
+            Assert.Equal("ExecuteNotLogIn", browser.Get("workspaceopenstatus.aspx"));
+        }
+
+        [Fact]
+        public void UploadFileToServerSavesThePostedFile()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            SignIn(browser, "renritor");
+            string target = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "028-upload.txt");
+            System.IO.File.Delete(target);
+            string page = "uploadfiletosvr.aspx?ServerFileName=" + System.Uri.EscapeDataString(target);
+            string form = browser.Get(page);
+            string answer = browser.PostFile(page, form, new Dictionary<string, string> { { "ButtonUpload", "Upload" } }, "FileInput", "points.txt", "1,1000,2000");
+            Assert.Contains(">FileUploadSuccess</span>", answer);
+            Assert.Equal("1,1000,2000", System.IO.File.ReadAllText(target));
+        }
+
+        [Fact]
         public void AWrongPasswordStaysOnTheLoginPageWithTheReason()
         {
             Browser browser = new Browser(site.BaseUrl);

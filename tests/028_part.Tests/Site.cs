@@ -112,7 +112,23 @@ namespace Renritor.Web.Site.Tests
             return Send(page, body.ToString());
         }
 
-        private string Send(string page, string form)
+        /// <summary>Posts the form of the page's HTML back as multipart form data with one file.</summary>
+        public string PostFile(string page, string html, IDictionary<string, string> fields, string fileField, string fileName, string content)
+        {
+            string boundary = "----site" + Guid.NewGuid().ToString("N");
+            StringBuilder body = new StringBuilder();
+            Dictionary<string, string> values = new Dictionary<string, string>();
+            foreach (Match m in Regex.Matches(html, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
+                values[m.Groups[1].Value] = WebUtility.HtmlDecode(m.Groups[2].Value);
+            foreach (KeyValuePair<string, string> field in fields)
+                values[field.Key] = field.Value;
+            foreach (KeyValuePair<string, string> value in values)
+                body.AppendFormat("--{0}\r\nContent-Disposition: form-data; name=\"{1}\"\r\n\r\n{2}\r\n", boundary, value.Key, value.Value);
+            body.AppendFormat("--{0}\r\nContent-Disposition: form-data; name=\"{1}\"; filename=\"{2}\"\r\nContent-Type: text/plain\r\n\r\n{3}\r\n--{0}--\r\n", boundary, fileField, fileName, content);
+            return Send(page, body.ToString(), "multipart/form-data; boundary=" + boundary);
+        }
+
+        private string Send(string page, string form, string contentType = "application/x-www-form-urlencoded")
         {
             HttpWebRequest request = (HttpWebRequest)WebRequest.Create(baseUrl + page);
             request.CookieContainer = cookies;
@@ -120,7 +136,7 @@ namespace Renritor.Web.Site.Tests
             if (form != null)
             {
                 request.Method = "POST";
-                request.ContentType = "application/x-www-form-urlencoded";
+                request.ContentType = contentType;
                 byte[] data = Encoding.UTF8.GetBytes(form);
                 using (Stream stream = request.GetRequestStream())
                     stream.Write(data, 0, data.Length);
