@@ -35,7 +35,7 @@ public class Redlining : System.Web.UI.Page, System.Web.SessionState.IRequiresSe
 			Response.Write(Resources.Resource.ExecuteNotLogIn);
 			return;
 		}
-		if(client.WebViewerType == WebViewerType.FusionViewer){
+		if(client.WebViewerType == WebViewerType.Fusion){
 			string strSession = Request["SESSION"];
 			string strMapName = Request["MAPNAME"];
 			strMapName = Server.UrlDecode(strMapName);
@@ -60,7 +60,7 @@ public class Redlining : System.Web.UI.Page, System.Web.SessionState.IRequiresSe
         if (!opener.IsWorkspaceReady) {
             // Only start opening when nothing is in progress, so repeated loads during the wait do
             // not open the workspace again.
-            if (opener.Status == WorkspaceOpenStatus.None) {
+            if (opener.Status == WorkspaceOpenStatus.NoWorkspace) {
                 opener.OpenWorkspace(client.GetSharedValue("TBWorkspace"));
             }
             // show the wait page

@@ -2,7 +2,7 @@
 // Mono 6.8: its server class needs TLS types that Mono.Security no longer holds. This host does what
 // xsp4 does for a site on this machine: it listens on 127.0.0.1 and hands each request to the
 // site's ASP.NET application (Mono's System.Web, the same runtime xsp4 uses).
-//   mono out/WebHost.exe --root <site folder> --port <port>
+//   mono out/WebHost.exe --root <site folder> --port <port> [--vpath <virtual path, default />]
 // The site's bin folder must hold WebHost.exe (ASP.NET loads the host class from there).
 using System;
 using System.Collections.Generic;
@@ -19,6 +19,7 @@ namespace WebHost
         public static int Main(string[] args)
         {
             string root = ".";
+            string vpath = "/";
             int port = 8080;
             for (int i = 0; i + 1 < args.Length; i += 2)
             {
@@ -26,13 +27,15 @@ namespace WebHost
                     root = args[i + 1];
                 else if (args[i] == "--port")
                     port = int.Parse(args[i + 1]);
+                else if (args[i] == "--vpath")
+                    vpath = args[i + 1];
             }
             root = Path.GetFullPath(root);
-            Host host = (Host)ApplicationHost.CreateApplicationHost(typeof(Host), "/", root);
+            Host host = (Host)ApplicationHost.CreateApplicationHost(typeof(Host), vpath, root);
             HttpListener listener = new HttpListener();
             listener.Prefixes.Add(string.Format("http://127.0.0.1:{0}/", port));
             listener.Start();
-            Console.WriteLine("Listening on http://127.0.0.1:{0}/ for {1}", port, root);
+            Console.WriteLine("Listening on http://127.0.0.1:{0}{1} for {2}", port, vpath, root);
             while (true)
             {
                 HttpListenerContext context = listener.GetContext();
@@ -121,7 +124,7 @@ namespace WebHost
         public readonly System.Threading.ManualResetEvent Done = new System.Threading.ManualResetEvent(false);
 
         public WorkerRequest(string verb, string path, string query, string rawUrl, string[] headers, byte[] body, string remoteAddress, int remotePort, int localPort, Response response)
-            : base(path.TrimStart('/'), query, TextWriter.Null)
+            : base(string.Empty, query, TextWriter.Null)
         {
             this.verb = verb;
             this.path = path;
@@ -144,6 +147,15 @@ namespace WebHost
         public override string GetQueryString() { return query; }
         public override byte[] GetQueryStringRawBytes() { return Encoding.ASCII.GetBytes(query); }
         public override string GetRawUrl() { return rawUrl; }
+        public override string GetFilePath() { return path; }
+        public override string GetPathInfo() { return string.Empty; }
+        public override string GetAppPath() { return HttpRuntime.AppDomainAppVirtualPath; }
+
+        public override string GetFilePathTranslated()
+        {
+            string relative = path.Length >= GetAppPath().Length ? path.Substring(GetAppPath().Length) : string.Empty;
+            return Path.Combine(HttpRuntime.AppDomainAppPath, relative.TrimStart('/').Replace('/', Path.DirectorySeparatorChar));
+        }
         public override string GetRemoteAddress() { return remoteAddress; }
         public override int GetRemotePort() { return remotePort; }
         public override string GetLocalAddress() { return "127.0.0.1"; }

@@ -110,6 +110,42 @@ namespace Renritor.Web.Site.Tests
         }
 
         [Fact]
+        public void ImageResourcesServesTheProductPicturesAndBlankForOthers()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string type;
+            using (System.Drawing.Image image = System.Drawing.Image.FromStream(new System.IO.MemoryStream(browser.GetBytes("Pics/Workspace.gif", out type))))
+            {
+                Assert.Equal("image/gif", type);
+                Assert.Equal(16, image.Width);
+            }
+            using (System.Drawing.Image image = System.Drawing.Image.FromStream(new System.IO.MemoryStream(browser.GetBytes("other/none.png", out type))))
+            {
+                Assert.Equal("image/png", type);
+                Assert.Equal(1, image.Width);
+            }
+        }
+
+        [Fact]
+        public void RedliningWaitsForTheWorkspaceToOpenThenShowsItsFrame()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            Assert.Equal("ExecuteNotLogIn", browser.Get("Redlining.aspx"));
+            SignIn(browser, "renritor");
+            browser.Get("Main.aspx?Project=Wastewater");
+            // The first request starts opening the workspace (with its document plug-in) and waits on WorkspaceOpenStatus.
+            Assert.Contains("WorkspaceOpenAJAXRequest('/appext/WorkspaceOpenStatus.aspx'", browser.Get("Redlining.aspx"));
+            string status = "fail";
+            for (int i = 0; i < 100 && status == "fail"; i++)
+            {
+                System.Threading.Thread.Sleep(100);
+                status = browser.Get("workspaceopenstatus.aspx");
+            }
+            Assert.Equal("success", status);
+            Assert.Contains("<frame src=\"RedliningInner.aspx\"", browser.Get("Redlining.aspx"));
+        }
+
+        [Fact]
         public void AWrongPasswordStaysOnTheLoginPageWithTheReason()
         {
             Browser browser = new Browser(site.BaseUrl);

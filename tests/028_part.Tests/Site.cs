@@ -11,7 +11,7 @@ using System.Threading;
 namespace Renritor.Web.Site.Tests
 {
     /// <summary>
-    /// The built site (out/web) served on a free loopback port for the test class, with the sample
+    /// The built site (out/web) served as /appext on a free loopback port for the test class, with the sample
     /// system database under the service name "sitetest" (out/sitetest.db).
     /// </summary>
     public sealed class Site : IDisposable
@@ -31,9 +31,9 @@ namespace Renritor.Web.Site.Tests
             probe.Start();
             int port = ((IPEndPoint)probe.LocalEndpoint).Port;
             probe.Stop();
-            BaseUrl = string.Format("http://127.0.0.1:{0}/", port);
+            BaseUrl = string.Format("http://127.0.0.1:{0}/appext/", port);
 
-            ProcessStartInfo start = new ProcessStartInfo("mono", string.Format("\"{0}\" --root \"{1}\" --port {2}", Path.Combine(out_, "WebHost.exe"), Path.Combine(out_, "web"), port))
+            ProcessStartInfo start = new ProcessStartInfo("mono",  string.Format("\"{0}\" --root \"{1}\" --port {2} --vpath /appext", Path.Combine(out_, "WebHost.exe"), Path.Combine(out_, "web"), port))
             {
                 UseShellExecute = false,
                 RedirectStandardOutput = true,
@@ -90,6 +90,17 @@ namespace Renritor.Web.Site.Tests
         public string Get(string page)
         {
             return Send(page, null);
+        }
+
+        /// <summary>The bytes and content type of an address (an image).</summary>
+        public byte[] GetBytes(string page, out string contentType)
+        {
+            using (WebClient client = new WebClient())
+            {
+                byte[] data = client.DownloadData(baseUrl + page);
+                contentType = client.ResponseHeaders["Content-Type"];
+                return data;
+            }
         }
 
         /// <summary>Posts a raw body, as the pages' scripts do.</summary>
