@@ -45,6 +45,7 @@ namespace Renritor.Forms
             }
             Logout();
             Connection = connection;
+            Services.RegisterService(new Renritor.Display.Settings.DisplaySettings(connection), true, true);
             logger.Info("Signed in: " + userName);
         }
 

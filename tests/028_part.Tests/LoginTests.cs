@@ -126,11 +126,8 @@ namespace Renritor.Web.Site.Tests
             }
         }
 
-        [Fact]
-        public void RedliningWaitsForTheWorkspaceToOpenThenShowsItsFrame()
+        private static void OpenWorkspace(Browser browser)
         {
-            Browser browser = new Browser(site.BaseUrl);
-            Assert.Equal("ExecuteNotLogIn", browser.Get("Redlining.aspx"));
             SignIn(browser, "renritor");
             browser.Get("Main.aspx?Project=Wastewater");
             // The first request starts opening the workspace (with its document plug-in) and waits on WorkspaceOpenStatus.
@@ -142,7 +139,26 @@ namespace Renritor.Web.Site.Tests
                 status = browser.Get("workspaceopenstatus.aspx");
             }
             Assert.Equal("success", status);
+        }
+
+        [Fact]
+        public void RedliningWaitsForTheWorkspaceToOpenThenShowsItsFrame()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            Assert.Equal("ExecuteNotLogIn", browser.Get("Redlining.aspx"));
+            OpenWorkspace(browser);
             Assert.Contains("<frame src=\"RedliningInner.aspx\"", browser.Get("Redlining.aspx"));
+        }
+
+        [Fact]
+        public void SwitchMapListsTheDisplayModelsAndTheirMaps()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            OpenWorkspace(browser);
+            string maps = browser.Get("switchmap.aspx");
+            Assert.Contains("ComboItemValue : '1,1',\n\tMapName : 'Wastewater',\n\tMapDefinition : 'Library://Renritor/Wastewater.MapDefinition'", maps.Replace("\r\n", "\n"));
+            Assert.Contains("minX: 900,", maps);
+            Assert.Equal("'Exception_NoDisplayModelMap'", browser.Get("switchmap.aspx?ACTION=SWITCHMAP&DISPLAYMODELMAP=9,9"));
         }
 
         [Fact]
