@@ -63,7 +63,7 @@ namespace OSGeo.MapGuide
         public override string ToString() { return Fdo.Text; }
     }
 
-    public class MgPoint : MgGeometry
+    public partial class MgPoint : MgGeometry
     {
         internal MgPoint(IGeometry geometry) : base(geometry) { }
         public MgPoint(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }

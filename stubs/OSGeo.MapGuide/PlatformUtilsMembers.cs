@@ -44,7 +44,7 @@ namespace OSGeo.MapGuide
             if (!m.Success) throw new ArgumentException("'" + wkt + "' is not a coordinate system WKT.");
             int projection = m.Groups[1].Value == "GEOGCS" ? MgCoordinateSystemProjectionCode.LL
                 : m.Groups[1].Value == "LOCAL_CS" ? MgCoordinateSystemProjectionCode.Nerth : MgCoordinateSystemProjectionCode.Unknown;
-            return new MgCoordinateSystem(m.Groups[2].Value, m.Groups[2].Value, projection, 0, false);
+            return new MgCoordinateSystem(m.Groups[2].Value, m.Groups[2].Value, projection, 0, false) { Wkt = wkt };
         }
     }
 

@@ -1,0 +1,173 @@
+using System.Collections.Generic;
+using Xunit;
+
+namespace Renritor.Web.Site.Tests
+{
+    /// <summary>The site's sign-in path: login.aspx, OpenProject.aspx, Main.aspx with LoadTBWebJS.aspx and map.aspx, Logout.aspx.</summary>
+    public class LoginTests : IClassFixture<Site>
+    {
+        private readonly Site site;
+
+        public LoginTests(Site site)
+        {
+            this.site = site;
+        }
+
+        private static string SignIn(Browser browser, string password)
+        {
+            string login = browser.Get("login.aspx");
+            return browser.Post("login.aspx", login, new Dictionary<string, string>
+            {
+                { "Txt_Username", "admin" }, { "Txt_Password", password },
+                { "Txt_SystemUser", "system" }, { "Txt_SystemPassword", "system" }, { "Txt_ServiceName", Site.Service },
+                { "ButtonLogin", "OK" }
+            });
+        }
+
+        [Fact]
+        public void SignsInOpensTheWorkspaceInTheMapViewerAndLogsOut()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string open = SignIn(browser, "renritor");
+            Assert.EndsWith("/OpenProject.aspx", browser.Url);
+            // Only workspaces with a web layout are offered.
+            Assert.Contains("Wastewater</a>", open);
+            Assert.DoesNotContain("Overview</a>", open);
+
+            string main = browser.Post("OpenProject.aspx", open, new Dictionary<string, string> { { "selectedWorkspace", "Wastewater" }, { "ButtonOpen", "Open" } });
+            Assert.EndsWith("/Main.aspx?Project=Wastewater", browser.Url);
+            Assert.Contains("mapviewerajax/renritor.aspx?LOCALE=en&SESSION=", main);
+            Assert.Contains("WEBLAYOUT=Library://Renritor/Wastewater.WebLayout&MapInterface=MapGuide", main);
+            Assert.Contains("<frame src='LoadTBWebJS.aspx?AppName=LoadTBWebJS'", main);
+            Assert.Contains("id=\"IsAJAXViewer\" type=\"hidden\" value=\"true\"", browser.Get("LoadTBWebJS.aspx?AppName=LoadTBWebJS"));
+
+            browser.Get("Logout.aspx");
+            Assert.Contains("MainSessionHasAbandoned", browser.Get("Main.aspx?Project=Wastewater"));
+        }
+
+        [Fact]
+        public void InfoShowsTheSignedInClients()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            SignIn(browser, "renritor");
+            browser.Get("Main.aspx?Project=Wastewater");
+            string info = browser.Get("info.aspx");
+            Assert.Contains("User: admin<br>Workspace: Wastewater<br>", info);
+            Assert.Contains("InfoTBClientsInMemory", info);
+        }
+
+        [Fact]
+        public void WorkspaceOpenStatusAnswersNotSignedInThenNotOpen()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            Assert.Equal("ExecuteNotLogIn", browser.Get("workspaceopenstatus.aspx"));
+            SignIn(browser, "renritor");
+            Assert.Equal("fail", browser.Get("workspaceopenstatus.aspx"));
+            Assert.Contains(">DocumentLoadLabel</span>", browser.Get("waitdocument.aspx"));
+        }
+
+        [Fact]
+        public void ErrorLogWritesThePostedClientErrorToTheLog()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string error = "TypeError: " + System.Guid.NewGuid();
+            browser.PostBody("errorlog.aspx?Time=now", error);
+            string log = System.IO.File.ReadAllText(System.IO.Path.Combine(site.OutFolder, "renritor-web.log"));
+            Assert.Contains("Time:now" + System.Environment.NewLine + "ErrorCode:" + System.Environment.NewLine + error, log);
+        }
+
+        [Fact]
+        public void ActivateDocumentWantsTheDocumentParameter()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            SignIn(browser, "renritor");
+            Assert.Equal("Exception_NoDocumentGUID", browser.Get("activatedocument.aspx"));
+        }
+
+        [Fact]
+        public void UrlActionWaitsForTheMapAndLogsOut()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            Assert.Equal("Success", browser.Get("urlaction.aspx?ACTION=WAITFORMAP"));
+            SignIn(browser, "renritor");
+            string logout = browser.Get("urlaction.aspx?ACTION=LOGOUT");
+            Assert.Contains("MainWindow.location = 'Login.aspx';", logout);
+            Assert.Equal("ExecuteNotLogIn", browser.Get("workspaceopenstatus.aspx"));
+        }
+
+        [Fact]
+        public void UploadFileToServerSavesThePostedFile()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            SignIn(browser, "renritor");
+            string target = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "028-upload.txt");
+            System.IO.File.Delete(target);
+            string page = "uploadfiletosvr.aspx?ServerFileName=" + System.Uri.EscapeDataString(target);
+            string form = browser.Get(page);
+            string answer = browser.PostFile(page, form, new Dictionary<string, string> { { "ButtonUpload", "Upload" } }, "FileInput", "points.txt", "1,1000,2000");
+            Assert.Contains(">FileUploadSuccess</span>", answer);
+            Assert.Equal("1,1000,2000", System.IO.File.ReadAllText(target));
+        }
+
+        [Fact]
+        public void ImageResourcesServesTheProductPicturesAndBlankForOthers()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string type;
+            using (System.Drawing.Image image = System.Drawing.Image.FromStream(new System.IO.MemoryStream(browser.GetBytes("Pics/Workspace.gif", out type))))
+            {
+                Assert.Equal("image/gif", type);
+                Assert.Equal(16, image.Width);
+            }
+            using (System.Drawing.Image image = System.Drawing.Image.FromStream(new System.IO.MemoryStream(browser.GetBytes("other/none.png", out type))))
+            {
+                Assert.Equal("image/png", type);
+                Assert.Equal(1, image.Width);
+            }
+        }
+
+        private static void OpenWorkspace(Browser browser)
+        {
+            SignIn(browser, "renritor");
+            browser.Get("Main.aspx?Project=Wastewater");
+            // The first request starts opening the workspace (with its document plug-in) and waits on WorkspaceOpenStatus.
+            Assert.Contains("WorkspaceOpenAJAXRequest('/appext/WorkspaceOpenStatus.aspx'", browser.Get("Redlining.aspx"));
+            string status = "fail";
+            for (int i = 0; i < 100 && status == "fail"; i++)
+            {
+                System.Threading.Thread.Sleep(100);
+                status = browser.Get("workspaceopenstatus.aspx");
+            }
+            Assert.Equal("success", status);
+        }
+
+        [Fact]
+        public void RedliningWaitsForTheWorkspaceToOpenThenShowsItsFrame()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            Assert.Equal("ExecuteNotLogIn", browser.Get("Redlining.aspx"));
+            OpenWorkspace(browser);
+            Assert.Contains("<frame src=\"RedliningInner.aspx\"", browser.Get("Redlining.aspx"));
+        }
+
+        [Fact]
+        public void SwitchMapListsTheDisplayModelsAndTheirMaps()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            OpenWorkspace(browser);
+            string maps = browser.Get("switchmap.aspx");
+            Assert.Contains("ComboItemValue : '1,1',\n\tMapName : 'Wastewater',\n\tMapDefinition : 'Library://Renritor/Wastewater.MapDefinition'", maps.Replace("\r\n", "\n"));
+            Assert.Contains("minX: 900,", maps);
+            Assert.Equal("'Exception_NoDisplayModelMap'", browser.Get("switchmap.aspx?ACTION=SWITCHMAP&DISPLAYMODELMAP=9,9"));
+        }
+
+        [Fact]
+        public void AWrongPasswordStaysOnTheLoginPageWithTheReason()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string page = SignIn(browser, "wrong");
+            Assert.EndsWith("/login.aspx", browser.Url);
+            Assert.Contains("Unknown user name or wrong password: admin", page);
+        }
+    }
+}
