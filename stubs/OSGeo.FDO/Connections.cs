@@ -89,6 +89,10 @@ namespace OSGeo.FDO.Connections
         void SetProperty(string name, string value);
         string GetPropertyDefault(string name);
         bool IsPropertyRequired(string name);
+        string GetLocalizedName(string name);
+        bool IsPropertyProtected(string name);
+        bool IsPropertyEnumerable(string name);
+        string[] EnumeratePropertyValues(string name);
     }
 
     public interface IConnectionInfo
@@ -129,6 +133,10 @@ namespace OSGeo.FDO.Connections
         }
         public string GetPropertyDefault(string name) { return string.Equals(name, "ReadOnly", StringComparison.OrdinalIgnoreCase) ? "FALSE" : ""; }
         public bool IsPropertyRequired(string name) { return string.Equals(name, known.FirstOrDefault(), StringComparison.OrdinalIgnoreCase); }
+        public string GetLocalizedName(string name) { return name; }
+        public bool IsPropertyProtected(string name) { return string.Equals(name, "Password", StringComparison.OrdinalIgnoreCase); }
+        public bool IsPropertyEnumerable(string name) { return string.Equals(name, "ReadOnly", StringComparison.OrdinalIgnoreCase); }
+        public string[] EnumeratePropertyValues(string name) { return IsPropertyEnumerable(name) ? new[] { "FALSE", "TRUE" } : new string[0]; }
 
         internal string Text
         {
