@@ -34,6 +34,7 @@ using fdoDataPropertyType = OSGeo.FDO.Schema.DataPropertyDefinitionType;
 using OSGeo.FDO.Expression;
 using OSGeo.FDO.Commands.Schema;
 using Autodesk.Gis.Map.ToolUtils;
+using Table = Autodesk.Gis.Map.ObjectData.Table;
 
 
 

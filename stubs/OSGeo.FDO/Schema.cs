@@ -63,6 +63,7 @@ namespace OSGeo.FDO.Schema
         public T this[int index] { get { return items[index]; } }
         public T this[string name] { get { return items.Find(i => i.Name == name); } }
         public int Add(T value) { if (owner != null) value.Parent = owner; items.Add(value); return items.Count - 1; }
+        public void AddRange(IEnumerable<T> values) { foreach (T value in values) Add(value); }
         public void Insert(int index, T value) { if (owner != null) value.Parent = owner; items.Insert(index, value); }
         public void Remove(T value) { items.Remove(value); }
         public void RemoveAt(int index) { items.RemoveAt(index); }
@@ -89,7 +90,7 @@ namespace OSGeo.FDO.Schema
         void ICollection.CopyTo(Array array, int index) { ((ICollection)items).CopyTo(array, index); }
     }
 
-    public class FeatureSchema : SchemaElement
+    public partial class FeatureSchema : SchemaElement
     {
         public FeatureSchema() { Classes = new ClassCollection(this); }
         public FeatureSchema(string name, string description) : base(name, description) { Classes = new ClassCollection(this); }

@@ -6,7 +6,7 @@ using System.Collections.Generic;
 namespace Autodesk.AutoCAD.Runtime
 {
     [Serializable]
-    public sealed class RXClass : RXObject
+    public sealed partial class RXClass : RXObject
     {
         private static readonly Dictionary<Type, RXClass> classes = new Dictionary<Type, RXClass>();
 
