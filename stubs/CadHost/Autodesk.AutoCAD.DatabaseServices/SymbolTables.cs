@@ -93,7 +93,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     /// <summary>A block definition: enumerating it gives the ids of its entities.</summary>
     [Serializable]
-    public sealed class BlockTableRecord : SymbolTableRecord, IEnumerable
+    public sealed partial class BlockTableRecord : SymbolTableRecord, IEnumerable
     {
         public const string ModelSpace = "*Model_Space";
 

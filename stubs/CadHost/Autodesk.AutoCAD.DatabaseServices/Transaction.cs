@@ -7,7 +7,7 @@ using Exception = Autodesk.AutoCAD.Runtime.Exception;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public class TransactionManager : IDisposable
+    public partial class TransactionManager : IDisposable
     {
         private readonly Database database;
         private readonly List<Transaction> open = new List<Transaction>();

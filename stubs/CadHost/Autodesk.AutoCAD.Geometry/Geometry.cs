@@ -119,7 +119,7 @@ namespace Autodesk.AutoCAD.Geometry
 
     /// <summary>A 4x4 matrix acting on column vectors; the last column holds the translation.</summary>
     [Serializable]
-    public struct Matrix3d
+    public partial struct Matrix3d
     {
         private readonly double[] m;
 

@@ -17,6 +17,8 @@ namespace Autodesk.AutoCAD.Runtime
         NullObjectId,
         RegappIdNotFound,
         WasErased,
+        DocumentIsLocked,
+        DuplicateLock,
     }
 
     public class Exception : System.Exception

@@ -9,7 +9,8 @@ namespace Renritor.Data.UnitSupport
         Radian,
         Degree,
         Grad,
-        Meter
+        Meter,
+        Unknown
     }
 
     /// <summary>What a unit measures.</summary>

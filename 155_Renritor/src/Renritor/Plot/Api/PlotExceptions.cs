@@ -6,6 +6,8 @@ using Renritor.Plot.Data;
 
 namespace Renritor.Plot.Api
 {
+    using Exception = System.Exception;
+
     /// <summary>
     /// This is a process error. It is not related to the viewport runtime errors.
     /// </summary>

@@ -1,5 +1,4 @@
 using System;
-using Renritor.TbpReader;
 using Renritor.Plot.Data;
 using Exception=System.Exception;
 

@@ -24,13 +24,13 @@ namespace Renritor.Plot.Api
         }
 
         [Conditional("DEBUG")]
-        public static void AssertNotOpen(Autodesk.AutoCAD.ApplicationServices.TransactionManager transactionManager, ObjectId objectId)
+        public static void AssertNotOpen(Autodesk.AutoCAD.DatabaseServices.TransactionManager transactionManager, ObjectId objectId)
         {
             
         }
 
         [Conditional("DEBUG")]
-        public static void AssertNotOpen(Autodesk.AutoCAD.ApplicationServices.TransactionManager transactionManager, ObjectIdCollection idCollection)
+        public static void AssertNotOpen(Autodesk.AutoCAD.DatabaseServices.TransactionManager transactionManager, ObjectIdCollection idCollection)
         {
             
         }

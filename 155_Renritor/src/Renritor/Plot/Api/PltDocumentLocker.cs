@@ -228,7 +228,7 @@ namespace Renritor.Plot.Api
                                 else
                                 {
                                     // Get's dicey
-                                    Lock(documentToLock);
+                                    Lock(documentToLock, false, false, false);
                                 }
                             }
                         }

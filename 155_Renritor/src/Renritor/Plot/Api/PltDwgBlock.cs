@@ -9,6 +9,7 @@ using Renritor.Plot.Data;
 
 namespace Renritor.Plot.Api
 {
+    using Exception = Autodesk.AutoCAD.Runtime.Exception;
     /// <summary>
     ///     DWGBLOCK class represent the DWG file inserted into the database as block definition.
     ///     This block is not created yet. This is just a holder for the information about insertion point and scaling for the block and number of references which will be created during the creation of the plot.

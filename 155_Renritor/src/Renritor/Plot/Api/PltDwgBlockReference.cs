@@ -3,6 +3,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Renritor.Graphic;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.DatabaseServices.Filters;
+using Autodesk.AutoCAD.Runtime;
 
 namespace Renritor.Plot.Api
 {

@@ -3,15 +3,9 @@ using Autodesk.AutoCAD.DatabaseServices;
 
 namespace Renritor.Plot.Api
 {
-    public class PltPlotter : IEquatable<PltPlotter>
+    // The constructor, PlotterName and Equals stand fuller in PltPlotter.2.cs (kept there once).
+    public partial class PltPlotter : IEquatable<PltPlotter>
     {
-        private string plotter;
-
-        internal PltPlotter(string plotter)
-        {
-            this.plotter = plotter;
-        }
-
         /// <summary>
         /// Gets an enumerator for the paper available to use with this plotter.
         /// Access to AutoCAD plotters and QueryAllowedPapers are synchronized (and may throw Trancation Manager Data Locked exceptions)
@@ -25,24 +19,5 @@ namespace Renritor.Plot.Api
                 return new PltPaperEnumerator(this);
             }
         }
-
-        public string PlotterName
-        {
-            get
-            {
-                string result = plotter;
-                return result;
-            }
-        }
-
-        #region IEquatable<PlotDevice> Members
-
-        public virtual bool Equals(PltPlotter other)
-        {
-            // Ordinal, case-sensitive comparison of device names.
-            return other != null && this.plotter.Equals(other.plotter);
-        }
-
-        #endregion
     }
 }

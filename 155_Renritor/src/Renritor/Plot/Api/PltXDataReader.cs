@@ -5,6 +5,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 
 namespace Renritor.Plot.Api
 {
+    using Exception = System.Exception;
     /// <summary>
     ///     Reads plt-related XData from some <code>DBObject</code>
     /// </summary>
