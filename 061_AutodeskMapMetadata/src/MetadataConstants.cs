@@ -16,22 +16,22 @@ namespace Autodesk.Map.Metadata
         /// </summary>
         public static string METADATA_CONFIGURATION_PATH = Application.StartupPath + Path.DirectorySeparatorChar;
 
-        public static string METADATA_DEFAULT_CONFIGURATION_FILE = METADATA_CONFIGURATION_PATH + @"Support\Metadata\MetadataConfiguration.xml";
-        public static string METADATA_DEFAULT_CONFIGURATION_FILE_NEW = METADATA_CONFIGURATION_PATH + @"Support\Metadata\MetadataConfig.xml";
+        public static string METADATA_DEFAULT_CONFIGURATION_FILE = METADATA_CONFIGURATION_PATH + Path.Combine("Support", "Metadata", "MetadataConfiguration.xml");
+        public static string METADATA_DEFAULT_CONFIGURATION_FILE_NEW = METADATA_CONFIGURATION_PATH + Path.Combine("Support", "Metadata", "MetadataConfig.xml");
 
         /// <summary>
         /// Same file names as the defaults above, but under the machine-wide application data
         /// folder.
         /// </summary>
-        public static string METADATA_CONFIGURATION_FILE = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) + @"\Autodesk\Runtime\Metadata\MetadataConfiguration.xml";
-        public static string METADATA_CONFIGURATION_FILE_NEW = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) + @"\Autodesk\Runtime\Metadata\MetadataConfig.xml";
+        public static string METADATA_CONFIGURATION_FILE = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "Autodesk", "Runtime", "Metadata", "MetadataConfiguration.xml");
+        public static string METADATA_CONFIGURATION_FILE_NEW = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "Autodesk", "Runtime", "Metadata", "MetadataConfig.xml");
 
         /// <summary>
         /// Ends in a separator so file names append directly; the backup directory below is the
         /// folder holding the configuration files.
         /// </summary>
-        public static string METADATA_TEMPLATE_DIRECTORY = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) + @"\Autodesk\Runtime\Metadata\Template\";
-        public static string METADATA_BACKUP_DIRECTORY = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) + @"\Autodesk\Runtime\Metadata\";
+        public static string METADATA_TEMPLATE_DIRECTORY = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "Autodesk", "Runtime", "Metadata", "Template") + Path.DirectorySeparatorChar;
+        public static string METADATA_BACKUP_DIRECTORY = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), "Autodesk", "Runtime", "Metadata") + Path.DirectorySeparatorChar;
 
         public const string METADATA_FILE_EXTENSION = ".mtd";
         public const string METADATA_TEMPLATE_EXTENSION = ".xml";

@@ -433,7 +433,7 @@ namespace Autodesk.Map.Metadata
         {
             if (!File.Exists(templatePath))
             {
-                throw new FileNotFoundException(string.Format(ResourceMgr.Instance.GetString("FileNotFoundException_MetadataTemplateNotFound"), templatePath));
+                throw new FileNotFoundException(string.Format(ResourceMgr.Instance.GetString("FileNotFoundException_MetadataTemplateNotFound"), Path.GetFileName(templatePath), Path.GetDirectoryName(templatePath)));
             }
 
             XmlDocument templateXmlDocument = new XmlDocument();
@@ -1102,7 +1102,7 @@ namespace Autodesk.Map.Metadata
                                             {
                                                 File.Copy(MetadataConstants.METADATA_BACKUP_DIRECTORY + metadataStandardUser.MetadataProfile[0].AssemblyPath, MetadataConstants.METADATA_CONFIGURATION_PATH + metadataStandardUser.MetadataProfile[0].AssemblyPath);
                                             }
-                                            MetadataStandard metadataStandard = new MetadataStandard();
+                                            metadataStandard = new MetadataStandard();
                                             metadataStandard.Name = metadataStandardUser.Name;
                                             metadataStandard.MetadataProfile = new List<MetadataProfile>();
                                             MetadataProfile metadataProfile = new MetadataProfile();
@@ -1168,7 +1168,7 @@ namespace Autodesk.Map.Metadata
                 {
                     Directory.Delete(MetadataConstants.METADATA_BACKUP_DIRECTORY + "Support", true);
                 }
-                string[] userMetadataDirectories = Directory.GetDirectories(MetadataConstants.METADATA_CONFIGURATION_PATH + "Support\\Metadata", "*", SearchOption.AllDirectories);
+                string[] userMetadataDirectories = Directory.GetDirectories(MetadataConstants.METADATA_CONFIGURATION_PATH + Path.Combine("Support", "Metadata"), "*", SearchOption.AllDirectories);
 
                 foreach (string standarddir in userMetadataDirectories)
                 {
@@ -1178,7 +1178,7 @@ namespace Autodesk.Map.Metadata
                         Directory.CreateDirectory(tempStandardPath);
                     }
                 }
-                string[] userMetadataFiles = Directory.GetFiles(MetadataConstants.METADATA_CONFIGURATION_PATH + "Support\\Metadata", "*.*", SearchOption.AllDirectories);
+                string[] userMetadataFiles = Directory.GetFiles(MetadataConstants.METADATA_CONFIGURATION_PATH + Path.Combine("Support", "Metadata"), "*.*", SearchOption.AllDirectories);
                 foreach (string standardfile in userMetadataFiles)
                 {
                     string tempStandardPath = standardfile.Replace(MetadataConstants.METADATA_CONFIGURATION_PATH, MetadataConstants.METADATA_BACKUP_DIRECTORY);
