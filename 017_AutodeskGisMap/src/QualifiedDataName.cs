@@ -18,7 +18,10 @@ namespace Autodesk.Gis.Map
             keLayer,
             keSurveyPoints,
             keFeatureClassProperty,
-            keExtensionProperty
+            keExtensionProperty,
+            // The names 066's workflow activities give the same two kinds.
+            FeatureClass = keFeatureClass,
+            Layer = keLayer
         }
 
         private string m_sFeatureSource;

@@ -1,6 +1,6 @@
 using System;
 using System.Workflow.ComponentModel;
-using Autodesk.Gis.Map.Platform.Utils.Globalization;
+using Autodesk.Gis.Map.Workflow.Services.Utilities;
 using Autodesk.Gis.Map.Workflow.Resource;
 
 namespace Autodesk.Gis.Map.Workflow.Activities

@@ -6,6 +6,7 @@ using System.Drawing.Design;
 using System.Linq;
 using System.ComponentModel;
 using System.Workflow.ComponentModel;
+using System.Workflow.ComponentModel.Serialization;
 using System.ComponentModel.Design.Serialization;
 using System.Windows.Controls;
 

@@ -142,6 +142,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
     #endregion
 
     #region ObjectToStringAdaptorToolboxItem
+#if OBJECTTOSTRINGADAPTORTOOLBOXITEM_SECOND_COPY // built from ObjectToStringAdaptorToolboxItem.cs (README)
 
     /// <summary>
     /// The ObjectToStringAdaptor toolbox item for adding Display Name
@@ -168,6 +169,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         }
     }
 
+#endif
     #endregion
 
     #region ObjectToStringAdaptor

@@ -17,7 +17,7 @@ using Autodesk.Gis.Map.Workflow.Resource;
 using Autodesk.Gis.Map.Workflow.Activities.DialogHelpers;
 using Autodesk.Gis.Map.Workflow.Services;
 using Autodesk.Gis.Map.Platform;
-using Autodesk.Gis.Map.Platform.Utils.Globalization;
+using Autodesk.Gis.Map.Workflow.Services.Utilities;
 using Autodesk.Gis.Map.Workflow.Activities.GeoProcessingActivities;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.Windows;

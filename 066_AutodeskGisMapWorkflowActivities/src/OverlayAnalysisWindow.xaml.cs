@@ -11,7 +11,7 @@ using OSGeo.MapGuide;
 using Autodesk.Gis.Map.Platform;
 using Autodesk.Gis.Map.UI;
 using Autodesk.Gis.Map.Platform.Utils;
-using Autodesk.Gis.Map.Platform.Utils.Globalization;
+using Autodesk.Gis.Map.Workflow.Services.Utilities;
 using Autodesk.Gis.Map.Workflow.Activities.GeoProcessingActivities;
 using Autodesk.Gis.Map.Workflow.ComponentModel;
 using System.IO;

@@ -1,6 +1,6 @@
 using System;
 using Autodesk.Gis.Map.Workflow.Resource;
-using Autodesk.Gis.Map.Platform.Utils.Globalization;
+using Autodesk.Gis.Map.Workflow.Services.Utilities;
 
 namespace Autodesk.Gis.Map.Workflow.Activities
 {

@@ -4,6 +4,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
     using System.Collections.Generic;
     using System.ComponentModel;
     using System.Workflow.ComponentModel;
+    using System.Workflow.ComponentModel.Design;
     using System.Workflow.ComponentModel.Compiler;
     using System.Workflow.Runtime;
     using System.Workflow.Activities;

@@ -23,6 +23,7 @@ using Autodesk.Gis.Map.Platform.Utils;
 
 namespace Autodesk.Gis.Map.Workflow.Activities
 {
+#if THEME_SECOND_COPY // built from Theme.cs (README)
     enum Theme
     {
         NonVista,
@@ -32,6 +33,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         /// </summary>
         Vista_Aero
     }
+#endif
 
     class Utility
     {

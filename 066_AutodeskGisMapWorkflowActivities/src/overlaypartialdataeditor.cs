@@ -483,7 +483,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             {
                 // The scroll area height depends on the theme. The Vista Aero theme gets a taller
                 // area.
-                if (Autodesk.Gis.Map.Workflow.Activities.GeoProcessingActivities.Utility.CurrentTheme == Autodesk.Gis.Map.Workflow.Theme.Vista_Aero)
+                if (Utility.CurrentTheme == Theme.Vista_Aero)
                 {
                     scrollVier.MaxHeight = 297;
                 }

@@ -7,6 +7,7 @@ using System.Windows.Input;
 using System.Runtime.InteropServices;
 using OSGeo.MapGuide;
 using Autodesk.Gis.Map.Platform;
+using AcMapServiceType = OSGeo.MapGuide.MgServiceType;
 using System.Collections.Generic;
 using System.Collections.Specialized;
 using Autodesk.Windows;
@@ -122,7 +123,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities.GeoProcessingActivities
         }
 
         /// <summary>
-        /// Converts a length between units. The unknown unit type is read as degrees and bridged
+        /// Converts a length between units. Degrees (a geographic source) are bridged
         /// through meters, using the per-degree factor of the feature source's ellipsoid.
         /// </summary>
         internal static double UnitConversion(double value,LengthUnitType sourceUnitType,LengthUnitType destUnitType,string featureSource)
@@ -130,16 +131,16 @@ namespace Autodesk.Gis.Map.Workflow.Activities.GeoProcessingActivities
             double result = 0.0;
             // Degrees to meters: value times meters per degree. After this step the source is
             // treated as meters.
-            if (sourceUnitType == LengthUnitType.unknown)
+            if (sourceUnitType == LengthUnitType.degrees)
             {
                 double convertFactor = GetConvertFactor(featureSource);
                 value *= convertFactor;
                 sourceUnitType = LengthUnitType.meters;
             }
             // The conversion goes to meters first, then divides by meters per degree. For example,
-            // 222639 m with a factor of 111319.5 gives 2 units. If both sides are unknown, the
+            // 222639 m with a factor of 111319.5 gives 2 units. If both sides are degrees, the
             // factor is applied and removed, and the value comes back unchanged.
-            if (destUnitType == LengthUnitType.unknown)
+            if (destUnitType == LengthUnitType.degrees)
             {
                 double convertFactor = GetConvertFactor(featureSource);
                 destUnitType = LengthUnitType.meters;

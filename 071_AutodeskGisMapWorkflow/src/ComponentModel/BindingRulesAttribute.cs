@@ -51,6 +51,19 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
             _category = cat;
             _isIdentifier = isIdentifier;
         }
+
+        /// <summary>
+        /// The form 066's activities write, with the category in an array: its first entry is the category.
+        /// </summary>
+        public BindingRulesAttribute(Type t, string[] cats)
+            : this(t, cats[0])
+        {
+        }
+
+        public BindingRulesAttribute(Type t, string[] cats, bool isIdentifier)
+            : this(t, cats[0], isIdentifier)
+        {
+        }
         #endregion Constructors
 
         #region CanBindTo

@@ -13,6 +13,13 @@ namespace Autodesk.Gis.Map.Workflow.Services
         private bool isBrowseSupported;
         private bool useDropDownBindEditor;
 
+        /// <summary>
+        /// Neither editable nor browsable, without the drop-down editor (the form 066's activities use).
+        /// </summary>
+        public BindEditorPropertyAttribute()
+        {
+        }
+
         public BindEditorPropertyAttribute(bool isEditable, bool isBrowseSupported)
         {
             this.isEditable = isEditable;

@@ -35,7 +35,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public class ResultBuffer : IEnumerable, IDisposable
+    public partial class ResultBuffer : IEnumerable, IDisposable
     {
         private readonly List<TypedValue> values = new List<TypedValue>();
 

@@ -169,7 +169,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptPointOptions(string message) : base(message) { }
     }
 
-    public sealed class PromptDistanceOptions : PromptOptions
+    public sealed partial class PromptDistanceOptions : PromptOptions
     {
         public PromptDistanceOptions(string message) : base(message) { }
 
@@ -194,7 +194,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public void AddAllowedClass(Type type, bool exactMatch) { Allowed.Add(new KeyValuePair<Type, bool>(type, exactMatch)); }
     }
 
-    public sealed class PromptSelectionOptions
+    public sealed partial class PromptSelectionOptions
     {
         public string MessageForAdding { get; set; }
         public bool SinglePickInSpace { get; set; }

@@ -31,7 +31,7 @@ namespace Autodesk.AutoCAD.Windows
     public delegate void PaletteSetStateEventHandler(object sender, PaletteSetStateEventArgs e);
     public delegate void PaletteSetHelpEventHandler(object sender, PaletteSetHelpEventArgs e);
 
-    public class PaletteSet
+    public partial class PaletteSet
     {
         private readonly Form window;
 
