@@ -3,7 +3,7 @@
 // command at a time, so the cancel characters (Ctrl+C) have no command of their own to end.
 namespace Autodesk.AutoCAD.Interop
 {
-    public class QuadatorDocument
+    public partial class QuadatorDocument
     {
         public void SendCommand(string command) { Send(command); }
 

@@ -21,14 +21,14 @@ namespace Autodesk.AECC.Interop.Land
 
     public enum AeccSurfaceFilterType { aeccSFMajorContours = 0, aeccSFMinorContours = 1 }
 
-    public interface IAeccDatabase
+    public partial interface IAeccDatabase
     {
         AeccPoints Points { get; }
     }
 
     /// <summary>A drawing as the civil add-on automates it; New makes an empty one that Init
     /// joins to the CAD program's automation database.</summary>
-    public class AeccDatabase : QuadatorDatabase, IAeccDatabase
+    public partial class AeccDatabase : QuadatorDatabase, IAeccDatabase
     {
         public AeccDatabase() { }
 

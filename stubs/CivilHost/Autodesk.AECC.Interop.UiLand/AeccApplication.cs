@@ -14,7 +14,7 @@ namespace Autodesk.AECC.Interop.UiLand
         AeccDocument ActiveDocument { get; }
     }
 
-    public interface IAeccDocument : IAeccDatabase
+    public partial interface IAeccDocument : IAeccDatabase
     {
         AeccApplication Application { get; }
     }
