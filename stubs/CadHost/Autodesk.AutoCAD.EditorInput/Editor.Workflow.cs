@@ -1,6 +1,6 @@
 // Stand-in for the CAD program's editor: the members the map workflow (066 activities, 069 commands)
-// calls: a distance's default, sub-selections, the pickfirst set from a selection set and a file name
-// asked on the command line.
+// calls: the editor's document, a distance's default, sub-selections, the pickfirst set from a
+// selection set and a file name asked on the command line.
 namespace Autodesk.AutoCAD.EditorInput
 {
     public sealed partial class PromptDistanceOptions
@@ -32,6 +32,9 @@ namespace Autodesk.AutoCAD.EditorInput
 
     public sealed partial class Editor
     {
+        /// <summary>The drawing this editor belongs to.</summary>
+        public ApplicationServices.Document Document { get { return document; } }
+
         public void SetImpliedSelection(SelectionSet selectionSet)
         {
             SetImpliedSelection(selectionSet == null ? null : selectionSet.GetObjectIds());
