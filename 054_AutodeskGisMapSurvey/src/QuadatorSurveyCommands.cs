@@ -1626,7 +1626,7 @@ namespace Autodesk.Gis.Map.Survey
                     if (item.Type != SurveyEngineObjectType.Point)
                         continue;
                     dataItem =
-                        new OSGeo.FDO.Expression.DataValue(item.Id);
+                        new OSGeo.FDO.Expression.Int64Value(item.Id);
                     valCol.Add(dataItem);
                 }
                 // An empty IN list would give an invalid filter, so nothing is highlighted in that

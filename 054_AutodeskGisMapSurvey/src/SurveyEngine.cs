@@ -36,7 +36,7 @@ using CommandType = OSGeo.FDO.Commands.CommandType;
 using ConnectionState = OSGeo.FDO.Connections.ConnectionState;
 using DataTable = System.Data.DataTable;
 using DataColumn = System.Data.DataColumn;
-using SurveyObjectUpdater = Autodesk.Gis.Map.Survey.ImportExport.Utils.SvObjectLoader.SurveyObjectUpdater;
+using static Autodesk.Gis.Map.Survey.ImportExport.Utils.SvObjectLoader;
 
 namespace Autodesk.Gis.Map.Survey
 {

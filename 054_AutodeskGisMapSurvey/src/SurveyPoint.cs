@@ -29,7 +29,7 @@ namespace Autodesk.Gis.Map.Survey
         /// </summary>
         public bool IsNull(string propName)
         {
-            if (propName != Survey.SurveyEngine.OBJECT_ID_COL_NAME && propName != "Z")
+            if (propName != SurveyEngine.OBJECT_ID_COL_NAME && propName != "Z")
                 this.EnsureFullyLoaded();
             
             return _pointRow.IsNull(propName);

@@ -355,7 +355,7 @@ namespace Autodesk.Gis.Map.Survey
                                 row["Y"] = pos.Y;
                                 // Z is written only when the geometry carries elevation, so a 2D
                                 // point keeps the row's previous Z value.
-                                if ((geom.Dimensionality & Dimensionality.Dimensionality_Z) == Dimensionality.Dimensionality_Z)
+                                if (((Dimensionality)geom.Dimensionality & Dimensionality.Dimensionality_Z) == Dimensionality.Dimensionality_Z)
                                     row["Z"] = pos.Z;
                             }
                         }
@@ -370,7 +370,6 @@ namespace Autodesk.Gis.Map.Survey
                             default:
                             case DataType.DataType_BLOB:
                             case DataType.DataType_CLOB:
-                            case DataType.DataType_Binary:
                                 break;
                             case DataType.DataType_Boolean:
                                 row[prop.Name] = reader.GetBoolean(prop.Name);

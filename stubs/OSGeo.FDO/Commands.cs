@@ -57,7 +57,7 @@ namespace OSGeo.FDO.Commands
         public void Dispose() { }
     }
 
-    public class PropertyValueCollection : List<PropertyValue>
+    public partial class PropertyValueCollection : List<PropertyValue>
     {
         public PropertyValue this[string name] { get { return Find(p => p.Name != null && p.Name.Text == name); } }
         public PropertyValue FindItem(string name) { return this[name]; }
@@ -130,7 +130,7 @@ namespace OSGeo.FDO.Commands.Feature
 
 namespace OSGeo.FDO.Commands.Schema
 {
-    public interface IDescribeSchema : ICommand
+    public partial interface IDescribeSchema : ICommand
     {
         string SchemaName { get; set; }
         FeatureSchemaCollection Execute();

@@ -9,7 +9,7 @@ using OSGeo.FDO.Commands;
 
 namespace OSGeo.FDO
 {
-    public interface IConnectionManager
+    public partial interface IConnectionManager
     {
         Connections.IConnection CreateConnection(string providerName);
     }
@@ -41,7 +41,7 @@ namespace OSGeo.FDO.ClientServices
     public class ProviderCollection : List<Provider> { }
 
     /// <summary>Hands out the connection manager and the provider registry.</summary>
-    public static class FeatureAccessManager
+    public static partial class FeatureAccessManager
     {
         private static readonly Registry registry = new Registry();
 
@@ -52,7 +52,7 @@ namespace OSGeo.FDO.ClientServices
         /// The providers this stand-in answers to; all three keep their data in one file (or, for
         /// SHP, in a folder) through the in-memory provider.
         /// </summary>
-        private class Registry : IConnectionManager, IProviderRegistry
+        private partial class Registry : IConnectionManager, IProviderRegistry
         {
             private readonly ProviderCollection providers = new ProviderCollection
             {
@@ -85,7 +85,7 @@ namespace OSGeo.FDO.Connections
 {
     public enum ConnectionState { ConnectionState_Busy, ConnectionState_Closed, ConnectionState_Open, ConnectionState_Pending }
 
-    public interface IConnectionPropertyDictionary
+    public partial interface IConnectionPropertyDictionary
     {
         string[] PropertyNames { get; }
         string GetProperty(string name);
@@ -96,7 +96,7 @@ namespace OSGeo.FDO.Connections
         bool IsPropertyFilePath(string name);
     }
 
-    public interface IConnectionInfo
+    public partial interface IConnectionInfo
     {
         string ProviderName { get; }
         string ProviderDisplayName { get; }
@@ -105,7 +105,7 @@ namespace OSGeo.FDO.Connections
         IConnectionPropertyDictionary ConnectionProperties { get; }
     }
 
-    public interface IConnection : IDisposable
+    public partial interface IConnection : IDisposable
     {
         string ConnectionString { get; set; }
         IConnectionInfo ConnectionInfo { get; }
@@ -116,7 +116,7 @@ namespace OSGeo.FDO.Connections
     }
 
     /// <summary>Connection (or data store) properties kept as the name=value pairs of a connection string.</summary>
-    internal class PropertyDictionary : Commands.DataStore.IDataStorePropertyDictionary
+    internal partial class PropertyDictionary : Commands.DataStore.IDataStorePropertyDictionary
     {
         internal readonly List<KeyValuePair<string, string>> Values = new List<KeyValuePair<string, string>>();
         private readonly string[] known;

@@ -29,7 +29,7 @@ namespace OSGeo.FDO.Geometry
 {
     public enum Dimensionality { Dimensionality_XY = 0, Dimensionality_Z = 1, Dimensionality_M = 2 }
 
-    public interface IDirectPosition
+    public partial interface IDirectPosition
     {
         double X { get; }
         double Y { get; }
@@ -38,7 +38,7 @@ namespace OSGeo.FDO.Geometry
         int Dimensionality { get; }
     }
 
-    public class DirectPositionImpl : IDirectPosition
+    public partial class DirectPositionImpl : IDirectPosition
     {
         public DirectPositionImpl() { }
         public DirectPositionImpl(double x, double y) { X = x; Y = y; }
@@ -185,7 +185,7 @@ namespace OSGeo.FDO.Geometry
     }
 
     /// <summary>Makes geometries and converts them to and from FGF bytes and FGF/WKT text.</summary>
-    public class FgfGeometryFactory : IDisposable
+    public partial class FgfGeometryFactory : IDisposable
     {
         public FgfGeometryFactory() { }
 

@@ -21,7 +21,7 @@ using OSGeo.FDO.Schema;
 namespace OSGeo.FDO.Connections
 {
     /// <summary>The provider's connection.</summary>
-    public class IConnectionImp : IConnection, IConnectionInfo
+    public partial class IConnectionImp : IConnection, IConnectionInfo
     {
         private readonly Provider provider;
         private readonly PropertyDictionary properties;
@@ -423,7 +423,7 @@ namespace OSGeo.FDO.Connections
         }
     }
 
-    internal class DescribeSchemaCommand : CommandBase, IDescribeSchema
+    internal partial class DescribeSchemaCommand : CommandBase, IDescribeSchema
     {
         public DescribeSchemaCommand(IConnectionImp c) : base(c) { }
         public string SchemaName { get; set; }

@@ -53,7 +53,7 @@ namespace OSGeo.FDO.Schema
     }
 
     /// <summary>A named collection of schema elements whose parent is set on Add.</summary>
-    public class SchemaElementCollectionBase<T> : IEnumerable<T>, IEnumerable where T : SchemaElement
+    public partial class SchemaElementCollectionBase<T> : IEnumerable<T>, IEnumerable where T : SchemaElement
     {
         protected readonly List<T> items = new List<T>();
         private readonly SchemaElement owner;
@@ -90,7 +90,7 @@ namespace OSGeo.FDO.Schema
         }
     }
 
-    public class FeatureSchemaCollection : SchemaElementCollectionBase<FeatureSchema>
+    public partial class FeatureSchemaCollection : SchemaElementCollectionBase<FeatureSchema>
     {
         public FeatureSchemaCollection(SchemaElement parent) : base(parent) { }
     }

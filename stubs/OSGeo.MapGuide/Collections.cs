@@ -41,7 +41,7 @@ namespace OSGeo.MapGuide
         public MgIntCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
     }
 
-    public class MgPropertyCollection : MgListCollection<MgProperty>
+    public partial class MgPropertyCollection : MgListCollection<MgProperty>
     {
         public MgPropertyCollection() { }
         public MgPropertyCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
@@ -70,7 +70,7 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>A property: a name and a typed value.</summary>
-    public abstract class MgProperty : MgNamedSerializable
+    public abstract partial class MgProperty : MgNamedSerializable
     {
         private string name;
 
@@ -83,9 +83,9 @@ namespace OSGeo.MapGuide
         public abstract object ObjectValue { get; }
     }
 
-    public class MgNullableProperty : MgProperty
+    public partial class MgNullableProperty : MgProperty
     {
-        private readonly object value;
+        private object value;
         protected MgNullableProperty(string name, object value) : base(name) { this.value = value; }
         public bool IsNull() { return value == null; }
         public override object ObjectValue { get { return value; } }
@@ -132,7 +132,7 @@ namespace OSGeo.MapGuide
         public MgFeatureCommandCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
     }
 
-    public class MgDateTime : MgSerializable
+    public partial class MgDateTime : MgSerializable
     {
         public MgDateTime(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         public MgDateTime(DateTime value) { Value = value; }

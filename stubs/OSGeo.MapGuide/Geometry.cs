@@ -7,7 +7,7 @@ using OSGeo.FDO.Geometry;
 
 namespace OSGeo.MapGuide
 {
-    public class MgCoordinate : MgSerializable
+    public partial class MgCoordinate : MgSerializable
     {
         internal MgCoordinate(double x, double y, double z, bool hasZ) { X = x; Y = y; Z = z; HasZ = hasZ; }
         public double X { get; private set; }
@@ -19,7 +19,7 @@ namespace OSGeo.MapGuide
         public double GetZ() { return Z; }
     }
 
-    public class MgEnvelope : MgSerializable
+    public partial class MgEnvelope : MgSerializable
     {
         public MgEnvelope(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
 
@@ -63,7 +63,7 @@ namespace OSGeo.MapGuide
         public override string ToString() { return Fdo.Text; }
     }
 
-    public class MgPoint : MgGeometry
+    public partial class MgPoint : MgGeometry
     {
         internal MgPoint(IGeometry geometry) : base(geometry) { }
         public MgPoint(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }

@@ -32,7 +32,7 @@ namespace OSGeo.MapGuide
         public abstract string GetName();
     }
 
-    public abstract class MgLayerBase : MgNamedSerializable
+    public abstract partial class MgLayerBase : MgNamedSerializable
     {
         protected MgLayerBase(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected MgLayerBase() { }
@@ -60,7 +60,7 @@ namespace OSGeo.MapGuide
         public abstract void SetVisible(bool visible);
     }
 
-    public abstract class MgSelectionBase : MgResource
+    public abstract partial class MgSelectionBase : MgResource
     {
         protected MgSelectionBase(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected MgSelectionBase() { }

@@ -26,7 +26,7 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>A resource path: <c>Library://Folder/Name.Type</c>, or a folder <c>Library://Folder/</c>.</summary>
-    public class MgResourceIdentifier : MgSerializable
+    public partial class MgResourceIdentifier : MgSerializable
     {
         private string repositoryType = MgRepositoryType.Library;
         private string repositoryName = string.Empty;

@@ -31,6 +31,8 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
       this.AddPlugInRange(new SvImportExportPlugin[] { new SvImportExportPlugin(assembly, new ISvImportExportHandler[] { 
           new Autodesk.Gis.Map.Survey.ImportExport.LandXml.SvLandXmlPlugIn(),
           new Autodesk.Gis.Map.Survey.ImportExport.ASCII.SvAsciiPlugIn() }) });
+      // Handlers of other assemblies in the plug-in folder join the built-in ones.
+      this.AddPlugInRange(SvImportExportPlugin.ScanForPlugIns(plugInLocation) ?? new SvImportExportPlugin[0]);
     }
 
     internal void AddPlugInRange(SvImportExportPlugin[] plugIns)

@@ -6,7 +6,7 @@ using System.Collections;
 using System.Text;
 
 using Autodesk.Gis.Map.Survey.ImportExport.Utils;
-using Autodesk.Gis.Map.Survey.ImportExport.Utils.SvObjectLoader;
+using static Autodesk.Gis.Map.Survey.ImportExport.Utils.SvObjectLoader;
 using Autodesk.Gis.Map.Survey.Resources;
 
 #endregion Using directives

@@ -88,7 +88,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
     public delegate void DocumentCollectionEventHandler(object sender, DocumentCollectionEventArgs e);
 
     /// <summary>The console host opens one drawing; its events are there for plug-ins to hook.</summary>
-    public sealed class DocumentCollection : IEnumerable
+    public sealed partial class DocumentCollection : IEnumerable
     {
         private readonly List<Document> documents = new List<Document>();
 

@@ -164,7 +164,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public bool UseDefaultValue { get; set; }
     }
 
-    public sealed class PromptPointOptions : PromptOptions
+    public sealed partial class PromptPointOptions : PromptOptions
     {
         public PromptPointOptions(string message) : base(message) { }
     }

@@ -31,12 +31,13 @@ namespace Autodesk.AutoCAD.Runtime
     public enum CommandFlags
     {
         Modal = 0,
+        Redraw = 4, NoHistory = 0x100000, NoUndoMarker = 0x200000, NoActionRecording = 0x400000,
         UsePickSet = 2,
     }
 
     /// <summary>Registers a method as a command under its global name and group.</summary>
     [AttributeUsage(AttributeTargets.Method, AllowMultiple = true)]
-    public sealed class CommandMethodAttribute : Attribute
+    public sealed partial class CommandMethodAttribute : Attribute
     {
         public CommandMethodAttribute(string globalName) : this("", globalName, CommandFlags.Modal) { }
 

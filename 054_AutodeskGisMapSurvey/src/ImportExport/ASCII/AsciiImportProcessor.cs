@@ -3,7 +3,7 @@ using System.Collections;
 
 using Autodesk.Gis.Map.Shared;
 using Autodesk.Gis.Map.Shared.AsciiImport;
-using Autodesk.Gis.Map.Survey.ImportExport.Utils.SvObjectLoader;
+using static Autodesk.Gis.Map.Survey.ImportExport.Utils.SvObjectLoader;
 using Autodesk.Gis.Map.Survey.Resources;
 using Autodesk.Gis.Map.Survey.ImportExport.Utils;
 

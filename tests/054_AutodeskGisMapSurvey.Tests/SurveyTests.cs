@@ -1,0 +1,71 @@
+using System;
+using System.IO;
+using System.Linq;
+using Autodesk.Gis.Map.Survey;
+using Autodesk.Gis.Map.Survey.ImportExport;
+using CadHost;
+using Xunit;
+
+// The survey commands run through CadHost's loading and dispatch; the data store, the ASCII
+// preview and the LandXML file measures run through the engine's own static and import/export
+// code (an open engine needs the map add-on's native services, see README).
+public class SurveyTests
+{
+    static readonly string Plugin = typeof(SurveyEngine).Assembly.Location;
+    static string Sample(string name) { return Path.Combine(Path.GetDirectoryName(Plugin), "samples", name); }
+
+    [Fact]
+    public void EveryCommandIsRegisteredAndEndsQuietlyWhenTheDataStoreIsNotOpen()
+    {
+        var output = new StringWriter();
+        Host.Run(new[] { Plugin }, new StringReader(File.ReadAllText(Sample("commands.txt"))), output);
+        string text = output.ToString();
+        Assert.DoesNotContain("Unknown command", text);
+        Assert.DoesNotContain("; error", text);
+        Assert.Equal(15, text.Split('\n').Count(l => l.Contains("Enter the File Server Dialog:")));
+        Assert.Contains("Enter the Survey ID: 1", text);
+    }
+
+    [Fact]
+    public void CreateDataStoreWritesASurveySchemaWithItsVersionAndRefusesAnExistingFile()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "survey" + Guid.NewGuid().ToString("N") + ".sdf");
+        try
+        {
+            Assert.False(File.Exists(file));
+            SurveyEngine.CreateDataStore(file, "LL84", "GEOGCS[\"LL84\"]", "lat/long");
+            Assert.True(SurveyEngine.IsValidSurveyDataStore(file));
+            var ex = Assert.Throws<Exception>(() => SurveyEngine.CreateDataStore(file, "LL84", "GEOGCS[\"LL84\"]", "lat/long"));
+            Assert.Equal("Data store already exists", ex.Message);
+        }
+        finally { File.Delete(file); }
+    }
+
+    [Fact]
+    public void AsciiPreviewReadsTheFormatsColumnsSkippingComments()
+    {
+        var engine = new SvImportExportEngine(string.Empty);
+        ISvIoFormat format = engine.ImportFormatsByKey("ASCII").Single(f => f.Name == "PNEZDC");
+        var reader = engine.ImportPreview(Sample("points.csv"), format);
+        Assert.Equal(5, reader.PropertyNames.Length);
+        Assert.True(reader.ReadNext());
+        Assert.Equal(new object[] { "1", 5000.25, 1000.50, 101.5, "CP" }, reader.GetRowValues());
+        Assert.True(reader.ReadNext());
+        Assert.True(reader.ReadNext());
+        Assert.False(reader.ReadNext());
+    }
+
+    [Fact]
+    public void LandXmlFileMeasuresGiveItsUnitsAndCoordinateSystem()
+    {
+        var engine = new SvImportExportEngine(string.Empty);
+        ISvIoFormat format = engine.ImportFormatsByKey("LandXML").First();
+        SvUnits units = null;
+        SvCoordinateSystem cs = null;
+        Assert.True(engine.GetFileMeasures(Sample("site.xml"), format, ref units, ref cs));
+        Assert.Equal("CA83-VIF", cs.Name);
+        Assert.Equal("2230", cs.EpsgCode);
+        Assert.Equal(Autodesk.Gis.Map.Shared.AsciiImport.LinearType.USSurveyFoot, units.LinearType);
+        Assert.Equal(SvAngularType.decimal_degrees, units.AngularType);
+    }
+}
