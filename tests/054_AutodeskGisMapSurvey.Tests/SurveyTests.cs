@@ -68,4 +68,19 @@ public class SurveyTests
         Assert.Equal(Autodesk.Gis.Map.Shared.AsciiImport.LinearType.USSurveyFoot, units.LinearType);
         Assert.Equal(SvAngularType.decimal_degrees, units.AngularType);
     }
+
+    [Theory]
+    [InlineData("site.xml", LandXmlFormatType.LandXml120, "5000.25 1000.5 101.5")]
+    [InlineData("site10.xml", LandXmlFormatType.LandXml100, "100.5 200.25 10")]
+    public void LandXmlLoadsIntoTheClassesOfTheFilesVersion(string file, LandXmlFormatType expected, string firstPoint)
+    {
+        var version = LandXmlFormatType.None;
+        object landXml = Autodesk.Gis.Map.Survey.ImportExport.LandXml.SvLandXmlIo.LoadLandXML(Sample(file), ref version);
+        Assert.Equal(expected, version);
+        var items = (object[])landXml.GetType().GetProperty("Items").GetValue(landXml);
+        object points = items.Single(i => i.GetType().Name == "CgPoints");
+        object point = ((object[])points.GetType().GetProperty("Items").GetValue(points)).Single();
+        Assert.Equal(landXml.GetType().Namespace, point.GetType().Namespace);
+        Assert.Equal(firstPoint, string.Join(" ", (double[])point.GetType().GetProperty("Points").GetValue(point)));
+    }
 }

@@ -149,13 +149,13 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
         InstrumentDetails
     }
 
-    /// <summary>The LandXML schema version of a file or of an export.</summary>
+    /// <summary>The LandXML schema version of a file or of an export: the version number times 100.</summary>
     public enum LandXmlFormatType
     {
-        None,
-        LandXml100,
-        LandXml110,
-        LandXml120
+        None = 0,
+        LandXml100 = 100,
+        LandXml110 = 110,
+        LandXml120 = 120
     }
 
     /// <summary>What a format can be used for.</summary>
