@@ -215,12 +215,20 @@ namespace OSGeo.MapGuide
         public MgCoordinateSystem CreateFromCode(string code) { throw new NotSupportedException("Coordinate system library: " + code); }
         public int ConvertWktToEpsgCode(string wkt) { throw new NotSupportedException("Coordinate system library"); }
         public MgCoordinateSystemCatalog GetCatalog() { throw new NotSupportedException("Coordinate system library"); }
+        public MgCoordinateSystemTransform GetTransform(MgCoordinateSystem source, MgCoordinateSystem target) { throw new NotSupportedException("Coordinate system library"); }
+    }
+
+    public abstract class MgCoordinateSystemTransform : MgGuardDisposable
+    {
+        public abstract MgCoordinate Transform(double x, double y);
     }
 
     public abstract class MgCoordinateSystem : MgGuardDisposable
     {
         public abstract string Datum { get; }
         public abstract string Ellipsoid { get; }
+        public abstract string CsCode { get; }
+        public abstract string Description { get; }
         public abstract int GetUnitCode();
     }
 

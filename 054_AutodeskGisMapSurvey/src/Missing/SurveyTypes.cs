@@ -248,7 +248,16 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
     public class SvUnits
     {
         public SvAngularType AngularType { get; set; } = SvAngularType.decimal_degrees;
-        public LinearType LinearType { get; set; } = LinearType.Meter;
+        private LinearType linearType = LinearType.Meter;
+
+        /// <summary>The linear unit; LinearSpecified tells whether one was set.</summary>
+        public LinearType LinearType
+        {
+            get { return linearType; }
+            set { linearType = value; LinearSpecified = true; }
+        }
+
+        public bool LinearSpecified { get; private set; }
         public SvElevationType ElevationType { get; set; } = SvElevationType.meter;
     }
 

@@ -14,7 +14,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
     using Autodesk.Gis.Map.Survey.UI.Utils;
     using Autodesk.Gis.Map.Survey.UI.Executables;
     using System.Runtime.InteropServices;
-    using Autodesk.Gis.Map.Shared.NativeMethods;
+    using static Autodesk.Gis.Map.Shared.NativeMethods;
     using Autodesk.Gis.Map.Property;
     using Autodesk.Gis.Map.Survey.Resources;
     using AcMapSurvey.Properties;
@@ -662,7 +662,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
         /// Point-level inserts are ignored here; only structural objects change the tree and
         /// trigger a refresh.
         /// </summary>
-        private void activeEngine_ObjectInsertedEvent(object sender, SurveyEngineObjectType type, int objId)
+        private void activeEngine_ObjectInsertedEvent(object sender, SurveyEngineObjectType type, long objId)
         {
             switch (type)
             {
@@ -674,7 +674,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             }
         }
 
-        private void activeEngine_ObjectUpdatedEvent(object sender, SurveyEngineObjectType type, int objId)
+        private void activeEngine_ObjectUpdatedEvent(object sender, SurveyEngineObjectType type, long objId)
         {
             switch (type)
             {
@@ -689,7 +689,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             }
         }
 
-        private void activeEngine_ObjectRemovedEvent(object sender, SurveyEngineObjectType type, int objId)
+        private void activeEngine_ObjectRemovedEvent(object sender, SurveyEngineObjectType type, long objId)
         {
             switch (type)
             {

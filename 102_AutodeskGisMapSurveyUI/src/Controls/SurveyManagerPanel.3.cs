@@ -4,7 +4,7 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
-using Autodesk.Gis.Map.Shared.NativeMethods;
+using static Autodesk.Gis.Map.Shared.NativeMethods;
 using Autodesk.Gis.Map.Survey.Resources;
 using Autodesk.Gis.Map.Survey.ImportExport;
 using Autodesk.Gis.Map.Survey.UI.Utils;

@@ -15,10 +15,9 @@ using Autodesk.Gis.Map.Survey.Querying;
 using Autodesk.Gis.Map.Survey.UI.Controls;
 using Autodesk.Gis.Map.Survey.UI.Utils;
 
-using SCoordinateSystemFactory = Autodesk.Gis.Map.Survey.UI.Utils.SvCoordSysUtils.CoordinateSystemFactory;
+using static Autodesk.Gis.Map.Survey.UI.Utils.SvCoordSysUtils;
 
 using QuadatorApplication = Autodesk.AutoCAD.ApplicationServices.Application;
-using AcAddInAppManager = Autodesk.AutoCAD.ApplicationServices.AddInApplicationManager;
 using DialogResult=System.Windows.Forms.DialogResult;
 
 using Autodesk.Gis.Map.ToolUtils;
@@ -203,8 +202,8 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
 							this.ioEngine.GetFileMeasures(
 								dlgOpenFormat.FileName,
 								ioFormat,
-								out units,
-								out coordinateSystem);
+								ref units,
+								ref coordinateSystem);
 						}
 						
 						if (units == null)
@@ -223,7 +222,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
 						{
 							try
 							{
-								MgCoordinateSystemTransform xform = SCoordinateSystemFactory.GetTransform(landXmlTargetCoordinateSystem, targetCoordSys);
+								MgCoordinateSystemTransform xform = CoordinateSystemFactory.GetTransform(landXmlTargetCoordinateSystem, targetCoordSys);
 								converter = new CoordUnitsConverter(xform);
 								converter.ImportUnits = units;
                             }

@@ -25,7 +25,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
   using Autodesk.Gis.Map.DataConnect.UI;
   using Autodesk.Gis.Map.Survey.Resources;
   using Autodesk.Gis.Map.Survey.ImportExport;
-  using Autodesk.Gis.Map.Shared.NativeMethods;
+  using static Autodesk.Gis.Map.Shared.NativeMethods;
   using Autodesk.Gis.Map.ToolUtils;
   using Autodesk.Gis.Map.UI;
 

@@ -9,13 +9,13 @@ using Autodesk.Gis.Map.UI;
 using Autodesk.Gis.Map.Project;
 using Autodesk.Gis.Map.Shared;
 using Autodesk.Gis.Map.Constants;
-using Autodesk.Gis.Map.Shared.NativeMethods;
+using static Autodesk.Gis.Map.Shared.NativeMethods;
 
 using Autodesk.Gis.Map.Survey;
 using Autodesk.Gis.Map.Utilities;
 using Autodesk.Gis.Map.Survey.Resources;
 
-using ClipboardItem = Autodesk.Gis.Map.Survey.UI.Commands.Clipboard.ClipboardItem;
+using ClipboardItem = Autodesk.Gis.Map.Survey.ClipboardItem;
 
 using System.Drawing;
 using Autodesk.Gis.Map.DataConnect.UI;

@@ -14,7 +14,6 @@ using AcMapRibbonWrapper;
 using Autodesk.Gis.Map.Survey.Resource;
 using Autodesk.Gis.Map.Survey;
 using Autodesk.Gis.Map.Shared.Dialogs;
-using PropertyValue = Autodesk.Gis.Map.Survey.PropertyValue;
 using ActiveDocument = Autodesk.AutoCAD.ApplicationServices.Application;
 
 using Autodesk.Internal.Windows;

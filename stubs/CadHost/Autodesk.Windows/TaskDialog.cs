@@ -28,7 +28,7 @@ namespace Autodesk.Windows
         public string ButtonText { get; set; }
     }
 
-    public class TaskDialog
+    public partial class TaskDialog
     {
         // The ids the common buttons answer, as the callers compare them (Yes is 6, Close 8).
         private static readonly int[,] CommonIds = { { 1, 1 }, { 2, 6 }, { 4, 7 }, { 8, 2 }, { 16, 4 }, { 32, 8 } };

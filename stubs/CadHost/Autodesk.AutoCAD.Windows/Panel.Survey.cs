@@ -1,0 +1,119 @@
+// Stand-in for the CAD program's window services that the map survey panel (102) uses: the
+// application status bar with its panes (kept, the console host draws no status bar), the document
+// window (its handle is the host's first open form's, or none), the tooltips of the user-interface
+// library (Autodesk.Internal.Windows: a small Windows Forms window at a screen point, and per-control
+// tooltips), and the task dialog's custom icon.
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace Autodesk.AutoCAD.Windows
+{
+    public enum PaneStyles { Normal = 1, NoBorders = 2, PopOut = 4, Command = 8, Stretch = 16 }
+
+    public class Pane
+    {
+        public string Text { get; set; }
+        public bool Visible { get; set; } = true;
+        public PaneStyles Style { get; set; } = PaneStyles.Normal;
+    }
+
+    public class PaneCollection : List<Pane> { }
+
+    public class StatusBar
+    {
+        public PaneCollection Panes { get; } = new PaneCollection();
+
+        /// <summary>The console host draws no status bar; the panes are only kept.</summary>
+        public void Update() { }
+    }
+
+    /// <summary>A document's window: the handle of the program's first open form, if any.</summary>
+    public class Window
+    {
+        public IntPtr Handle
+        {
+            get { return System.Windows.Forms.Application.OpenForms.Count > 0 ? System.Windows.Forms.Application.OpenForms[0].Handle : IntPtr.Zero; }
+        }
+    }
+}
+
+namespace Autodesk.AutoCAD.ApplicationServices
+{
+    public static partial class Application
+    {
+        private static readonly Autodesk.AutoCAD.Windows.StatusBar statusBar = new Autodesk.AutoCAD.Windows.StatusBar();
+
+        public static Autodesk.AutoCAD.Windows.StatusBar StatusBar { get { return statusBar; } }
+    }
+
+    public sealed partial class Document
+    {
+        private readonly Autodesk.AutoCAD.Windows.Window window = new Autodesk.AutoCAD.Windows.Window();
+
+        public Autodesk.AutoCAD.Windows.Window Window { get { return window; } }
+    }
+}
+
+namespace Autodesk.Internal.Windows
+{
+    /// <summary>A tooltip shown at a screen point with its content as text.</summary>
+    public class ToolTip
+    {
+        private Form window;
+
+        public object Content { get; set; }
+        public object ContentSource { get; set; }
+        public bool IsOpen { get { return window != null && window.Visible; } }
+
+        public void Show(int x, int y)
+        {
+            Close();
+            window = new Form
+            {
+                FormBorderStyle = FormBorderStyle.None, ShowInTaskbar = false, StartPosition = FormStartPosition.Manual,
+                Location = new Point(x, y), AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, BackColor = SystemColors.Info
+            };
+            window.Controls.Add(new Label { Text = Convert.ToString(Content ?? ContentSource), AutoSize = true, Padding = new Padding(4) });
+            window.Show();
+        }
+
+        public void Close()
+        {
+            if (window != null)
+            {
+                window.Close();
+                window = null;
+            }
+        }
+    }
+
+    /// <summary>Tooltips of controls and tool strip items, over the Windows Forms tooltip.</summary>
+    public class ControlToolTip
+    {
+        private readonly System.Windows.Forms.ToolTip toolTip = new System.Windows.Forms.ToolTip();
+
+        public void SetToolTip(object element, string caption)
+        {
+            Control control = element as Control;
+            if (control != null)
+                toolTip.SetToolTip(control, caption);
+            ToolStripItem item = element as ToolStripItem;
+            if (item != null)
+                item.ToolTipText = caption;
+        }
+    }
+}
+
+namespace Autodesk.Windows
+{
+    public partial class TaskDialog
+    {
+        /// <summary>The icon the dialog shows instead of a standard one.</summary>
+        public Icon CustomMainIcon { get; set; }
+
+        /// <summary>Shows the dialog over the given window (the console host centres it on the screen).</summary>
+        public int Show(IWin32Window owner) { return Show(); }
+    }
+}
