@@ -240,11 +240,28 @@ namespace Autodesk.Gis.Map.Shared
             [DllImport("user32.dll", CharSet = CharSet.Auto)]
             public static extern IntPtr SendMessage(HandleRef hWnd, int msg, int wParam, [In, Out] TOOLINFO_T lParam);
 
-            [DllImport("user32.dll")]
-            public static extern IntPtr GetWindowDC(IntPtr hWnd);
+            private static readonly System.Collections.Generic.Dictionary<IntPtr, Graphics> windowGraphics =
+                new System.Collections.Generic.Dictionary<IntPtr, Graphics>();
 
-            [DllImport("user32.dll")]
-            public static extern int ReleaseDC(IntPtr hWnd, IntPtr hDC);
+            /// <summary>A device context of the whole window (from its graphics; released by ReleaseDC).</summary>
+            public static IntPtr GetWindowDC(IntPtr hWnd)
+            {
+                Graphics g = Graphics.FromHwnd(hWnd);
+                IntPtr hdc = g.GetHdc();
+                windowGraphics[hdc] = g;
+                return hdc;
+            }
+
+            public static int ReleaseDC(IntPtr hWnd, IntPtr hDC)
+            {
+                Graphics g;
+                if (!windowGraphics.TryGetValue(hDC, out g))
+                    return 0;
+                windowGraphics.Remove(hDC);
+                g.ReleaseHdc(hDC);
+                g.Dispose();
+                return 1;
+            }
 
             [DllImport("user32.dll")]
             public static extern IntPtr SetFocus(IntPtr hWnd);
