@@ -4,17 +4,6 @@ using System;
 
 namespace OSGeo.MapGuide
 {
-    public class MgInsertFeatures : MgFeatureCommand
-    {
-        public MgInsertFeatures(string featureClassName, MgPropertyCollection propertyValues)
-        {
-            FeatureClassName = featureClassName;
-            PropertyValues = propertyValues;
-        }
-        public string FeatureClassName { get; private set; }
-        public MgPropertyCollection PropertyValues { get; private set; }
-    }
-
     public class MgUpdateFeatures : MgFeatureCommand
     {
         public MgUpdateFeatures(string featureClassName, MgPropertyCollection propertyValues, string filterText)
@@ -44,7 +33,6 @@ namespace OSGeo.MapGuide
 {
     public partial class MgResourceIdentifier
     {
-        public string Name { get { return GetName(); } }
         public string ResourceType { get { return GetResourceType(); } }
     }
 
@@ -75,26 +63,18 @@ namespace OSGeo.MapGuide
         public double Height { get { return GetHeight(); } }
     }
 
-    public partial class MgPoint
-    {
-        public MgCoordinate Coordinate { get { return GetCoordinate(); } }
-    }
-
     public abstract partial class MgLayerBase
     {
         private readonly string objectId = Guid.NewGuid().ToString();
 
-        public string Name { get { return GetName(); } set { SetName(value); } }
         public bool Visible { get { return IsVisible(); } set { SetVisible(value); } }
         public string LegendLabel { get; set; }
-        public string FeatureSourceId { get; set; }
-        public string FeatureClassName { get; set; }
 
         /// <summary>The layer's unique id in its map.</summary>
         public string GetObjectId() { return objectId; }
     }
 
-    public abstract partial class MgSelectionBase
+    public partial class MgSelectionBase
     {
         private readonly System.Collections.Generic.List<MgFeatureReader> added = new System.Collections.Generic.List<MgFeatureReader>();
 
@@ -103,26 +83,6 @@ namespace OSGeo.MapGuide
         {
             added.Add(featureReader);
         }
-    }
-
-    public partial class MgSpatialContextReader
-    {
-        public string CoordinateSystem { get { return GetCoordinateSystem(); } }
-
-        /// <summary>The stand-in keeps no spatial context descriptions.</summary>
-        public string Description { get { return string.Empty; } }
-    }
-
-    public partial class MgGeometricPropertyDefinition
-    {
-        public bool HasElevation { get; set; }
-    }
-
-    public partial class MgFeatureReader
-    {
-        public virtual float GetSingle(string propertyName) { return reader.GetSingle(propertyName); }
-        public virtual byte GetByte(string propertyName) { return reader.GetByte(propertyName); }
-        public virtual MgDateTime GetDateTime(string propertyName) { return new MgDateTime(reader.GetDateTime(propertyName)); }
     }
 
     public partial class MgPropertyCollection
@@ -157,37 +117,6 @@ namespace OSGeo.MapGuide
         }
     }
 
-    public class MgBooleanProperty : MgNullableProperty
-    {
-        public MgBooleanProperty(string name, bool value) : base(name, value) { }
-        public bool GetValue() { return (bool)ObjectValue; }
-    }
-
-    public class MgSingleProperty : MgNullableProperty
-    {
-        public MgSingleProperty(string name, float value) : base(name, value) { }
-        public float GetValue() { return (float)ObjectValue; }
-    }
-
-    public class MgInt16Property : MgNullableProperty
-    {
-        public MgInt16Property(string name, short value) : base(name, value) { }
-        public short GetValue() { return (short)ObjectValue; }
-    }
-
-    public class MgDateTimeProperty : MgNullableProperty
-    {
-        public MgDateTimeProperty(string name, MgDateTime value) : base(name, value) { }
-        public MgDateTime GetValue() { return (MgDateTime)ObjectValue; }
-    }
-
-    /// <summary>A property holding the features an insert returned.</summary>
-    public class MgFeatureProperty : MgNullableProperty
-    {
-        public MgFeatureProperty(string name, MgFeatureReader value) : base(name, value) { }
-        public MgFeatureReader GetValue() { return (MgFeatureReader)ObjectValue; }
-    }
-
     public partial class MgDateTime
     {
         public MgDateTime(short year, short month, short day, short hour, short minute, short second, int microsecond)
@@ -206,34 +135,47 @@ namespace OSGeo.MapGuide
         public bool IsDateTime() { return IsDate() && IsTime(); }
     }
 
+    /// <summary>The one-row form of an insert the survey commands (054) write.</summary>
+    public partial class MgInsertFeatures
+    {
+        public MgInsertFeatures(string featureClassName, MgPropertyCollection propertyValues)
+            : this(featureClassName, OneRow(propertyValues))
+        {
+        }
+
+        private static MgBatchPropertyCollection OneRow(MgPropertyCollection propertyValues)
+        {
+            MgBatchPropertyCollection rows = new MgBatchPropertyCollection();
+            rows.Add(propertyValues);
+            return rows;
+        }
+    }
+
+    public partial class MgFeatureProperty
+    {
+        public MgFeatureReader GetValue() { return (MgFeatureReader)ObjectValue; }
+    }
+
     /// <summary>
-    /// The coordinate system library is not here: the factory answers no coordinate system
-    /// (NotSupportedException, as the other members the platform's server would answer).
+    /// The survey's reading of a catalog system: its datum and ellipsoid (WGS84 but for the
+    /// arbitrary X-Y systems) and its unit code (1, meter; the Lat Long system's degrees have none
+    /// of the linear codes). The catalog holds no EPSG table, so a WKT is not converted.
     /// </summary>
-    public class MgCoordinateSystemFactory : MgGuardDisposable
+    public partial class MgCoordinateSystemFactory
     {
-        public MgCoordinateSystem CreateFromCode(string code) { throw new NotSupportedException("Coordinate system library: " + code); }
-        public int ConvertWktToEpsgCode(string wkt) { throw new NotSupportedException("Coordinate system library"); }
-        public MgCoordinateSystemCatalog GetCatalog() { throw new NotSupportedException("Coordinate system library"); }
-        public MgCoordinateSystemTransform GetTransform(MgCoordinateSystem source, MgCoordinateSystem target) { throw new NotSupportedException("Coordinate system library"); }
+        public int ConvertWktToEpsgCode(string wkt) { throw new MgException("No EPSG code in the catalog for: " + wkt); }
     }
 
-    public abstract class MgCoordinateSystemTransform : MgGuardDisposable
+    public partial class MgCoordinateSystem
     {
-        public abstract MgCoordinate Transform(double x, double y);
+        public string Datum { get { return GetEllipsoid().Length == 0 ? string.Empty : "WGS84"; } }
+        public string Ellipsoid { get { return GetEllipsoid(); } }
+        public int GetUnitCode() { return GetProjectionCode() == MgCoordinateSystemProjectionCode.LL ? 1001 : 1; }
     }
 
-    public abstract class MgCoordinateSystem : MgGuardDisposable
+    public partial class MgCoordinateSystemCatalog
     {
-        public abstract string Datum { get; }
-        public abstract string Ellipsoid { get; }
-        public abstract string CsCode { get; }
-        public abstract string Description { get; }
-        public abstract int GetUnitCode();
-    }
-
-    public abstract class MgCoordinateSystemCatalog : MgGuardDisposable
-    {
-        public abstract void GetUnitInformation();
+        /// <summary>The catalog's units are built in; nothing is to be read.</summary>
+        public void GetUnitInformation() { }
     }
 }

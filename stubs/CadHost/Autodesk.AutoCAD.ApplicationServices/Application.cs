@@ -34,10 +34,15 @@ namespace Autodesk.AutoCAD.ApplicationServices
         {
             if (string.Equals(name, "VIEWSIZE", StringComparison.OrdinalIgnoreCase))
                 return DocumentManager.MdiActiveDocument.Editor.GetCurrentView().Height;
-            return SystemObjects.Variables[name].Value;
+            return Runtime.SystemObjects.Variables[name].Value;
         }
 
-        public static void SetSystemVariable(string name, object value) { SystemObjects.Variables.Set(name, value); }
+        public static void SetSystemVariable(string name, object value) { Runtime.SystemObjects.Variables.Set(name, value); }
+
+        /// <summary>The program's options (COM Preferences object).</summary>
+        public static object Preferences { get { return ((Interop.QuadatorApplication)QuadatorApplication).Preferences; } }
+
+        public static DialogResult ShowModalDialog(IntPtr owner, Form formToShow) { return formToShow.ShowDialog(); }
     }
 
     public enum DocumentLockMode { NotLocked = 0, AutoWrite = 1 }
@@ -127,7 +132,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
 namespace Autodesk.AutoCAD.ApplicationServices.Core
 {
     /// <summary>The application object's core members, as the drawing engine's own assembly has them.</summary>
-    public static class Application
+    public static partial class Application
     {
         public static DocumentCollection DocumentManager { get { return ApplicationServices.Application.DocumentManager; } }
 

@@ -4,19 +4,24 @@ using Autodesk.AutoCAD.Interop.Common;
 
 namespace Autodesk.AutoCAD.Interop
 {
-    public interface IQuadatorApplication
+    public partial interface IQuadatorApplication
     {
-        QuadatorPreferences Preferences { get; }
+        Common.QuadatorPreferences Preferences { get; }
         void ZoomExtents();
     }
 
-    public class QuadatorApplication : IQuadatorApplication
+    public partial class QuadatorApplication : IQuadatorApplication
     {
         private readonly QuadatorPreferences preferences = new QuadatorPreferences();
 
-        public QuadatorPreferences Preferences { get { return preferences; } }
+        public Common.QuadatorPreferences Preferences { get { return preferences; } }
 
         /// <summary>The console host has no screen to zoom.</summary>
         public void ZoomExtents() { }
+    }
+
+    /// <summary>The program's options as the Preferences object of the application gives them.</summary>
+    public class QuadatorPreferences : Common.QuadatorPreferences
+    {
     }
 }

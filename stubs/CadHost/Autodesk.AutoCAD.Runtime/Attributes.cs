@@ -31,8 +31,10 @@ namespace Autodesk.AutoCAD.Runtime
     public enum CommandFlags
     {
         Modal = 0,
-        Redraw = 4, NoHistory = 0x100000, NoUndoMarker = 0x200000, NoActionRecording = 0x400000,
+        Redraw = 4, NoHistory = 0x100000, NoActionRecording = 0x400000,
         UsePickSet = 2,
+        Session = 0x20000,
+        NoUndoMarker = 8,
     }
 
     /// <summary>Registers a method as a command under its global name and group.</summary>

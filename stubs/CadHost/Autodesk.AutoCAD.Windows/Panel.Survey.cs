@@ -1,6 +1,6 @@
 // Stand-in for the CAD program's window services that the map survey panel (102) uses: the
 // application status bar with its panes (kept, the console host draws no status bar), the document
-// window (its handle is the host's first open form's, or none), the tooltips of the user-interface
+// window (the host's main window), the tooltips of the user-interface
 // library (Autodesk.Internal.Windows: a small Windows Forms window at a screen point, and per-control
 // tooltips), and the task dialog's custom icon.
 using System;
@@ -28,15 +28,6 @@ namespace Autodesk.AutoCAD.Windows
         /// <summary>The console host draws no status bar; the panes are only kept.</summary>
         public void Update() { }
     }
-
-    /// <summary>A document's window: the handle of the program's first open form, if any.</summary>
-    public class Window
-    {
-        public IntPtr Handle
-        {
-            get { return System.Windows.Forms.Application.OpenForms.Count > 0 ? System.Windows.Forms.Application.OpenForms[0].Handle : IntPtr.Zero; }
-        }
-    }
 }
 
 namespace Autodesk.AutoCAD.ApplicationServices
@@ -50,9 +41,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
     public sealed partial class Document
     {
-        private readonly Autodesk.AutoCAD.Windows.Window window = new Autodesk.AutoCAD.Windows.Window();
-
-        public Autodesk.AutoCAD.Windows.Window Window { get { return window; } }
+        public Autodesk.AutoCAD.Windows.Window Window { get { return Application.MainWindow; } }
     }
 }
 
@@ -89,19 +78,13 @@ namespace Autodesk.Internal.Windows
         }
     }
 
-    /// <summary>Tooltips of controls and tool strip items, over the Windows Forms tooltip.</summary>
-    public class ControlToolTip
+    /// <summary>A tool strip item's tooltip is its own ToolTipText.</summary>
+    public partial class ControlToolTip
     {
-        private readonly System.Windows.Forms.ToolTip toolTip = new System.Windows.Forms.ToolTip();
-
-        public void SetToolTip(object element, string caption)
+        public void SetToolTip(ToolStripItem item, string caption)
         {
-            Control control = element as Control;
-            if (control != null)
-                toolTip.SetToolTip(control, caption);
-            ToolStripItem item = element as ToolStripItem;
-            if (item != null)
-                item.ToolTipText = caption;
+            item.ToolTipText = caption;
+            SetToolTip(item);
         }
     }
 }

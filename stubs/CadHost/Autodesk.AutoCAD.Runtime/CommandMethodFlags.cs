@@ -1,5 +1,4 @@
-// Stand-in for the CAD program's command registration attribute (Autodesk.AutoCAD.Runtime): the
-// form with a global name and flags only, which the map survey commands (054) use.
+// Stand-in for the CAD program's command registration: a command under its global name with flags.
 namespace Autodesk.AutoCAD.Runtime
 {
     public sealed partial class CommandMethodAttribute
