@@ -54,7 +54,7 @@ namespace OSGeo.FDO.Schema
     }
 
     /// <summary>A named collection of schema elements whose parent is set on Add.</summary>
-    public class SchemaElementCollectionBase<T> : IEnumerable<T>, IList where T : SchemaElement
+    public partial class SchemaElementCollectionBase<T> : IEnumerable<T>, IList where T : SchemaElement
     {
         protected readonly List<T> items = new List<T>();
         private readonly SchemaElement owner;
@@ -103,7 +103,7 @@ namespace OSGeo.FDO.Schema
         }
     }
 
-    public class FeatureSchemaCollection : SchemaElementCollectionBase<FeatureSchema>
+    public partial class FeatureSchemaCollection : SchemaElementCollectionBase<FeatureSchema>
     {
         public FeatureSchemaCollection(SchemaElement parent) : base(parent) { }
 

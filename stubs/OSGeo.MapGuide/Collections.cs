@@ -49,7 +49,7 @@ namespace OSGeo.MapGuide
         public MgIntCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
     }
 
-    public class MgPropertyCollection : MgListCollection<MgProperty>
+    public partial class MgPropertyCollection : MgListCollection<MgProperty>
     {
         public MgPropertyCollection() { }
         public MgPropertyCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
@@ -78,7 +78,7 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>A property: a name and a typed value.</summary>
-    public abstract class MgProperty : MgNamedSerializable
+    public abstract partial class MgProperty : MgNamedSerializable
     {
         private string name;
 
@@ -91,9 +91,9 @@ namespace OSGeo.MapGuide
         public abstract object ObjectValue { get; }
     }
 
-    public class MgNullableProperty : MgProperty
+    public partial class MgNullableProperty : MgProperty
     {
-        private readonly object value;
+        private object value;
         protected MgNullableProperty(string name, object value) : base(name) { this.value = value; }
         public bool IsNull() { return value == null; }
         public override object ObjectValue { get { return value; } }
@@ -158,7 +158,7 @@ namespace OSGeo.MapGuide
         public MgClobProperty(string name, MgByteReader value) : base(name, value) { }
     }
 
-    public class MgFeatureProperty : MgNullableProperty
+    public partial class MgFeatureProperty : MgNullableProperty
     {
         public MgFeatureProperty(string name, MgFeatureReader value) : base(name, value) { }
     }
@@ -181,7 +181,7 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>Inserts the rows of a batch into a feature class.</summary>
-    public class MgInsertFeatures : MgFeatureCommand
+    public partial class MgInsertFeatures : MgFeatureCommand
     {
         public MgInsertFeatures(string featureClassName, MgBatchPropertyCollection propertyValues)
         {

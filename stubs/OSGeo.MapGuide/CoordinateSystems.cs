@@ -315,7 +315,7 @@ namespace OSGeo.MapGuide
         public MgCoordinateSystemEnum GetEnum() { return new MgCoordinateSystemEnum(MgCoordinateSystemCatalog.Categories.Cast<MgDisposable>().ToList()); }
     }
 
-    public class MgCoordinateSystemCatalog : MgGuardDisposable
+    public partial class MgCoordinateSystemCatalog : MgGuardDisposable
     {
         internal static readonly List<MgCoordinateSystem> Systems = MakeSystems();
         internal static readonly List<MgCoordinateSystemCategory> Categories = new List<MgCoordinateSystemCategory>

@@ -7,7 +7,7 @@ using OSGeo.FDO.Geometry;
 
 namespace OSGeo.MapGuide
 {
-    public class MgCoordinate : MgSerializable
+    public partial class MgCoordinate : MgSerializable
     {
         internal MgCoordinate(double x, double y, double z, bool hasZ) { X = x; Y = y; Z = z; HasZ = hasZ; }
         public double X { get; private set; }

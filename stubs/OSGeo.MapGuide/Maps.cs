@@ -33,7 +33,7 @@ namespace OSGeo.MapGuide
         public abstract string GetName();
     }
 
-    public abstract class MgLayerBase : MgNamedSerializable
+    public abstract partial class MgLayerBase : MgNamedSerializable
     {
         protected MgLayerBase(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected MgLayerBase() { }
@@ -87,7 +87,7 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>A selection of a map: feature ids per layer and class; the selected features are read through the layer.</summary>
-    public class MgSelectionBase : MgResource
+    public partial class MgSelectionBase : MgResource
     {
         private readonly List<Tuple<MgLayerBase, string, int>> ids = new List<Tuple<MgLayerBase, string, int>>();
 

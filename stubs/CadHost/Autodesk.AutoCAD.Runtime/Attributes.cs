@@ -31,6 +31,7 @@ namespace Autodesk.AutoCAD.Runtime
     public enum CommandFlags
     {
         Modal = 0,
+        Redraw = 4, NoHistory = 0x100000, NoActionRecording = 0x400000,
         UsePickSet = 2,
         Session = 0x20000,
         NoUndoMarker = 8,

@@ -2,7 +2,7 @@
 // Windows Forms tooltip that also shows a content text and the tooltips of a tool strip's items.
 namespace Autodesk.Internal.Windows
 {
-    public class ControlToolTip : System.Windows.Forms.ToolTip
+    public partial class ControlToolTip : System.Windows.Forms.ToolTip
     {
         private System.Windows.Forms.Control shownOn;
 

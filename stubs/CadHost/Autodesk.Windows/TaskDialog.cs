@@ -59,7 +59,7 @@ namespace Autodesk.Windows
 
     public delegate bool TaskDialogCallback(ActiveTaskDialog taskDialog, TaskDialogCallbackArgs args, object callbackData);
 
-    public class TaskDialog
+    public partial class TaskDialog
     {
         private readonly string id;
         private readonly IDictionary<string, string> substitutions;
