@@ -46,11 +46,5 @@ namespace Autodesk.AutoCAD.EditorInput
                     return new PromptIntegerResult(PromptStatus.OK, value);
                 CadHost.Host.Write("Requires an integer value.\n");
             }
-        }
-
-        public void SetImpliedSelection(SelectionSet selectionSet)
-        {
-            SetImpliedSelection(selectionSet == null ? new ObjectId[0] : selectionSet.GetObjectIds());
-        }
-    }
+        }    }
 }

@@ -38,11 +38,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
         public static Autodesk.AutoCAD.Windows.StatusBar StatusBar { get { return statusBar; } }
     }
-
-    public sealed partial class Document
-    {
-        public Autodesk.AutoCAD.Windows.Window Window { get { return Application.MainWindow; } }
-    }
 }
 
 namespace Autodesk.Internal.Windows
