@@ -1,8 +1,7 @@
 // Stand-in for the CAD program's window services that the map survey panel (102) uses: the
-// application status bar with its panes (kept, the console host draws no status bar), the document
-// window (the host's main window), the tooltips of the user-interface
-// library (Autodesk.Internal.Windows: a small Windows Forms window at a screen point, and per-control
-// tooltips), and the task dialog's custom icon.
+// application status bar with its panes (kept, the console host draws no status bar), the tooltip of
+// the user-interface library (Autodesk.Internal.Windows: a small Windows Forms window at a screen
+// point), and the task dialog's custom icon.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
