@@ -25,6 +25,7 @@ namespace OSGeo.MapGuide
         public void Clear() { items.Clear(); }
         public bool Contains(T value) { return items.Contains(value); }
         public int IndexOf(T value) { return items.IndexOf(value); }
+        public void CopyTo(T[] array, int arrayIndex) { items.CopyTo(array, arrayIndex); }
         public IEnumerator<T> GetEnumerator() { return items.GetEnumerator(); }
         IEnumerator IEnumerable.GetEnumerator() { return items.GetEnumerator(); }
     }

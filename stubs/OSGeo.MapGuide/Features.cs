@@ -104,7 +104,7 @@ namespace OSGeo.MapGuide
         public const int Decimal = 15;
     }
 
-    public class MgFeatureGeometricType
+    public partial class MgFeatureGeometricType
     {
         public const int Point = 1;
         public const int Curve = 2;
@@ -198,13 +198,14 @@ namespace OSGeo.MapGuide
         public MgFeatureSchema FeatureSchema { get; set; }
     }
 
-    public class MgFeatureQueryOptions : MgGuardDisposable
+    public partial class MgFeatureQueryOptions : MgGuardDisposable
     {
         private readonly MgStringCollection properties = new MgStringCollection();
         public MgFeatureQueryOptions() { }
         public MgFeatureQueryOptions(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
-        internal string Filter { get; private set; }
-        public void SetFilter(string filter) { Filter = filter; }
+        private string filter;
+        internal string Filter { get { return WithSpatialFilter(filter); } }
+        public void SetFilter(string filter) { this.filter = filter; }
         public void AddFeatureProperty(string propertyName) { properties.Add(propertyName); }
         internal MgStringCollection Properties { get { return properties; } }
     }
@@ -292,6 +293,7 @@ namespace OSGeo.MapGuide
             while (reader.ReadNext())
             {
                 contexts.Add(new[] { reader.GetName(), reader.GetCoordinateSystem(), reader.GetCoordinateSystemWkt() });
+                tolerances.Add(reader.GetXYTolerance());
                 Keep(reader);
             }
             reader.Close();

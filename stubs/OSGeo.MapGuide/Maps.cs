@@ -76,7 +76,7 @@ namespace OSGeo.MapGuide
         public virtual void SetGroup(MgLayerGroup group) { this.group = group; }
     }
 
-    public abstract class MgLayerGroup : MgNamedSerializable
+    public abstract partial class MgLayerGroup : MgNamedSerializable
     {
         protected MgLayerGroup(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected MgLayerGroup() { }

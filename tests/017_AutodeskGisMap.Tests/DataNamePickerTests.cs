@@ -128,4 +128,22 @@ public class DataNamePickerTests
         Assert.Equal("Wells", picked.DataTable);
         Assert.Equal("Default:Wells@Wells", picked.ToString());
     }
+
+    [Fact]
+    public void TheOverlayTreeLeavesOutTheClassesOfAFilteredGeometry()
+    {
+        // The overlay window's overlay tree for a polygon source: points and lines are filtered out.
+        var combo = new DataLayerComboBoxTree();
+        int wellsClasses = -1;
+        ShowAndDo(combo, () =>
+        {
+            combo.InitializeTreeWithGeomType(new System.Collections.Specialized.StringCollection { "(Points)", "(Lines)" }, 1);
+            Pick(combo, "Parcels", "Default", "Parcels(Polygons)");
+            var tree = (TreeView)typeof(ComboBoxTree).GetField("m_tree", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(combo);
+            wellsClasses = tree.Nodes.Cast<TreeNode>().Single(n => n.Text == "Wells").Nodes[0].Nodes.Count;
+        });
+
+        Assert.Equal(0, wellsClasses);
+        Assert.Equal("Default:Parcels@Parcels", combo.SelectedDataName.ToString());
+    }
 }

@@ -15,7 +15,17 @@ namespace Autodesk.Gis.Map.UI
         /// </summary>
         public virtual void InitializeTree()
         {
-            StringCollection geomFilter = new StringCollection();
+            InitializeTreeWithGeomType(new StringCollection(), 0);
+        }
+
+        /// <summary>
+        /// Fills the tree as InitializeTree does, leaving out the feature classes whose geometry
+        /// label is in geomFilter. The overlay window passes which kind of source the tree is for
+        /// (0 the source itself, 1 a feature class source, 2 a layer source); the tree lists the
+        /// site's feature classes for each.
+        /// </summary>
+        public virtual void InitializeTreeWithGeomType(StringCollection geomFilter, int mode)
+        {
             Nodes.Clear();
             SelectedNode = null;
 

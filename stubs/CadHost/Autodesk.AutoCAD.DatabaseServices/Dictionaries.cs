@@ -8,7 +8,7 @@ using Exception = Autodesk.AutoCAD.Runtime.Exception;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    public struct DBDictionaryEntry
+    public partial struct DBDictionaryEntry
     {
         internal DBDictionaryEntry(string key, ObjectId value) : this() { Key = key; Value = value; }
 

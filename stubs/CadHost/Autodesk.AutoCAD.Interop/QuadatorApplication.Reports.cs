@@ -13,7 +13,7 @@ namespace Autodesk.AutoCAD.Interop
     }
 
     /// <summary>The active drawing as the automation gives it.</summary>
-    public interface IQuadatorDocument
+    public partial interface IQuadatorDocument
     {
         Common.QuadatorModelSpace ModelSpace { get; }
     }
