@@ -16,6 +16,7 @@ namespace Autodesk.AutoCAD.Windows
             FileMustExist = 0x10,
             NoChangeDirectory = 0x4,
             SearchPath = 0x8,
+            DoNotTransferRemoteFiles = 0x80,
         }
 
         private readonly string title;

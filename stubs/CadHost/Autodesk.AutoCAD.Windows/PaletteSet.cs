@@ -23,7 +23,7 @@ namespace Autodesk.AutoCAD.Windows
         public int Height { get; private set; }
     }
 
-    public class PaletteSetStateEventArgs : EventArgs { }
+    public partial class PaletteSetStateEventArgs : EventArgs { }
 
     public class PaletteSetHelpEventArgs : EventArgs { }
 
