@@ -1,8 +1,263 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Runtime.Serialization;
+using System.Xml.Serialization;
+using Renritor.Display.DisplayModelManagement.Schema;
+
 namespace Renritor.Display.DisplayModelManagement
 {
     /// <summary>A map of a display model, kept as a resource of the map server's library.</summary>
     public interface IDisplayModelMap
     {
         string ResourceId { get; }
+
+        /// <summary>The map as the display model's document holds it.</summary>
+        DisplayModelMap Definition { get; }
+
+        /// <summary>The map's layers, in drawing order.</summary>
+        IList<IDisplayModelMapLayer> Layers { get; }
+    }
+
+    /// <summary>A layer of a display model map: the feature class it draws.</summary>
+    public interface IDisplayModelMapLayer
+    {
+        string FeatureClassName { get; }
+
+        /// <summary>Whether the layer draws vector features (not a raster).</summary>
+        bool IsVectorLayer { get; }
+
+        DisplayModelMapLayerType DisplayModelMapLayerType { get; }
+    }
+
+    /// <summary>A display model (a ModelForm XML document): its maps, by position or by name.</summary>
+    public interface IDisplayModel
+    {
+        string ResourceId { get; }
+
+        IList<IDisplayModelMap> Maps { get; }
+
+        /// <summary>The map of that name (any case); null where there is none.</summary>
+        IDisplayModelMap this[string mapName] { get; }
+    }
+
+    /// <summary>A place display models are loaded from.</summary>
+    public interface IDisplayModelRepository
+    {
+        string RepositoryDirectory { get; }
+
+        /// <summary>Loads the display model of a resource id; DisplayModelException where it cannot.</summary>
+        IDisplayModel Load(string resourceId);
+    }
+
+    /// <summary>Makes the repository of display model documents kept in a directory.</summary>
+    public static class DisplayModelsRepositoryFactory
+    {
+        public static IDisplayModelRepository Create(string repositoryDirectory)
+        {
+            return new DirectoryDisplayModelRepository(repositoryDirectory);
+        }
+    }
+
+    /// <summary>A display model could not be loaded or used.</summary>
+    [Serializable]
+    public class DisplayModelException : System.Exception
+    {
+        public DisplayModelException(string message) : base(message) { }
+
+        public DisplayModelException(string message, System.Exception inner) : base(message, inner) { }
+
+        protected DisplayModelException(SerializationInfo info, StreamingContext context) : base(info, context) { }
+    }
+
+    /// <summary>
+    /// Display model documents kept as files in a directory: a resource id
+    /// ("Library://Folder/Name.DisplayModel" or a plain name) is read from "Name.xml" there.
+    /// </summary>
+    internal sealed class DirectoryDisplayModelRepository : IDisplayModelRepository
+    {
+        private static readonly XmlSerializer Serializer = new XmlSerializer(typeof(DisplayModelDocument));
+
+        public DirectoryDisplayModelRepository(string repositoryDirectory)
+        {
+            RepositoryDirectory = repositoryDirectory;
+        }
+
+        public string RepositoryDirectory { get; private set; }
+
+        public IDisplayModel Load(string resourceId)
+        {
+            if (string.IsNullOrEmpty(resourceId))
+                throw new ArgumentNullException("resourceId");
+            string name = resourceId;
+            int slash = name.LastIndexOf('/');
+            if (slash >= 0)
+                name = name.Substring(slash + 1);
+            int dot = name.IndexOf('.');
+            if (dot > 0)
+                name = name.Substring(0, dot);
+            string path = Path.Combine(RepositoryDirectory ?? string.Empty, name + ".xml");
+            if (!File.Exists(path))
+                throw new DisplayModelException(string.Format("The display model '{0}' is not in the repository '{1}'", resourceId, RepositoryDirectory));
+            try
+            {
+                using (Stream stream = File.OpenRead(path))
+                {
+                    DisplayModelDocument document = (DisplayModelDocument)Serializer.Deserialize(stream);
+                    return new DisplayModel(resourceId, document);
+                }
+            }
+            catch (InvalidOperationException ex)
+            {
+                throw new DisplayModelException(string.Format("The display model '{0}' could not be read", resourceId), ex);
+            }
+        }
+    }
+
+    internal sealed class DisplayModel : IDisplayModel
+    {
+        public DisplayModel(string resourceId, DisplayModelDocument document)
+        {
+            ResourceId = resourceId;
+            Maps = new List<IDisplayModelMap>();
+            foreach (DisplayModelMap map in document.Maps)
+                Maps.Add(new DisplayModelMapItem(resourceId, map));
+        }
+
+        public string ResourceId { get; private set; }
+
+        public IList<IDisplayModelMap> Maps { get; private set; }
+
+        public IDisplayModelMap this[string mapName]
+        {
+            get
+            {
+                foreach (IDisplayModelMap map in Maps)
+                    if (string.Equals(map.Definition.Name, mapName, StringComparison.OrdinalIgnoreCase))
+                        return map;
+                return null;
+            }
+        }
+    }
+
+    internal sealed class DisplayModelMapItem : IDisplayModelMap
+    {
+        public DisplayModelMapItem(string modelResourceId, DisplayModelMap definition)
+        {
+            ResourceId = modelResourceId + "#" + definition.Name;
+            Definition = definition;
+            Layers = new List<IDisplayModelMapLayer>();
+            foreach (DisplayModelMapLayerType layer in definition.Layers)
+                Layers.Add(new DisplayModelMapLayer(layer));
+        }
+
+        public string ResourceId { get; private set; }
+
+        public DisplayModelMap Definition { get; private set; }
+
+        public IList<IDisplayModelMapLayer> Layers { get; private set; }
+    }
+
+    internal sealed class DisplayModelMapLayer : IDisplayModelMapLayer
+    {
+        public DisplayModelMapLayer(DisplayModelMapLayerType definition)
+        {
+            DisplayModelMapLayerType = definition;
+        }
+
+        public string FeatureClassName { get { return DisplayModelMapLayerType.FeatureClass; } }
+
+        public bool IsVectorLayer { get { return !DisplayModelMapLayerType.Raster; } }
+
+        public DisplayModelMapLayerType DisplayModelMapLayerType { get; private set; }
+    }
+}
+
+namespace Renritor.Display.DisplayModelManagement.Schema
+{
+    /// <summary>The ModelForm XML document of a display model.</summary>
+    [XmlRoot("DisplayModel")]
+    public class DisplayModelDocument
+    {
+        [XmlElement("Map")]
+        public List<DisplayModelMap> Maps = new List<DisplayModelMap>();
+    }
+
+    /// <summary>A map of the document as its definition reads.</summary>
+    public class DisplayModelMap : DisplayModelMapType
+    {
+    }
+
+    /// <summary>A map's definition: its name, coordinate system code and layers.</summary>
+    public class DisplayModelMapType
+    {
+        [XmlAttribute]
+        public string Name;
+
+        [XmlAttribute]
+        public string CoordinateSystem;
+
+        [XmlElement("Layer")]
+        public List<DisplayModelMapLayerType> Layers = new List<DisplayModelMapLayerType>();
+    }
+
+    /// <summary>A layer of a map in the document: the feature class it draws and its map layer.</summary>
+    public class DisplayModelMapLayerType
+    {
+        [XmlAttribute]
+        public string FeatureClass;
+
+        [XmlAttribute]
+        public bool Raster;
+
+        /// <summary>The filter the layer's features are read with (empty for all).</summary>
+        [XmlAttribute]
+        public string Filter;
+
+        [XmlElement]
+        public MapLayerType MapLayer = new MapLayerType();
+    }
+
+    /// <summary>How the layer is shown on the map.</summary>
+    public class MapLayerType
+    {
+        [XmlAttribute]
+        public string Name;
+
+        [XmlAttribute]
+        public bool Visible = true;
+    }
+
+    /// <summary>The names of the plot's own feature classes that display models draw.</summary>
+    public static class DMConst
+    {
+        /// <summary>The plot's vector feature classes (PLT_PLOT_...).</summary>
+        public static bool IsPlotFeatureClass(string featureClassName)
+        {
+            return Starts(featureClassName, "PLT_PLOT") && !IsPlotView(featureClassName);
+        }
+
+        /// <summary>The plot's views (PLT_V_...).</summary>
+        public static bool IsPlotView(string featureClassName)
+        {
+            return Starts(featureClassName, "PLT_V_");
+        }
+
+        /// <summary>The plot's label feature classes (PLT_LBL_...).</summary>
+        public static bool IsPlotLabelFeatureClass(string featureClassName)
+        {
+            return Starts(featureClassName, "PLT_LBL_");
+        }
+
+        /// <summary>Topic feature classes of the plot (PLT_TOPIC_...), held by the connection's data.</summary>
+        public static bool IsPlotTopicFeatureClass(string featureClassName, Renritor.Data.TBConnection connection)
+        {
+            return Starts(featureClassName, "PLT_TOPIC_");
+        }
+
+        private static bool Starts(string name, string prefix)
+        {
+            return null != name && name.StartsWith(prefix, StringComparison.OrdinalIgnoreCase);
+        }
     }
 }

@@ -1,4 +1,9 @@
+using System;
+using System.Collections.Generic;
 using Renritor.Data;
+using Renritor.Data.UnitSupport;
+using Renritor.Graphic;
+using Renritor.Plot.Data.Model;
 
 namespace Renritor.Plot.Data
 {
@@ -6,6 +11,9 @@ namespace Renritor.Plot.Data
     public interface IPlotEntity
     {
         Feature Feature { get; }
+
+        /// <summary>The plot connection the entity was loaded through.</summary>
+        IPlotConnection Connection { get; }
     }
 
     /// <summary>An item of the plot library, known by its name.</summary>
@@ -14,9 +22,20 @@ namespace Renritor.Plot.Data
         string Name { get; }
     }
 
-    /// <summary>A plot or plot template.</summary>
+    /// <summary>A plot or plot template: its maps (the main map first, if any) and the display model it is drawn with.</summary>
     public interface IPlotBase : IPlotEntity, IPlotLibraryItem
     {
+        ICollection<IPlotMap> Maps { get; }
+
+        /// <summary>The map the plot is placed by; null where it has none.</summary>
+        IPlotMap MainMap { get; }
+
+        IPlotDisplayModelInfo DisplayModel { get; }
+
+        /// <summary>The plot's rotation on its paper, in radians.</summary>
+        double Rotation { get; }
+
+        Scale PlotScale { get; }
     }
 
     /// <summary>A map place holder of a plot, drawn in the order of its index.</summary>
@@ -25,10 +44,71 @@ namespace Renritor.Plot.Data
         IPlotBase Parent { get; }
 
         int DrawIndex { get; }
+
+        /// <summary>The display model (and its map) the place holder is drawn with.</summary>
+        IPlotDisplayModelInfo DisplayModel { get; }
+
+        /// <summary>The place holder on the paper, in paper units.</summary>
+        Polygon PlotCapture { get; }
+
+        /// <summary>The world point shown at the place holder's first corner.</summary>
+        Point WorldCapture { get; }
+
+        /// <summary>The rotation of the world in the place holder, in radians.</summary>
+        double Orientation { get; }
+
+        Scale PlotMapScale { get; }
+
+        /// <summary>Whether the parts the definitions name are all set.</summary>
+        bool IsCaptureDefined(CaptureDefinitions definitions);
     }
 
-    /// <summary>The scale a plot or one of its maps is drawn at.</summary>
+    /// <summary>A display model and the name of its map.</summary>
+    public interface IPlotDisplayModelInfo
+    {
+        string DisplayModel { get; }
+
+        string DisplayModelMap { get; }
+    }
+
+    /// <summary>The plot data of a data connection.</summary>
+    public interface IPlotConnection
+    {
+        TBConnection Connection { get; }
+
+        /// <summary>The length unit plots are drawn in: the connection's, else meters.</summary>
+        void GetDefaultLengthUnit(ref MeasuringUnit lengthUnit, ref bool measuringUnitComplying, ref bool isPhysical);
+    }
+
+    /// <summary>The scale a plot or one of its maps is drawn at (1 : Denominator).</summary>
     public struct Scale
     {
+        public Scale(double denominator)
+            : this()
+        {
+            Denominator = denominator;
+        }
+
+        public double Denominator { get; private set; }
+
+        public bool IsDefined { get { return Denominator > 0; } }
+    }
+}
+
+namespace Renritor.Plot.Data.Model
+{
+    /// <summary>The parts of a map place holder's capture.</summary>
+    [Flags]
+    public enum CaptureDefinitions
+    {
+        None = 0,
+        Geometry = 1,
+        Scale = 2,
+        WorldPoint = 4,
+        Orientation = 8,
+        DisplayModel = 16,
+        CustomPage = 32,
+        Excluding_CustomPage = Geometry | Scale | WorldPoint | Orientation,
+        All = Excluding_CustomPage | DisplayModel | CustomPage
     }
 }

@@ -9,7 +9,7 @@ using Xunit;
 namespace Renritor.Plot.Api.Tests
 {
     /// <summary>The plot API's jobs in a drawing of the CAD stand-in: the plot's extended data, the progress window.</summary>
-    public class PlotApiTests
+    public partial class PlotApiTests
     {
         /// <summary>Input whose first read runs the job in the drawing the host has just made.</summary>
         private sealed class Script : TextReader

@@ -44,7 +44,7 @@ namespace Renritor.Data
     }
 
     /// <summary>A feature of a feature class: its id, geometry and attributes.</summary>
-    public class Feature
+    public partial class Feature
     {
         public Feature(FeatureClass featureClass, long fid)
         {

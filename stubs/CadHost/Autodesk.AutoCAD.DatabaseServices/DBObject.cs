@@ -164,7 +164,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public abstract class Entity : DBObject
+    public abstract partial class Entity : DBObject
     {
         /// <summary>Opens the entity for read only; the stand-in does not track open modes.</summary>
         public void DowngradeOpen() { }

@@ -20,7 +20,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     /// <summary>Handed to a deep clone; the stand-in keeps no pairs of source and copy ids (nothing reads them).</summary>
     public sealed class IdMapping { }
 
-    public static class SymbolUtilityServices
+    public static partial class SymbolUtilityServices
     {
         public static ObjectId GetBlockModelSpaceId(Database database)
         {

@@ -131,7 +131,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     /// <summary>A paper space layout: its plot settings and the block holding its entities.</summary>
     [Serializable]
-    public sealed class Layout : PlotSettings
+    public sealed partial class Layout : PlotSettings
     {
         public Layout() : base(false) { }
     }

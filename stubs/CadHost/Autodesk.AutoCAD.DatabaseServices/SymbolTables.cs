@@ -68,13 +68,13 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public sealed class BlockTable : SymbolTable { }
+    public sealed partial class BlockTable : SymbolTable { }
 
     [Serializable]
     public sealed class RegAppTable : SymbolTable { }
 
     [Serializable]
-    public sealed class LayerTable : SymbolTable { }
+    public sealed partial class LayerTable : SymbolTable { }
 
     /// <summary>A view: what part of the drawing the screen shows.</summary>
     [Serializable]

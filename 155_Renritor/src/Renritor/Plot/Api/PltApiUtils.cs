@@ -27,7 +27,6 @@ using Renritor.SpaceGeometry;
 using Renritor.Data;
 using Renritor.Data.UnitSupport;
 using Renritor.Tools;
-using Renritor.Tracing;
 using Renritor.CoordinateSystem.Factory;
 using Renritor.CoordinateSystem.API;
 using TransactionManager = Autodesk.AutoCAD.DatabaseServices.TransactionManager;
@@ -295,10 +294,9 @@ namespace Renritor.Plot.Api
 
                     ErrorStatus errorStatus = ex.ErrorStatus;
 
-                    // KeyNotFound and UnknownKey are the two statuses taken to mean the layer does
-                    // not exist, and they give null. Any other status is an access failure.
-                    if (ErrorStatus.KeyNotFound != errorStatus &&
-                        ErrorStatus.UnknownKey != errorStatus)
+                    // KeyNotFound is the status taken to mean the layer does not exist (the CAD
+                    // stand-in has no UnknownKey), and gives null. Any other status is an access failure.
+                    if (ErrorStatus.KeyNotFound != errorStatus)
                     {
                         // Else a missing layer also would be considered as a failure
                         throw new AutoCadLayerAccessException(layerName, QuadatorLayerModificationType.Retrieval);
@@ -1396,7 +1394,7 @@ namespace Renritor.Plot.Api
             }
 
             String displayModelCsCode = null;
-            MeasuringUnit displayModelCsLengthUnit = MeasuringUnit.NONE;
+            MeasuringUnit displayModelCsLengthUnit = MeasuringUnit.Undefined;
 
             // Loaded first because of measuring unit
             Boolean loadSuccessful = GetCsInfoFromDisplayModelMap(displayModelMap,
@@ -1408,9 +1406,9 @@ namespace Renritor.Plot.Api
             // plot connection is taken.
             lengthTakenFromDisplayModel = (true == loadSuccessful)
                                               &&
-                                          (MeasuringUnit.NONE != displayModelCsLengthUnit)
+                                          (MeasuringUnit.Undefined != displayModelCsLengthUnit)
                                               &&
-                                          (MeasuringUnitType.LengthUnit == UnitDefinitions.UnitDef(displayModelCsLengthUnit).UnitType);
+                                          (MeasuringUnitType.Length == UnitDefinitions.UnitDef(displayModelCsLengthUnit).UnitType);
 
             Boolean plotMeasuringUnitComplying = false;
             Boolean isPhysical = false;
@@ -1868,7 +1866,7 @@ namespace Renritor.Plot.Api
             {
                 // Only CoordinateSystemException is turned into false with NONE. Other exceptions
                 // go to the caller and leave csLengthUnit as it was.
-                csLengthUnit = MeasuringUnit.NONE;
+                csLengthUnit = MeasuringUnit.Undefined;
                 return false;
             }
         }
@@ -1894,7 +1892,7 @@ namespace Renritor.Plot.Api
         /// </param>
         /// 
         /// <param name="csLengthUnit">
-        /// Returns the CS's length unit - may either be <see cref="MeasuringUnit.NONE"/> or any valid length unit;
+        /// Returns the CS's length unit - may either be <see cref="MeasuringUnit.Undefined"/> or any valid length unit;
         /// the method never returns any other unit type.
         /// </param>
         /// 
@@ -1918,10 +1916,10 @@ namespace Renritor.Plot.Api
 
             Boolean hasConnection = (null != plotConnection);
 
-            MeasuringUnit tempLengthUnitDm = MeasuringUnit.NONE;
+            MeasuringUnit tempLengthUnitDm = MeasuringUnit.Undefined;
 
             csCode       = null;
-            csLengthUnit = MeasuringUnit.NONE;
+            csLengthUnit = MeasuringUnit.Undefined;
 
             Boolean dummy1 = false, dummy2 = false;
 
@@ -1972,7 +1970,7 @@ namespace Renritor.Plot.Api
                 {
                     // A unit of any other type is dropped, so csLengthUnit holds only NONE or a
                     // length unit.
-                    if (MeasuringUnitType.LengthUnit == UnitDefinitions.UnitDef(tempLengthUnitDm).UnitType)
+                    if (MeasuringUnitType.Length == UnitDefinitions.UnitDef(tempLengthUnitDm).UnitType)
                     {
                         csLengthUnit = tempLengthUnitDm;
                     }
@@ -2000,7 +1998,7 @@ namespace Renritor.Plot.Api
         /// </param>
         /// 
         /// <param name="csLengthUnit">
-        /// Returns the CS's length unit - may either be <see cref="MeasuringUnit.NONE"/> or any valid length unit;
+        /// Returns the CS's length unit - may either be <see cref="MeasuringUnit.Undefined"/> or any valid length unit;
         /// the method never returns any other unit type.
         /// </param>
         /// 

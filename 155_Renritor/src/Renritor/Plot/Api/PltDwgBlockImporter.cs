@@ -2,10 +2,11 @@ using System;
 using System.IO;
 using System.Globalization;
 using Autodesk.AutoCAD.DatabaseServices;
-using Exception = Autodesk.AutoCAD.Runtime.Exception;
 
 namespace Renritor.Plot.Api
 {
+    using Exception = Autodesk.AutoCAD.Runtime.Exception;
+
     /// <summary>
     /// Inserts a DWG file into a database as a block definition
     /// </summary>
