@@ -68,6 +68,9 @@ namespace Renritor.Display.DisplayModelManagement
         public DisplayModelException(string message, System.Exception inner) : base(message, inner) { }
 
         protected DisplayModelException(SerializationInfo info, StreamingContext context) : base(info, context) { }
+
+        /// <summary>The resource the exception is about; null where it names none.</summary>
+        public string ResourceId { get; protected set; }
     }
 
     /// <summary>
@@ -98,7 +101,7 @@ namespace Renritor.Display.DisplayModelManagement
                 name = name.Substring(0, dot);
             string path = Path.Combine(RepositoryDirectory ?? string.Empty, name + ".xml");
             if (!File.Exists(path))
-                throw new DisplayModelException(string.Format("The display model '{0}' is not in the repository '{1}'", resourceId, RepositoryDirectory));
+                throw new ResourceDoesNotExistException(resourceId);
             try
             {
                 using (Stream stream = File.OpenRead(path))
@@ -109,7 +112,7 @@ namespace Renritor.Display.DisplayModelManagement
             }
             catch (InvalidOperationException ex)
             {
-                throw new DisplayModelException(string.Format("The display model '{0}' could not be read", resourceId), ex);
+                throw new ResourceInvalidException(resourceId, ex);
             }
         }
     }
@@ -259,5 +262,64 @@ namespace Renritor.Display.DisplayModelManagement.Schema
         {
             return null != name && name.StartsWith(prefix, StringComparison.OrdinalIgnoreCase);
         }
+    }
+}
+
+namespace Renritor.Display.DisplayModelManagement
+{
+    /// <summary>A display model resource and what went wrong with it.</summary>
+    [Serializable]
+    public class DisplayModelResourceException : DisplayModelException
+    {
+        public DisplayModelResourceException(string message, string resourceId) : base(message) { ResourceId = resourceId; }
+
+        public DisplayModelResourceException(string message, string resourceId, System.Exception inner) : base(message, inner) { ResourceId = resourceId; }
+
+        protected DisplayModelResourceException(SerializationInfo info, StreamingContext context) : base(info, context) { }
+    }
+
+    /// <summary>The path of a display model is longer than the repository takes.</summary>
+    [Serializable]
+    public class DisplayModelPathTooLongException : DisplayModelResourceException
+    {
+        public DisplayModelPathTooLongException(string resourceId) : base("The display model's path is too long: " + resourceId, resourceId) { }
+
+        protected DisplayModelPathTooLongException(SerializationInfo info, StreamingContext context) : base(info, context) { }
+    }
+
+    /// <summary>The display model resource does not exist.</summary>
+    [Serializable]
+    public class ResourceDoesNotExistException : DisplayModelResourceException
+    {
+        public ResourceDoesNotExistException(string resourceId) : base("The display model does not exist: " + resourceId, resourceId) { }
+
+        protected ResourceDoesNotExistException(SerializationInfo info, StreamingContext context) : base(info, context) { }
+    }
+
+    /// <summary>A display model resource of that id exists already.</summary>
+    [Serializable]
+    public class ResourceExistsException : DisplayModelResourceException
+    {
+        public ResourceExistsException(string resourceId) : base("The display model exists already: " + resourceId, resourceId) { }
+
+        protected ResourceExistsException(SerializationInfo info, StreamingContext context) : base(info, context) { }
+    }
+
+    /// <summary>The display model resource cannot be read.</summary>
+    [Serializable]
+    public class ResourceInvalidException : DisplayModelResourceException
+    {
+        public ResourceInvalidException(string resourceId, System.Exception inner) : base("The display model cannot be read: " + resourceId, resourceId, inner) { }
+
+        protected ResourceInvalidException(SerializationInfo info, StreamingContext context) : base(info, context) { }
+    }
+
+    /// <summary>The display model document does not follow its schema.</summary>
+    [Serializable]
+    public class ValidationException : DisplayModelResourceException
+    {
+        public ValidationException(string resourceId) : base("The display model is not valid: " + resourceId, resourceId) { }
+
+        protected ValidationException(SerializationInfo info, StreamingContext context) : base(info, context) { }
     }
 }

@@ -30,16 +30,19 @@ namespace Renritor.Plot.Api.Tests
             }
         }
 
-        private static void InHost(Action job)
+        /// <summary>Runs the job in the host's drawing; gives what the host wrote.</summary>
+        private static string InHost(Action job)
         {
             System.Exception failure = null;
+            StringWriter output = new StringWriter();
             CadHost.Host.Run(new string[0], new Script(() =>
             {
                 try { job(); }
                 catch (System.Exception e) { failure = e; }
-            }), new StringWriter());
+            }), output);
             if (failure != null)
                 throw new Xunit.Sdk.XunitException(failure.ToString());
+            return output.ToString();
         }
 
         private static ObjectId AddLine(Database database)

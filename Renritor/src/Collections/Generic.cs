@@ -113,6 +113,36 @@ namespace Renritor.Collections.Generic
 
         public bool ContainsKey(TKey key) { return map.ContainsKey(key); }
 
+        /// <summary>Adds the value to the key's values.</summary>
+        public void PutValue(TKey key, TValue value) { Add(key, value); }
+
+        /// <summary>Adds the values to the key's values (none added makes no key).</summary>
+        public void PutValues(TKey key, IEnumerable<TValue> values)
+        {
+            if (null == values)
+                return;
+            foreach (TValue value in values)
+                Add(key, value);
+        }
+
+        public bool RemoveValue(TKey key, TValue value) { return DeleteValue(key, value); }
+
+        public bool ContainsValue(TKey key, TValue value)
+        {
+            TCollection values;
+            return map.TryGetValue(key, out values) && values.Contains(value);
+        }
+
+        /// <summary>Gives the key's values in values; values stays as it was where the key has none.</summary>
+        public bool TryGetValue(TKey key, ref ICollection<TValue> values)
+        {
+            TCollection found;
+            if (!map.TryGetValue(key, out found))
+                return false;
+            values = found;
+            return true;
+        }
+
         /// <summary>Removes one value of the key; the key goes with its last value.</summary>
         public bool DeleteValue(TKey key, TValue value)
         {

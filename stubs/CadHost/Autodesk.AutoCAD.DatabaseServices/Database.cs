@@ -113,7 +113,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     /// <summary>Enumerates by index, so ids removed while enumerating shift the rest down, as in
     /// the CAD program's own collection.</summary>
-    public class ObjectIdCollection : IEnumerable, IDisposable
+    public partial class ObjectIdCollection : IEnumerable, IDisposable
     {
         private readonly List<ObjectId> ids = new List<ObjectId>();
 

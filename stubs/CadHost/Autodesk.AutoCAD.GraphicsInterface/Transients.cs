@@ -9,7 +9,7 @@ using Autodesk.AutoCAD.Runtime;
 namespace Autodesk.AutoCAD.GraphicsInterface
 {
     [Serializable]
-    public abstract class Drawable : RXObject, IDisposable
+    public abstract partial class Drawable : RXObject, IDisposable
     {
         public void Dispose() { }
     }

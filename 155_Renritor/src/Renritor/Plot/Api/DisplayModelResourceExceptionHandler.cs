@@ -2,10 +2,11 @@ using System;
 using System.Text;
 using Renritor.Display.DisplayModelManagement;
 using Renritor.ImportExport.Exceptions;
-using Renritor.Plot.Settings;
 
 namespace Renritor.Plot.Api
 {
+    using Exception = System.Exception;
+
     /// <summary>
     /// This is an exception handler for exceptions that are raised by classes of the
     /// display model API.

@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.ApplicationServices;
-using Renritor.Plot.Tools.Exception;
 using Autodesk.Gis.Map.Platform;
 
 namespace Renritor.Plot.Api

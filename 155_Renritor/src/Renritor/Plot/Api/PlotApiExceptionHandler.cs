@@ -4,10 +4,11 @@ using System.Text;
 using System.Data;
 using Renritor.ImportExport.Exceptions;
 using Renritor.Plot.Data;
-using Renritor.Plot.Settings;
 
 namespace Renritor.Plot.Api
 {
+    using Exception = System.Exception;
+
     /// <summary>
     /// This is an exception handler for exceptions that are raised by classes of the
     /// Plotting API.

@@ -5,7 +5,6 @@ using System.Globalization;
 using System.Runtime.InteropServices;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
-using Renritor.Collections.Generic;
 using Renritor.Plot.Data;
 using Renritor.Util;
 namespace Renritor.Plot.Api

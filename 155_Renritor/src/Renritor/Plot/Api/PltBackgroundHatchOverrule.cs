@@ -5,10 +5,11 @@ using Autodesk.AutoCAD.Runtime;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Colors;
-using Exception = Autodesk.AutoCAD.Runtime.Exception;
 
 namespace Renritor.Plot.Api
 {
+    using Exception = Autodesk.AutoCAD.Runtime.Exception;
+
     /// <summary>
     ///     Overlays the drawing behavior of an AcDbHatch object to provide for a plt-specific display behavior:
     ///     a hatch carrying plot xdata is only drawn in the viewport it is targeted at
@@ -99,7 +100,7 @@ namespace Renritor.Plot.Api
             {
                 try
                 {
-                    Autodesk.AutoCAD.ApplicationServices.TransactionManager txMan = doc.TransactionManager;
+                    Autodesk.AutoCAD.DatabaseServices.TransactionManager txMan = doc.TransactionManager;
                     using (Transaction transaction = txMan.StartTransaction())
                     {
                         ObjectId drawableId = drawable.ObjectId;

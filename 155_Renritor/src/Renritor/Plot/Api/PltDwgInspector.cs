@@ -10,7 +10,7 @@ using Autodesk.Gis.Map.Platform;
 using OSGeo.MapGuide;
 using ClrMarshalling;
 using Exception = System.Exception;
-using TransactionManager = Autodesk.AutoCAD.ApplicationServices.TransactionManager;
+using TransactionManager = Autodesk.AutoCAD.DatabaseServices.TransactionManager;
 
 namespace Renritor.Plot.Api {
     /// <summary>

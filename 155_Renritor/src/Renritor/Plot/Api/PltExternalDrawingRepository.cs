@@ -779,7 +779,7 @@ namespace Renritor.Plot.Api {
                         // If this call does not report OK, the method returns without adding the
                         // filter. curFilter is still set at that point, so the finally block
                         // disposes it.
-                        if(RuntimeStatus.ErrorStatus.OK != Module1.a((NativeBlockReference*)unmanagedPtrThis.ToPointer(), (NativeSpatialFilter*)unmanagedPtrToAdd.ToPointer())) {
+                        if(ErrorStatus.OK != refBlock.SpatialFilter(curFilter)) {
                             return;
                         }
 

@@ -36,7 +36,7 @@ namespace Renritor.Plot.Api
 		/// <summary>Handles the GwsRegeneratingFeatures event of the _gwsInterface control.</summary>
 		/// <param name="sender">The source of the event.</param>
 		/// <param name="e">The <see cref="Renritor.Map.Gws.GwsReneratingFeaturesEventArgs"/> instance containing the event data.</param>
-		private void OnGwsRegeneratingFeatures(GwsInterface sender, GwsReneratingFeaturesEventArgs e)
+		private void OnGwsRegeneratingFeatures(GwsInterface sender, GwsRegeneratingFeaturesEventArgs e)
 		{
 		}
 
