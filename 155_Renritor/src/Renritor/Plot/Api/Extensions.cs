@@ -169,7 +169,7 @@ namespace Renritor.Plot.Api
                     xdataWrite.AddValue("ADSK_RENRITOR_PLOT_ACMAP_FID", tbFeatureFid);
                     xdataWrite.WriteXDataStack();
 
-                    if(null != trans.get())
+                    if(null != trans.GetTransaction())
                     {
                         trans.op_MemberSelection().Commit();
                     }
@@ -212,7 +212,7 @@ namespace Renritor.Plot.Api
                     // which removes it.
                     drawWriter.WriteXDataStack();
                 }
-                if(null != trans.get())
+                if(null != trans.GetTransaction())
                 {
                     trans.op_MemberSelection().Commit();
                 }

@@ -81,7 +81,7 @@ namespace Renritor.Plot.Api {
                     }
 
                     // The transaction is committed only when this method started it.
-                    if (null != transHolder.get()) {
+                    if (null != transHolder.GetTransaction()) {
                         transHolder.op_MemberSelection().Commit();
                     }
 
@@ -215,7 +215,7 @@ namespace Renritor.Plot.Api {
 
                     // Commit only a transaction this method started. A caller's outer transaction
                     // is left for the caller to commit.
-                    if (transHolder.get() != null) {
+                    if (transHolder.GetTransaction() != null) {
                         transHolder.op_MemberSelection().Commit();
                         transMan.FlushGraphics();
                     }
@@ -274,7 +274,7 @@ namespace Renritor.Plot.Api {
                         transactionManager.GetObject(aBlockId, OpenMode.ForWrite);
                         blockRecord.Erase();
                     }
-                    if (null != transactionHolder.get()) {
+                    if (null != transactionHolder.GetTransaction()) {
                         transactionHolder.op_MemberSelection().Commit();
                     }
                 }
@@ -326,9 +326,9 @@ namespace Renritor.Plot.Api {
                     }
                     // The transaction this method owns is committed and then disposed, and the
                     // holder releases it so it is not disposed a second time.
-                    if (null != transactionHolder.get()) {
+                    if (null != transactionHolder.GetTransaction()) {
                         transactionHolder.op_MemberSelection().Commit();
-                        transactionHolder.get().Dispose();
+                        transactionHolder.GetTransaction().Dispose();
                         transactionHolder.release();
                     }
                     transactionManager.FlushGraphics();
