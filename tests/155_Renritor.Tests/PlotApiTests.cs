@@ -9,7 +9,7 @@ using Xunit;
 namespace Renritor.Plot.Api.Tests
 {
     /// <summary>The plot API's jobs in a drawing of the CAD stand-in: the plot's extended data, the progress window.</summary>
-    public class PlotApiTests
+    public partial class PlotApiTests
     {
         /// <summary>Input whose first read runs the job in the drawing the host has just made.</summary>
         private sealed class Script : TextReader
@@ -30,16 +30,19 @@ namespace Renritor.Plot.Api.Tests
             }
         }
 
-        private static void InHost(Action job)
+        /// <summary>Runs the job in the host's drawing; gives what the host wrote.</summary>
+        private static string InHost(Action job)
         {
             System.Exception failure = null;
+            StringWriter output = new StringWriter();
             CadHost.Host.Run(new string[0], new Script(() =>
             {
                 try { job(); }
                 catch (System.Exception e) { failure = e; }
-            }), new StringWriter());
+            }), output);
             if (failure != null)
                 throw new Xunit.Sdk.XunitException(failure.ToString());
+            return output.ToString();
         }
 
         private static ObjectId AddLine(Database database)

@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.ApplicationServices;
-using Renritor.Plot.Tools.Exception;
 using Autodesk.Gis.Map.Platform;
 
 namespace Renritor.Plot.Api
@@ -170,7 +169,7 @@ namespace Renritor.Plot.Api
                     xdataWrite.AddValue("ADSK_RENRITOR_PLOT_ACMAP_FID", tbFeatureFid);
                     xdataWrite.WriteXDataStack();
 
-                    if(null != trans.get())
+                    if(null != trans.GetTransaction())
                     {
                         trans.op_MemberSelection().Commit();
                     }
@@ -213,7 +212,7 @@ namespace Renritor.Plot.Api
                     // which removes it.
                     drawWriter.WriteXDataStack();
                 }
-                if(null != trans.get())
+                if(null != trans.GetTransaction())
                 {
                     trans.op_MemberSelection().Commit();
                 }
