@@ -93,6 +93,17 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
             }
         }
 
+        /// <summary>
+        /// Sets err to InvalidIoOperation when the object is read-only, for callers that throw themselves.
+        /// </summary>
+        protected void CheckReadOnly(ref SurveyErrorCode err)
+        {
+            if (readOnly)
+            {
+                err = SurveyErrorCode.InvalidIoOperation;
+            }
+        }
+
         #endregion
 
         #region Properties

@@ -205,6 +205,13 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
         ISvIoFormat[] SupportedFormats { get; }
     }
 
+    /// <summary>Result of a check on a survey object (the extension's Io wrappers refuse writes with it).</summary>
+    public enum SurveyErrorCode
+    {
+        Ok,
+        InvalidIoOperation,
+    }
+
     /// <summary>A survey object wrapped for import/export.</summary>
     public interface ISurveyIoObject
     {

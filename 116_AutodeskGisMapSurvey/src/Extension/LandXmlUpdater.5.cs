@@ -1,4 +1,7 @@
 using Autodesk.Gis.Map.Survey.ImportExport;
+using LandXML10 = Autodesk.Gis.Map.Survey.ImportExport.LandXML10;
+using LandXML11 = Autodesk.Gis.Map.Survey.ImportExport.LandXML11;
+using LandXML12 = Autodesk.Gis.Map.Survey.ImportExport.LandXML12;
 
 namespace Autodesk.Gis.Map.Survey.Extension
 {

@@ -9,7 +9,7 @@ namespace Autodesk.Gis.Map.Survey.Extension
     /// reflection using the method name, so renaming them or changing their parameter types breaks
     /// the lookup without a compile error.
     /// </summary>
-    public abstract class LandXmlUpdater
+    public abstract partial class LandXmlUpdater
     {
         public static void UpdateFromTo(SurveyUnits a, SurveyUnits b)
         {

@@ -321,7 +321,7 @@ namespace Autodesk.Gis.Map.Survey.Extension
         /// Copies the Project element of a LandXML 1.0 document into the project record. name and
         /// desc are reference types, so null marks them as absent; state needs its Specified flag.
         /// </summary>
-        public static void UpdateFromTo(Project landXmlData, SurveyProjectIo surveyProject)
+        public static void UpdateFromTo(ImportExport.LandXML10.Project landXmlData, SurveyProjectIo surveyProject)
         {
             if (landXmlData.name != null)
             {
@@ -349,7 +349,7 @@ namespace Autodesk.Gis.Map.Survey.Extension
         /// <summary>
         /// Writes name, description and state onto a LandXML 1.0 Project element.
         /// </summary>
-        public static void UpdateFromTo(SurveyProjectIo surveyProject, Project landXmlData)
+        public static void UpdateFromTo(SurveyProjectIo surveyProject, ImportExport.LandXML10.Project landXmlData)
         {
             if (!surveyProject.IsNull("Name"))
             {

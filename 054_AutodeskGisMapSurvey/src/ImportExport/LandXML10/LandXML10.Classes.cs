@@ -26,7 +26,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
         [XmlAttribute("manufacturer")] public string manufacturer { get; set; }
         [XmlAttribute("version")] public string version { get; set; }
         [XmlAttribute("manufacturerURL")] public string manufacturerURL { get; set; }
-        [XmlAttribute("timeStamp")] public System.DateTime timeStamp { get; set; }
+        [XmlAttribute("timeStamp")] public string timeStamp { get; set; }
         [XmlIgnore] public bool timeStampSpecified { get; set; }
     }
 
@@ -132,9 +132,9 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
         [XmlAttribute("desc")] public string desc { get; set; }
         [XmlAttribute("purpose")] public purposeType purpose { get; set; }
         [XmlIgnore] public bool purposeSpecified { get; set; }
-        [XmlAttribute("startTime")] public System.DateTime startTime { get; set; }
+        [XmlAttribute("startTime")] public string startTime { get; set; }
         [XmlIgnore] public bool startTimeSpecified { get; set; }
-        [XmlAttribute("endTime")] public System.DateTime endTime { get; set; }
+        [XmlAttribute("endTime")] public string endTime { get; set; }
         [XmlIgnore] public bool endTimeSpecified { get; set; }
         [XmlAttribute("surveyor")] public string surveyor { get; set; }
         [XmlAttribute("surveyorFirm")] public string surveyorFirm { get; set; }
@@ -147,7 +147,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
         [XmlAttribute("jurisdiction")] public string jurisdiction { get; set; }
         [XmlAttribute("documentStatus")] public string documentStatus { get; set; }
         [XmlAttribute("surveyStatus")] public string surveyStatus { get; set; }
-        [XmlAttribute("submissionDate")] public System.DateTime submissionDate { get; set; }
+        [XmlAttribute("submissionDate")] public string submissionDate { get; set; }
         [XmlIgnore] public bool submissionDateSpecified { get; set; }
         [XmlAttribute("applyAtmosphericCorrection")] public bool applyAtmosphericCorrection { get; set; }
         [XmlIgnore] public bool applyAtmosphericCorrectionSpecified { get; set; }
@@ -182,10 +182,18 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
         [XmlElement("CgPoints", typeof(CgPoints))]
         [XmlElement("FieldNote", typeof(FieldNote))]
         public object[] Items { get; set; }
-        [XmlAttribute("date")] public System.DateTime date { get; set; }
+        [XmlAttribute("date")] public string date { get; set; }
         [XmlIgnore] public bool dateSpecified { get; set; }
         [XmlAttribute("name")] public string name { get; set; }
         [XmlAttribute("desc")] public string desc { get; set; }
+        [XmlAttribute("startTime")] public string startTime { get; set; }
+        [XmlIgnore] public bool startTimeSpecified { get; set; }
+        [XmlAttribute("endTime")] public string endTime { get; set; }
+        [XmlIgnore] public bool endTimeSpecified { get; set; }
+        [XmlAttribute("horizontalAccuracy")] public string horizontalAccuracy { get; set; }
+        [XmlAttribute("verticalAccuracy")] public string verticalAccuracy { get; set; }
+        [XmlAttribute("state")] public stateType state { get; set; }
+        [XmlIgnore] public bool stateSpecified { get; set; }
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://www.landxml.org/schema/LandXML-1.0")]
@@ -222,8 +230,8 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
         [XmlIgnore] public bool longitudeSpecified { get; set; }
         [XmlAttribute("altitude")] public double altitude { get; set; }
         [XmlIgnore] public bool altitudeSpecified { get; set; }
-        [XmlAttribute("ellipsoidalHeight")] public double ellipsoidalHeight { get; set; }
-        [XmlIgnore] public bool ellipsoidalHeightSpecified { get; set; }
+        [XmlAttribute("ellipsiodnalHeight")] public double ellipsiodnalHeight { get; set; }
+        [XmlIgnore] public bool ellipsiodnalHeightSpecified { get; set; }
         [XmlAttribute("orthometricHeight")] public double orthometricHeight { get; set; }
         [XmlIgnore] public bool orthometricHeightSpecified { get; set; }
     }
@@ -232,7 +240,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
     [XmlRoot(Namespace = "http://www.landxml.org/schema/LandXML-1.0", IsNullable = false)]
     public class FieldNote
     {
-        [XmlText] public string[] Text { get; set; }
+        [XmlText] public string Note { get; set; }
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://www.landxml.org/schema/LandXML-1.0")]
@@ -247,7 +255,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
         [XmlAttribute("code")] public string code { get; set; }
         [XmlAttribute("state")] public stateType state { get; set; }
         [XmlIgnore] public bool stateSpecified { get; set; }
-        [XmlAttribute("zoneNumber")] public int zoneNumber { get; set; }
+        [XmlAttribute("zoneNumber")] public string zoneNumber { get; set; }
         [XmlIgnore] public bool zoneNumberSpecified { get; set; }
         [XmlAttribute("DTMAttribute")] public DTMAttributeType DTMAttribute { get; set; }
         [XmlIgnore] public bool DTMAttributeSpecified { get; set; }
@@ -266,19 +274,19 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
         [XmlAttribute("oID")] public string oID { get; set; }
         [XmlAttribute("role")] public surveyRoleType role { get; set; }
         [XmlIgnore] public bool roleSpecified { get; set; }
-        [XmlAttribute("survPntType")] public survPntType survPntType { get; set; }
-        [XmlIgnore] public bool survPntTypeSpecified { get; set; }
+        [XmlAttribute("pntSurv")] public survPntType pntSurv { get; set; }
+        [XmlIgnore] public bool pntSurvSpecified { get; set; }
         [XmlAttribute("DTMAttribute")] public DTMAttributeType DTMAttribute { get; set; }
         [XmlIgnore] public bool DTMAttributeSpecified { get; set; }
-        [XmlAttribute("timeStamp")] public System.DateTime timeStamp { get; set; }
+        [XmlAttribute("timeStamp")] public string timeStamp { get; set; }
         [XmlIgnore] public bool timeStampSpecified { get; set; }
-        [XmlAttribute("determinedTimeStamp")] public System.DateTime determinedTimeStamp { get; set; }
+        [XmlAttribute("determinedTimeStamp")] public string determinedTimeStamp { get; set; }
         [XmlIgnore] public bool determinedTimeStampSpecified { get; set; }
         [XmlAttribute("latitude")] public double latitude { get; set; }
         [XmlIgnore] public bool latitudeSpecified { get; set; }
         [XmlAttribute("longitude")] public double longitude { get; set; }
         [XmlIgnore] public bool longitudeSpecified { get; set; }
-        [XmlAttribute("zoneNumber")] public int zoneNumber { get; set; }
+        [XmlAttribute("zoneNumber")] public string zoneNumber { get; set; }
         [XmlIgnore] public bool zoneNumberSpecified { get; set; }
         [XmlAttribute("northingStdError")] public double northingStdError { get; set; }
         [XmlIgnore] public bool northingStdErrorSpecified { get; set; }
@@ -289,10 +297,10 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
         [XmlAttribute("surveyOrder")] public string surveyOrder { get; set; }
         [XmlAttribute("surveyHorizontalOrder")] public string surveyHorizontalOrder { get; set; }
         [XmlAttribute("surveyVerticalOrder")] public string surveyVerticalOrder { get; set; }
-        [XmlAttribute("positionalUncertainty")] public double positionalUncertainty { get; set; }
-        [XmlIgnore] public bool positionalUncertaintySpecified { get; set; }
-        [XmlAttribute("localUncertainty")] public double localUncertainty { get; set; }
-        [XmlIgnore] public bool localUncertaintySpecified { get; set; }
+        [XmlAttribute("positionalUncertainity")] public double positionalUncertainity { get; set; }
+        [XmlIgnore] public bool positionalUncertainitySpecified { get; set; }
+        [XmlAttribute("localUncertainity")] public double localUncertainity { get; set; }
+        [XmlIgnore] public bool localUncertainitySpecified { get; set; }
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://www.landxml.org/schema/LandXML-1.0")]

@@ -1058,7 +1058,6 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils
       [TypeConverter(typeof(PropertySorterConverter))]
       [GlobalizedCategoryAttribute("SurveyCat")]
       [GlobalizedDescription("SurveyEquipmentDesc")]
-      [GlobalizedDescription("SurveyGPSAntennaDetailsDesc")]
       [PropertyOrder(int.MaxValue)]
       public SurveyBaseExp Equipment
       {

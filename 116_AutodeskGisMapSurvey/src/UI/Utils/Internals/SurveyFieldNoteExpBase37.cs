@@ -22,13 +22,13 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         /// </summary>
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(0)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note1
+        public SurveyProperty Note1
         {
             // The cast to object forces a reference comparison, which bypasses any == operator the
             // item type might overload, so only a missing item counts as absent. An absent item
             // yields a null SurveyProperty, which the grid shows as an empty value instead of
             // throwing.
-            get { return (((object)(this[0])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[0])).Note); }
+            get { return (((object)(this[0])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[0])).Note); }
             // The value is not checked here. Whatever the editor hands back, including null, goes
             // straight to the item's Note.
             set
@@ -48,11 +48,11 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         /// </summary>
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(1)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note2
+        public SurveyProperty Note2
         {
             // The getter casts to SurveyFieldNoteExp before reading Note. The setter uses
             // this[1].Note directly, so both must keep pointing at the same slot.
-            get { return (((object)(this[1])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[1])).Note); }
+            get { return (((object)(this[1])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[1])).Note); }
             set
             {
                 if (((object)(this[1])) != null)
@@ -62,9 +62,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(2)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note3
+        public SurveyProperty Note3
         {
-            get { return (((object)(this[2])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[2])).Note); }
+            get { return (((object)(this[2])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[2])).Note); }
             set
             {
                 if (((object)(this[2])) != null)
@@ -74,9 +74,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(3)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note4
+        public SurveyProperty Note4
         {
-            get { return (((object)(this[3])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[3])).Note); }
+            get { return (((object)(this[3])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[3])).Note); }
             set
             {
                 if (((object)(this[3])) != null)
@@ -86,9 +86,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(4)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note5
+        public SurveyProperty Note5
         {
-            get { return (((object)(this[4])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[4])).Note); }
+            get { return (((object)(this[4])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[4])).Note); }
             set
             {
                 if (((object)(this[4])) != null)
@@ -98,9 +98,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(5)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note6
+        public SurveyProperty Note6
         {
-            get { return (((object)(this[5])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[5])).Note); }
+            get { return (((object)(this[5])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[5])).Note); }
             set
             {
                 if (((object)(this[5])) != null)
@@ -110,9 +110,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(6)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note7
+        public SurveyProperty Note7
         {
-            get { return (((object)(this[6])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[6])).Note); }
+            get { return (((object)(this[6])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[6])).Note); }
             set
             {
                 if (((object)(this[6])) != null)
@@ -122,9 +122,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(7)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note8
+        public SurveyProperty Note8
         {
-            get { return (((object)(this[7])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[7])).Note); }
+            get { return (((object)(this[7])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[7])).Note); }
             set
             {
                 if (((object)(this[7])) != null)
@@ -134,9 +134,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(8)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note9
+        public SurveyProperty Note9
         {
-            get { return (((object)(this[8])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[8])).Note); }
+            get { return (((object)(this[8])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[8])).Note); }
             set
             {
                 if (((object)(this[8])) != null)
@@ -146,9 +146,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(9)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note10
+        public SurveyProperty Note10
         {
-            get { return (((object)(this[9])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[9])).Note); }
+            get { return (((object)(this[9])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[9])).Note); }
             set
             {
                 if (((object)(this[9])) != null)
@@ -158,9 +158,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(10)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note11
+        public SurveyProperty Note11
         {
-            get { return (((object)(this[10])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[10])).Note); }
+            get { return (((object)(this[10])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[10])).Note); }
             set
             {
                 if (((object)(this[10])) != null)
@@ -170,9 +170,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(11)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note12
+        public SurveyProperty Note12
         {
-            get { return (((object)(this[11])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[11])).Note); }
+            get { return (((object)(this[11])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[11])).Note); }
             set
             {
                 if (((object)(this[11])) != null)
@@ -182,9 +182,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(12)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note13
+        public SurveyProperty Note13
         {
-            get { return (((object)(this[12])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[12])).Note); }
+            get { return (((object)(this[12])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[12])).Note); }
             set
             {
                 if (((object)(this[12])) != null)
@@ -194,9 +194,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(13)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note14
+        public SurveyProperty Note14
         {
-            get { return (((object)(this[13])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[13])).Note); }
+            get { return (((object)(this[13])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[13])).Note); }
             set
             {
                 if (((object)(this[13])) != null)
@@ -206,9 +206,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(14)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note15
+        public SurveyProperty Note15
         {
-            get { return (((object)(this[14])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[14])).Note); }
+            get { return (((object)(this[14])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[14])).Note); }
             set
             {
                 if (((object)(this[14])) != null)
@@ -218,9 +218,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(15)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note16
+        public SurveyProperty Note16
         {
-            get { return (((object)(this[15])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[15])).Note); }
+            get { return (((object)(this[15])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[15])).Note); }
             set
             {
                 if (((object)(this[15])) != null)
@@ -230,9 +230,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(16)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note17
+        public SurveyProperty Note17
         {
-            get { return (((object)(this[16])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[16])).Note); }
+            get { return (((object)(this[16])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[16])).Note); }
             set
             {
                 if (((object)(this[16])) != null)
@@ -242,9 +242,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(17)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note18
+        public SurveyProperty Note18
         {
-            get { return (((object)(this[17])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[17])).Note); }
+            get { return (((object)(this[17])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[17])).Note); }
             set
             {
                 if (((object)(this[17])) != null)
@@ -254,10 +254,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(18)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note19
+        public SurveyProperty Note19
         {
             // Note19 reads and writes slot 18, the same index as its PropertyOrder.
-            get { return (((object)(this[18])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[18])).Note); }
+            get { return (((object)(this[18])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[18])).Note); }
             set
             {
                 if (((object)(this[18])) != null)
@@ -267,9 +267,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(19)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note20
+        public SurveyProperty Note20
         {
-            get { return (((object)(this[19])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[19])).Note); }
+            get { return (((object)(this[19])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[19])).Note); }
             set
             {
                 if (((object)(this[19])) != null)
@@ -279,9 +279,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(20)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note21
+        public SurveyProperty Note21
         {
-            get { return (((object)(this[20])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[20])).Note); }
+            get { return (((object)(this[20])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[20])).Note); }
             set
             {
                 if (((object)(this[20])) != null)
@@ -291,9 +291,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(21)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note22
+        public SurveyProperty Note22
         {
-            get { return (((object)(this[21])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[21])).Note); }
+            get { return (((object)(this[21])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[21])).Note); }
             set
             {
                 if (((object)(this[21])) != null)
@@ -303,9 +303,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(22)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note23
+        public SurveyProperty Note23
         {
-            get { return (((object)(this[22])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[22])).Note); }
+            get { return (((object)(this[22])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[22])).Note); }
             set
             {
                 if (((object)(this[22])) != null)
@@ -315,9 +315,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(23)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note24
+        public SurveyProperty Note24
         {
-            get { return (((object)(this[23])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[23])).Note); }
+            get { return (((object)(this[23])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[23])).Note); }
             set
             {
                 if (((object)(this[23])) != null)
@@ -327,9 +327,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(24)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note25
+        public SurveyProperty Note25
         {
-            get { return (((object)(this[24])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[24])).Note); }
+            get { return (((object)(this[24])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[24])).Note); }
             set
             {
                 if (((object)(this[24])) != null)
@@ -339,9 +339,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(25)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note26
+        public SurveyProperty Note26
         {
-            get { return (((object)(this[25])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[25])).Note); }
+            get { return (((object)(this[25])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[25])).Note); }
             set
             {
                 if (((object)(this[25])) != null)
@@ -351,9 +351,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(26)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note27
+        public SurveyProperty Note27
         {
-            get { return (((object)(this[26])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[26])).Note); }
+            get { return (((object)(this[26])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[26])).Note); }
             set
             {
                 if (((object)(this[26])) != null)
@@ -363,9 +363,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(27)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note28
+        public SurveyProperty Note28
         {
-            get { return (((object)(this[27])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[27])).Note); }
+            get { return (((object)(this[27])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[27])).Note); }
             set
             {
                 if (((object)(this[27])) != null)
@@ -375,9 +375,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(28)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note29
+        public SurveyProperty Note29
         {
-            get { return (((object)(this[28])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[28])).Note); }
+            get { return (((object)(this[28])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[28])).Note); }
             set
             {
                 if (((object)(this[28])) != null)
@@ -387,9 +387,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(29)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note30
+        public SurveyProperty Note30
         {
-            get { return (((object)(this[29])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[29])).Note); }
+            get { return (((object)(this[29])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[29])).Note); }
             set
             {
                 if (((object)(this[29])) != null)
@@ -399,9 +399,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(30)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note31
+        public SurveyProperty Note31
         {
-            get { return (((object)(this[30])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[30])).Note); }
+            get { return (((object)(this[30])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[30])).Note); }
             set
             {
                 if (((object)(this[30])) != null)
@@ -411,9 +411,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(31)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note32
+        public SurveyProperty Note32
         {
-            get { return (((object)(this[31])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[31])).Note); }
+            get { return (((object)(this[31])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[31])).Note); }
             set
             {
                 if (((object)(this[31])) != null)
@@ -423,9 +423,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(32)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note33
+        public SurveyProperty Note33
         {
-            get { return (((object)(this[32])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[32])).Note); }
+            get { return (((object)(this[32])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[32])).Note); }
             set
             {
                 if (((object)(this[32])) != null)
@@ -435,9 +435,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(33)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note34
+        public SurveyProperty Note34
         {
-            get { return (((object)(this[33])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[33])).Note); }
+            get { return (((object)(this[33])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[33])).Note); }
             set
             {
                 if (((object)(this[33])) != null)
@@ -447,9 +447,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(34)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note35
+        public SurveyProperty Note35
         {
-            get { return (((object)(this[34])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[34])).Note); }
+            get { return (((object)(this[34])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[34])).Note); }
             set
             {
                 if (((object)(this[34])) != null)
@@ -459,9 +459,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(35)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note36
+        public SurveyProperty Note36
         {
-            get { return (((object)(this[35])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[35])).Note); }
+            get { return (((object)(this[35])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[35])).Note); }
             set
             {
                 if (((object)(this[35])) != null)
@@ -474,11 +474,11 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         /// </summary>
         [System.ComponentModel.Editor(typeof(StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(36)]
-        public Autodesk.Gis.Map.Survey.SurveyProperty Note37
+        public SurveyProperty Note37
         {
             // Note37 reads slot 36, the highest index this class touches. A thirty-eighth entry
             // would need a Note38 property using PropertyOrder(37) and this[37] in both accessors.
-            get { return (((object)(this[36])) == null ? ((Autodesk.Gis.Map.Survey.SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[36])).Note); }
+            get { return (((object)(this[36])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[36])).Note); }
             set
             {
                 if (((object)(this[36])) != null)

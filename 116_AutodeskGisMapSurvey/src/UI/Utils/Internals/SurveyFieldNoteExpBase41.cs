@@ -3,7 +3,6 @@ using System.Drawing.Design;
 using System.ComponentModel;
 using Autodesk.Gis.Map.Survey;
 using Autodesk.Gis.Map.Constants;
-using Resources = Autodesk.Gis.Map.Survey.Resource.Resource;
 
 namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 {
