@@ -9,7 +9,7 @@ using Renritor.Web;
 /// <summary>
 /// This page is used as a helper for work in Ajax environment. 
 /// </summary>     
-public class AjaxProcess : Renritor.Web.BasePage, System.Web.SessionState.IRequiresSessionState
+public class AjaxProcess : BasePage, System.Web.SessionState.IRequiresSessionState
 {
     private const string DEFAULT_MAP_SRS = "LOCAL_CS[\"Non-Earth (Meter)\",LOCAL_DATUM[\"Local Datum\",0],UNIT[\"Meter\", 1],AXIS[\"X\",EAST],AXIS[\"Y\",NORTH]]";
 

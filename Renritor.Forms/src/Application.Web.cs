@@ -153,6 +153,8 @@ namespace Renritor.Forms
         Ajax = 1,
         Fusion = 2,
         NonWeb = 3,
+        /// <summary>The HTML5 viewer.</summary>
+        GeosynHtml5 = 4,
         /// <summary>The DWF viewer (the 2006 viewer's kind).</summary>
         WebViewerDWF = MapGuide2006
     }

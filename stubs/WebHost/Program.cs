@@ -115,7 +115,7 @@ namespace WebHost
     /// <summary>One request as ASP.NET reads it: its line, headers and body; the response collected.</summary>
     public class WorkerRequest : SimpleWorkerRequest
     {
-        private readonly string verb, path, query, rawUrl, remoteAddress;
+        private readonly string verb, path, query, rawUrl, remoteAddress, filePath, pathInfo;
         private readonly int remotePort, localPort;
         private readonly byte[] body;
         private readonly Dictionary<string, string> headers = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
@@ -128,6 +128,10 @@ namespace WebHost
         {
             this.verb = verb;
             this.path = path;
+            // A path on past a file's name (/site/Service.asmx/Method) is the file's path info.
+            System.Text.RegularExpressions.Match file = System.Text.RegularExpressions.Regex.Match(path, @"^(.*?/[^/]+\.[A-Za-z0-9]+)(/.*)$");
+            filePath = file.Success ? file.Groups[1].Value : path;
+            pathInfo = file.Success ? file.Groups[2].Value : string.Empty;
             this.query = query;
             this.rawUrl = rawUrl;
             this.body = body;
@@ -147,13 +151,13 @@ namespace WebHost
         public override string GetQueryString() { return query; }
         public override byte[] GetQueryStringRawBytes() { return Encoding.ASCII.GetBytes(query); }
         public override string GetRawUrl() { return rawUrl; }
-        public override string GetFilePath() { return path; }
-        public override string GetPathInfo() { return string.Empty; }
+        public override string GetFilePath() { return filePath; }
+        public override string GetPathInfo() { return pathInfo; }
         public override string GetAppPath() { return HttpRuntime.AppDomainAppVirtualPath; }
 
         public override string GetFilePathTranslated()
         {
-            string relative = path.Length >= GetAppPath().Length ? path.Substring(GetAppPath().Length) : string.Empty;
+            string relative = filePath.Length >= GetAppPath().Length ? filePath.Substring(GetAppPath().Length) : string.Empty;
             return Path.Combine(HttpRuntime.AppDomainAppPath, relative.TrimStart('/').Replace('/', Path.DirectorySeparatorChar));
         }
         public override string GetRemoteAddress() { return remoteAddress; }

@@ -13,7 +13,7 @@ namespace Renritor.Web.Site.Tests
             this.site = site;
         }
 
-        private static string SignIn(Browser browser, string password)
+        internal static string SignIn(Browser browser, string password)
         {
             string login = browser.Get("login.aspx");
             return browser.Post("login.aspx", login, new Dictionary<string, string>
@@ -126,7 +126,7 @@ namespace Renritor.Web.Site.Tests
             }
         }
 
-        private static void OpenWorkspace(Browser browser)
+        internal static void OpenWorkspace(Browser browser)
         {
             SignIn(browser, "renritor");
             browser.Get("Main.aspx?Project=Wastewater");

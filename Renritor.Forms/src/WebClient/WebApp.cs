@@ -201,22 +201,30 @@ namespace Renritor.Forms.WebClient
         }
 
         /// <summary>
-        /// Runs the page's request: the command the query names (Command) in the open document,
-        /// its messages going to the response.
+        /// Runs the page's request: the command the query names (Command) in the open document, its
+        /// messages going to the response; without one, the fly-in the page session names
+        /// (ExclusiveDocumentFlyInFullName) shown alone for the open document.
         /// </summary>
         public void WebExecute()
         {
-            string command;
-            if (!pageQuery.TryGetValue("Command", out command) || application.Document == null)
+            if (application.Document == null)
                 return;
-            foreach (Renritor.CommandRegistry.API.RegisteredCommand registered in application.Document.Commands.Commands)
+            string command;
+            if (pageQuery.TryGetValue("Command", out command))
             {
-                if (string.Equals(registered.Name, command, StringComparison.OrdinalIgnoreCase))
+                if (application.Document.Commands.Find(command) != null)
                 {
-                    registered.Method.Invoke(registered.Target, null);
+                    application.Document.Commands.Execute(command);
                     response.Append(System.Web.HttpUtility.HtmlEncode(command));
-                    return;
                 }
+                return;
+            }
+            string flyIn;
+            if (pageSession.TryGetValue("ExclusiveDocumentFlyInFullName", out flyIn) && !string.IsNullOrEmpty(flyIn))
+            {
+                Renritor.Forms.FlyIns.DocumentFlyIn exclusive = (Renritor.Forms.FlyIns.DocumentFlyIn)Activator.CreateInstance(Renritor.Forms.FlyIns.DocumentFlyIn.FindType(flyIn));
+                exclusive.Document = application.Document;
+                response.Append(exclusive.ToHtml());
             }
         }
 
