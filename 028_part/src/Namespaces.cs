@@ -2,3 +2,7 @@
 namespace Renritor.Genuine.Server
 {
 }
+
+namespace Renritor.Genuine.Framework
+{
+}

@@ -45,7 +45,7 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>A geometry: its WKT text, envelope and AGF bytes.</summary>
-    public class MgGeometry : MgSerializable
+    public partial class MgGeometry : MgSerializable
     {
         internal MgGeometry(IGeometry geometry) { Fdo = geometry; }
         public MgGeometry(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
@@ -75,7 +75,7 @@ namespace OSGeo.MapGuide
         }
     }
 
-    public class MgGeometryFactory : MgGuardDisposable
+    public partial class MgGeometryFactory : MgGuardDisposable
     {
         public MgCoordinate CreateCoordinateXY(double x, double y) { return new MgCoordinate(x, y, 0, false); }
         public MgCoordinate CreateCoordinateXYZ(double x, double y, double z) { return new MgCoordinate(x, y, z, true); }

@@ -27,7 +27,7 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>A runtime map: made from a map definition, saved and opened again by name.</summary>
-    public class MgMap : MgMapBase
+    public partial class MgMap : MgMapBase
     {
         private static readonly Dictionary<string, MgMap> Saved = new Dictionary<string, MgMap>(StringComparer.Ordinal);
         private readonly MgLayerCollection layers = new MgLayerCollection();
