@@ -8,7 +8,7 @@ namespace Autodesk.Gis.ObjectModels.SymbolDefinition
     /// Content embed. The parent writes the element (SimpleSymbolDefinition or
     /// CompoundSymbolDefinition) and the definition writes its children into it.
     /// </summary>
-    public abstract class SymbolDefinitionBase
+    public abstract partial class SymbolDefinitionBase
     {
         /// <summary>
         /// The children are kept as markup and written back unchanged, as the sibling models keep

@@ -19,6 +19,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         Text = 1,
         Bool = 290,
         BinaryChunk = 310,
+        SoftPointerId = 330,
         ExtendedDataAsciiString = 1000,
         ExtendedDataRegAppName = 1001,
         ExtendedDataInteger16 = 1070,
@@ -87,7 +88,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public bool IsErased { get { return erased; } }
 
-        public virtual void Erase(bool erasing) { erased = erasing; }
+        public virtual void Erase(bool erasing) { erased = erasing; OnErased(erasing); }
 
         public void Erase() { Erase(true); }
 
@@ -164,7 +165,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public abstract class Entity : DBObject
+    public abstract partial class Entity : DBObject
     {
         /// <summary>Opens the entity for read only; the stand-in does not track open modes.</summary>
         public void DowngradeOpen() { }

@@ -15,7 +15,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     [Serializable]
-    public class MText : Entity
+    public partial class MText : Entity
     {
         public string Contents { get; set; } = string.Empty;
         public double TextHeight { get; set; }

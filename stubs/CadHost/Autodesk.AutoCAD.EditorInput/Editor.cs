@@ -12,7 +12,7 @@ using CadHost;
 
 namespace Autodesk.AutoCAD.EditorInput
 {
-    public enum PromptStatus { OK, Cancel, None, Error }
+    public enum PromptStatus { OK, Cancel, None, Error, Keyword }
 
     public class PromptResult
     {
@@ -22,7 +22,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public string StringResult { get; private set; }
     }
 
-    public sealed class PromptPointResult : PromptResult
+    public sealed partial class PromptPointResult : PromptResult
     {
         internal PromptPointResult(PromptStatus status, Point3d value) : base(status, null) { Value = value; }
 

@@ -19,6 +19,9 @@ namespace Autodesk.AutoCAD.Runtime
         WasErased,
         DocumentIsLocked,
         DuplicateLock,
+        InvalidIndex,
+        NotInDatabase,
+        UndefinedLineType,
     }
 
     public class Exception : System.Exception

@@ -35,7 +35,7 @@ namespace Autodesk.Windows
         internal bool IsEnabled(int buttonId) { return !disabled.Contains(buttonId); }
     }
 
-    public enum TaskDialogIcon { None = 0, Warning = 1, Error = 2, Information = 3, Shield = 4 }
+    public enum TaskDialogIcon { None = 0, Warning = 1, Error = 2, Information = 3, Shield = 4, IconError = Error }
 
     [Flags]
     public enum TaskDialogCommonButtons

@@ -45,6 +45,7 @@ namespace CadHost
             Host.input = input;
             Host.output = output;
             commands.Clear();
+            lispFunctions.Clear();
             commandObjects.Clear();
             applications.Clear();
             plugins.Clear();
@@ -134,13 +135,16 @@ namespace CadHost
             Type[] applicationTypes = assembly.GetCustomAttributes(typeof(ExtensionApplicationAttribute), false)
                 .Select(a => ((ExtensionApplicationAttribute)a).Type).ToArray();
             if (applicationTypes.Length == 0)
-                applicationTypes = types.Where(t => typeof(IExtensionApplication).IsAssignableFrom(t) && t.IsClass && !t.IsAbstract).ToArray();
+                applicationTypes = types.Where(t => t.IsClass && !t.IsAbstract && t.GetInterfaces().Contains(typeof(IExtensionApplication))).ToArray();
+            // One that cannot be made or started (its fields name a library this machine lacks) is
+            // reported; the plug-in's commands are registered all the same.
             foreach (Type type in applicationTypes)
-            {
-                IExtensionApplication application = (IExtensionApplication)Activator.CreateInstance(type);
-                applications.Add(application);
-                Report(application.Initialize);
-            }
+                Report(() =>
+                {
+                    IExtensionApplication application = (IExtensionApplication)Activator.CreateInstance(type);
+                    applications.Add(application);
+                    application.Initialize();
+                });
 
             Type[] commandTypes = assembly.GetCustomAttributes(typeof(CommandClassAttribute), false)
                 .Select(a => ((CommandClassAttribute)a).Type).ToArray();
@@ -161,17 +165,25 @@ namespace CadHost
         private static void RegisterCommands(Type type)
         {
             foreach (MethodInfo method in type.GetMethods(BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static))
+            {
+                RegisterLispFunctions(method);
                 foreach (CommandMethodAttribute command in method.GetCustomAttributes(typeof(CommandMethodAttribute), false))
                 {
                     commands[command.GlobalName] = method;
                     if (!string.IsNullOrEmpty(command.GroupName))
                         commands[command.GroupName + "." + command.GlobalName] = method;
                 }
+            }
         }
 
         /// <summary>Runs a command; instance commands share one object of their class per run.</summary>
         private static void Execute(string name)
         {
+            if (name.StartsWith("("))
+            {
+                EvaluateLisp(name);
+                return;
+            }
             output.WriteLine("Command: " + name);
             MethodInfo method;
             if (!commands.TryGetValue(name, out method))

@@ -52,7 +52,7 @@ namespace Autodesk.Gis.Map.TextEdit.UI
 
 
             AcMapLabelInfo labelinfo = labelInfos.GetItem(0);
-            if (labelinfo.GetTextType() != AcMapLabelInfo.TextType.Label)
+            if (labelinfo.GetTextType() != LabelTextType.Label)
                 return;
 
             TextEditApplication.ShowLabelEditor(labelInfos);

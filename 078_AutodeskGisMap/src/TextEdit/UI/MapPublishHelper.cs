@@ -99,7 +99,7 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                                 //Convert to annotation part
                                 ObjectId layerId = Utils.CreateAnnotationLayer(targetFSName, selectedSchema, ref targetFeatureClass, (targetFS, schemaName) =>
                                 {
-                                    mapLayer.CreateAnnotativeTextForLabels(targetFS.ToString(), schemaName, targetFeatureClass);
+                                    mapLayer.CreateAnnotativeTextForLabels(targetFS.ToString(), schemaName, targetFeatureClass, false);
                                 }, () => { });
                                 _transitoryAnnotationLayer.Add(new TransitoryLayerInfo() { LayerId = layerId, FeatureSourceId = resIdFs });
                             }

@@ -99,7 +99,7 @@ namespace Autodesk.Gis.Map.TextEdit.UI
             labelEditor = new MiniLabelEditor();
             // Annotation entries are filtered out here, so the editor receives only label-type
             // infos.
-            labelEditor.LabelInfos = labels.Where(info => info.GetTextType() == AcMapLabelInfo.TextType.Label).ToList();
+            labelEditor.LabelInfos = labels.Where(info => info.GetTextType() == LabelTextType.Label).ToList();
             labelEditor.IsOpen = true;
             MouseUps = 0;
         }
