@@ -201,7 +201,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public bool SingleOnly { get; set; }
     }
 
-    public sealed class Keyword
+    public sealed partial class Keyword
     {
         internal Keyword(string globalName, string localName) { GlobalName = globalName; LocalName = localName; }
 
@@ -209,7 +209,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public string LocalName { get; private set; }
     }
 
-    public sealed class KeywordCollection
+    public sealed partial class KeywordCollection
     {
         internal readonly List<Keyword> Items = new List<Keyword>();
 
@@ -219,7 +219,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public void Add(string globalName) { Items.Add(new Keyword(globalName, globalName)); }
     }
 
-    public sealed class PromptKeywordOptions
+    public sealed partial class PromptKeywordOptions
     {
         /// <summary>The local keywords are the ones in the message's last [A/B] bracket, the global
         /// ones the space-separated list; without a bracket of as many names both are the list.</summary>
@@ -381,7 +381,7 @@ namespace Autodesk.AutoCAD.EditorInput
         {
             while (true)
             {
-                string line = Host.Ask(options.Message);
+                string line = Host.Ask(options.Prompt);
                 if (line == null)
                     return new PromptResult(PromptStatus.Cancel, null);
                 line = line.Trim();
@@ -389,7 +389,7 @@ namespace Autodesk.AutoCAD.EditorInput
                     return options.Keywords.Default != null
                         ? new PromptResult(PromptStatus.OK, options.Keywords.Default)
                         : new PromptResult(PromptStatus.None, "");
-                Keyword keyword = options.Keywords.Items.FirstOrDefault(k => string.Equals(k.LocalName, line, StringComparison.OrdinalIgnoreCase)
+                Keyword keyword = options.Keywords.Items.Where(k => k.Enabled).FirstOrDefault(k => string.Equals(k.LocalName, line, StringComparison.OrdinalIgnoreCase)
                     || string.Equals(k.GlobalName, line, StringComparison.OrdinalIgnoreCase));
                 if (keyword != null)
                     return new PromptResult(PromptStatus.OK, keyword.GlobalName);

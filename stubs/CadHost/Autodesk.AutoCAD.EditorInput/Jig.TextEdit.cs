@@ -130,3 +130,22 @@ namespace Autodesk.AutoCAD.EditorInput
         }
     }
 }
+
+namespace Autodesk.AutoCAD.EditorInput
+{
+    /// <summary>While it lasts, a modal window steps aside for picking in the drawing; disposing it
+    /// gives the window back. The console host has no window to move aside.</summary>
+    public sealed class EditorUserInteraction : System.IDisposable
+    {
+        internal EditorUserInteraction() { }
+
+        public void End() { }
+
+        public void Dispose() { End(); }
+    }
+
+    public sealed partial class Editor
+    {
+        public EditorUserInteraction StartUserInteraction(System.IntPtr hwnd) { return new EditorUserInteraction(); }
+    }
+}
