@@ -48,17 +48,17 @@ namespace Autodesk.Map.Ribbon
 
         void WorkflowCmdStorage_CurrentWorkflowChanged(object sender, AcMapRibbonWrapper.WorkflowChangedEventArgs args)
         {
-            // None is the type this combo itself passes to UpdateCurrent in OnCurrentChanged, so
+            // External is the type this combo itself passes to UpdateCurrent in OnCurrentChanged, so
             // it is not handled again here.
-            if (args.ChangedType == WorkflowChangedType.None)
+            if (args.ChangedType == WorkflowChangedType.External)
                 return;
 
             // Stays true while this handler changes Items and Current, because setting Current
             // calls back into WorkflowCmdStorage.UpdateCurrent.
             WorkflowCmdStorage.SuppressedCurrentWorkflowChanged = true;
-            if (args.ChangedType == WorkflowChangedType.NewFile)
+            if (args.ChangedType == WorkflowChangedType.IntermediateSaved)
                 AddItem(args.NewValue);
-            else if (args.ChangedType == WorkflowChangedType.UnsavedFile)
+            else if (args.ChangedType == WorkflowChangedType.Created)
             {
                 // The placeholder is relabelled in place rather than recreated, and inserted only
                 // if it is not already listed. Setting Current to it skips the reorder in
@@ -70,7 +70,7 @@ namespace Autodesk.Map.Ribbon
 
                 Current = newItem;
             }
-            else if (args.ChangedType == WorkflowChangedType.OpenFile || args.ChangedType == WorkflowChangedType.SaveAs)
+            else if (args.ChangedType == WorkflowChangedType.Open || args.ChangedType == WorkflowChangedType.Saved)
             {
                 // AddItem returns null for a file that does not exist; Current then stays as it
                 // was.
@@ -298,7 +298,7 @@ namespace Autodesk.Map.Ribbon
             Items.Move(Items.IndexOf(newValue), 0);
             
             string fileName = (newValue as WorkflowComboItem).FileName;
-            WorkflowCmdStorage.UpdateCurrent(fileName, WorkflowChangedType.None);
+            WorkflowCmdStorage.UpdateCurrent(fileName, WorkflowChangedType.External);
         }
 
         private void FlushToRegistry()

@@ -17,7 +17,7 @@ namespace AcMapRibbonWrapper
         IntermediateSaved
     }
 
-    public class WorkflowChangedEventArgs : EventArgs
+    public partial class WorkflowChangedEventArgs : EventArgs
     {
         private readonly WorkflowChangedType changedType;
 
@@ -34,7 +34,7 @@ namespace AcMapRibbonWrapper
 
     public delegate void OnCurrentWorkflowChanged(object sender, WorkflowChangedEventArgs args);
 
-    public static class WorkflowCmdStorage
+    public static partial class WorkflowCmdStorage
     {
         private static string currentWorkflow = string.Empty;
 

@@ -74,7 +74,7 @@ namespace Autodesk.AutoCAD.Ribbon
 namespace Autodesk.Windows
 {
     /// <summary>The ribbon's items: a button, toggle, split button, gallery, and their collection.</summary>
-    public class RibbonItem
+    public partial class RibbonItem
     {
         public string Id { get; set; }
         public string Name { get; set; }
