@@ -11,7 +11,7 @@ namespace Autodesk.Gis.Map3d.Resources
     using System.Collections;
     using System.Collections.Generic;
     using System.Linq;
-    using System.Xml.Linq;
+    using Autodesk.Gis.Map.Internal.ResourceManager;
     using OSGeo.MapGuide;
 
     /// <summary>A resource the manager holds.</summary>
@@ -19,7 +19,7 @@ namespace Autodesk.Gis.Map3d.Resources
 
     public partial class MapResourceManager
     {
-        static readonly XNamespace Rdf = "http://www.w3.org/1999/02/22-rdf-syntax-ns#";
+        const string RdfType = "http://www.w3.org/1999/02/22-rdf-syntax-ns#type";
         const string Definitions = "http://www.autodesk.com/gis/resource/definitions/";
         const uint ModelVersion = 1;
 
@@ -27,25 +27,25 @@ namespace Autodesk.Gis.Map3d.Resources
         public IEnumerator GetEnumerator() { return Enumerable.Empty<IMapResource>().GetEnumerator(); }
 
         /// <summary>
-        /// Writes the given repository resources into one layer file: an RDF description per
-        /// resource (its type, after the resource identifier's extension, and its content as a
-        /// literal) and the LayerSchema statement with the model version.
+        /// Writes the given repository resources into one layer file, an RDF model serialized as
+        /// the resource manager's schema is: per resource its type (after the identifier's
+        /// extension) and its content as a literal, and the statement (LayerSchema, schema type,
+        /// model version).
         /// </summary>
         public void Save(IEnumerable<string> resourceIds, string url)
         {
             var repository = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
-            var rdf = new XElement(Rdf + "RDF", new XAttribute(XNamespace.Xmlns + "rdf", Rdf.NamespaceName),
-                new XAttribute(XNamespace.Xmlns + "defs", Definitions),
-                new XElement(Rdf + "Description", new XAttribute(Rdf + "about", "LayerSchema"),
-                    new XElement((XNamespace)Definitions + "Schema", ModelVersion)));
+            var model = new Model();
             foreach (string id in resourceIds)
             {
                 var resId = new MgResourceIdentifier(id);
-                rdf.Add(new XElement(Rdf + "Description", new XAttribute(Rdf + "about", id),
-                    new XElement(Rdf + "type", new XAttribute(Rdf + "resource", Definitions + resId.GetResourceType())),
-                    new XElement((XNamespace)Definitions + "Stream", repository.GetResourceContent(resId).ToString())));
+                var subject = new Node(new Uri(id));
+                model.AddStatement(new Statement(subject, new Node(new Uri(RdfType)), new Node(new Uri(Definitions + resId.GetResourceType()))));
+                model.AddStatement(new Statement(subject, new Node(new Uri(Definitions + "Stream")),
+                    new Node(repository.GetResourceContent(resId).ToString(), "en", true)));
             }
-            new XDocument(rdf).Save(url);
+            model.AddStatement(new Statement(new Node(new Uri("LayerSchema")), new Node(new Uri(Definitions + "Schema")), new Node(ModelVersion.ToString(), "en", true)));
+            new Serializer().SerializeModel(url, model);
         }
     }
 }
