@@ -90,6 +90,8 @@ namespace OSGeo.MapGuide
 
     public abstract class MgGeometryComponent : MgSerializable
     {
+        protected MgGeometryComponent() { }
+        protected MgGeometryComponent(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
     }
 
     /// <summary>A circular arc from its start through a point on it to its end.</summary>
