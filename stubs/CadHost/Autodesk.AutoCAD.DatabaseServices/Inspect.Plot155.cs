@@ -1,5 +1,4 @@
-// Stand-in for the CAD program's members the plot API's drawing inspector uses: an object's extension
-// dictionary, layer usage (which layers entities are on) and the
+// Stand-in for the CAD program's members the plot API's drawing inspector uses: layer usage (which layers entities are on) and the
 // open-for-write state of a record (the stand-in opens every object for write).
 using System;
 using System.Collections.Generic;
@@ -8,18 +7,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     public abstract partial class DBObject
     {
-        private ObjectId extensionDictionary;
-
-        /// <summary>The object's own dictionary; Null until one is made.</summary>
-        public ObjectId ExtensionDictionary { get { return extensionDictionary; } }
-
-        /// <summary>Makes the object's extension dictionary where it has none.</summary>
-        public void CreateExtensionDictionary()
-        {
-            if (extensionDictionary.IsNull)
-                extensionDictionary = Database.AddObject(new DBDictionary());
-        }
-
         /// <summary>The stand-in does not track open modes: every object can be written.</summary>
         public bool IsWriteEnabled { get { return true; } }
     }
