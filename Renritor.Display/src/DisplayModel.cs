@@ -17,6 +17,9 @@ namespace Renritor.Display.DisplayModelManagement
 
         /// <summary>The map's layers, in drawing order.</summary>
         IList<IDisplayModelMapLayer> Layers { get; }
+
+        /// <summary>Adds the other map's layers, drawn after this map's own.</summary>
+        void Merge(IDisplayModelMap other);
     }
 
     /// <summary>A layer of a display model map: the feature class it draws.</summary>
@@ -159,6 +162,17 @@ namespace Renritor.Display.DisplayModelManagement
         public DisplayModelMap Definition { get; private set; }
 
         public IList<IDisplayModelMapLayer> Layers { get; private set; }
+
+        public void Merge(IDisplayModelMap other)
+        {
+            if (null == other)
+                throw new ArgumentNullException("other");
+            foreach (IDisplayModelMapLayer layer in other.Layers)
+            {
+                Definition.Layers.Add(layer.DisplayModelMapLayerType);
+                Layers.Add(new DisplayModelMapLayer(layer.DisplayModelMapLayerType));
+            }
+        }
     }
 
     internal sealed class DisplayModelMapLayer : IDisplayModelMapLayer
@@ -202,6 +216,10 @@ namespace Renritor.Display.DisplayModelManagement.Schema
 
         [XmlElement("Layer")]
         public List<DisplayModelMapLayerType> Layers = new List<DisplayModelMapLayerType>();
+
+        /// <summary>The layers as an array (the elements are the map's own).</summary>
+        [XmlIgnore]
+        public DisplayModelMapLayerType[] DisplayModelMapLayer { get { return Layers.ToArray(); } }
     }
 
     /// <summary>A layer of a map in the document: the feature class it draws and its map layer.</summary>
@@ -216,6 +234,10 @@ namespace Renritor.Display.DisplayModelManagement.Schema
         /// <summary>The filter the layer's features are read with (empty for all).</summary>
         [XmlAttribute]
         public string Filter;
+
+        /// <summary>The feature source (data connection) the layer reads from.</summary>
+        [XmlAttribute]
+        public string FeatureSourceResourceId;
 
         [XmlElement]
         public MapLayerType MapLayer = new MapLayerType();

@@ -121,7 +121,7 @@ namespace Renritor.Plot.Data
     }
 
     /// <summary>A plot (or template) of the plot table with its map place holders, the main map (draw index 0) first.</summary>
-    internal sealed class Plot : IPlotBase
+    internal sealed partial class Plot : IPlotBase
     {
         private readonly List<IPlotMap> maps = new List<IPlotMap>();
 

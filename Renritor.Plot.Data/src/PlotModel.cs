@@ -36,6 +36,34 @@ namespace Renritor.Plot.Data
         double Rotation { get; }
 
         Scale PlotScale { get; }
+
+        /// <summary>The plotter, paper, orientation and margins the plot is sent to the plotter with.</summary>
+        IPlotInfo PlotInfo { get; }
+
+        /// <summary>Whether the plot is being worked on (a rendering not yet finished).</summary>
+        bool InUse { get; set; }
+
+        /// <summary>Reads the plot and its maps again from the plot tables.</summary>
+        void Refresh();
+    }
+
+    /// <summary>How a plot is sent to the plotter: plotter and paper names, orientation, paper size (mm), margins.</summary>
+    public interface IPlotInfo
+    {
+        string PlotterName { get; }
+
+        string PaperName { get; }
+
+        bool IsLandscape { get; }
+
+        double PaperWidth { get; }
+
+        double PaperHeight { get; }
+
+        /// <summary>The plot origin's offset from the paper's margin; null where none is set.</summary>
+        double? PlotMarginOffsetX { get; }
+
+        double? PlotMarginOffsetY { get; }
     }
 
     /// <summary>A map place holder of a plot, drawn in the order of its index.</summary>
@@ -92,6 +120,9 @@ namespace Renritor.Plot.Data
         public double Denominator { get; private set; }
 
         public bool IsDefined { get { return Denominator > 0; } }
+
+        /// <summary>The denominator; 1 (full size) where the scale is not defined.</summary>
+        public double NormalizedDenominator { get { return IsDefined ? Denominator : 1.0; } }
     }
 }
 

@@ -22,7 +22,7 @@ namespace Renritor.Graphic
 
     /// <summary>A vertex of a line string.</summary>
     [Serializable]
-    public class LinePoint
+    public partial class LinePoint
     {
         public LinePoint(double x, double y)
             : this(x, y, Interpretations.Line)

@@ -103,7 +103,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
             MdiActiveDocument = active;
         }
 
-        public Document MdiActiveDocument { get; private set; }
+        public Document MdiActiveDocument { get; set; }
 
         /// <summary>Opens a drawing saved by the stand-in and makes it the active document.</summary>
         public Document Open(string fileName, bool forReadOnly)

@@ -86,7 +86,7 @@ namespace Autodesk.AutoCAD.DatabaseServices.Filters
     }
 
     [Serializable]
-    public sealed class SpatialFilter : DBObject
+    public sealed partial class SpatialFilter : DBObject
     {
         public SpatialFilterDefinition Definition { get; set; }
     }

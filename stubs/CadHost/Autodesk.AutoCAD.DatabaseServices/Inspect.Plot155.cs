@@ -1,5 +1,5 @@
 // Stand-in for the CAD program's members the plot API's drawing inspector uses: an object's extension
-// dictionary, the drawing's layout dictionary, layer usage (which layers entities are on) and the
+// dictionary, layer usage (which layers entities are on; the layout dictionary is Layouts.Workflow.cs's) and the
 // open-for-write state of a record (the stand-in opens every object for write).
 using System;
 using System.Collections.Generic;
@@ -22,21 +22,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         /// <summary>The stand-in does not track open modes: every object can be written.</summary>
         public bool IsWriteEnabled { get { return true; } }
-    }
-
-    public sealed partial class Database
-    {
-        private const string LayoutDictionaryKey = "ACAD_LAYOUT";
-
-        /// <summary>The dictionary of the drawing's layouts by name (made when first asked for).</summary>
-        public ObjectId LayoutDictionaryId
-        {
-            get
-            {
-                DBDictionary named = (DBDictionary)Lookup(NamedObjectsHandle);
-                return named.Contains(LayoutDictionaryKey) ? named.GetAt(LayoutDictionaryKey) : named.SetAt(LayoutDictionaryKey, new DBDictionary());
-            }
-        }
     }
 
     public sealed partial class LayerTable

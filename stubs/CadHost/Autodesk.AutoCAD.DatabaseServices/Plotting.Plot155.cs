@@ -13,7 +13,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     /// <summary>The device, sheet and sheet size a layout (or model space) is plotted with.</summary>
     [Serializable]
-    public class PlotSettings : DBObject
+    public partial class PlotSettings : DBObject
     {
         public PlotSettings(bool modelType)
         {
@@ -34,7 +34,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Point2d PaperSize { get { return PlotPaperSize; } }
     }
 
-    public sealed class PlotSettingsValidator
+    public sealed partial class PlotSettingsValidator
     {
         internal const string NoneDevice = "None";
 

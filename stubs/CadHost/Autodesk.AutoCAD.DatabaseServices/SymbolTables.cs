@@ -78,7 +78,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     /// <summary>A view: what part of the drawing the screen shows.</summary>
     [Serializable]
-    public sealed class ViewTableRecord : SymbolTableRecord
+    public sealed partial class ViewTableRecord : SymbolTableRecord
     {
         public Geometry.Point2d CenterPoint { get; set; }
         public double Height { get; set; }
@@ -109,7 +109,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return id;
         }
 
-        public IEnumerator GetEnumerator()
+        public BlockTableRecordEnumerator GetEnumerator() { return new BlockTableRecordEnumerator(Entities()); }
+        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
+        private IEnumerator Entities()
         {
             foreach (long handle in entities)
             {

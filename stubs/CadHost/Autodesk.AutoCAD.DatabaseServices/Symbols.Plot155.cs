@@ -145,7 +145,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
             ObjectIdCollection ids = new ObjectIdCollection();
             foreach (ObjectId id in space)
                 ids.Add(id);
-            dataBase.WblockCloneObjects(ids, blockId, new IdMapping(), DuplicateRecordCloning.Ignore, false);
+            using (WatchAppendedLayers())
+                dataBase.WblockCloneObjects(ids, blockId, new IdMapping(), DuplicateRecordCloning.Ignore, false);
             return blockId;
         }
     }

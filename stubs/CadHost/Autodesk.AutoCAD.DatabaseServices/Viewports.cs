@@ -5,7 +5,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     public sealed partial class Database
     {
-        public bool TileMode { get { return true; } }
+        public bool TileMode { get; set; } = true;
 
         public ObjectId PaperSpaceVportId { get { return ObjectId.Null; } }
     }

@@ -13,6 +13,7 @@ namespace Autodesk.AutoCAD.Runtime
         FileSharingViolation,
         InvalidInput,
         KeyNotFound,
+        UnknownKey,
         NotApplicable,
         NullObjectId,
         RegappIdNotFound,

@@ -37,6 +37,11 @@ namespace Renritor.Tools
         }
 
         /// <summary>A rectangle from a corner: width along x, height along y (the ring closed).</summary>
+        public static Polygon BuildPolygon(Point corner, double width, double height)
+        {
+            return BuildPolygon(corner, width, height, 0.0, 0.0);
+        }
+
         private static Polygon BuildPolygon(Point corner, double width, double height, double dx, double dy)
         {
             Polygon ring = new Polygon();

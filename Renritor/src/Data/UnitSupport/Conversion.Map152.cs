@@ -21,7 +21,7 @@ namespace Renritor.Data.UnitSupport
     }
 
     /// <summary>Conversions between the units and angle conventions of the data and the CAD program.</summary>
-    public static class Conversion
+    public static partial class Conversion
     {
         /// <summary>An angle in unit as radians; an undefined unit is taken as radians.</summary>
         public static double ToRadians(double angle, MeasuringUnit unit)

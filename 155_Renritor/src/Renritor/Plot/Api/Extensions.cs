@@ -45,10 +45,10 @@ namespace Renritor.Plot.Api
                 Autodesk.AutoCAD.Geometry.Point3d position;
                 
                 // convert the plot rotation to clockwise radians
-                Renritor.Data.UnitSupport.MeasuringUnit unitRadianCW = ((Renritor.Plot.Data.IPlotEntity)plotBase).Connection.Connection.GetUnit(Renritor.Data.UnitSupport.MeasuringUnitType.Angular);
+                Renritor.Data.UnitSupport.MeasuringUnit unitRadianCW = ((Renritor.Plot.Data.IPlotEntity)plotBase).Connection.Connection.GetUnit(Renritor.Data.UnitSupport.MeasuringUnitType.Azimuth);
                 // The stored rotation is in the connection's angular unit, so it must be converted
                 // before it is used as a matrix angle.
-                plotRotationRadianCw = Renritor.Data.UnitSupport.Conversion.FromUnitToUnit(plotRotationRadian, unitRadianCW, Renritor.Data.UnitSupport.MeasuringUnit.RadianCW);
+                plotRotationRadianCw = Renritor.Data.UnitSupport.Conversion.FromUnitToUnit(plotRotationRadian, unitRadianCW, Renritor.Data.UnitSupport.MeasuringUnit.Radian);
 
 
                 position = Point3d.Origin;
@@ -133,7 +133,7 @@ namespace Renritor.Plot.Api
             {
                 throw new ArgumentNullException("acMapMap");
             }
-            Autodesk.AutoCAD.DatabaseServices.ObjectId dmMapObjectId = Interop.AcMapDisplayManagementService.GetDMMapFromMap(acMapMap);
+            Autodesk.AutoCAD.DatabaseServices.ObjectId dmMapObjectId = Autodesk.Gis.Map.Platform.Interop.AcMapDisplayManagementService.GetDMMapFromMap(acMapMap);
 
             // it is not an error, if we do not have a Display manager map working
             if(dmMapObjectId.IsNull)
@@ -152,7 +152,7 @@ namespace Renritor.Plot.Api
 
             using(PltDocumentLocker docLock = new PltDocumentLocker(document, false))
             {
-                Autodesk.AutoCAD.ApplicationServices.TransactionManager tman = drawingManDocument.TransactionManager;
+                Autodesk.AutoCAD.DatabaseServices.TransactionManager tman = drawingManDocument.TransactionManager;
                 using(ClrMarshalling.TransactionHolder trans = new ClrMarshalling.TransactionHolder())
                 {
                     // Reuse an enclosing transaction if one is open; only a transaction started

@@ -21,7 +21,7 @@ namespace Renritor.Plot.Api
 	/// not public - only called within this assembly
 	/// implements import...
 	/// </summary>
-	internal class PlotMapBlockImporter
+	internal partial class PlotMapBlockImporter
 	{
         /// <summary>
         /// Returns a full path in the system temp directory to a ".dwg" file name made from a new
@@ -152,8 +152,8 @@ namespace Renritor.Plot.Api
                 throw new ArgumentException("Parmeter must not be an empty string", "dwgFilename");
             }
 
-            // MeasuringUnit.None is rejected first so UnitDef is only asked about a real unit.
-            if (MeasuringUnit.None == blockLengthUnit ||
+            // MeasuringUnit.Undefined is rejected first so UnitDef is only asked about a real unit.
+            if (MeasuringUnit.Undefined == blockLengthUnit ||
                 MeasuringUnitType.Length != UnitDefinitions.UnitDef(blockLengthUnit).UnitType)
             {
                 throw new ArgumentException(
@@ -232,6 +232,7 @@ namespace Renritor.Plot.Api
                     // 4.
                     blockWriter.AddValue("ADSK_RENRITOR_PLOT_BLOCK_TYPE", 1L);
                     blockWriter.AddValue("ADSK_RENRITOR_PLOT_BLOCK_MAP_FID", mapFid);
+                    blockWriter.WriteXDataStack();
 
                     // layers, setting xdata for each, building up list of layers in import drawing
                     ObjectIdCollection layerIds = new ObjectIdCollection();
@@ -285,8 +286,8 @@ namespace Renritor.Plot.Api
                         }
 
                         PltXDataWriter btrWriter = new PltXDataWriter(btr);
-                        blockWriter.AddValue("ADSK_RENRITOR_PLOT_BLOCK", btrId);
-                        blockWriter.AddValue("ADSK_RENRITOR_PLOT_BLOCK_TYPE", 2L);
+                        btrWriter.AddValue("ADSK_RENRITOR_PLOT_BLOCK", btrId);
+                        btrWriter.AddValue("ADSK_RENRITOR_PLOT_BLOCK_TYPE", 2L);
 
                         btrWriter.WriteXDataStack();
                     }

@@ -294,9 +294,10 @@ namespace Renritor.Plot.Api
 
                     ErrorStatus errorStatus = ex.ErrorStatus;
 
-                    // KeyNotFound is the status taken to mean the layer does not exist (the CAD
-                    // stand-in has no UnknownKey), and gives null. Any other status is an access failure.
-                    if (ErrorStatus.KeyNotFound != errorStatus)
+                    // KeyNotFound and UnknownKey are the two statuses taken to mean the layer does
+                    // not exist, and they give null. Any other status is an access failure.
+                    if (ErrorStatus.KeyNotFound != errorStatus &&
+                        ErrorStatus.UnknownKey != errorStatus)
                     {
                         // Else a missing layer also would be considered as a failure
                         throw new AutoCadLayerAccessException(layerName, QuadatorLayerModificationType.Retrieval);

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Globalization;
 
 using Renritor.Plot.Data;
+using Renritor.Plot.Data.Model;
 using Renritor.Display.DisplayModelManagement;
 using Renritor.Data;
 using Renritor.Data.UnitSupport;
@@ -60,7 +61,7 @@ namespace Renritor.Plot.Api {
             Document currentDoc = null;
             PlotMapBlockImporter expParams = null;
             String displayModelCsCode = null;
-            MeasuringUnit displayModelLinearUnit = MeasuringUnit.NoUnit;
+            MeasuringUnit displayModelLinearUnit = MeasuringUnit.Undefined;
             KeyValuePair<String, MeasuringUnit> displayModelCsInfo;
 
             if(null == toBeExportedToDwg) {
@@ -90,7 +91,7 @@ namespace Renritor.Plot.Api {
                 //gather information on the CS used in the DwgExport (if any) - we try to set this information
                 // as properly as possible during import
                 displayModelCsCode = null;
-                displayModelLinearUnit = MeasuringUnit.NoUnit;
+                displayModelLinearUnit = MeasuringUnit.Undefined;
                 PltApiUtils.GetCsInfoFromDisplayModelMap(toBeExportedToDwg, plotMap.Connection, ref displayModelCsCode, ref displayModelLinearUnit);
                 displayModelCsInfo = new KeyValuePair<String, MeasuringUnit>(displayModelCsCode, displayModelLinearUnit);
 
@@ -186,7 +187,7 @@ namespace Renritor.Plot.Api {
             Database exportDb = null;
             Transaction exportTr = null;
             PltDocumentLocker lockDocMgr = null;
-            Autodesk.AutoCAD.ApplicationServices.TransactionManager trMgr = null;
+            Autodesk.AutoCAD.DatabaseServices.TransactionManager trMgr = null;
 
             PltDisplayModelMapBlockDescriptor mapBlockDescriptor = null;
             PltDisplayModelMapBlockDescriptor createdDescriptor = null;
@@ -200,7 +201,7 @@ namespace Renritor.Plot.Api {
             String blockName = null;
             String crsCode = null;
             double mapScaleFactor = 0, mapRotationDiff_rad = 0;
-            MeasuringUnit crsLinearUnit = MeasuringUnit.NoUnit, inputMapBoundsUnit = MeasuringUnit.NoUnit;
+            MeasuringUnit crsLinearUnit = MeasuringUnit.Undefined, inputMapBoundsUnit = MeasuringUnit.Undefined;
             LayerTableRecord ltr = null;
             BlockTableRecord btr = null;
             Renritor.Graphic.Point pt1 = null, pt2 = null;
@@ -258,11 +259,11 @@ namespace Renritor.Plot.Api {
                         plotBase = plotMap.Parent;
                         plotConn = plotMap.Connection;
                         tbConn = plotConn.Connection;
-                        MeasuringUnit angularUnt = tbConn.GetUnit(MeasuringUnitType.ANGULAR);
-                        mapRotationDiff_rad = Conversion.FromUnitToUnit(plotBase.Rotation, angularUnt, MeasuringUnit.RADIAN);
-                        double orientationRot_rad = Conversion.FromUnitToUnit(plotMap.Orientation, angularUnt, MeasuringUnit.RADIAN);
+                        MeasuringUnit angularUnt = tbConn.GetUnit(MeasuringUnitType.Azimuth);
+                        mapRotationDiff_rad = Conversion.FromUnitToUnit(plotBase.Rotation, angularUnt, MeasuringUnit.Radian);
+                        double orientationRot_rad = Conversion.FromUnitToUnit(plotMap.Orientation, angularUnt, MeasuringUnit.Radian);
 
-                        inputMapBoundsUnit = tbConn.GetUnit(MeasuringUnitType.LINEAR);
+                        inputMapBoundsUnit = tbConn.GetUnit(MeasuringUnitType.Length);
                         // This indexer throws KeyNotFoundException if the entry is missing.
                         // AddToRepository adds this entry together with the path, and Delete
                         // removes both, so the Contains/AddToRepository check above keeps them in
@@ -355,7 +356,7 @@ namespace Renritor.Plot.Api {
             Database exportDb = null;
             Transaction exportTr = null;
             PltDocumentLocker lockDocMgr = null;
-            Autodesk.AutoCAD.ApplicationServices.TransactionManager trMgr = null;
+            Autodesk.AutoCAD.DatabaseServices.TransactionManager trMgr = null;
 
             PltXDataWriter layerXDataRec = null;
             PltDisplayModelMapBlockDescriptor mapBlockDescriptor = null;
@@ -515,16 +516,16 @@ namespace Renritor.Plot.Api {
                         plotMap.Feature.FID, plotMap.Parent.Name));
                 }
 
-                unitDwgRef = MeasuringUnit.NoUnit;
+                unitDwgRef = MeasuringUnit.Undefined;
                 displMapCsInfo = default(KeyValuePair<String, MeasuringUnit>);
                 Boolean keyFound = this.dictPlotMap2DisplayModelMapUnit.TryGetValue(plotMap, out displMapCsInfo);
                 if(keyFound) {
                     unitDwgRef = displMapCsInfo.Value;
                 } else {
-                    unitDwgRef = MeasuringUnit.NoUnit;
+                    unitDwgRef = MeasuringUnit.Undefined;
                 }
 
-                if(!keyFound || MeasuringUnit.NoUnit == unitDwgRef || MeasuringUnitType.LINEAR != UnitDefinitions.UnitDef(unitDwgRef).UnitType) {
+                if(!keyFound || MeasuringUnit.Undefined == unitDwgRef || MeasuringUnitType.Length != UnitDefinitions.UnitDef(unitDwgRef).UnitType) {
                     throw new InvalidOperationException(String.Format("No valid length unit could be found for the DWG '{0}' - has been exported for IPlotMap with the FID [{1}]",
                         fileName, plotMap.Feature.FID));
                 }

@@ -11,11 +11,12 @@ using Renritor.Map.Gws;
 using Renritor.Map.MapServices.MapEditorService;
 using Renritor.Plot.Data;
 using Renritor.Services;
-using Exception = Autodesk.AutoCAD.Runtime.Exception;
 using TransactionManager = Autodesk.AutoCAD.DatabaseServices.TransactionManager;
 
 namespace Renritor.Plot.Api
 {
+    using Exception = Autodesk.AutoCAD.Runtime.Exception;
+
 	public partial class PltPlotDwg : IEquatable<PltPlotDwg>, IDisposable
 	{
 		private static string _gwsIdString;

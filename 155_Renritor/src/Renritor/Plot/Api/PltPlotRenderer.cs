@@ -14,6 +14,7 @@ using Autodesk.Gis.Map.Platform;
 
 using Renritor.Collections.Generic;
 using Renritor.Plot.Data;
+using Renritor.Plot.Data.Model;
 using Renritor.Data;
 using Renritor.Data.UnitSupport;
 using Renritor.CoordinateSystem.Factory;
@@ -2233,7 +2234,7 @@ namespace Renritor.Plot.Api
 
             TBConnection lvpConn = mpPlotBase.Connection.Connection;
 
-            mPlotUnit = lvpConn.GetUnit(MeasuringUnitType.LENGTH_UNIT);
+            mPlotUnit = lvpConn.GetUnit(MeasuringUnitType.Length);
 
             return mPlotUnit;
         }

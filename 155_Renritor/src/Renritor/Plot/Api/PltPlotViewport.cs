@@ -6,6 +6,7 @@ using System.Runtime.InteropServices;
 
 using Renritor.Graphic;
 using Renritor.Plot.Data;
+using Renritor.Tools;
 
 using Autodesk.AutoCAD;
 using Autodesk.AutoCAD.DatabaseServices;
@@ -169,7 +170,7 @@ namespace Renritor.Plot.Api
 
                         // Commit only a transaction started here; an enclosing caller's
                         // transaction is left for that caller to end.
-                        if (null != transWatcher.get())
+                        if (null != transWatcher.GetTransaction())
                         {
                             transWatcher.op_MemberSelection().Commit();
                         }
@@ -420,7 +421,7 @@ namespace Renritor.Plot.Api
                         viewport.FreezeLayersInViewport(freezePending.GetEnumerator());
                     }
 
-                    if (null != transWatcher.get())
+                    if (null != transWatcher.GetTransaction())
                     {
                         transWatcher.op_MemberSelection().Commit();
                     }

@@ -6,7 +6,7 @@ namespace Renritor.Plot.Api
     /// PlotterNotFoundException - distinct class of exception referenced within implementation code and from external
     /// code (like batch plot dailogue) - the printer or plot configuration is not known to us...
     /// </summary>
-    public class PlotterNotFoundException : PlotDataInvalidException
+    public partial class PlotterNotFoundException : PlotDataInvalidException
     {
         /// <summary>
         /// The standard ctor specifying the printer name being searched for

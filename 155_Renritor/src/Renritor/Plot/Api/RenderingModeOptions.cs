@@ -101,6 +101,35 @@ namespace Renritor.Plot.Api
         RotateDwgToPlotHorizontal = 1024,
         #endregion
 
+        #region Further rendering options (named by the renderer; their values follow the ones above)
+        /// <summary>A map place holder of several display model maps handles all of them automatically.</summary>
+        MultiDmMapAutoHandlingAll = 2048,
+
+        /// <summary>External drawings keep their own block definition mode.</summary>
+        RetainExtInBlockDefMode = 4096,
+
+        /// <summary>The generated maps are inserted as drawings (blocks) instead of map objects.</summary>
+        InsertGeneratedMphsAsAutoCadDrawings = 8192,
+
+        /// <summary>The plot drawing's rotation is applied.</summary>
+        ApplyPlotDwgRotation = 16384,
+
+        /// <summary>The layout's draw order is arranged after rendering.</summary>
+        ArrangeLayoutDrawOrder = 32768,
+
+        /// <summary>The display model maps' layers are not drawn.</summary>
+        SuppressDmMapLayers = 65536,
+
+        /// <summary>No map of the map add-on is made: the maps are merged into the plot.</summary>
+        SuppressAcMapMap = 131072,
+
+        /// <summary>A new map is made for each spatial extraction.</summary>
+        ExtractSpatialQuantity = 262144,
+
+        /// <summary>External drawings keep their context (child layers, filters) in the block.</summary>
+        RetainExtInBlockContext = 524288,
+        #endregion
+
         #region Part of Default mode only
         /// <summary>
         /// This option is the on half of the default render and prep mode

@@ -1,0 +1,129 @@
+using System;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+using Autodesk.AutoCAD.PlottingServices;
+using Autodesk.Gis.Map.Platform;
+using Renritor.Graphic;
+using Renritor.Plot.Data;
+using TransactionManager = Autodesk.AutoCAD.DatabaseServices.TransactionManager;
+
+namespace Renritor.Plot.Api
+{
+    // The layout's halves that were native code (not in the first commit), written here: the plot
+    // rotation, the switch that refreshes the layout, sending it to the plot engine, and the map
+    // viewports.
+    public partial class PltPlotLayout
+    {
+        /// <summary>
+        /// The rotation that lays the plot on the sheet: none where the sheet's long side already runs
+        /// the way the plot wants it (landscape on a wide sheet, portrait on a tall one), else a quarter turn.
+        /// </summary>
+        private static PlotRotation _FindPlotRotation(bool isLandscape, bool isPaperWider)
+        {
+            return (isLandscape == isPaperWider) ? PlotRotation.Degrees000 : PlotRotation.Degrees090;
+        }
+
+        /// <summary>
+        /// Switches to model space and back to the layout, so the layout is shown with the settings
+        /// just written.
+        /// </summary>
+        private void _SwitchToModelDummy()
+        {
+            Database database = m_Document.Database;
+            bool tileMode = database.TileMode;
+            database.TileMode = true;
+            database.TileMode = tileMode;
+        }
+
+        /// <summary>
+        /// Sends the layout to its plotter through the plot engine. With throwOnBusyEngine a running
+        /// plot is PlotEngineBussyException, else it gives false. A device that only plots to a file
+        /// is MustPlotToFileException.
+        /// </summary>
+        public bool SendToPlotter(bool showProgressDialog, int nbrCopies, bool throwOnBusyEngine)
+        {
+            if (nbrCopies < 1)
+            { throw new ArgumentOutOfRangeException("nbrCopies"); }
+
+            if (!PlottingServiceAvailable)
+            {
+                if (throwOnBusyEngine)
+                { throw new PlotEngineBussyException(); }
+                return false;
+            }
+
+            using (new PltDocumentLocker(m_Document))
+            {
+                using (Transaction transaction = m_Document.TransactionManager.StartTransaction())
+                {
+                    Layout layout = OpenLayoutChecked(OpenMode.ForRead, true);
+
+                    using (PlotConfig config = PlotConfigManager.SetCurrentConfig(layout.PlotConfigurationName))
+                    {
+                        if (PlotToFileCapability.MustPlotToFile == config.PlotToFileCapability)
+                        { throw new MustPlotToFileException(); }
+                    }
+
+                    using (PlotEngine engine = PlotFactory.CreatePublishEngine())
+                    {
+                        engine.BeginPlot(null, null);
+                        engine.PlotLayout(layout, m_Document.Name, nbrCopies);
+                        engine.EndPlot(null);
+                    }
+
+                    transaction.Commit();
+                }
+            }
+            return true;
+        }
+
+        /// <summary>The viewport of the plot's own map (the main viewport, FID -1) over the whole sheet.</summary>
+        internal PltPlotViewport CreateMphViewport(AcMapMap plotMap, LayerTableRecord viewportLayer)
+        {
+            PltPlotViewport viewport = null;
+            using (new PltDocumentLocker(m_Document, false))
+            {
+                TransactionManager transactionManager = m_Document.TransactionManager;
+                using (Transaction transaction = transactionManager.StartTransaction())
+                {
+                    Layout layout = (Layout)transactionManager.GetObject(m_LayoutId, OpenMode.ForRead);
+                    Point2d paper = layout.PlotPaperSize;
+                    Viewport created = _ViewportCreate(layout, viewportLayer, -1, paper.X, paper.Y, new Point3d(paper.X / 2, paper.Y / 2, 0));
+                    viewport = new PltPlotViewport(m_Plot, m_Document, layout, created.ObjectId);
+                    transaction.Commit();
+                }
+            }
+            viewport.DmMap = plotMap;
+            return viewport;
+        }
+
+        /// <summary>
+        /// The viewport of a map place holder over its rectangle on the sheet (the bounds of its plot
+        /// capture, in millimetres), tagged with the map's FID.
+        /// </summary>
+        internal PltPlotViewport CreateMphViewport(IPlotMap plotMap, LayerTableRecord viewportLayer, AcMapMap map, bool hasBlockReference)
+        {
+            if (null == plotMap)
+            { throw new ArgumentNullException("plotMap"); }
+
+            PltPlotViewport viewport = null;
+            BoundingCube bounds = plotMap.PlotCapture.Bounds;
+            using (new PltDocumentLocker(m_Document, false))
+            {
+                TransactionManager transactionManager = m_Document.TransactionManager;
+                using (Transaction transaction = transactionManager.StartTransaction())
+                {
+                    Layout layout = (Layout)transactionManager.GetObject(m_LayoutId, OpenMode.ForRead);
+                    Viewport created = _ViewportCreate(layout, viewportLayer, plotMap.Feature.FID,
+                        bounds.MaxX - bounds.MinX, bounds.MaxY - bounds.MinY,
+                        new Point3d((bounds.MinX + bounds.MaxX) / 2, (bounds.MinY + bounds.MaxY) / 2, 0));
+                    viewport = new PltPlotViewport(plotMap, m_Document, layout, created.ObjectId);
+                    transaction.Commit();
+                }
+            }
+            viewport.DmMap = map;
+            return viewport;
+        }
+    }
+}

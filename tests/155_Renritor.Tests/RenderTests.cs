@@ -1,0 +1,113 @@
+using System;
+using System.IO;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using Renritor.Data;
+using Renritor.Data.Provider;
+using Renritor.Data.Sys;
+using Renritor.Plot.Data;
+using Xunit;
+
+namespace Renritor.Plot.Api.Tests
+{
+    // Plotting as the plot API is started: the renderer of a plot and its drawing (PltPlotRenderer,
+    // PltPlotDwg), the plot's layout with its plot settings sent to the plotter (PltPlotLayout), and
+    // the start of a rendering (its rendering event and the plot's validation).
+    public partial class PlotApiTests
+    {
+        private const string RenderPlotTables =
+            "CREATE TABLE PLT_PLOT (ID INTEGER PRIMARY KEY, PLOT_NAME TEXT, ROTATION REAL, SCALE REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT," +
+            " PLOTTER TEXT, PAPER TEXT, LANDSCAPE INTEGER);" +
+            "CREATE TABLE PLT_PLOT_MAP (ID INTEGER PRIMARY KEY, FID_PARENT_PLOT INTEGER REFERENCES PLT_PLOT (ID), DRAW_INDEX INTEGER, SCALE REAL, ORIENTATION REAL," +
+            " WORLD_X REAL, WORLD_Y REAL, PAPER_XMIN REAL, PAPER_YMIN REAL, PAPER_XMAX REAL, PAPER_YMAX REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT);" +
+            "INSERT INTO PLT_PLOT VALUES (7, 'Town', 0.5, 1000, NULL, NULL, 'Default Windows System Printer.pc3', 'A4', 1);" +
+            "INSERT INTO PLT_PLOT VALUES (8, NULL, 0, 500, NULL, NULL, NULL, NULL, 0);";
+
+        /// <summary>Runs the job in the host's drawing with plot 7 or 8 of a plot database made for it; gives the host's output.</summary>
+        private static string WithPlot(long fid, Action<IPlotBase> job)
+        {
+            string file = Path.Combine(Path.GetTempPath(), "plt155-" + Guid.NewGuid().ToString("N") + ".db");
+            File.WriteAllBytes(file, new byte[0]);
+            try
+            {
+                using (SysConnection system = new SysConnection(new ConnectionIdentifier.SQLite(file)))
+                {
+                    using (var command = system.CreateCommand(RenderPlotTables))
+                        command.ExecuteNonQuery();
+                    IPlotConnection plots = PlotConnectionFactory.Instance.CreateConnection(new TBConnection(system));
+                    IPlotBase plot = ((PlotConnection)plots).GetPlot(fid);
+                    return InHost(() => job(plot));
+                }
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        [Fact]
+        public void PlotLayoutTakesThePlotsPlotterAndPaperAndIsPlotted()
+        {
+            string output = WithPlot(7, plot =>
+            {
+                Document document = Application.DocumentManager.MdiActiveDocument;
+                PltPlotDwg plotDwg = new PltPlotRenderer(plot, document).PlotDwg;
+                Assert.Null(plotDwg.GetPlotLayout(false, null));
+                PltPlotLayout layout = plotDwg.GetPlotLayout(true, null);
+                Assert.Equal(layout.LayoutExists, plotDwg.GetPlotLayout(false, null).LayoutExists);
+                layout.ResetPaper();
+                plotDwg.SwitchView(false);
+                Assert.False(document.Database.TileMode);
+                Assert.True(layout.PlottingServiceAvailable);
+                Assert.True(layout.SendToPlotter(false, 2));
+                plotDwg.SwitchView(true);
+                Assert.True(document.Database.TileMode);
+            });
+            // A landscape plot on the portrait A4 sheet is turned a quarter.
+            Assert.Contains("Plotted Town of Drawing1.dwg: Default Windows System Printer.pc3, A4, Degrees090, 2 copies", output);
+        }
+
+        [Fact]
+        public void PlotDrawingsViewAndUcsTurnWithThePlot()
+        {
+            WithPlot(7, plot =>
+            {
+                Document document = Application.DocumentManager.MdiActiveDocument;
+                PltPlotDwg plotDwg = new PltPlotRenderer(plot, document).PlotDwg;
+                Assert.False(plotDwg.IsUcsAlignedToPlot());
+                plotDwg.PlotUcsView = true;
+                Assert.True(plotDwg.IsUcsAlignedToPlot());
+                Assert.Equal(0.5, document.Editor.GetCurrentView().ViewTwist, 9);
+                plotDwg.PlotUcsView = false;
+                Assert.False(plotDwg.IsUcsAlignedToPlot());
+                // The drawing has no layout of the plot yet.
+                Assert.Throws<PlotLayoutNotFoundException>(() => plotDwg.SwitchView(false));
+            });
+        }
+
+        [Fact]
+        public void RenderingCanBeCancelledAndNeedsANamedPlot()
+        {
+            WithPlot(7, plot =>
+            {
+                PltPlotRenderer renderer = new PltPlotRenderer(plot, Application.DocumentManager.MdiActiveDocument);
+                renderer.ShowProgressBar = false;
+                PltAutoCadConnector connector = PltAutoCadConnector.GetCurrent(plot.Connection);
+                bool canceled = false;
+                connector.PlottingRendering += (sender, e) => e.Cancel = true;
+                connector.PlottingRenderingCanceled += (sender, e) => canceled = e.Renderer == renderer;
+                Assert.Throws<NotInApplicationContextException>(() => renderer.Render());
+                Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null);
+                Assert.True(renderer.Canceled && canceled);
+            });
+            WithPlot(8, plot =>
+            {
+                PltPlotRenderer renderer = new PltPlotRenderer(plot, Application.DocumentManager.MdiActiveDocument);
+                renderer.ShowProgressBar = false;
+                Assert.Throws<PlotDataInvalidException>(() =>
+                    Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null));
+                Assert.False(renderer.Canceled);
+            });
+        }
+    }
+}
