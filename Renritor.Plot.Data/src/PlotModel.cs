@@ -138,8 +138,10 @@ namespace Renritor.Plot.Data.Model
         WorldPoint = 4,
         Orientation = 8,
         DisplayModel = 16,
+        /// <summary>A page of the place holder's own; no place holder of the plot tables keeps one.</summary>
         CustomPage = 32,
         Excluding_CustomPage = Geometry | Scale | WorldPoint | Orientation,
-        All = Excluding_CustomPage | DisplayModel | CustomPage
+        /// <summary>Every part a place holder of the plot tables can have (a map placed as an external drawing needs them all).</summary>
+        All = Excluding_CustomPage | DisplayModel
     }
 }

@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
+using Renritor.Display.DisplayModelManagement;
 using Renritor.Data;
 using Renritor.Data.Provider;
 using Renritor.Data.Sys;
@@ -11,8 +12,10 @@ using Xunit;
 namespace Renritor.Plot.Api.Tests
 {
     // Plotting as the plot API is started: the renderer of a plot and its drawing (PltPlotRenderer,
-    // PltPlotDwg), the plot's layout with its plot settings sent to the plotter (PltPlotLayout), and
-    // the start of a rendering (its rendering event and the plot's validation).
+    // PltPlotDwg), the plot's layout with its plot settings sent to the plotter (PltPlotLayout), the
+    // start of a rendering (its rendering event and the plot's validation), and a plot map placed as a
+    // block from its exported drawing, as the renderer does once the map engine has drawn the maps
+    // (PltExternalDrawingRepository, PlotMapBlockImporter).
     public partial class PlotApiTests
     {
         private const string RenderPlotTables =
@@ -108,6 +111,48 @@ namespace Renritor.Plot.Api.Tests
                     Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null));
                 Assert.False(renderer.Canceled);
             });
+        }
+
+        [Fact]
+        public void PlotMapIsPlacedAsAMarkedBlockOfItsExportedDrawing()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "plt155-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            try
+            {
+                File.WriteAllText(Path.Combine(folder, "Town.xml"), TownModel);
+                File.WriteAllBytes(Path.Combine(folder, "plot.db"), new byte[0]);
+                using (SysConnection system = new SysConnection(new ConnectionIdentifier.SQLite(Path.Combine(folder, "plot.db"))))
+                {
+                    using (var command = system.CreateCommand(PlotTables))
+                        command.ExecuteNonQuery();
+                    IPlotBase plot = ((PlotConnection)PlotConnectionFactory.Instance.CreateConnection(new TBConnection(system))).GetPlot(7);
+                    InHost(() =>
+                    {
+                        Document document = Application.DocumentManager.MdiActiveDocument;
+                        PltDisplayModelMapBlockRefDescriptor placed = null;
+                        using (PltExternalDrawingRepository repository = new PltExternalDrawingRepository(new PltPlotRenderer(plot, document).PlotDwg))
+                        {
+                            repository.InsertUnscaled(ref placed, plot.MainMap, new[] { DisplayModelsRepositoryFactory.Create(folder) });
+                            Assert.True(File.Exists(repository.GetFilename(plot.MainMap)));
+                            Assert.Same(document, Application.DocumentManager.MdiActiveDocument);
+                        }
+                        using (Transaction transaction = document.Database.TransactionManager.StartTransaction())
+                        {
+                            BlockReference reference = (BlockReference)transaction.GetObject(placed.BlockRefId, OpenMode.ForRead);
+                            BlockTableRecord block = (BlockTableRecord)transaction.GetObject(reference.BlockTableRecord, OpenMode.ForRead);
+                            Assert.Equal("string_exportBlockName 70", block.Name);
+                            Assert.Equal("70", new PltXDataReader(block).GetParameter("ADSK_RENRITOR_PLOT_BLOCK_MAP_FID"));
+                            Assert.Equal("string_exportBlockRefLayerName string_exportBlockName 70", reference.Layer);
+                            transaction.Commit();
+                        }
+                    });
+                }
+            }
+            finally
+            {
+                try { Directory.Delete(folder, true); } catch (IOException) { }
+            }
         }
     }
 }
