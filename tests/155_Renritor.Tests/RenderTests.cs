@@ -1,0 +1,158 @@
+using System;
+using System.IO;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using Renritor.Display.DisplayModelManagement;
+using Renritor.Data;
+using Renritor.Data.Provider;
+using Renritor.Data.Sys;
+using Renritor.Plot.Data;
+using Xunit;
+
+namespace Renritor.Plot.Api.Tests
+{
+    // Plotting as the plot API is started: the renderer of a plot and its drawing (PltPlotRenderer,
+    // PltPlotDwg), the plot's layout with its plot settings sent to the plotter (PltPlotLayout), the
+    // start of a rendering (its rendering event and the plot's validation), and a plot map placed as a
+    // block from its exported drawing, as the renderer does once the map engine has drawn the maps
+    // (PltExternalDrawingRepository, PlotMapBlockImporter).
+    public partial class PlotApiTests
+    {
+        private const string RenderPlotTables =
+            "CREATE TABLE PLT_PLOT (ID INTEGER PRIMARY KEY, PLOT_NAME TEXT, ROTATION REAL, SCALE REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT," +
+            " PLOTTER TEXT, PAPER TEXT, LANDSCAPE INTEGER);" +
+            "CREATE TABLE PLT_PLOT_MAP (ID INTEGER PRIMARY KEY, FID_PARENT_PLOT INTEGER REFERENCES PLT_PLOT (ID), DRAW_INDEX INTEGER, SCALE REAL, ORIENTATION REAL," +
+            " WORLD_X REAL, WORLD_Y REAL, PAPER_XMIN REAL, PAPER_YMIN REAL, PAPER_XMAX REAL, PAPER_YMAX REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT);" +
+            "INSERT INTO PLT_PLOT VALUES (7, 'Town', 0.5, 1000, NULL, NULL, 'Default Windows System Printer.pc3', 'A4', 1);" +
+            "INSERT INTO PLT_PLOT VALUES (8, NULL, 0, 500, NULL, NULL, NULL, NULL, 0);";
+
+        /// <summary>Runs the job in the host's drawing with plot 7 or 8 of a plot database made for it; gives the host's output.</summary>
+        private static string WithPlot(long fid, Action<IPlotBase> job)
+        {
+            string file = Path.Combine(Path.GetTempPath(), "plt155-" + Guid.NewGuid().ToString("N") + ".db");
+            File.WriteAllBytes(file, new byte[0]);
+            try
+            {
+                using (SysConnection system = new SysConnection(new ConnectionIdentifier.SQLite(file)))
+                {
+                    using (var command = system.CreateCommand(RenderPlotTables))
+                        command.ExecuteNonQuery();
+                    IPlotConnection plots = PlotConnectionFactory.Instance.CreateConnection(new TBConnection(system));
+                    IPlotBase plot = ((PlotConnection)plots).GetPlot(fid);
+                    return InHost(() => job(plot));
+                }
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        [Fact]
+        public void PlotLayoutTakesThePlotsPlotterAndPaperAndIsPlotted()
+        {
+            string output = WithPlot(7, plot =>
+            {
+                Document document = Application.DocumentManager.MdiActiveDocument;
+                PltPlotDwg plotDwg = new PltPlotRenderer(plot, document).PlotDwg;
+                Assert.Null(plotDwg.GetPlotLayout(false, null));
+                PltPlotLayout layout = plotDwg.GetPlotLayout(true, null);
+                Assert.Equal(layout.LayoutExists, plotDwg.GetPlotLayout(false, null).LayoutExists);
+                layout.ResetPaper();
+                plotDwg.SwitchView(false);
+                Assert.False(document.Database.TileMode);
+                Assert.True(layout.PlottingServiceAvailable);
+                Assert.True(layout.SendToPlotter(false, 2));
+                plotDwg.SwitchView(true);
+                Assert.True(document.Database.TileMode);
+            });
+            // A landscape plot on the portrait A4 sheet is turned a quarter.
+            Assert.Contains("Plotted Town of Drawing1.dwg: Default Windows System Printer.pc3, A4, Degrees090, 2 copies", output);
+        }
+
+        [Fact]
+        public void PlotDrawingsViewAndUcsTurnWithThePlot()
+        {
+            WithPlot(7, plot =>
+            {
+                Document document = Application.DocumentManager.MdiActiveDocument;
+                PltPlotDwg plotDwg = new PltPlotRenderer(plot, document).PlotDwg;
+                Assert.False(plotDwg.IsUcsAlignedToPlot());
+                plotDwg.PlotUcsView = true;
+                Assert.True(plotDwg.IsUcsAlignedToPlot());
+                Assert.Equal(0.5, document.Editor.GetCurrentView().ViewTwist, 9);
+                plotDwg.PlotUcsView = false;
+                Assert.False(plotDwg.IsUcsAlignedToPlot());
+                // The drawing has no layout of the plot yet.
+                Assert.Throws<PlotLayoutNotFoundException>(() => plotDwg.SwitchView(false));
+            });
+        }
+
+        [Fact]
+        public void RenderingCanBeCancelledAndNeedsANamedPlot()
+        {
+            WithPlot(7, plot =>
+            {
+                PltPlotRenderer renderer = new PltPlotRenderer(plot, Application.DocumentManager.MdiActiveDocument);
+                renderer.ShowProgressBar = false;
+                PltAutoCadConnector connector = PltAutoCadConnector.GetCurrent(plot.Connection);
+                bool canceled = false;
+                connector.PlottingRendering += (sender, e) => e.Cancel = true;
+                connector.PlottingRenderingCanceled += (sender, e) => canceled = e.Renderer == renderer;
+                Assert.Throws<NotInApplicationContextException>(() => renderer.Render());
+                Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null);
+                Assert.True(renderer.Canceled && canceled);
+            });
+            WithPlot(8, plot =>
+            {
+                PltPlotRenderer renderer = new PltPlotRenderer(plot, Application.DocumentManager.MdiActiveDocument);
+                renderer.ShowProgressBar = false;
+                Assert.Throws<PlotDataInvalidException>(() =>
+                    Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null));
+                Assert.False(renderer.Canceled);
+            });
+        }
+
+        [Fact]
+        public void PlotMapIsPlacedAsAMarkedBlockOfItsExportedDrawing()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "plt155-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            try
+            {
+                File.WriteAllText(Path.Combine(folder, "Town.xml"), TownModel);
+                File.WriteAllBytes(Path.Combine(folder, "plot.db"), new byte[0]);
+                using (SysConnection system = new SysConnection(new ConnectionIdentifier.SQLite(Path.Combine(folder, "plot.db"))))
+                {
+                    using (var command = system.CreateCommand(PlotTables))
+                        command.ExecuteNonQuery();
+                    IPlotBase plot = ((PlotConnection)PlotConnectionFactory.Instance.CreateConnection(new TBConnection(system))).GetPlot(7);
+                    InHost(() =>
+                    {
+                        Document document = Application.DocumentManager.MdiActiveDocument;
+                        PltDisplayModelMapBlockRefDescriptor placed = null;
+                        using (PltExternalDrawingRepository repository = new PltExternalDrawingRepository(new PltPlotRenderer(plot, document).PlotDwg))
+                        {
+                            repository.InsertUnscaled(ref placed, plot.MainMap, new[] { DisplayModelsRepositoryFactory.Create(folder) });
+                            Assert.True(File.Exists(repository.GetFilename(plot.MainMap)));
+                            Assert.Same(document, Application.DocumentManager.MdiActiveDocument);
+                        }
+                        using (Transaction transaction = document.Database.TransactionManager.StartTransaction())
+                        {
+                            BlockReference reference = (BlockReference)transaction.GetObject(placed.BlockRefId, OpenMode.ForRead);
+                            BlockTableRecord block = (BlockTableRecord)transaction.GetObject(reference.BlockTableRecord, OpenMode.ForRead);
+                            Assert.Equal("string_exportBlockName 70", block.Name);
+                            Assert.Equal("70", new PltXDataReader(block).GetParameter("ADSK_RENRITOR_PLOT_BLOCK_MAP_FID"));
+                            Assert.Equal("string_exportBlockRefLayerName string_exportBlockName 70", reference.Layer);
+                            transaction.Commit();
+                        }
+                    });
+                }
+            }
+            finally
+            {
+                try { Directory.Delete(folder, true); } catch (IOException) { }
+            }
+        }
+    }
+}
