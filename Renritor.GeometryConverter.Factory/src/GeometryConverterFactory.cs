@@ -11,7 +11,8 @@ namespace Renritor.GeometryConverter.Factory
         {
             Cad,
             API_TO_AutoCAD,
-            OgcConverter
+            OgcConverter,
+            WKT
         }
 
         private static readonly GeometryConverterFactory instance = new GeometryConverterFactory();
@@ -35,6 +36,8 @@ namespace Renritor.GeometryConverter.Factory
                     return new Renritor.GeometryConverter.AutoCAD.Converter();
                 case ConverterType.OgcConverter:
                     return new Renritor.GeometryConverter.Fdo.Converter();
+                case ConverterType.WKT:
+                    return new Renritor.GeometryConverter.Wkt.Converter();
                 default:
                     throw new ArgumentOutOfRangeException("type");
             }

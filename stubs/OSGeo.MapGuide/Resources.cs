@@ -85,7 +85,7 @@ namespace OSGeo.MapGuide
         }
     }
 
-    public class MgException : Exception
+    public partial class MgException : Exception
     {
         public MgException(string message) : base(message) { }
         public string GetExceptionMessage() { return Message; }
@@ -102,7 +102,7 @@ namespace OSGeo.MapGuide
         public MgInvalidResourceTypeException(string resource) : base("Invalid resource type: " + resource) { }
     }
 
-    public class MgResourceNotFoundException : MgException
+    public partial class MgResourceNotFoundException : MgException
     {
         public MgResourceNotFoundException(string resource) : base("Resource not found: " + resource) { }
     }

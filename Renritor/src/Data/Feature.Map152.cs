@@ -18,7 +18,7 @@ namespace Renritor.Data
     }
 
     /// <summary>A feature class of a data connection: its name and type.</summary>
-    public class FeatureClass
+    public partial class FeatureClass
     {
         public FeatureClass(TBConnection connection, string name, FeatureClassType type)
         {
