@@ -34,12 +34,12 @@ namespace OSGeo.FDO.Schema
 
 namespace OSGeo.FDO.Connections.Capabilities
 {
-    public interface IConnectionCapabilities : IDisposable
+    public partial interface IConnectionCapabilities : IDisposable
     {
         bool SupportsFlush();
     }
 
-    internal class ConnectionCapabilitiesImp : IConnectionCapabilities
+    internal partial class ConnectionCapabilitiesImp : IConnectionCapabilities
     {
         public bool SupportsFlush() { return true; }
         public void Dispose() { }

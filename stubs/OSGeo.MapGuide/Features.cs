@@ -124,7 +124,7 @@ namespace OSGeo.MapGuide
         public short GetPropertyType() { return PropertyType; }
     }
 
-    public class MgDataPropertyDefinition : MgPropertyDefinition
+    public partial class MgDataPropertyDefinition : MgPropertyDefinition
     {
         public MgDataPropertyDefinition(string name) : base(name, MgFeaturePropertyType.DataProperty) { DataType = MgPropertyType.String; Nullable = true; }
         public int DataType { get; set; }

@@ -9,7 +9,7 @@ namespace Autodesk.Gis.Map.UI
     /// its full path with BranchSeparator when FullPathText is set), the button opens the tree, and
     /// picking a node in the open tree selects it, closes the tree and raises SelectionChanged.
     /// </summary>
-    public class ComboBoxTree : UserControl
+    public partial class ComboBoxTree : UserControl
     {
         private readonly TextBox m_text = new TextBox();
         private readonly Button m_button = new Button();

@@ -1770,14 +1770,14 @@ namespace OSGeo.Map.BulkCopyManager
             {
                 foreach (SurveyPoint ithPoint in points)
                 {
-                    DataValue value = new DataValue(ithPoint.ObjectId);
+                    DataValue value = new Int64Value(ithPoint.ObjectId);
                     values.Add(value);
                 }
             }
             else
             {
                 // Keeps the IN list from being empty when no points are selected.
-                DataValue value = new DataValue(-1);
+                DataValue value = new Int64Value(-1);
                 values.Add(value);
             }
 

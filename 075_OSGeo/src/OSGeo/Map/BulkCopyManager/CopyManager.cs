@@ -15,6 +15,7 @@ using OSGeo.FDO.Xml;
 using OSGeo.MapGuide;
 using Autodesk.Fdo.Fdo.Utilities.BulkCopy;
 using OSGeo.FDO.Commands.LongTransaction;
+using ExceptionHandler = Autodesk.Gis.Map.Core.ExceptionHandler;
 
 namespace OSGeo.Map.BulkCopyManager
 {

@@ -1,0 +1,83 @@
+// Stand-in for the map server API (OSGeo.MapGuide): the members the bulk copy program (075) reads
+// beside the rest of this stand-in: a data or geometric property's remaining attributes, a feature
+// reader's values by position, a layer's geometry property (from its layer definition), and the
+// coordinate system catalog's code/WKT conversions (the catalog holds no EPSG table).
+using System;
+using System.Linq;
+using System.Xml.Linq;
+
+namespace OSGeo.MapGuide
+{
+    public partial class MgDataPropertyDefinition
+    {
+        public string GetDefaultValue() { return DefaultValue; }
+        public bool GetReadOnly() { return ReadOnly; }
+        public int GetPrecision() { return Precision; }
+        public int GetScale() { return Scale; }
+        public string GetQualifiedName() { return Name; }
+    }
+
+    public partial class MgGeometricPropertyDefinition
+    {
+        public bool ReadOnly { get; set; }
+        public bool GetHasElevation() { return HasElevation; }
+        public bool GetHasMeasure() { return HasMeasure; }
+        public bool GetReadOnly() { return ReadOnly; }
+        public string GetQualifiedName() { return Name; }
+    }
+
+    public partial class MgFeatureReader
+    {
+        public virtual int GetPropertyIndex(string propertyName) { return classDefinition.GetProperties().IndexOf(classDefinition.GetProperties()[propertyName]); }
+        public virtual bool IsNull(int index) { return IsNull(GetPropertyName(index)); }
+        public virtual string GetString(int index) { return GetString(GetPropertyName(index)); }
+        public virtual bool GetBoolean(int index) { return GetBoolean(GetPropertyName(index)); }
+        public virtual byte GetByte(int index) { return GetByte(GetPropertyName(index)); }
+        public virtual MgDateTime GetDateTime(int index) { return GetDateTime(GetPropertyName(index)); }
+        public virtual double GetDouble(int index) { return GetDouble(GetPropertyName(index)); }
+        public virtual short GetInt16(int index) { return GetInt16(GetPropertyName(index)); }
+        public virtual int GetInt32(int index) { return GetInt32(GetPropertyName(index)); }
+        public virtual long GetInt64(int index) { return GetInt64(GetPropertyName(index)); }
+        public virtual float GetSingle(int index) { return GetSingle(GetPropertyName(index)); }
+        public virtual MgByteReader GetGeometry(int index) { return GetGeometry(GetPropertyName(index)); }
+    }
+
+    public abstract partial class MgLayerBase
+    {
+        /// <summary>The geometry property the layer definition draws (its Geometry element).</summary>
+        public virtual string GetFeatureGeometryName()
+        {
+            if (layerDefinition == null)
+                return string.Empty;
+            XElement vector = XDocument.Parse(new MgResourceService().GetResourceContent(layerDefinition).ToString()).Root.Elements().First();
+            return (string)vector.Elements().FirstOrDefault(e => e.Name.LocalName == "Geometry") ?? string.Empty;
+        }
+    }
+
+    public partial class MgCoordinateSystemFactory
+    {
+        /// <summary>The WKT of a catalog system: geographic for the Lat Long systems, else projected
+        /// (or local) in meters, named by its code.</summary>
+        public string ConvertCoordinateSystemCodeToWkt(string code)
+        {
+            MgCoordinateSystem cs = CreateFromCode(code);
+            if (cs.GetProjectionCode() == MgCoordinateSystemProjectionCode.LL)
+                return "GEOGCS[\"" + cs.CsCode + "\",DATUM[\"WGS84\",SPHEROID[\"WGS84\",6378137,298.257223563]],PRIMEM[\"Greenwich\",0],UNIT[\"Degree\",0.0174532925199433]]";
+            if (cs.GetProjectionCode() == MgCoordinateSystemProjectionCode.Nerth)
+                return "LOCAL_CS[\"" + cs.CsCode + "\",LOCAL_DATUM[\"Local Datum\",0],UNIT[\"Meter\",1.0],AXIS[\"X\",EAST],AXIS[\"Y\",NORTH]]";
+            return "PROJCS[\"" + cs.CsCode + "\",GEOGCS[\"LL84\",DATUM[\"WGS84\",SPHEROID[\"WGS84\",6378137,298.257223563]],PRIMEM[\"Greenwich\",0],UNIT[\"Degree\",0.0174532925199433]],UNIT[\"Meter\",1.0]]";
+        }
+
+        /// <summary>The catalog code a WKT names (its first quoted name); an unknown one throws.</summary>
+        public string ConvertWktToCoordinateSystemCode(string wkt)
+        {
+            int start = wkt.IndexOf('"') + 1;
+            int end = start > 0 ? wkt.IndexOf('"', start) : -1;
+            if (end <= start)
+                throw new MgException("Not a coordinate system WKT: " + wkt);
+            return CreateFromCode(wkt.Substring(start, end - start)).CsCode;
+        }
+
+        public string ConvertEpsgCodeToWkt(int epsgCode) { throw new MgException("No EPSG code in the catalog: " + epsgCode); }
+    }
+}
