@@ -161,7 +161,7 @@ namespace OSGeo.MapGuide
         }
     }
 
-    public class MgCoordinateSystemTransform : MgGuardDisposable
+    public partial class MgCoordinateSystemTransform : MgGuardDisposable
     {
         private readonly MgCoordinateSystem source;
         private readonly MgCoordinateSystem target;

@@ -19,7 +19,7 @@ namespace Autodesk.Gis.Map.UI
     /// See the following page for more information on threading with .NET:
     /// http://www.codeproject.com/cs/designtechniques/aliencoder2.asp
     /// </summary>
-    public class ProgressIndicator : IDisposable
+    public partial class ProgressIndicator : IDisposable
     {
         private Thread m_thread = null;
         private ProgressControl m_progressDialog = null;

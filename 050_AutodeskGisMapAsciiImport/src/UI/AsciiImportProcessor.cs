@@ -373,7 +373,9 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             if (config == null)
                 throw new Exception(LocalizedStrings.GetString("ExclImportInvalidType"));
 
-            return new PreviewDataReader(config, fileName);
+            PreviewDataReader reader = new PreviewDataReader(config, fileName);
+            ColumnDescriptor.AssignRoles(reader.PropertyNames, config);
+            return reader;
         }
 
         //GetExtent returns the overall extent of the parsed collection

@@ -707,9 +707,9 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             switch ( idx )
             {
                 case 1:
-                    return LinearType.Ft;
+                    return LinearType.USSurveyFoot;
                 case 2:
-                    return LinearType.Foot;
+                    return LinearType.International_Foot_ft;
                 case 3:
                     return LinearType.Chain;
                 default:

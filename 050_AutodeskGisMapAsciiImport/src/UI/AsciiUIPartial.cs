@@ -15,27 +15,6 @@ using Autodesk.Gis.Map.AsciiImport.Utils;
 namespace Autodesk.Gis.Map.AsciiImport.UI
 {
 	/// <summary>
-	/// To hold the coordinate system  types
-	/// </summary>
-	enum CoordinateSystemType
-	{
-		/// <summary>
-		/// For the coordinate from DWG file
-		/// </summary>
-		DWG=0,
-
-		/// <summary>
-		/// For the coordinate from Last used in Map 3D
-		/// </summary>
-		LastUsed,
-
-		/// <summary>
-		/// For the coordinate from data store such as SDF/ARCSDE ...
-		/// </summary>
-		DataStore // such as SDF
-	};
-
-	/// <summary>
 	/// Combo box entry. ToString gives the display text through a localized format chosen by type.
 	/// </summary>
 	class CoordinateSystemComboboxItem

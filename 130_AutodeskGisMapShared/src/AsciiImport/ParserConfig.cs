@@ -34,7 +34,7 @@ namespace Autodesk.Gis.Map.Shared.AsciiImport
     }
 
     /// <summary>One parsed row as a point: its values picked from the row by the format's roles.</summary>
-    public class AsciiPoint
+    public partial class AsciiPoint
     {
         public AsciiPoint(object[] values, int[] indexProps)
         {
@@ -77,7 +77,7 @@ namespace Autodesk.Gis.Map.Shared.AsciiImport
     }
 
     /// <summary>A column of the preview.</summary>
-    public class ColumnDescriptor
+    public partial class ColumnDescriptor
     {
         public ColumnDescriptor(string name, Type type)
         {
