@@ -23,7 +23,7 @@ namespace OSGeo.FDO.Connections.Capabilities
         int[] Commands { get; }
     }
 
-    public interface ISchemaCapabilities : IDisposable
+    public partial interface ISchemaCapabilities : IDisposable
     {
         bool SupportsMultipleSchemas { get; }
         string ReservedCharactersForName { get; }
@@ -34,7 +34,7 @@ namespace OSGeo.FDO.Connections.Capabilities
         GeometryComponentType[] GeometryComponentTypes { get; }
     }
 
-    internal class FileProviderCapabilities : ICommandCapabilities, ISchemaCapabilities, IGeometryCapabilities
+    internal partial class FileProviderCapabilities : ICommandCapabilities, ISchemaCapabilities, IGeometryCapabilities
     {
         public int[] Commands
         {
@@ -75,7 +75,7 @@ namespace OSGeo.FDO.Connections
     public partial class IConnectionImp
     {
         public Capabilities.ICommandCapabilities CommandCapabilities { get { return new Capabilities.FileProviderCapabilities(); } }
-        public Capabilities.ISchemaCapabilities SchemaCapabilities { get { return new Capabilities.FileProviderCapabilities(); } }
+        public Capabilities.ISchemaCapabilities SchemaCapabilities { get { return new Capabilities.FileProviderCapabilities { ShapeFile = IsShp }; } }
         public Capabilities.IGeometryCapabilities GeometryCapabilities { get { return new Capabilities.FileProviderCapabilities(); } }
     }
 }

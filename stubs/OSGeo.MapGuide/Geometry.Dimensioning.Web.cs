@@ -235,11 +235,6 @@ namespace OSGeo.MapGuide
         public MgCoordinateSystemMeasure GetMeasure() { return new MgCoordinateSystemMeasure(this); }
     }
 
-    public partial class MgLayer
-    {
-        /// <summary>The geometry property the layer definition names (its Geometry element).</summary>
-        public override string GetFeatureGeometryName() { return geometryName ?? base.GetFeatureGeometryName(); }
-    }
 }
 
 namespace OSGeo.MapGuide

@@ -9,13 +9,10 @@ namespace OSGeo.MapGuide
     {
         private bool visible = true, displayInLegend = true;
         private string legendLabel = string.Empty;
-        private readonly string geometryName;
 
         public MgLayer(MgResourceIdentifier layerDefinition, MgResourceService resourceService)
             : base(layerDefinition, resourceService)
         {
-            var vector = System.Xml.Linq.XDocument.Parse(resourceService.GetResourceContent(layerDefinition).ToString()).Root.Elements().First();
-            geometryName = (string)vector.Elements().FirstOrDefault(e => e.Name.LocalName == "Geometry");
         }
 
         public override void SetVisible(bool bVisible) { visible = bVisible; }

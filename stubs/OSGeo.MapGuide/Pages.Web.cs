@@ -25,7 +25,6 @@ namespace OSGeo.MapGuide
 
     public partial class MgGeometricPropertyDefinition
     {
-        public bool ReadOnly { get; set; }
         public void SetReadOnly(bool readOnly) { ReadOnly = readOnly; }
         public void SetHasElevation(bool hasElevation) { HasElevation = hasElevation; }
         public void SetHasMeasure(bool hasMeasure) { HasMeasure = hasMeasure; }

@@ -20,9 +20,6 @@ namespace OSGeo.MapGuide
     {
         public MgLayerGroup Group { get { return GetGroup(); } set { SetGroup(value); } }
         public virtual void SetSelectable(bool selectable) { Selectable = selectable; }
-
-        /// <summary>The name of the geometry property of the layer's feature class.</summary>
-        public virtual string GetFeatureGeometryName() { return GetClassDefinition().DefaultGeometryPropertyName; }
     }
 
     public abstract partial class MgLayerGroup

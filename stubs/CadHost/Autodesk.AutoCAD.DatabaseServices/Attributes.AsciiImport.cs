@@ -1,38 +1,16 @@
 // Stand-in for the CAD program's block attributes, text styles and block scale as the map add-on's
 // ASCII import (050) uses them (Autodesk.AutoCAD.DatabaseServices: AttributeDefinition,
-// AttributeReference, AttributeCollection, TextStyleTable, BlockReference.ScaleFactors/BlockUnit,
-// BlockTableRecordEnumerator; Autodesk.AutoCAD.Geometry.Scale3d).
+// AttributeReference, AttributeCollection, TextStyleTable, BlockReference.BlockUnit).
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.Runtime;
 
-namespace Autodesk.AutoCAD.Geometry
-{
-    [Serializable]
-    public struct Scale3d
-    {
-        public Scale3d(double factor) : this(factor, factor, factor) { }
-
-        public Scale3d(double x, double y, double z)
-        {
-            X = x;
-            Y = y;
-            Z = z;
-        }
-
-        public double X { get; private set; }
-        public double Y { get; private set; }
-        public double Z { get; private set; }
-    }
-}
-
 namespace Autodesk.AutoCAD.DatabaseServices
 {
     public partial class DBText
     {
-        public double Height { get; set; } = 0.2;
         public ObjectId TextStyleId { get; set; }
     }
 
@@ -111,26 +89,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
             get { return attributes ?? (attributes = new AttributeCollection(this)); }
         }
 
-        public Scale3d ScaleFactors { get; set; } = new Scale3d(1.0);
-
         /// <summary>The units of the block's definition, for scaling it into the drawing's.</summary>
         public UnitsValue BlockUnit { get; set; } = UnitsValue.Undefined;
-    }
-
-    /// <summary>Walks the entity ids of a block definition.</summary>
-    public sealed class BlockTableRecordEnumerator : IEnumerator
-    {
-        private readonly IEnumerator ids;
-
-        internal BlockTableRecordEnumerator(IEnumerator ids) { this.ids = ids; }
-
-        public ObjectId Current { get { return (ObjectId)ids.Current; } }
-
-        object IEnumerator.Current { get { return ids.Current; } }
-
-        public bool MoveNext() { return ids.MoveNext(); }
-
-        public void Reset() { ids.Reset(); }
     }
 
     [Serializable]
