@@ -1,3 +1,4 @@
+using Autodesk.Map.Metadata.FGDC;
 using System.Xml.Serialization;
 using System.Collections.Generic;
 

@@ -84,6 +84,7 @@ namespace Autodesk.Map.Metadata.Common.UI
             base.OnMouseClick(e);
             for (int i = 0; i < CustomButtons.Count; i++)
                 if (CustomButtons[i].Bounds.Contains(e.Location)) { PerformEdit(i); return; }
+            PerformEdit(-1); // the value's text opens the handler's editor
         }
 
         protected override void OnPaint(PaintEventArgs e)

@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Drawing;
 using System.Windows.Forms;
+using System.Xml;
 
 namespace Autodesk.Map.Metadata.Common.UI
 {
@@ -163,6 +164,45 @@ namespace Autodesk.Map.Metadata.Common.UI
         public PropertyTreeNode Node { get; set; }
     }
 
+    /// <summary>
+    /// A node's value cell: edited with the control the tree's handler names for the node (else a text box). A custom
+    /// control gets the node's text and a copy of its element (in a document of its own) to edit.
+    /// </summary>
+    public class PropertyTreeViewCell : DataGridViewTextBoxCell
+    {
+        PropertyTreeNode Node { get { return RowIndex < 0 || OwningRow == null ? null : ((PropertyTreeViewRow)OwningRow).Node; } }
+
+        IPropertyTreeViewHandler Handler
+        {
+            get { PropertyTreeNode node = Node; return node == null || node.PropertyTreeView == null ? null : node.PropertyTreeView.Handler; }
+        }
+
+        public override Type EditType
+        {
+            get
+            {
+                Type type = Handler == null ? null : Handler.ConstructEditingType(Node);
+                return type ?? base.EditType;
+            }
+        }
+
+        public override void InitializeEditingControl(int rowIndex, object initialFormattedValue, DataGridViewCellStyle dataGridViewCellStyle)
+        {
+            DataGridViewCustomEditingControl custom = DataGridView.EditingControl as DataGridViewCustomEditingControl;
+            if (custom == null) { base.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle); return; }
+            PropertyTreeNode node = Node;
+            object data = node.Data;
+            XmlElement element = data as XmlElement;
+            if (element != null)
+            {
+                XmlDocument copy = new XmlDocument();
+                copy.AppendChild(copy.ImportNode(element, true));
+                data = copy.DocumentElement;
+            }
+            custom.Value = new DataGridViewCustomEditingValue(node.Value, data);
+        }
+    }
+
     /// <summary>The property tree's grid: Tab and Shift+Tab are handed to the tree, which moves to the next editable row.</summary>
     public class CustomDataGridView : DataGridView
     {
@@ -226,7 +266,7 @@ namespace Autodesk.Map.Metadata.Common.UI
             _grid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill;
             _grid.RowTemplate = new PropertyTreeViewRow();
             _grid.Columns.Add(new DataGridViewTextBoxColumn { Name = "Name", ReadOnly = true });
-            _grid.Columns.Add(new DataGridViewTextBoxColumn { Name = "Value" });
+            _grid.Columns.Add(new DataGridViewTextBoxColumn { Name = "Value", CellTemplate = new PropertyTreeViewCell() });
             _grid.CellClick += (s, e) => { OnNodeCellClick(s, e); if (NodeCellClick != null) NodeCellClick(this, e); };
             _grid.CellDoubleClick += (s, e) => OnNodeCellDoubleClick(s, e);
             _grid.CellMouseMove += (s, e) => OnNodeCellMouseMove(s, e);
@@ -313,13 +353,28 @@ namespace Autodesk.Map.Metadata.Common.UI
         {
             PropertyTreeNode node = GetPropertyTreeNode(e.RowIndex);
             if (node == null || e.ColumnIndex != 1 || !_grid.IsCurrentCellInEditMode) return;
-            if (Handler != null && !Handler.Validate(node, e.FormattedValue)) e.Cancel = true;
+            DataGridViewCustomEditingControl custom = _grid.EditingControl as DataGridViewCustomEditingControl;
+            _customValue = custom != null && custom.EditingControlValueChanged ? custom.Value : null;
+            if (Handler != null && !Handler.Validate(node, custom != null ? (object)custom.Value : e.FormattedValue)) e.Cancel = true;
         }
+
+        DataGridViewCustomEditingValue _customValue;
 
         void Grid_CellEndEdit(object sender, DataGridViewCellEventArgs e)
         {
             PropertyTreeNode node = GetPropertyTreeNode(e.RowIndex);
             if (node == null || e.ColumnIndex != 1) return;
+            if (_customValue != null)
+            {
+                // A custom editor's result replaces the node's element; the cell shows its text.
+                DataGridViewCustomEditingValue value = _customValue;
+                _customValue = null;
+                node.Data = value.EditValue;
+                _grid.Rows[e.RowIndex].Cells[1].Value = value.DisplayValue;
+                if (NodeValueChanged != null) NodeValueChanged(this, new DataGridViewCellValueEventArgs(1, e.RowIndex) { Value = value });
+                if (EditCommitted != null) EditCommitted(this, EventArgs.Empty);
+                return;
+            }
             object v = _grid.Rows[e.RowIndex].Cells[1].Value;
             SetValue(node, e.RowIndex, v == null ? string.Empty : v.ToString());
         }

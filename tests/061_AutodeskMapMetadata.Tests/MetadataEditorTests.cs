@@ -9,19 +9,6 @@ using Xunit;
 /// <summary>The metadata editor (Windows Forms, under Xvfb) on metadata of the current standard: an edit through its property tree is applied and saved.</summary>
 public class MetadataEditorTests
 {
-    static IEnumerable<Control> All(Control c) { return new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(All)); }
-
-    static PropertyTreeNode Find(PropertyTreeNode node, string name)
-    {
-        if (node.Name == name) return node;
-        foreach (PropertyTreeNode child in node.Nodes)
-        {
-            PropertyTreeNode found = Find(child, name);
-            if (found != null) return found;
-        }
-        return null;
-    }
-
     [Fact]
     public void EditInThePropertyTreeIsAppliedAndSaved()
     {
@@ -37,13 +24,13 @@ public class MetadataEditorTests
             Application.DoEvents();
 
             // The identification tab holds the citation's title.
-            All(editor).OfType<TabStrip>().Single().SelectedIndex = System.Array.IndexOf(service.Handler.GetMetadtaTabs(editor.RootNode), "idinfo");
-            MetadataPropertyTreeView view = All(editor).OfType<MetadataPropertyTreeView>().Single();
-            PropertyTreeNode title = Find(view.RootNode, "title");
+            MetadataTestSupport.All(editor).OfType<TabStrip>().Single().SelectedIndex = System.Array.IndexOf(service.Handler.GetMetadtaTabs(editor.RootNode), "idinfo");
+            MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
+            PropertyTreeNode title = MetadataTestSupport.Find(view.RootNode, "title");
             Assert.NotNull(title);
             Assert.Equal("Parcels", title.Value);
             Assert.True(view.CommitValue(title, "Parcels 2024"));
-            Button apply = All(editor).OfType<Button>().Single(b => b.Name == "_btnApply");
+            Button apply = MetadataTestSupport.All(editor).OfType<Button>().Single(b => b.Name == "_btnApply");
             Assert.True(apply.Enabled);
             apply.PerformClick();
 

@@ -8,24 +8,7 @@ using Xunit;
 /// <summary>The metadata service as the map add-on uses it: the test folder is the installation (handlers, Support\Metadata), a temporary folder the user's.</summary>
 public class MetadataServiceTests
 {
-    static string Install { get { return AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar; } }
-
-    /// <summary>Points the service at the installation and a new user folder; the user folder's configuration file is given or absent.</summary>
-    internal static MetadataService Start(string userConfiguration = null)
-    {
-        string user = Path.Combine(Path.GetTempPath(), "metadata-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
-        Directory.CreateDirectory(user);
-        MetadataConstants.METADATA_CONFIGURATION_PATH = Install;
-        MetadataConstants.METADATA_DEFAULT_CONFIGURATION_FILE_NEW = Path.Combine(Install, "Support", "Metadata", "MetadataConfig.xml");
-        MetadataConstants.METADATA_CONFIGURATION_FILE = user + "MetadataConfiguration.xml";
-        MetadataConstants.METADATA_CONFIGURATION_FILE_NEW = user + "MetadataConfig.xml";
-        MetadataConstants.METADATA_BACKUP_DIRECTORY = user;
-        MetadataConstants.METADATA_TEMPLATE_DIRECTORY = user + "Template" + Path.DirectorySeparatorChar;
-        if (userConfiguration != null) File.WriteAllText(MetadataConstants.METADATA_CONFIGURATION_FILE_NEW, userConfiguration);
-        MetadataService service = MetadataService.Instance;
-        Assert.True(service.Initialize(true));
-        return service;
-    }
+    internal static MetadataService Start(string userConfiguration = null) { return MetadataTestSupport.Start("Default", userConfiguration); }
 
     static string Text(Metadata metadata, string path)
     {
@@ -37,7 +20,6 @@ public class MetadataServiceTests
     public void CreateFromVariablesSaveAsTemplateAndLoadBack()
     {
         MetadataService service = Start();
-        Assert.Equal("Default", service.Standard);
         Assert.Equal("Autodesk.Map.Metadata.Default.DefaultSpecializationHandler", service.Handler.GetType().FullName);
 
         var variables = new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" }, { "AUTOSYNC_WEST_BOUNDING_COORDINATE", "-71.5" }, { "AUTOSYNC_ABSTRACT", "Land parcels" } };

@@ -1,4 +1,4 @@
-namespace Autodesk.Gis.Map.Metadata.FGDC {
+namespace Autodesk.Map.Metadata.FGDC {
   
   /// <remarks/>
   [System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "2.0.50727.42")]

@@ -1,4 +1,4 @@
-namespace Autodesk.Map.Metadata.FGDC.Custom
+namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 {
     using System;
     using System.Windows.Forms;

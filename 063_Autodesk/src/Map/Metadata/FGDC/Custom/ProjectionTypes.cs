@@ -1,6 +1,7 @@
 namespace Autodesk.Map.Metadata.FGDC.Custom
 {
     using System;
+    using Autodesk.Map.Metadata.FGDC.Custom.Dialog;
     using System.Collections.Generic;
     using System.Text;
     using Autodesk.Map.Metadata;

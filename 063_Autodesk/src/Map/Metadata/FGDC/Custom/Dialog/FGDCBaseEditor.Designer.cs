@@ -38,7 +38,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             this.tableLayoutPanel3 = new System.Windows.Forms.TableLayoutPanel();
             this._spEditor = new System.Windows.Forms.SplitContainer();
             this._editorContainer = new System.Windows.Forms.Panel();
-            this._elementDescriptorViewer = new Autodesk.Map.Metadata.FGDC.Custom.ElementDescriptorViewer();
+            this._elementDescriptorViewer = new Autodesk.Map.Metadata.ElementDescriptorViewer();
             this.tableLayoutPanel2 = new System.Windows.Forms.TableLayoutPanel();
             this.button1 = new System.Windows.Forms.Button();
             this.button2 = new System.Windows.Forms.Button();

@@ -5,8 +5,9 @@ using System.Xml.Schema;
 using System.ComponentModel;
 using Autodesk.Map.Metadata.Common;
 using System.Collections.Generic;
+using Autodesk.Map.Metadata.FGDC.Custom.Dialog;
 
-namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
+namespace Autodesk.Map.Metadata.FGDC
 {
 	[XmlRootAttribute("dataqual", Namespace = "", IsNullable = false)]
 	[Serializable]

@@ -1,0 +1,51 @@
+// Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (the property grid's date and number
+// editing controls), written from their callers in 063.
+using System;
+using System.Globalization;
+using System.Windows.Forms;
+
+namespace Autodesk.Map.Metadata.Common.UI
+{
+    /// <summary>A date cell's editor: a date picker whose Value the handler reads.</summary>
+    public class DataGirdViewCalendarEditingControl : DateTimePicker, IDataGridViewEditingControl
+    {
+        bool _changed;
+
+        public DataGirdViewCalendarEditingControl() { Format = DateTimePickerFormat.Short; }
+
+        protected override void OnValueChanged(EventArgs e)
+        {
+            base.OnValueChanged(e);
+            _changed = true;
+            if (EditingControlDataGridView != null) EditingControlDataGridView.NotifyCurrentCellDirty(true);
+        }
+
+        public DataGridView EditingControlDataGridView { get; set; }
+        public object EditingControlFormattedValue { get { return Value.ToShortDateString(); } set { DateTime d; if (value is string && DateTime.TryParse((string)value, out d)) Value = d; } }
+        public int EditingControlRowIndex { get; set; }
+        public bool EditingControlValueChanged { get { return _changed; } set { _changed = value; } }
+        public Cursor EditingPanelCursor { get { return Cursors.Default; } }
+        public bool RepositionEditingControlOnValueChange { get { return false; } }
+        public void ApplyCellStyleToEditingControl(DataGridViewCellStyle style) { Font = style.Font; }
+        public bool EditingControlWantsInputKey(Keys keyData, bool dataGridViewWantsInputKey) { return !dataGridViewWantsInputKey; }
+        public object GetEditingControlFormattedValue(DataGridViewDataErrorContexts context) { return EditingControlFormattedValue; }
+        public void PrepareEditingControlForEdit(bool selectAll) { _changed = false; }
+    }
+
+    /// <summary>A number cell's editor: text that must read as a number between MinValue and MaxValue, rounded to Precision places.</summary>
+    public class DataGridViewDoubleEditingControl : DataGridViewTextBoxEditingControl
+    {
+        public double MinValue { get; set; } = double.MinValue;
+        public double MaxValue { get; set; } = double.MaxValue;
+        public int Precision { get; set; } = 6;
+
+        protected override void OnValidating(System.ComponentModel.CancelEventArgs e)
+        {
+            base.OnValidating(e);
+            double d;
+            if (Text.Length == 0) return;
+            if (!double.TryParse(Text, NumberStyles.Float, CultureInfo.InvariantCulture, out d) || d < MinValue || d > MaxValue) { e.Cancel = true; return; }
+            Text = Math.Round(d, Precision).ToString(CultureInfo.InvariantCulture);
+        }
+    }
+}

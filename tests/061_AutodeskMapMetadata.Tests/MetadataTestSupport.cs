@@ -1,0 +1,49 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Autodesk.Map.Metadata;
+using Autodesk.Map.Metadata.Common.UI;
+using Xunit;
+
+/// <summary>What the metadata tests share (compiled into each handler's tests): the service started on this folder, controls and nodes found by name.</summary>
+static class MetadataTestSupport
+{
+    static string Install { get { return AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar; } }
+
+    /// <summary>
+    /// Points the service at the installation (the test folder: handlers, Support/Metadata) and a new user folder, whose
+    /// configuration file is given or absent, and makes the given profile current.
+    /// </summary>
+    internal static MetadataService Start(string standard, string userConfiguration = null)
+    {
+        string user = Path.Combine(Path.GetTempPath(), "metadata-" + Guid.NewGuid().ToString("N")) + Path.DirectorySeparatorChar;
+        Directory.CreateDirectory(user);
+        MetadataConstants.METADATA_CONFIGURATION_PATH = Install;
+        MetadataConstants.METADATA_DEFAULT_CONFIGURATION_FILE_NEW = Path.Combine(Install, "Support", "Metadata", "MetadataConfig.xml");
+        MetadataConstants.METADATA_CONFIGURATION_FILE = user + "MetadataConfiguration.xml";
+        MetadataConstants.METADATA_CONFIGURATION_FILE_NEW = user + "MetadataConfig.xml";
+        MetadataConstants.METADATA_BACKUP_DIRECTORY = user;
+        MetadataConstants.METADATA_TEMPLATE_DIRECTORY = user + "Template" + Path.DirectorySeparatorChar;
+        if (userConfiguration != null) File.WriteAllText(MetadataConstants.METADATA_CONFIGURATION_FILE_NEW, userConfiguration);
+        MetadataService service = MetadataService.Instance;
+        Assert.True(service.Initialize(true));
+        Assert.Equal("FGDC", service.Standard); // the shipped configuration's current profile
+        service.Standard = standard;
+        return service;
+    }
+
+    internal static IEnumerable<Control> All(Control c) { return new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(All)); }
+
+    internal static PropertyTreeNode Find(PropertyTreeNode node, string name)
+    {
+        if (node.Name == name) return node;
+        foreach (PropertyTreeNode child in node.Nodes)
+        {
+            PropertyTreeNode found = Find(child, name);
+            if (found != null) return found;
+        }
+        return null;
+    }
+}

@@ -1,0 +1,88 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using System.Xml;
+using Autodesk.Map.Metadata;
+using Autodesk.Map.Metadata.Common.UI;
+using Xunit;
+
+/// <summary>The FGDC handler (063) as the metadata service loads it from the configuration's FGDC profile (the current one as shipped).</summary>
+public class FGDCHandlerTests
+{
+    static MetadataService Start() { return MetadataTestSupport.Start("FGDC"); }
+
+    static string Text(Metadata metadata, string path)
+    {
+        XmlNode node = metadata.Content.SelectSingleNode(path);
+        return node == null ? null : node.InnerText;
+    }
+
+    [Fact]
+    public void FgdcProfileCreatesValidatesAndLoadsItsDocuments()
+    {
+        MetadataService service = Start();
+        Assert.Equal("Autodesk.Map.Metadata.FGDC.FGDCSpecializationHandler", service.Handler.GetType().FullName);
+
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" }, { "AUTOSYNC_WEST_BOUNDING_COORDINATE", "-71.5" } });
+        Assert.True(service.ValidateMetadata(metadata));
+        Assert.Equal("Parcels", Text(metadata, "idinfo/citation/citeinfo/title"));
+        Assert.Equal("-71.500000", Text(metadata, "idinfo/spdom/bounding/westbc"));
+        Assert.Equal("FGDC-STD-001-1998", Text(metadata, "metainfo/metstdv"));
+        Assert.Equal(new[] { "idinfo", "dataqual", "spdoinfo", "spref", "eainfo", "distinfo", "metainfo" }, service.Handler.GetMetadtaTabs(null));
+
+        // A section the standard does not have makes the document invalid.
+        Metadata other = service.CreateMetadata(null);
+        other.Content.AppendChild(other.Content.OwnerDocument.CreateElement("MD_DataIdentification"));
+        Assert.False(service.ValidateMetadata(other));
+
+        using (var stream = new MemoryStream())
+        {
+            service.SerializerMetadata(stream, metadata);
+            stream.Position = 0;
+            Assert.Equal(metadata.Content.OuterXml, service.DeserializerMetadata(stream).Content.OuterXml);
+        }
+    }
+
+    [Fact]
+    public void SpatialDataOrganizationEditorOpensFromThePropertyTreeAndItsSaveReachesTheDocument()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            editor.InitializeUI();
+            editor.Show();
+            Application.DoEvents();
+            MetadataTestSupport.All(editor).OfType<TabStrip>().Single().SelectedIndex = 2; // spdoinfo
+            MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
+            PropertyTreeNode node = MetadataTestSupport.Find(view.RootNode, "spdoinfo");
+            Assert.Equal(PropertyTreeNodeDataType.Customized, node.DataType);
+
+            view.DataGridView.CurrentCell = view.DataGridView[1, node.RowIndex];
+            Assert.True(view.DataGridView.BeginEdit(true));
+            var cell = Assert.IsType<DataGridViewCustomEditingControl>(view.DataGridView.EditingControl);
+
+            // The dialog is modal: a timer answers it as a user would, then saves.
+            string dialog = null;
+            var timer = new Timer { Interval = 200 };
+            timer.Tick += (s, e) =>
+            {
+                Form form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "FGDCSpatialDataOrganizationInfoEditor" && f.Visible);
+                if (form == null) return;
+                timer.Stop();
+                dialog = form.GetType().Name;
+                MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxIndirectSpatialReference").Text = "County parcel index";
+                MetadataTestSupport.All(form).OfType<Button>().Single(b => b.Name == "_btnSave").PerformClick();
+            };
+            timer.Start();
+            cell.PerformEdit(-1);
+            Assert.Equal("FGDCSpatialDataOrganizationInfoEditor", dialog);
+            Assert.True(view.DataGridView.EndEdit());
+
+            Assert.Equal("County parcel index", Text(metadata, "spdoinfo/indspref"));
+        }
+    }
+}
