@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (the property grid's date and number
-// editing controls), written from their callers in 063.
+// editing controls, and the text and choice editors whose value a standard builds), written from their callers in 063 and 123.
 using System;
 using System.Globalization;
 using System.Windows.Forms;
@@ -47,5 +47,56 @@ namespace Autodesk.Map.Metadata.Common.UI
             if (!double.TryParse(Text, NumberStyles.Float, CultureInfo.InvariantCulture, out d) || d < MinValue || d > MaxValue) { e.Cancel = true; return; }
             Text = Math.Round(d, Precision).ToString(CultureInfo.InvariantCulture);
         }
+    }
+}
+
+namespace Autodesk.Map.Metadata.Common.UI
+{
+    /// <summary>A cell editor of one input control whose text a standard's subclass turns into the element it stores (BuildCustomEditingValue).</summary>
+    public abstract class DataGridViewCustomInputEditingControl : UserControl, IDataGridViewEditingControl
+    {
+        bool _changed;
+
+        protected DataGridViewCustomInputEditingControl(Control input)
+        {
+            input.Dock = DockStyle.Fill;
+            input.TextChanged += (s, e) =>
+            {
+                _changed = true;
+                if (EditingControlDataGridView != null) EditingControlDataGridView.NotifyCurrentCellDirty(true);
+            };
+            Controls.Add(input);
+            Input = input;
+        }
+
+        protected Control Input { get; private set; }
+
+        /// <summary>The text typed and the element built from it.</summary>
+        public DataGridViewCustomEditingValue Value { get { return BuildCustomEditingValue(Input.Text); } }
+
+        protected virtual DataGridViewCustomEditingValue BuildCustomEditingValue(string sValue) { return new DataGridViewCustomEditingValue(sValue, null); }
+
+        public DataGridView EditingControlDataGridView { get; set; }
+        public object EditingControlFormattedValue { get { return Input.Text; } set { Input.Text = value as string; } }
+        public int EditingControlRowIndex { get; set; }
+        public bool EditingControlValueChanged { get { return _changed; } set { _changed = value; } }
+        public Cursor EditingPanelCursor { get { return Cursors.IBeam; } }
+        public bool RepositionEditingControlOnValueChange { get { return false; } }
+        public void ApplyCellStyleToEditingControl(DataGridViewCellStyle style) { Input.Font = style.Font; }
+        public bool EditingControlWantsInputKey(Keys keyData, bool dataGridViewWantsInputKey) { return !dataGridViewWantsInputKey; }
+        public object GetEditingControlFormattedValue(DataGridViewDataErrorContexts context) { return Input.Text; }
+        public void PrepareEditingControlForEdit(bool selectAll) { _changed = false; }
+    }
+
+    public class DataGridViewCustomTextBoxEditingControl : DataGridViewCustomInputEditingControl
+    {
+        public DataGridViewCustomTextBoxEditingControl() : base(new TextBox { BorderStyle = BorderStyle.None }) { }
+        public TextBox EditingTextBox { get { return (TextBox)Input; } }
+    }
+
+    public class DataGridViewCustomComboBoxEditingControl : DataGridViewCustomInputEditingControl
+    {
+        public DataGridViewCustomComboBoxEditingControl() : base(new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }) { }
+        public ComboBox EditingComboBox { get { return (ComboBox)Input; } }
     }
 }
