@@ -10,6 +10,8 @@ namespace Autodesk.Map.Metadata {
         
         /// <remarks/>
         sfequat,
+        /// <remarks>The scale factor at the equator under the name 060 gives it.</remarks>
+        factor = sfequat,
         
         /// <remarks/>
         stdparll,
@@ -23,6 +25,8 @@ namespace Autodesk.Map.Metadata {
         
         /// <remarks/>
         sfprjorg,
+        /// <remarks>The scale factor at the projection origin under the name 060 gives it.</remarks>
+        factor = sfprjorg,
         
         /// <remarks/>
         stdparll,

@@ -1,0 +1,108 @@
+// Autodesk.Map.Catalog.Resource: the map add-on's catalog resource core (the resources a catalog storage holds, their
+// addresses and kinds), written from its callers in 058-060 with the members they use.
+using System;
+using Autodesk.Map.Metadata.Common;
+using Autodesk.Map.Metadata.Common.Collections;
+
+namespace Autodesk.Map.Catalog.Resource
+{
+    /// <summary>The kinds of catalog resources.</summary>
+    public enum ResourceType
+    {
+        ResourceStorageResource, FileResource, FolderResource, MapSessionResource, MapFileSessionResource, MapsResources,
+        MapResource, LayerResource, FeatureConnectionResource, FeatureResources, FeatureClassResources, FeatureClassResource,
+        SchemaResource, ClassificationSetResource, ClassificationResource, ObjectClassesResource, ObjectClassResource,
+        DataStoresResources, DataServiceResources, DataServiceResource, FeatureServer
+    }
+
+    /// <summary>A storage's state: not connected, connected, or connected with its items ready to be listed.</summary>
+    public enum ResourceStorageState { Disconnected, Connected, OkToGetAllItems }
+
+    /// <summary>The storage (a folder, a data store, the map session) that holds resources.</summary>
+    public interface IResourceStorage
+    {
+        ResourceStorageState State { get; }
+    }
+
+    /// <summary>A resource's address: protocol, host (a drawing, a server), path within the host, and the local file path.</summary>
+    public class ResourceURI
+    {
+        public ResourceURI(string protocol, string host, string path, string localPath)
+        {
+            Protocol = protocol ?? string.Empty;
+            Host = host ?? string.Empty;
+            Path = path ?? string.Empty;
+            LocalPath = localPath ?? string.Empty;
+        }
+
+        public string Protocol { get; private set; }
+        public string Host { get; private set; }
+        public string Path { get; private set; }
+        public string LocalPath { get; private set; }
+
+        public override string ToString() { return Protocol + "://" + Host + "/" + Path; }
+    }
+
+    /// <summary>
+    /// A resource of a catalog storage: its address, kind, name, parent and children. A kind that has children builds
+    /// them when it is initialized (OnInitialize).
+    /// </summary>
+    public class Resource : IComposite, IDisposable
+    {
+        protected IResourceStorage _storage;
+        protected ResourceURI _identifer;
+        protected ResourceType _type;
+        protected IComposite _parent;
+        protected GenericCollection<IComposite> _items = new GenericCollection<IComposite>();
+        string _displayName;
+        bool _initialized;
+
+        public Resource(IResourceStorage storage, ResourceURI identifier, ResourceType type)
+        {
+            _storage = storage;
+            _identifer = identifier;
+            _type = type;
+        }
+
+        public ResourceURI Identifier { get { return _identifer; } }
+        public ResourceType Type { get { return _type; } }
+        public IResourceStorage Storage { get { return _storage; } }
+
+        /// <summary>The name set for the resource, else the last part of its path (or its local file's name).</summary>
+        public virtual string DisplayName
+        {
+            get
+            {
+                if (_displayName != null) return _displayName;
+                string path = _identifer.Path.Length > 0 ? _identifer.Path : _identifer.LocalPath;
+                return path.Substring(path.LastIndexOfAny(new[] { '/', '\\' }) + 1);
+            }
+            set { _displayName = value; }
+        }
+
+        public virtual IComposite Parent { get { return _parent; } set { _parent = value; } }
+        public virtual bool HasChildren { get { Initialize(); return _items.Count > 0; } }
+        public virtual GenericCollection<IComposite> Items { get { Initialize(); return _items; } }
+
+        /// <summary>The kind of the resource as the map program's metadata names it (a file's extension by default).</summary>
+        public virtual string GetCIPType()
+        {
+            return System.IO.Path.GetExtension(_identifer.LocalPath).TrimStart('.').ToUpperInvariant();
+        }
+
+        /// <summary>Builds the children once.</summary>
+        public void Initialize()
+        {
+            if (_initialized) return;
+            _initialized = true;
+            OnInitialize();
+        }
+
+        /// <summary>Builds the children again.</summary>
+        public virtual void Refresh() { _items.Clear(); OnInitialize(); }
+
+        protected virtual void OnInitialize() { }
+
+        public virtual void Dispose() { }
+    }
+}

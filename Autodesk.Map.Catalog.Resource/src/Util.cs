@@ -1,0 +1,17 @@
+// Autodesk.Map.Catalog.Resource: the map add-on's catalog resource core (what a file is), written from its callers in 058-060.
+using System;
+using System.IO;
+
+namespace Autodesk.Map.Catalog.Resource
+{
+    public static class Util
+    {
+        static readonly string[] RasterExtensions = { ".bmp", ".gif", ".jpg", ".jpeg", ".jp2", ".png", ".tif", ".tiff", ".ecw", ".sid", ".dem", ".img", ".cal", ".rlc", ".pcx" };
+
+        /// <summary>Whether the file is a raster image, by its extension.</summary>
+        public static bool IsRasterFile(string filePath)
+        {
+            return Array.IndexOf(RasterExtensions, Path.GetExtension(filePath).ToLowerInvariant()) >= 0;
+        }
+    }
+}
