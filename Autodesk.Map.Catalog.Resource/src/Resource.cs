@@ -43,10 +43,7 @@ namespace Autodesk.Map.Catalog.Resource
         public override string ToString() { return Protocol + "://" + Host + "/" + Path; }
     }
 
-    /// <summary>
-    /// A resource of a catalog storage: its address, kind, name, parent and children. A kind that has children builds
-    /// them when it is initialized (OnInitialize).
-    /// </summary>
+    /// <summary>A resource of a catalog storage: its address, kind, name, parent and children.</summary>
     public class Resource : IComposite, IDisposable
     {
         protected IResourceStorage _storage;
@@ -55,7 +52,6 @@ namespace Autodesk.Map.Catalog.Resource
         protected IComposite _parent;
         protected GenericCollection<IComposite> _items = new GenericCollection<IComposite>();
         string _displayName;
-        bool _initialized;
 
         public Resource(IResourceStorage storage, ResourceURI identifier, ResourceType type)
         {
@@ -64,7 +60,7 @@ namespace Autodesk.Map.Catalog.Resource
             _type = type;
         }
 
-        public ResourceURI Identifier { get { return _identifer; } }
+        public ResourceURI Identifer { get { return _identifer; } }
         public ResourceType Type { get { return _type; } }
         public IResourceStorage Storage { get { return _storage; } }
 
@@ -81,27 +77,14 @@ namespace Autodesk.Map.Catalog.Resource
         }
 
         public virtual IComposite Parent { get { return _parent; } set { _parent = value; } }
-        public virtual bool HasChildren { get { Initialize(); return _items.Count > 0; } }
-        public virtual GenericCollection<IComposite> Items { get { Initialize(); return _items; } }
+        public virtual bool HasChildren { get { return _items.Count > 0; } }
+        public virtual GenericCollection<IComposite> Items { get { return _items; } }
 
         /// <summary>The kind of the resource as the map program's metadata names it (a file's extension by default).</summary>
         public virtual string GetCIPType()
         {
             return System.IO.Path.GetExtension(_identifer.LocalPath).TrimStart('.').ToUpperInvariant();
         }
-
-        /// <summary>Builds the children once.</summary>
-        public void Initialize()
-        {
-            if (_initialized) return;
-            _initialized = true;
-            OnInitialize();
-        }
-
-        /// <summary>Builds the children again.</summary>
-        public virtual void Refresh() { _items.Clear(); OnInitialize(); }
-
-        protected virtual void OnInitialize() { }
 
         public virtual void Dispose() { }
     }
