@@ -72,17 +72,6 @@ namespace OSGeo.MapGuide
         }
     }
 
-    public class MgCoordinateCollection : MgGuardDisposable
-    {
-        private readonly List<MgCoordinate> items = new List<MgCoordinate>();
-
-        public void Add(MgCoordinate coordinate) { items.Add(coordinate); }
-        public int GetCount() { return items.Count; }
-        public MgCoordinate GetItem(int index) { return items[index]; }
-        public void Clear() { items.Clear(); }
-        internal IEnumerable<MgCoordinate> Items { get { return items; } }
-    }
-
     public class MgCoordinateIterator : MgGuardDisposable
     {
         private readonly List<MgCoordinate> coordinates;
@@ -112,25 +101,6 @@ namespace OSGeo.MapGuide
         }
     }
 
-    public class MgLinearRing : MgGeometryComponent
-    {
-        internal MgLinearRing(MgCoordinateCollection coordinates)
-        {
-            Coordinates = coordinates.Items.ToList();
-        }
-
-        internal List<MgCoordinate> Coordinates { get; private set; }
-    }
-
-    public class MgLinearRingCollection : MgGuardDisposable
-    {
-        private readonly List<MgLinearRing> items = new List<MgLinearRing>();
-
-        public void Add(MgLinearRing ring) { items.Add(ring); }
-        public int GetCount() { return items.Count; }
-        public MgLinearRing GetItem(int index) { return items[index]; }
-    }
-
     public class MgPolygon : MgGeometry
     {
         internal MgPolygon(IGeometry geometry) : base(geometry) { }
@@ -141,12 +111,7 @@ namespace OSGeo.MapGuide
         public MgLineString CreateLineString(MgCoordinateCollection coordinates)
         {
             using (var factory = new FgfGeometryFactory())
-                return new MgLineString(factory.CreateGeometry("LINESTRING (" + MgGeometry.Text(coordinates.Items) + ")"));
-        }
-
-        public MgLinearRing CreateLinearRing(MgCoordinateCollection coordinates)
-        {
-            return new MgLinearRing(coordinates);
+                return new MgLineString(factory.CreateGeometry("LINESTRING (" + MgGeometry.Text(coordinates) + ")"));
         }
 
         public MgPolygon CreatePolygon(MgLinearRing outerRing, MgLinearRingCollection innerRings)
@@ -279,35 +244,6 @@ namespace OSGeo.MapGuide
 
 namespace OSGeo.MapGuide
 {
-    public static class MgFeatureSpatialOperations
-    {
-        public const int Contains = 0;
-        public const int Crosses = 1;
-        public const int Disjoint = 2;
-        public const int Equals = 3;
-        public const int Intersects = 4;
-        public const int Overlaps = 5;
-        public const int Touches = 6;
-        public const int Within = 7;
-        public const int CoveredBy = 8;
-        public const int Inside = 9;
-        public const int EnvelopeIntersects = 10;
-    }
-
-    public partial class MgFeatureQueryOptions
-    {
-        internal string SpatialFilterProperty { get; private set; }
-        internal MgGeometry SpatialFilterGeometry { get; private set; }
-        internal int SpatialFilterOperation { get; private set; }
-
-        public void SetSpatialFilter(string geometryProperty, MgGeometry geometry, int spatialOperation)
-        {
-            SpatialFilterProperty = geometryProperty;
-            SpatialFilterGeometry = geometry;
-            SpatialFilterOperation = spatialOperation;
-        }
-    }
-
     public partial class MgDataPropertyDefinition
     {
         public void SetDefaultValue(string defaultValue) { DefaultValue = defaultValue; }

@@ -98,10 +98,10 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>A closed ring of coordinates, the boundary of a polygon.</summary>
-    public class MgLinearRing : MgGuardDisposable
+    public class MgLinearRing : MgGeometryComponent
     {
         internal MgLinearRing(IEnumerable<MgCoordinate> coordinates) { Coordinates = coordinates.ToList(); }
-        public MgLinearRing(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+        public MgLinearRing(IntPtr cPtr, bool cMemoryOwn) { }
         internal List<MgCoordinate> Coordinates { get; private set; }
     }
 
@@ -114,18 +114,6 @@ namespace OSGeo.MapGuide
     public partial class MgGeometryFactory
     {
         public MgLinearRing CreateLinearRing(MgCoordinateCollection coordinates) { return new MgLinearRing(coordinates); }
-
-        /// <summary>A polygon of the outer ring and the inner rings (none when null).</summary>
-        public MgGeometry CreatePolygon(MgLinearRing outerRing, MgLinearRingCollection innerRings)
-        {
-            var rings = new List<MgLinearRing> { outerRing };
-            if (innerRings != null) rings.AddRange(innerRings);
-            var wkt = new StringBuilder("POLYGON (");
-            wkt.Append(string.Join(", ", rings.Select(r => "(" + string.Join(", ", r.Coordinates.Select(c =>
-                c.X.ToString("R", CultureInfo.InvariantCulture) + " " + c.Y.ToString("R", CultureInfo.InvariantCulture))) + ")")));
-            wkt.Append(")");
-            return new MgWktReaderWriter().Read(wkt.ToString());
-        }
     }
 
     /// <summary>Spatial tests by envelopes, as the feature data library stand-in answers its spatial filters.</summary>
