@@ -402,7 +402,7 @@ Public Class ClientSymbolLayer
             End If
         Catch ex1 As MgInvalidRepositoryTypeException
             Return False
-        Catch ex2 As Exception
+        Catch ex2 As System.Exception
             ' A repository type error wrapped in another exception is also reported as a missing
             ' library.
             If ex2.Message.Contains("MgInvalidRepositoryTypeException") Then

@@ -155,7 +155,7 @@ Public Class DigitizationResultParser
 
             Return True
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             Dim exMessage As String
             Parse = False
             ' A coordinate system failure is recognized only by the exception message text. The

@@ -182,7 +182,7 @@ Partial Public Class MapInterface
 
                         digitizationResParser = New DigitizationResultParser(Me.MapName, mSiteConnection, Application)
                         If digitizationResParser.Parse(interact.Value) = False Then
-                            Throw New Exception(My.Resources.MapInterfaceErrorOnParsingPoint)
+                            Throw New System.Exception(My.Resources.MapInterfaceErrorOnParsingPoint)
                         End If
 
                         Dim result() As String
@@ -236,7 +236,7 @@ Partial Public Class MapInterface
                 jscode.AppendLine("  MapWindow.TBRefreshMap();")
 
                 ' The AJAX viewer is told not to force another refresh after TBRefreshMap.
-                If Application.Web.WebViewerType = WebViewerType.AJAXWebLayout Then
+                If Application.Web.WebViewerType = WebViewerType.Ajax Then
                     jscode.AppendLine("  var MGMap=MapWindow.getMap();")
                     jscode.AppendLine("  MGMap.Document.ForceRefresh=false;")
                 End If
@@ -555,7 +555,7 @@ Partial Public Class MapInterface
         jsRes.AppendLine("if (MapWindow.getViewerStatus(0))")
         jsRes.AppendLine("{")
         jsRes.AppendFormat(vbTab & vbTab & "MapWindow.TB_MGMapName='{0}';", MapName.ToString())
-        If Application.Web.WebViewerType = WebViewerType.AJAXWebLayout Then
+        If Application.Web.WebViewerType = WebViewerType.Ajax Then
             jsRes.AppendLine(vbTab & vbTab & "MapWindow.TB_ClearSelection();")
         Else
             Dim resourceService As MgResourceService = mSiteConnection.CreateService(MgServiceType.ResourceService)

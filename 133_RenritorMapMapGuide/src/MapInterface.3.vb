@@ -329,7 +329,7 @@ Partial Public Class MapInterface
         ' Clears the document-wide refresh flag after TBRefreshMap for the AJAX viewer.
         sb.AppendLine("  MGMap.Document.ForceRefresh=false;")
       End If
-    Catch ex As Exception
+    Catch ex As System.Exception
       Application.MessageBox(String.Format(My.Resources.MapInterfaceCantAccess, ex.ToString()))
     End Try
     sb.AppendLine("}")
@@ -372,7 +372,7 @@ Partial Public Class MapInterface
         sb.AppendLine("  var MGMap=MapWindow.getMap();")
         sb.AppendLine("  MGMap.Document.ForceRefresh=false;")
       End If
-    Catch ex As Exception
+    Catch ex As System.Exception
       Application.MessageBox(String.Format(My.Resources.MapInterfaceCantAccess, ex.ToString()))
     End Try
     sb.AppendLine("}")

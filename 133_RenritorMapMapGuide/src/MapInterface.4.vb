@@ -200,7 +200,7 @@ Partial Public Class MapInterface
                 If Not parser.Parse(interaction.Value) Then
                     ' A failed parse raises an exception, which the Catch turns into a False
                     ' result with orientation 0.
-                    Throw New Exception(My.Resources.MapInterfaceErrorOnParsingPoint)
+                    Throw New System.Exception(My.Resources.MapInterfaceErrorOnParsingPoint)
                 End If
 
                 'Zerteilte Koordinaten in x und y wert aufteilen!
@@ -236,7 +236,7 @@ Partial Public Class MapInterface
             refreshScript.AppendLine("  MapWindow.TBRefreshMap();")
 
             ' The ForceRefresh flag is only set for the WebLayout viewer type.
-            If Me.Application.Web.WebViewerType = WebViewerType.WebLayout Then
+            If Me.Application.Web.WebViewerType = WebViewerType.Ajax Then
                 refreshScript.AppendLine("  var MGMap=MapWindow.getMap();")
                 refreshScript.AppendLine("  MGMap.Document.ForceRefresh=false;")
             End If
@@ -246,7 +246,7 @@ Partial Public Class MapInterface
 
             Return GetOrientation
 
-        Catch e As Exception
+        Catch e As System.Exception
             ' Any exception, including one from parsing or from the services, is reported only
             ' as False with orientation 0.
             orientationGon = 0

@@ -22,10 +22,6 @@ Partial Public Class MapInterface
     Private mSiteConnection As MgSiteConnection
     Private snapEnableWhileDigitizing As Boolean
     Private mSnapRadius As Double
-    ''' <summary>
-    ''' Indexed by connection handle minus one, as read by GetViews.
-    ''' </summary>
-    Private viewsList As ArrayList
 
     ''' <summary>
     ''' Converts the selection xml to arrays of FIDs, handles and tabIDs 
@@ -41,7 +37,7 @@ Partial Public Class MapInterface
 
         ' With this viewer type and no XML, the call succeeds with all three arrays left
         ' Nothing instead of reading the stored selection.
-        If Application.Web.WebViewerType = WebViewerType.pMVC Then
+        If Application.Web.WebViewerType = WebViewerType.GeosynHtml5 Then
             If String.IsNullOrEmpty(selectioinXml) Then
                 Return True
             End If
@@ -339,7 +335,7 @@ Partial Public Class MapInterface
                 "{")
             sb.AppendLine( _
             "  MapWindow.TB_MGMapName='" + MapName.ToString + "';")
-            If Application.Web.WebViewerType = WebViewerType.pMVC Then
+            If Application.Web.WebViewerType = WebViewerType.GeosynHtml5 Then
                 ForceClientLayerFresh(layers_list)
                 sb.AppendLine( _
                     "  MapWindow.TBRefreshMap();")
@@ -556,7 +552,7 @@ Partial Public Class MapInterface
                         ' Exactly one feature must come back from the pick. An error is raised
                         ' for any other count.
                         If featureIds.Length <> 1 Then
-                            Throw New Exception(My.Resources.MapInterfaceTooManyFeaturesSelected)
+                            Throw New System.Exception(My.Resources.MapInterfaceTooManyFeaturesSelected)
                         End If
                         FID = Val(featureIds(0))
 
@@ -703,7 +699,7 @@ Partial Public Class MapInterface
         Catch ex As MgException
             Application.MessageBox(ex.GetExceptionMessage)
             Return MapPromptStatus.Error
-        Catch ex As Exception
+        Catch ex As System.Exception
             Application.MessageBox(ex.Message)
             Return MapPromptStatus.Error
         End Try
@@ -773,7 +769,7 @@ Partial Public Class MapInterface
             ' A height is asked for only on 3D connections and only when the editor service
             ' exists. Otherwise, or if that prompt is not OK, z stays 0.
             If Connection.DefaultDimension = 3 Then
-                Dim mapINputServuce As MapGuideEditorService = Application.Application.Services.GetService(GetType(MapGuideEditorService))
+                Dim mapINputServuce As MapGuideEditorService = Application.Services.GetService(GetType(MapGuideEditorService))
                 If mapINputServuce IsNot Nothing Then
                     Dim options As New Renritor.Map.PromptResults.MapPromptDoubleOptions(My.Resources.InputHeight)
                     options.DefaultValue = z

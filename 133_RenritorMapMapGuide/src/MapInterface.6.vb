@@ -60,7 +60,7 @@ Partial Public Class MapInterface
         extrems = New Double(3) {}
 
         Try
-            If Application.Web.WebViewerType = WebViewerType.ActiveX Then
+            If Application.Web.WebViewerType = WebViewerType.WebViewerDWF Then
                 Dim javaScriptCodeStream As New Stream()
                 Dim info As New Interaction()
                 ' window.open with an empty URL and the name "Main" plus SessionId returns the
@@ -155,7 +155,7 @@ Partial Public Class MapInterface
 
             End Using
 
-        Catch exp As Exception
+        Catch exp As System.Exception
             GetDrawingExtrems = Nothing
             Throw exp
         Finally
@@ -457,7 +457,7 @@ Partial Public Class MapInterface
 
             End If
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             ' Show error message
             Dim str As String = String.Format(My.Resources.MapInterfaceErrorInMapInterfaceExecuteUpdate, ex.ToString())
             Application.MessageBox(str)
@@ -530,7 +530,7 @@ Partial Public Class MapInterface
 
                     Dim attOri As Attribute = pInfo.Attributes(sOrientation)
 
-                    If Not attOri = Nothing AndAlso Not attOri.IsDBNull Then
+                    If Not attOri Is Nothing AndAlso Not attOri.IsDBNull Then
 
                         dOri = attOri.ValueDouble
 
@@ -560,7 +560,7 @@ Partial Public Class MapInterface
 
             Next
 
-        Catch exp As Exception
+        Catch exp As System.Exception
             Application.MessageBox(exp.Message)
         End Try
 
@@ -613,7 +613,7 @@ Partial Public Class MapInterface
 
             Return Nothing
 
-        Catch exp As Exception
+        Catch exp As System.Exception
             Application.MessageBox(exp.Message)
         End Try
 
@@ -642,7 +642,7 @@ Partial Public Class MapInterface
             ' and any other point gets 0.
             If isFirst AndAlso isHole Then
 
-                If p.Interpretation = Interpretations.Begin Then
+                If p.Interpretation = Interpretations.Line Then
                     interpretation = 10
                 ElseIf p.Interpretation = Interpretations.End Then
                     interpretation = 11
@@ -650,7 +650,7 @@ Partial Public Class MapInterface
 
             Else
 
-                If p.Interpretation = Interpretations.Begin Then
+                If p.Interpretation = Interpretations.Line Then
                     interpretation = 0
                 ElseIf p.Interpretation = Interpretations.End Then
                     interpretation = 1
@@ -662,9 +662,9 @@ Partial Public Class MapInterface
 
             ' The arc codes 2/3 are applied after the Begin/End step, so they override it even
             ' on the first point of a hole.
-            If p.Interpretation = Interpretations.BeginArc Then
+            If p.Interpretation = Interpretations.ArcBegin Then
                 interpretation = 2
-            ElseIf p.Interpretation = Interpretations.EndArc Then
+            ElseIf p.Interpretation = Interpretations.Arc Then
                 interpretation = 3
             End If
 
@@ -736,7 +736,7 @@ Partial Public Class MapInterface
 
             End If
 
-        Catch exp As Exception
+        Catch exp As System.Exception
             ' Show error message
             Application.MessageBox(exp.Message)
             Return False
@@ -805,7 +805,7 @@ Partial Public Class MapInterface
 
                     Dim culture As CultureInfo = CultureInfo.InvariantCulture
 
-                    If Application.Web.WebViewerType = WebViewerType.ActiveX Then
+                    If Application.Web.WebViewerType = WebViewerType.WebViewerDWF Then
                         javaScriptCodeStream.AppendLine(vbTab & "var mcsW=MapWindow.GetMapWidth();")
                         javaScriptCodeStream.AppendLine(vbTab & "var mcsH=MapWindow.GetMapHeight();")
                         javaScriptCodeStream.AppendLine(vbTab & "var curScale=MapWindow.GetScale();")
@@ -875,7 +875,7 @@ Partial Public Class MapInterface
                 End If
 
             End Using
-        Catch exp As Exception
+        Catch exp As System.Exception
             Application.MsgBox(exp.Message)
         End Try
 

@@ -60,21 +60,13 @@ Partial Public Class MapInterface
 
     Private mMapName As String
 
-    Private mSessionID As String
-
-    Private mSiteConnection As MgSiteConnection
-
     Private symbolPointLayer As ClientSymbolLayer
 
     Private mMarkSymbol As String
 
     Private markingCounter As Integer
 
-    Private snapEnableWhileDigitizing As Boolean
-
     Private isResourceStringLoaded As Boolean
-
-    Private mSnapRadius As Double
 
     Private mJobId As Long
 
@@ -103,6 +95,9 @@ Partial Public Class MapInterface
     ''' </summary>
     Private defCsCode As New Regex("XY-(\w){1,4}", RegexOptions.Compiled Or RegexOptions.IgnoreCase)
 
+    ''' <summary>
+    ''' Indexed by connection handle minus one, as read by GetViews.
+    ''' </summary>
     Private viewsList As ArrayList = New ArrayList()
 
     ''' <summary>
@@ -446,7 +441,7 @@ Partial Public Class MapInterface
             currentMap.Save(resService)
 
             ' The browser redraw depends on a user-specific setting that defaults to True.
-            If Application.Settings.ReadBoolean(SettingsThema, JobRegenerateGraphicAfterJobSelect, Renritor.Settings.Dependency.UserSpecific, True) Then
+            If Application.Settings.ReadBoolean(SettingsThema, JobRegenerateGraphicAfterJobSelect, Renritor.Settings.Dependency.User, True) Then
 
                 Dim sbCmdRefresh As StringBuilder = New StringBuilder()
                 sbCmdRefresh.AppendLine("var MainWindow=window.open('','Main" & mApplication.SessionId & "');")
@@ -603,7 +598,7 @@ Partial Public Class MapInterface
             End If
             ' The not-found error is rethrown as a general Exception with a hint to contact
             ' the administrator appended to its message.
-            Throw New Exception(ex.Message & My.Resources.MapInterfaceCheckAdministrator)
+            Throw New System.Exception(ex.Message & My.Resources.MapInterfaceCheckAdministrator)
         Finally
             ' we need to ensure unmanaged resources are disposed properly
             If resourceService IsNot Nothing Then

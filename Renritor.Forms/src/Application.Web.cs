@@ -122,7 +122,7 @@ namespace Renritor.Forms
     }
 
     /// <summary>The session's web viewer and the script code its logic adds to the next page.</summary>
-    public class WebState
+    public partial class WebState
     {
         private readonly List<string> javaScriptCode = new List<string>();
 

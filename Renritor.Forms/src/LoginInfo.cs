@@ -48,7 +48,7 @@ namespace Renritor.Forms
     }
 
     /// <summary>Helpers of the product's web output.</summary>
-    public static class Tools
+    public static partial class Tools
     {
         /// <summary>The text as the inside of a JavaScript string literal.</summary>
         public static string ToJava(string text)

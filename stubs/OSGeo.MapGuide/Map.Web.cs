@@ -135,13 +135,32 @@ namespace OSGeo.MapGuide
     {
         private readonly MgMap map;
 
-        public MgSelection(MgMap map)
+        public MgSelection(MgMap map) : base(map)
         {
             this.map = map;
         }
 
+        private static readonly Dictionary<string, string> saved = new Dictionary<string, string>();
+
+        /// <summary>Keeps the selection as the map's (by map name) for the process, as the session repository would.</summary>
         public void Save(MgResourceService resourceService, string mapName)
         {
+            lock (saved)
+                saved[mapName] = ToXml();
+        }
+
+        public void Save(MgResourceService resourceService)
+        {
+            Save(resourceService, map.GetName());
+        }
+
+        /// <summary>The selection saved for the map name (none where none was).</summary>
+        public void Open(MgResourceService resourceService, string mapName)
+        {
+            string xml;
+            lock (saved)
+                saved.TryGetValue(mapName, out xml);
+            FromXml(xml ?? string.Empty);
         }
 
         public override MgFeatureReader GetSelectedFeatures(MgLayerBase layer, string featureClass, bool mappedOnly)

@@ -89,7 +89,7 @@ namespace OSGeo.MapGuide
     /// <summary>A selection of a map: feature ids per layer and class; the selected features are read through the layer.</summary>
     public partial class MgSelectionBase : MgResource
     {
-        private readonly List<Tuple<MgLayerBase, string, int>> ids = new List<Tuple<MgLayerBase, string, int>>();
+        private readonly List<Tuple<MgLayerBase, string, long>> ids = new List<Tuple<MgLayerBase, string, long>>();
 
         protected MgSelectionBase(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected MgSelectionBase() { }
@@ -99,7 +99,7 @@ namespace OSGeo.MapGuide
 
         public virtual void AddFeatureIdInt32(MgLayerBase layer, string className, int identifier)
         {
-            ids.Add(Tuple.Create(layer, className, identifier));
+            ids.Add(Tuple.Create(layer, className, (long)identifier));
         }
 
         /// <summary>The filter on the layer's identity property that matches the selected ids of the class.</summary>

@@ -65,7 +65,7 @@ namespace OSGeo.MapGuide
         public MgService() { }
     }
 
-    public class MgServiceType
+    public partial class MgServiceType
     {
         public const int ResourceService = 0;
         public const int DrawingService = 1;

@@ -52,7 +52,7 @@ namespace Renritor.Map
     /// The map interface a session works through (the web site's is the map server's, 133): its
     /// coordinate systems, the drawing's system and the transformations between them.
     /// </summary>
-    public abstract class MapInterface
+    public abstract partial class MapInterface
     {
         public abstract ICoordinateSystems CoordinateSystems { get; }
 

@@ -18,7 +18,7 @@ namespace Renritor.Data
     }
 
     /// <summary>A feature class of a data connection: its name and type.</summary>
-    public class FeatureClass
+    public partial class FeatureClass
     {
         public FeatureClass(TBConnection connection, string name, FeatureClassType type)
         {
@@ -72,7 +72,7 @@ namespace Renritor.Data
     }
 
     /// <summary>A column value of a feature.</summary>
-    public class Attribute
+    public partial class Attribute
     {
         public Attribute(string name, object value)
         {

@@ -60,7 +60,7 @@ namespace Renritor.Data
     }
 
     /// <summary>The jobs of a connection and the one selected.</summary>
-    public class JobCollection : List<Job>
+    public partial class JobCollection : List<Job>
     {
         public Job Selected { get; set; }
     }

@@ -5,7 +5,7 @@ namespace Renritor.Graphic
 {
     /// <summary>Base of the product's geometries.</summary>
     [Serializable]
-    public abstract class Geometry
+    public abstract partial class Geometry
     {
     }
 
@@ -55,7 +55,7 @@ namespace Renritor.Graphic
 
     /// <summary>A line of vertices; arc middle points are marked by their interpretation.</summary>
     [Serializable]
-    public class LineString : Geometry
+    public partial class LineString : Geometry
     {
         private readonly List<LinePoint> points = new List<LinePoint>();
 
@@ -126,7 +126,7 @@ namespace Renritor.Graphic
 
     /// <summary>An axis-aligned box.</summary>
     [Serializable]
-    public class BoundingCube
+    public partial class BoundingCube
     {
         public double MinX { get; set; }
         public double MinY { get; set; }

@@ -4,7 +4,7 @@ namespace Renritor.Graphic
 {
     /// <summary>A single position.</summary>
     [Serializable]
-    public class Point : Geometry
+    public partial class Point : Geometry
     {
         public Point()
         {

@@ -14,7 +14,7 @@ namespace Renritor.Services
     }
 
     /// <summary>The application's services, found by the type they are asked for.</summary>
-    public class ServiceContainer
+    public partial class ServiceContainer
     {
         private readonly List<object> services = new List<object>();
 

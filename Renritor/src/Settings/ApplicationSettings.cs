@@ -15,7 +15,7 @@ namespace Renritor.Settings
     /// The product's settings by theme and name, read from the program's configuration file
     /// (appSettings key "Theme.Name"); a missing one gives the caller's default.
     /// </summary>
-    public class ApplicationSettings
+    public partial class ApplicationSettings
     {
         public string ReadString(string theme, string name, Dependency dependency, string defaultValue)
         {

@@ -176,7 +176,7 @@ namespace Renritor.Data.Sys
     }
 
     /// <summary>A workspace: a named document with the plug-ins (assembly-qualified type names) it loads.</summary>
-    public class Workspace
+    public partial class Workspace
     {
         public Workspace(long id, string name, string description)
         {
