@@ -72,7 +72,7 @@ namespace Renritor.Data
     }
 
     /// <summary>A column value of a feature.</summary>
-    public class Attribute
+    public partial class Attribute
     {
         public Attribute(string name, object value)
         {
