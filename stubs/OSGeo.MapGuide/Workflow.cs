@@ -56,75 +56,16 @@ namespace OSGeo.MapGuide
         public const int mfgtSolid = Solid;
     }
 
-    /// <summary>The spatial operations of a spatial filter, in the feature data library's order.</summary>
-    public class MgFeatureSpatialOperations
-    {
-        public const int Contains = 0;
-        public const int Crosses = 1;
-        public const int Disjoint = 2;
-        public const int Equals = 3;
-        public const int Intersects = 4;
-        public const int Overlaps = 5;
-        public const int Touches = 6;
-        public const int Within = 7;
-        public const int CoveredBy = 8;
-        public const int Inside = 9;
-        public const int EnvelopeIntersects = 10;
-    }
-
     public partial class MgFeatureQueryOptions
     {
         private static readonly string[] Operations = { "CONTAINS", "CROSSES", "DISJOINT", "EQUALS", "INTERSECTS", "OVERLAPS",
             "TOUCHES", "WITHIN", "COVEREDBY", "INSIDE", "ENVELOPEINTERSECTS" };
-        private string spatialFilter;
-
-        /// <summary>Selects the features whose geometry property stands in the given relation to the geometry.</summary>
-        public void SetSpatialFilter(string geometryProperty, MgGeometry geometry, int spatialOperation)
-        {
-            spatialFilter = geometryProperty + " " + Operations[spatialOperation] + " GeomFromText('" + geometry.ToString() + "')";
-        }
 
         private string WithSpatialFilter(string filter)
         {
-            if (spatialFilter == null) return filter;
+            if (SpatialFilterGeometry == null) return filter;
+            string spatialFilter = SpatialFilterProperty + " " + Operations[SpatialFilterOperation] + " GeomFromText('" + SpatialFilterGeometry.ToString() + "')";
             return string.IsNullOrEmpty(filter) ? spatialFilter : "(" + filter + ") AND (" + spatialFilter + ")";
-        }
-    }
-
-    public class MgCoordinateCollection : MgListCollection<MgCoordinate>
-    {
-        public MgCoordinateCollection() { }
-        public MgCoordinateCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
-    }
-
-    /// <summary>A closed ring of coordinates, the boundary of a polygon.</summary>
-    public class MgLinearRing : MgGuardDisposable
-    {
-        internal MgLinearRing(IEnumerable<MgCoordinate> coordinates) { Coordinates = coordinates.ToList(); }
-        public MgLinearRing(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
-        internal List<MgCoordinate> Coordinates { get; private set; }
-    }
-
-    public class MgLinearRingCollection : MgListCollection<MgLinearRing>
-    {
-        public MgLinearRingCollection() { }
-        public MgLinearRingCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
-    }
-
-    public partial class MgGeometryFactory
-    {
-        public MgLinearRing CreateLinearRing(MgCoordinateCollection coordinates) { return new MgLinearRing(coordinates); }
-
-        /// <summary>A polygon of the outer ring and the inner rings (none when null).</summary>
-        public MgGeometry CreatePolygon(MgLinearRing outerRing, MgLinearRingCollection innerRings)
-        {
-            var rings = new List<MgLinearRing> { outerRing };
-            if (innerRings != null) rings.AddRange(innerRings);
-            var wkt = new StringBuilder("POLYGON (");
-            wkt.Append(string.Join(", ", rings.Select(r => "(" + string.Join(", ", r.Coordinates.Select(c =>
-                c.X.ToString("R", CultureInfo.InvariantCulture) + " " + c.Y.ToString("R", CultureInfo.InvariantCulture))) + ")")));
-            wkt.Append(")");
-            return new MgWktReaderWriter().Read(wkt.ToString());
         }
     }
 
