@@ -9,7 +9,7 @@ using Renritor.Web.App.Positionfinder;
 using Renritor.Forms;
 using Resources;
 
-public partial class TBWebPositionFinder : Renritor.Web.App.BasePage
+public partial class TBWebPositionFinder : BasePage
 {
     #region Constants
 

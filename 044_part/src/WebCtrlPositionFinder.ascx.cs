@@ -9,7 +9,7 @@ using Renritor.Data;
 using Renritor.Forms;
 using Renritor.Web.App;
 using Renritor.Web.App.Positionfinder;
-using Renritor.Data.Provider.ConnectionIdentifier;
+using static Renritor.Data.Provider.ConnectionIdentifier;
 using System.Drawing;
 
 public partial class WebCtrlPositionFinder : System.Web.UI.UserControl, IWebGISControl

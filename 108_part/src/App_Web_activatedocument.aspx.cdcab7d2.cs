@@ -7,7 +7,7 @@ using System.Web.UI.WebControls;
 using System.Web.UI.WebControls.WebParts;
 using Renritor.Web.App;
 using Resources;
-public class ActivateDocument : Page, System.Web.SessionState.IRequiresSessionState
+public class ActivateDocument : System.Web.UI.Page, System.Web.SessionState.IRequiresSessionState
 {
     protected System.Web.Profile.DefaultProfile Profile { get { return ((System.Web.Profile.DefaultProfile)(Context.Profile)); } }
     protected ASP.global_asax ApplicationInstance { get { return ((ASP.global_asax)(Context.ApplicationInstance)); } }

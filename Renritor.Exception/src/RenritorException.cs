@@ -120,9 +120,33 @@ namespace Renritor.Exception
         {
         }
 
+        /// <summary>An error of a statement the product ran for <paramref name="caller"/>.</summary>
+        public TBException(string message, TBExceptionCaller caller, string commandText)
+            : base(message)
+        {
+            Caller = caller;
+            CommandText = commandText;
+        }
+
+        /// <summary>Where the error arose; None where not told.</summary>
+        public TBExceptionCaller Caller { get; private set; }
+
+        /// <summary>The statement that failed; null where none.</summary>
+        public string CommandText { get; private set; }
+
         protected TBException(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
             : base(info, context)
         {
         }
+    }
+}
+
+namespace Renritor.Exception
+{
+    /// <summary>The places a <see cref="TBException"/> comes from that callers tell apart.</summary>
+    public enum TBExceptionCaller
+    {
+        None,
+        TBPositionFinderEntry_ExecuteSequentialSearch
     }
 }

@@ -76,6 +76,14 @@ namespace Renritor.Forms
             get { return application.Document != null && string.Equals(application.Document.Name, name, StringComparison.OrdinalIgnoreCase) ? application.Document : null; }
         }
 
+        /// <summary>Opens the workspace of the document of the name, without a window, as the application's document.</summary>
+        public Document Open(string name, DocumentViews views, object window, bool withoutWindow)
+        {
+            if (!application.OpenWorkspace(name))
+                throw new InvalidOperationException(application.InitErrors.Description);
+            return application.Document;
+        }
+
         /// <summary>Has the web page show the active document's map again.</summary>
         public void Refresh()
         {
@@ -156,6 +164,8 @@ namespace Renritor.Forms
         /// <summary>The HTML5 viewer.</summary>
         GeosynHtml5 = 4,
         /// <summary>The DWF viewer (the 2006 viewer's kind).</summary>
-        WebViewerDWF = MapGuide2006
+        WebViewerDWF = MapGuide2006,
+        /// <summary>The flexible layout as the position finder's page names it.</summary>
+        FusionCustomized = Fusion
     }
 }

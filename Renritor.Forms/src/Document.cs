@@ -25,9 +25,26 @@ namespace Renritor.Forms
         public Workspace Workspace { get; private set; }
 
         /// <summary>The document's id: its workspace's.</summary>
-        public long Id
+        /// <summary>The id of the workspace's document in the system database (TB_DOCUMENT); empty when it has none.</summary>
+        public Guid Id
         {
-            get { return Workspace.Id; }
+            get
+            {
+                Renritor.Data.Sys.Document document = Connection.TBSysConnection.Documents.ForWorkspace(Workspace.Id);
+                return document == null ? System.Guid.Empty : document.ID;
+            }
+        }
+
+        /// <summary>Whether the document's plug-ins are loaded.</summary>
+        public bool IsInitialized { get; private set; }
+
+        /// <summary>The views the document opens with.</summary>
+        public DocumentViews DocumentViews { get; } = new DocumentViews();
+
+        /// <summary>The map logic of the document's connection, made on first use.</summary>
+        public Renritor.Map.MapLogic Map
+        {
+            get { return Connection.GetMapLogic() ?? Renritor.Map.MapLogicService.GetInstance().CreateMapLogic(null, Connection); }
         }
 
         public string Name
@@ -57,6 +74,7 @@ namespace Renritor.Forms
                 plugIns.Add(plugIn);
                 plugIn.OnLoad(this, EventArgs.Empty);
             }
+            IsInitialized = true;
         }
 
         internal void Close()
@@ -64,10 +82,17 @@ namespace Renritor.Forms
             for (int i = plugIns.Count - 1; i >= 0; i--)
                 plugIns[i].OnUnload(this, EventArgs.Empty);
             plugIns.Clear();
+            IsInitialized = false;
         }
     }
 
     /// <summary>A plug-in a workspace loads into its document.</summary>
+    /// <summary>The names of a document's views (its maps) to open.</summary>
+    [Serializable]
+    public class DocumentViews : List<string>
+    {
+    }
+
     public abstract class DocumentPlugIn
     {
         public Document Document { get; internal set; }

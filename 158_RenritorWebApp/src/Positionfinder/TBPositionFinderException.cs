@@ -7,7 +7,7 @@ namespace Renritor.Web.App.Positionfinder
     /// Ausnahme, die im Fehlerfall im Positionfinder geworfen wird
     /// </summary>
     [Serializable()]
-    public class TBPositionFinderException : Exception
+    public class TBPositionFinderException : System.Exception
     {
         /// <summary>
         /// Initialisiert eine neue Instanz der Klasse <see cref="TBPositionFinderException"/> ohne Message Text
@@ -30,7 +30,7 @@ namespace Renritor.Web.App.Positionfinder
         /// </summary>
         /// <param name="message">Die Message, die ausgegeben werden soll</param>
         /// <param name="exception">Die Inner Exception die mitgegeben wurde</param>
-        public TBPositionFinderException(String message, Exception exception)
+        public TBPositionFinderException(String message, System.Exception exception)
             : base(message, exception)
         {
         }

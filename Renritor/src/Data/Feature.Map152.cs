@@ -29,6 +29,12 @@ namespace Renritor.Data
 
         public TBConnection Connection { get; private set; }
 
+        /// <summary>The class's id (TB_FEATURECLASS), the TID of its features.</summary>
+        public long ID { get; internal set; }
+
+        /// <summary>The table holding the class's features by their FID (column ID).</summary>
+        public string TableName { get; internal set; }
+
         public string Name { get; private set; }
 
         public FeatureClassType Type { get; private set; }

@@ -22,7 +22,7 @@ namespace Renritor.Map
     /// The product's logic over the map of a connection: here, the map's message line. Each
     /// message is logged and kept, and <see cref="MessageWritten"/> tells the map window.
     /// </summary>
-    public class MapLogic
+    public partial class MapLogic
     {
         private static readonly log4net.ILog logger = log4net.LogManager.GetLogger(typeof(MapLogic));
         private readonly List<string> messages = new List<string>();

@@ -15,7 +15,7 @@ namespace Renritor.Data.Sys
     /// through <see cref="Cryptography"/>) and workspaces (TB_WORKSPACE with the document
     /// plug-ins of each in TB_WORKSPACE_PLUGIN).
     /// </summary>
-    public class SysConnection : IDisposable
+    public partial class SysConnection : IDisposable
     {
         private DbConnection connection;
         private WorkspaceCollection workspaces;
