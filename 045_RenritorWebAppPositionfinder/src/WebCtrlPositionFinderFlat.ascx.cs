@@ -15,6 +15,8 @@ using Renritor.Web.App.Servercontrols;
 
 namespace Renritor.Web.App.Positionfinder
 {
+    using Exception = System.Exception;
+
     public partial class WebCtrlPositionFinderFlat : System.Web.UI.UserControl, IWebGISControl
     {
         #region variables and constant declarations

@@ -41,13 +41,15 @@ CREATE TABLE TB_FEATURECLASS (ID INTEGER PRIMARY KEY, NAME TEXT NOT NULL, TYPE T
 INSERT INTO TB_FEATURECLASS VALUES (1, 'Manhole', 'Point', 'WW_MANHOLE');
 INSERT INTO TB_FEATURECLASS VALUES (2, 'Pipe', 'Line', 'WW_PIPE');
 
--- The position finder: GUI_TYPE 0 step by step, 1 flat search over TABLE_NAME's input columns, 2 a search
--- plug-in (ASSEMBLY_NAME, NAMESPACE, CLASS_NAME). Each step: INPUT_TYPE 0 combo box, 1 list box, 2 text box,
--- 3 text box with suggestions; SELECT_STATEMENT lists (key, text), GEOMETRY_STATEMENT gives FIDs; {0}..{4}
--- stand for the steps' values.
+-- The position finder: GUI_TYPE 0 step by step, 1 flat search over TABLE_NAME's input columns (its key and
+-- geometry columns named), 2 a search plug-in (steps 1-3's statements: assembly file, namespace, class; the
+-- titles name its parameters). Each step: INPUT_TYPE 0 combo box, 1 list box, 2 text box, 3 text box with
+-- suggestions; SELECT_STATEMENT lists (key, text), GEOMETRY_STATEMENT gives FIDs; {0}..{4} stand for the
+-- steps' values.
 CREATE TABLE TB_POSITIONFINDER (ID INTEGER PRIMARY KEY, NAME TEXT NOT NULL, GUI_TYPE INTEGER NOT NULL, TABLE_NAME TEXT,
-  PRIMARY_KEY_COLUMN TEXT, GEOMETRY_COLUMN TEXT, ASSEMBLY_NAME TEXT, NAMESPACE TEXT, CLASS_NAME TEXT);
-INSERT INTO TB_POSITIONFINDER VALUES (1, 'Manhole', 0, 'WW_MANHOLE', 'ID', NULL, NULL, NULL, NULL);
+  PRIMARY_KEY_COLUMN TEXT, GEOMETRY_COLUMN TEXT);
+INSERT INTO TB_POSITIONFINDER VALUES (1, 'Manhole', 0, 'WW_MANHOLE', 'ID', NULL);
+INSERT INTO TB_POSITIONFINDER VALUES (2, 'Manhole by name', 1, 'WW_MANHOLE', 'ID', 'GEOM');
 CREATE TABLE TB_POSITIONFINDER_STEP (POSITIONFINDER_ID INTEGER NOT NULL REFERENCES TB_POSITIONFINDER (ID), STEP INTEGER NOT NULL,
   TITLE TEXT, INPUT_COLUMN TEXT, INPUT_TYPE INTEGER, SELECT_STATEMENT TEXT, GEOMETRY_STATEMENT TEXT, NOT_FOUND_MSG TEXT);
 INSERT INTO TB_POSITIONFINDER_STEP VALUES (1, 1, 'Material', 'MATERIAL', 0,
@@ -55,3 +57,9 @@ INSERT INTO TB_POSITIONFINDER_STEP VALUES (1, 1, 'Material', 'MATERIAL', 0,
 INSERT INTO TB_POSITIONFINDER_STEP VALUES (1, 2, 'Manhole', 'NAME', 0,
   'SELECT m.ID, m.NAME FROM WW_MANHOLE m JOIN WW_PIPE p ON m.ID IN (p.FROM_ID, p.TO_ID) WHERE p.MATERIAL = ''{0}'' GROUP BY m.ID ORDER BY m.NAME',
   'SELECT ID FROM WW_MANHOLE WHERE ID = {1}', 'No manhole');
+INSERT INTO TB_POSITIONFINDER_STEP VALUES (2, 1, 'Name', 'NAME', 3, NULL, NULL, NULL);
+INSERT INTO TB_POSITIONFINDER_STEP VALUES (2, 2, 'Depth', 'DEPTH', 2, NULL, NULL, NULL);
+
+-- The manholes' positions as geometry (well-known text), which the flat search names.
+ALTER TABLE WW_MANHOLE ADD COLUMN GEOM POINT;
+UPDATE WW_MANHOLE SET GEOM = 'POINT (' || X || ' ' || Y || ')';

@@ -1,17 +1,41 @@
 using System.Collections.Generic;
+using System.IO;
+using Mono.Data.Sqlite;
 using System.Text.RegularExpressions;
 using Xunit;
 
 namespace Renritor.Web.Site.Tests
 {
-    /// <summary>The position finder (039 with 044's control and 046's standard search) on the sample database's entries.</summary>
+    /// <summary>
+    /// The position finder (039 with 044's control, 046's step-by-step and 045's flat search, 038's result
+    /// page, 028's AutoComplete service) on the sample database's entries.
+    /// </summary>
     public class PositionFinderTests : IClassFixture<Site>
     {
+        private const string Document = "5b2f7c1e-3d4a-4e8b-9f10-2a6c8d0e4b71";
         private readonly Site site;
 
         public PositionFinderTests(Site site)
         {
             this.site = site;
+        }
+
+        /// <summary>The finder page with the workspace's only document chosen by itself and the entry of the id chosen.</summary>
+        internal static string ChooseEntry(Browser browser, string entryId)
+        {
+            string page = browser.Get("TBWebPositionFinder.aspx");
+            Assert.Contains("<option selected=\"selected\" value=\"" + Document + "\">Wastewater</option>", page);
+            return PostBack(browser, page, "PosFinder$ListQuery", entryId);
+        }
+
+        private static string PostBack(Browser browser, string page, string name, string value)
+        {
+            return browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string> { { "__EVENTTARGET", name }, { name, value } });
+        }
+
+        internal static string Field(string page, string suffix)
+        {
+            return Regex.Match(page, "name=\"([^\"]*\\$" + suffix + ")\"").Groups[1].Value;
         }
 
         [Fact]
@@ -21,17 +45,97 @@ namespace Renritor.Web.Site.Tests
             Assert.StartsWith("ExecuteNotLogIn<", browser.Get("TBWebPositionFinder.aspx"));
             LoginTests.OpenWorkspace(browser);
 
-            // The only document and its only entry are chosen by themselves: the first step lists the materials.
-            string page = browser.Get("TBWebPositionFinder.aspx");
-            Assert.Contains("<option selected=\"selected\" value=\"5b2f7c1e-3d4a-4e8b-9f10-2a6c8d0e4b71\">Wastewater</option>", page);
+            string page = ChooseEntry(browser, "1");
             Assert.Contains("<option value=\"PVC\">PVC</option>", page);
 
             // Choosing a material lists the manholes its pipes join.
-            string list1 = Regex.Match(page, "name=\"([^\"]*Dropdownlist1)\"").Groups[1].Value;
-            page = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string> { { "__EVENTTARGET", list1 }, { list1, "Concrete" } });
-            System.IO.File.WriteAllText("/tmp/pf2.html", page);
+            page = PostBack(browser, page, Field(page, "Dropdownlist1"), "Concrete");
             Assert.Contains("<option value=\"3\">MH-003</option>", page);
             Assert.DoesNotContain("MH-001", page);
+
+            // OK shows the chosen manhole: its feature id goes to the document's map.
+            page = PostBack(browser, page, Field(page, "Dropdownlist2"), "3");
+            page = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string> { { Field(page, "butOk"), "OK" } });
+            Assert.Contains("WebCtrlPositionFinderStandardDisplay", page);
+        }
+
+        [Fact]
+        public void FlatSearchSuggestsValuesAndListsTheMatchingRows()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            LoginTests.OpenWorkspace(browser);
+
+            string page = ChooseEntry(browser, "2");
+            Assert.Contains(">Name:</span>", page);
+            Assert.Contains(">Depth:</span>", page);
+
+            // The flat search's columns are offered by the AutoComplete service as the user types.
+            string answer = browser.PostBody("AutoComplete.asmx/GetAutoCompleteResult", "prefix=mh-00&fieldNumber=1");
+            Assert.Contains("<anyType xsi:type=\"xsd:string\">MH-003</anyType>", answer);
+
+            // Find opens the result page for the typed values; it lists the matching manholes.
+            page = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string> { { Field(page, "Input1"), "MH-00*" }, { Field(page, "butFind"), "WebCtrlPositionFinderFlatFind" } });
+            string address = Regex.Unescape(Regex.Match(page, @"window.open \('([^']*)'").Groups[1].Value);
+            Assert.StartsWith("PositionFinderDataResult.aspx?PARA=MH-00*||||&ATTR=", address);
+            string results = browser.Get(address);
+            Assert.Contains("PositionFinderDataResultRecords", results);
+            Assert.Contains("<td>MH-002</td>", results);
+        }
+    }
+
+    /// <summary>The plug-in search (044's plug-in control) with an entry naming this assembly's plug-in.</summary>
+    public class PluginSearchTests : IClassFixture<Site>
+    {
+        private readonly Site site;
+
+        public PluginSearchTests(Site site)
+        {
+            this.site = site;
+        }
+
+        [Fact]
+        public void PlugInSearchAsksForTheNamedParametersAndFindsTheGeometry()
+        {
+            // The entry's first three statements name the plug-in's assembly (from the site's bin folder), namespace and class.
+            using (SqliteConnection connection = new SqliteConnection("Data Source=" + Path.Combine(site.OutFolder, Site.Service + ".db")))
+            using (SqliteCommand command = connection.CreateCommand())
+            {
+                connection.Open();
+                command.CommandText = "INSERT INTO TB_POSITIONFINDER VALUES (3, 'Coordinates', 2, NULL, NULL, NULL);"
+                    + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (3, 1, 'East', NULL, 2, '../../../tests/028_part.Tests/bin/028_part.Tests.dll', NULL, NULL);"
+                    + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (3, 2, 'North', NULL, 2, 'Renritor.Web.Site.Tests', NULL, NULL);"
+                    + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (3, 3, NULL, NULL, 2, 'CoordinatePlugIn', NULL, NULL);";
+                command.ExecuteNonQuery();
+            }
+            Browser browser = new Browser(site.BaseUrl);
+            LoginTests.OpenWorkspace(browser);
+
+            string page = PositionFinderTests.ChooseEntry(browser, "3");
+            Assert.Contains(">East:</span>", page);
+            Assert.Contains(">North:</span>", page);
+            string found = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string>
+            {
+                { PositionFinderTests.Field(page, "Input1"), "1050" }, { PositionFinderTests.Field(page, "Input2"), "2000" },
+                { PositionFinderTests.Field(page, "butFind"), "WebCtrlPositionFinderFlatFind" }
+            });
+            Assert.Contains(">WebCtrlPositionFinderFlatFound</span>", found);
+            string nothing = browser.Post("TBWebPositionFinder.aspx", found, new Dictionary<string, string>
+            {
+                { PositionFinderTests.Field(page, "Input1"), "" }, { PositionFinderTests.Field(page, "butFind"), "WebCtrlPositionFinderFlatFind" }
+            });
+            Assert.Contains(">WebCtrlPositionFinderFlatNothingFound</span>", nothing);
+        }
+    }
+
+    /// <summary>A search plug-in for the test's entry: the point of the two coordinates given, none when one is empty.</summary>
+    public class CoordinatePlugIn : Renritor.FeatureSearch.IPlugIn
+    {
+        public Renritor.Graphic.Geometry GetGeometry(string[] parameters)
+        {
+            if (string.IsNullOrEmpty(parameters[0]) || string.IsNullOrEmpty(parameters[1]))
+                return null;
+            return new Renritor.Graphic.Point(double.Parse(parameters[0], System.Globalization.CultureInfo.InvariantCulture),
+                double.Parse(parameters[1], System.Globalization.CultureInfo.InvariantCulture));
         }
     }
 }

@@ -94,9 +94,6 @@ namespace Renritor.Data
             TableName = Text(row, 3);
             PrimaryKeyColumn = Text(row, 4);
             GeometryColumn = Text(row, 5);
-            AssemblyName = Text(row, 6);
-            Namespace = Text(row, 7);
-            ClassName = Text(row, 8);
         }
 
         internal void SetStep(IDataRecord row)
@@ -121,9 +118,11 @@ namespace Renritor.Data
         public string TableName { get; private set; }
         public string PrimaryKeyColumn { get; private set; }
         public string GeometryColumn { get; private set; }
-        public string AssemblyName { get; private set; }
-        public string Namespace { get; private set; }
-        public string ClassName { get; private set; }
+
+        /// <summary>A search plug-in's assembly file, namespace and class: its first three steps' statements.</summary>
+        public string AssemblyName { get { return selectStatements[0]; } }
+        public string Namespace { get { return selectStatements[1]; } }
+        public string ClassName { get { return selectStatements[2]; } }
 
         public string StatementTitle1 { get { return titles[0]; } }
         public string StatementTitle2 { get { return titles[1]; } }
@@ -184,8 +183,8 @@ namespace Renritor.Data
 
         /// <summary>
         /// The rows of the entry's table whose input columns match the given values (empty ones are
-        /// left out; * and ? match any text and character), each
-        /// as a <see cref="PFFlatResult"/> of its primary key and its input columns' values.
+        /// left out; * and ? match any text and character), each a <see cref="PFFlatResult"/> of its
+        /// primary key and its input columns' values.
         /// </summary>
         public ArrayList ExecuteFlatSearch(string[] parameters)
         {
@@ -258,7 +257,7 @@ namespace Renritor.Data
         {
             Dictionary<long, PositionFinderEntry> byId = new Dictionary<long, PositionFinderEntry>();
             using (IDbCommand command = connection.TBSysConnection.CreateCommand(
-                "SELECT ID, NAME, GUI_TYPE, TABLE_NAME, PRIMARY_KEY_COLUMN, GEOMETRY_COLUMN, ASSEMBLY_NAME, NAMESPACE, CLASS_NAME FROM TB_POSITIONFINDER ORDER BY NAME"))
+                "SELECT ID, NAME, GUI_TYPE, TABLE_NAME, PRIMARY_KEY_COLUMN, GEOMETRY_COLUMN FROM TB_POSITIONFINDER ORDER BY NAME"))
             using (IDataReader reader = command.ExecuteReader())
             {
                 while (reader.Read())
