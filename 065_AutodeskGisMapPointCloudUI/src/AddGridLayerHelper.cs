@@ -12,6 +12,24 @@ namespace Autodesk.Gis.Map.PointCloud.UI
     {
         private const string StrMapConnect = "_MAPCONNECT\n";
 
+        /// <summary>
+        /// Adds the grid surfaces to the current map: a folder holding several of them is
+        /// connected once, a file alone in its folder on its own (with its coordinate system),
+        /// each with the height-coloured grid style.
+        /// </summary>
+        public static void AddGridLayersToMap(IEnumerable<DataGridItem> datumViewList)
+        {
+            List<string> dirList;
+            List<DataGridItem> fileList;
+            GetDirAndFileList(datumViewList, out dirList, out fileList);
+            if (dirList == null)
+                return;
+            foreach (string dir in dirList)
+                AddToMap(ConnectToRasterFolder(dir), true);
+            foreach (DataGridItem item in fileList)
+                AddToMap(ConnectToRasterFile(item.OutputFile, item.CS), true);
+        }
+
         private static void GetDirAndFileList(IEnumerable<DataGridItem> datumViewList, out List<string> dirList, out List<DataGridItem> fileList)
         {
             // A null input sets both outputs to null rather than to empty lists, so callers must

@@ -4,16 +4,17 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Input;
 using Microsoft.Windows.Controls;
+using DataGridRow = Microsoft.Windows.Controls.DataGridRow;
+using DataGridSortingEventArgs = Microsoft.Windows.Controls.DataGridSortingEventArgs;
+using DataGridColumn = Microsoft.Windows.Controls.DataGridColumn;
 using System.Windows.Controls;
 using System.Collections;
 using AcMgd = Autodesk.AutoCAD.ApplicationServices.Application;
 using Autodesk.AutoCAD.Utilities.PointCloud;
-using DataConverter = Autodesk.AutoCAD.PointClouds.DataConverter;
 using Autodesk.Gis.Map.PointCloud.UI.UserControls;
 using Autodesk.Gis.Map.Constants;
 using Autodesk.Gis.Map.PointCloud.UI.Properties;
 using System.IO;
-using FileSetUtils = Autodesk.AutoCAD.Utilities.PointCloud.FileSetUtilities;
 using Autodesk.Gis.Map.PointCloud.Manager;
 
 namespace Autodesk.Gis.Map.PointCloud.UI

@@ -431,7 +431,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
         /// <summary>
         /// Add a group / pc file / grid file
         /// </summary>
-        public DataGridItem CreateNewDatumView(string sourceName, bool isGroup, DataGridItem parent)
+        public DataGridItem CreateNewDatumView(string sourceName, bool isGroup = false, DataGridItem parent = null)
         {
             string groupName = isGroup ? GetUniqueGroupName() : string.Empty;
             IDatumWrapper datumIn = DatumWrapperFactory.NewDatum(IsPointCloud, groupName, sourceName);

@@ -15,7 +15,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
     public partial class GridParamsDlg : Window
     {
         private string m_outputFile;
-        private PointCloudManager.GridCreateParams m_gridParams;
+        private Manager.GridCreateParams m_gridParams;
 
         // save most recently used files
         private List<string> m_fileListMRU;
@@ -30,7 +30,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             Icon = Autodesk.Gis.Map.ToolUtils.Icons.MapWpfIcon;
         }
 
-        public GridParamsDlg(PointCloudManager.GridCreateParams gridParams, string outputFile, List<string> fileListMRU)
+        public GridParamsDlg(Manager.GridCreateParams gridParams, string outputFile, List<string> fileListMRU)
         {
             InitializeComponent();
 
@@ -51,7 +51,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             InitializControls(m_gridParams, m_outputFile, m_fileListMRU);
         }
 
-        private void InitializControls(PointCloudManager.GridCreateParams gridParams, string outputFile, List<string> fileListMRU)
+        private void InitializControls(Manager.GridCreateParams gridParams, string outputFile, List<string> fileListMRU)
         {
             // With no params or output file, the controls are left at their XAML defaults.
             if (gridParams == null || string.IsNullOrEmpty(outputFile))
@@ -60,7 +60,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             }
 
             // radio button type
-            if (gridParams.Type == PointCloudManager.FileType.FILE_TYPE_GEOTIFF)
+            if (gridParams.Type == Manager.FileType.FILE_TYPE_GEOTIFF)
             {
                 // Checking a radio button raises rbFileType_Checked. At this point the output text
                 // is still empty, so the extension fix runs on the text that is set next only if
@@ -167,7 +167,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             double cellSize;
             double radiusSize;
 
-            var gridCreateParams = new PointCloudManager.GridCreateParams();
+            var gridCreateParams = new Manager.GridCreateParams();
             // Unparsable numbers or a bad output path close the dialog with a false result rather
             // than keeping it open. No range check is applied to cell size or radius.
             if (double.TryParse(tbCellSize.Text, out cellSize) &&
@@ -179,18 +179,18 @@ namespace Autodesk.Gis.Map.PointCloud.UI
 
                 if (rbGeoTIFF.IsChecked == true)
                 {
-                    gridCreateParams.Type = PointCloudManager.FileType.FILE_TYPE_GEOTIFF;
+                    gridCreateParams.Type = Manager.FileType.FILE_TYPE_GEOTIFF;
                 }
                 else
                 {
-                    gridCreateParams.Type = PointCloudManager.FileType.FILE_TYPE_ESRIASC;
+                    gridCreateParams.Type = Manager.FileType.FILE_TYPE_ESRIASC;
                 }
 
-                gridCreateParams.Units = (PointCloudManager.CellUnits)cbCellUnits.SelectedIndex;
+                gridCreateParams.Units = (Manager.CellUnits)cbCellUnits.SelectedIndex;
 
                 gridCreateParams.FillGaps = cbFillGaps.IsChecked.Value;
 
-                gridCreateParams.Interpolation = (PointCloudManager.InterpolationMethod)cbInterpolationMethod.SelectedIndex;
+                gridCreateParams.Interpolation = (Manager.InterpolationMethod)cbInterpolationMethod.SelectedIndex;
 
                 // The results are stored only on success. Callers should read OutputFile and
                 // GridParams only when DialogResult is true.
@@ -221,10 +221,10 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             }
             else
             {
-                PointCloudManager.FileType filetype;
+                Manager.FileType filetype;
                 if (AecUiBase.Utility.TryGetGridFileType(output, out filetype))
                 {
-                    if (filetype == PointCloudManager.FileType.FILE_TYPE_GEOTIFF)
+                    if (filetype == Manager.FileType.FILE_TYPE_GEOTIFF)
                     {
                         this.rbGeoTIFF.IsChecked = true;
                     }
@@ -259,7 +259,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             }
         }
 
-        public PointCloudManager.GridCreateParams GridParams
+        public Manager.GridCreateParams GridParams
         {
             get
             {

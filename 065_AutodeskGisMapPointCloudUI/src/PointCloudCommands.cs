@@ -4,16 +4,10 @@ using Autodesk.AutoCAD.Windows;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Geometry;
-using Autodesk.Gis.StyleRendering.Processor;
-using Autodesk.Gis.StyleRendering.Model;
-using Autodesk.AutoCAD.PointCloudAPI;
 using System.Windows.Controls;
 using System.Drawing;
-using Autodesk.Gis.StyleRendering.PointCloud;
-using Autodesk.Gis.Map.UIUtils;
 using Autodesk.AutoCAD.Utilities.PointCloud;
 using acMgd=Autodesk.AutoCAD.ApplicationServices;
-using GridSurface;
 
 
 namespace Autodesk.Gis.Map.PointCloud.UI

@@ -7,13 +7,11 @@ using System.Windows.Input;
 using Autodesk.Windows;
 using Autodesk.AutoCAD;
 using Autodesk.AutoCAD.Windows;
+using Window = System.Windows.Window;
 using Autodesk.Gis.Map.ToolUtils;
-using Autodesk.AutoCAD.ObjectModel;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
-using Autodesk.AutoCAD.EditorInput.Utilities;
 using Autodesk.AutoCAD.LayerManager;
-using Ambercore;
 
 namespace Autodesk.Gis.Map.PointCloud.UI
 {

@@ -87,7 +87,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             if (dataGridItem == null)
             {
                 List<SelectionDef> filter = null;
-                MapPCUtil.GetFilter(out filter);
+                MapPCUtil.GetFilter(ref filter);
                 this.Filter = filter;
             }
 
@@ -99,7 +99,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             id = null;
             if (dataGridItem == null)
             {
-                MapPCUtil.GetStylizationData(out cd, out ed, out id);
+                MapPCUtil.GetStylizationData(ref cd, ref ed, ref id);
                 if (cd == null) c = false;
                 if (ed == null) e = false;
                 if (id == null) i = false;

@@ -299,7 +299,7 @@ namespace OSGeo.MapGuide
         public MgStringCollection GetCoordinateSystems() { return systems; }
     }
 
-    public class MgCoordinateSystemDictionary : MgGuardDisposable
+    public partial class MgCoordinateSystemDictionary : MgGuardDisposable
     {
         internal MgCoordinateSystemDictionary() { }
 

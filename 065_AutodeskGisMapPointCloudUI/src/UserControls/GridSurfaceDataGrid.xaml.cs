@@ -8,7 +8,6 @@ using Microsoft.Windows.Controls;
 using AcMgd = Autodesk.AutoCAD.ApplicationServices.Application;
 using File = System.IO.File;
 using FileInfo = System.IO.FileInfo;
-using DataConverter = Autodesk.AutoCAD.PointClouds.DataConverter;
 using Autodesk.Gis.Map.PointCloud.Manager;
 using Properties = Autodesk.Gis.Map.PointCloud.UI.Properties;
 

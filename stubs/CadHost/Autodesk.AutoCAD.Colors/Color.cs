@@ -20,6 +20,10 @@ namespace Autodesk.AutoCAD.Colors
 
         public ColorMethod ColorMethod { get; private set; }
 
+        public byte Red { get { return ColorValue.R; } }
+        public byte Green { get { return ColorValue.G; } }
+        public byte Blue { get { return ColorValue.B; } }
+
         /// <summary>The palette index (the nearest one for a true colour).</summary>
         public short ColorIndex { get; private set; }
 

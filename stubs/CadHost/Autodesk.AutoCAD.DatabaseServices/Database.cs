@@ -373,6 +373,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             { "CPROFILE", new SystemVariable("<<Unnamed Profile>>") },
             { "MENUNAME", new SystemVariable(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "support", "quadator")) },
             { "WSCURRENT", new SystemVariable("Drafting") },
+            { "MAPDMNODETYPE", new SystemVariable("") },
         };
 
         public SystemVariable this[string name] { get { return variables[name]; } }
