@@ -20,7 +20,7 @@ namespace Autodesk.Map.Ribbon
 
         public StyleTabGeometryPanelContext()
         {
-            CurrentGeometryType = GeometryContextType.eGeometryContextNone;
+            CurrentGeometryType = GeometryContextType.Unspecified;
 
             StyleTabContext ribbonStyleContext = StyleRibbonTabContextManager.CurrentStyleTab;
             // With no current style tab the constructor returns here, so PointContext, LineContext
@@ -29,9 +29,9 @@ namespace Autodesk.Map.Ribbon
             if (ribbonStyleContext == null)
                 return;
 
-            PointContext = new GeometryTypeButtonContext(GeometryContextType.eGeometryContextPoint);
-            LineContext = new GeometryTypeButtonContext(GeometryContextType.eGeometryContextPolyline);
-            PolygonContext = new GeometryTypeButtonContext(GeometryContextType.eGeometryContextArea);
+            PointContext = new GeometryTypeButtonContext(GeometryContextType.Point);
+            LineContext = new GeometryTypeButtonContext(GeometryContextType.LineString);
+            PolygonContext = new GeometryTypeButtonContext(GeometryContextType.Polygon);
 
             PointContext.PropertyChanged += new PropertyChangedEventHandler(FeatureTypeContext_PropertyChanged);
             LineContext.PropertyChanged += new PropertyChangedEventHandler(FeatureTypeContext_PropertyChanged);
@@ -111,13 +111,13 @@ namespace Autodesk.Map.Ribbon
                             {
                                 switch (geomType.GeometryContext)
                                 {
-                                    case GeometryContextType.eGeometryContextPolyline:
+                                    case GeometryContextType.LineString:
                                         this.LineContext.IsEnabled = true;
                                         break;
-                                    case GeometryContextType.eGeometryContextPoint:
+                                    case GeometryContextType.Point:
                                         this.PointContext.IsEnabled = true;
                                         break;
-                                    case GeometryContextType.eGeometryContextArea:
+                                    case GeometryContextType.Polygon:
                                         this.PolygonContext.IsEnabled = true;
                                         break;
                                 }
@@ -133,15 +133,15 @@ namespace Autodesk.Map.Ribbon
             GeometryTypeButtonContext currentGeom = null;
             switch (StyleRibbonInfoAccessor.CurrentGeomTypeSelection)
             {
-                case GeometryContextType.eGeometryContextPoint:
+                case GeometryContextType.Point:
                     if (this.PointContext.IsEnabled)
                         currentGeom = this.PointContext;
                     break;
-                case GeometryContextType.eGeometryContextPolyline:
+                case GeometryContextType.LineString:
                     if (this.LineContext.IsEnabled)
                         currentGeom = this.LineContext;
                     break;
-                case GeometryContextType.eGeometryContextArea:
+                case GeometryContextType.Polygon:
                     if (this.PolygonContext.IsEnabled)
                         currentGeom = this.PolygonContext;
                     break;

@@ -35,7 +35,8 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
 		Unspecified,
 		Point,
 		LineString,
-		Polygon
+		Polygon,
+		Multi
 	}
 	#endregion
 
@@ -64,7 +65,7 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
 		Yards,
 		Miles,
 		Points,
-		Millimeter, Meter, Inch, Foot
+		Millimeter, Meter, Inch, Foot, Centimeter, Kiolmeter, Mile
 	}
 	#endregion
 
@@ -96,7 +97,8 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
 	public enum SizeContext
 	{
 		MappingUnits,
-		DeviceUnits
+		DeviceUnits,
+		None
 	}
 	#endregion
 

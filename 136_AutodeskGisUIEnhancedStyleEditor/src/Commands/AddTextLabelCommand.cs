@@ -26,7 +26,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.Commands
             // change it.
             DefaultSymbolizations.AddUsageForLabels(symDef, vm.GeometryContextType, true);
 
-            if (vm.GeometryContextType == Autodesk.Gis.ObjectModels.LayerDefinition.GeometryContextType.Line)
+            if (vm.GeometryContextType == Autodesk.Gis.ObjectModels.LayerDefinition.GeometryContextType.LineString)
             {
                 //Line label placement should be added to the text binding
                 symDef.LineUsage.AngleControl = "'FromAngle'";

@@ -122,7 +122,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View
                 // template.
                 if (symbol.SymbolDefinitionViewModel.IsStandardPointLineSymbols)
                     return _control.Resources["PointParameterOverrideEditorTemplate"] as DataTemplate;
-                else if (symbol.GeometryContext == Autodesk.Gis.ObjectModels.LayerDefinition.GeometryContextType.eGeometry_Polygon)
+                else if (symbol.GeometryContext == Autodesk.Gis.ObjectModels.LayerDefinition.GeometryContextType.Polygon)
                     return _control.Resources["PolygonBorderParameterOverrideEditorTemplate"] as DataTemplate;
                 else
                     return _control.Resources["LineParameterOverrideEditorTemplate"] as DataTemplate;

@@ -161,7 +161,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             {
                 GeometryContextType geomContext = SymbolizationHelper.SymbolizationForSingleGeometry(CompositeSymbolization);
                 return (geomContext == GeometryContextType.Multi) ||
-                        (geomContext == GeometryContextType.Line);
+                        (geomContext == GeometryContextType.LineString);
             }
         }
 
@@ -171,7 +171,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             {
                 GeometryContextType geomContext = SymbolizationHelper.SymbolizationForSingleGeometry(CompositeSymbolization);
                 return (geomContext == GeometryContextType.Multi) ||
-                        (geomContext == GeometryContextType.Area);
+                        (geomContext == GeometryContextType.Polygon);
             }
         }
         #endregion

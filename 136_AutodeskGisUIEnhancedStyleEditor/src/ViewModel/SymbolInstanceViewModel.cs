@@ -330,7 +330,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
                     // Definitions without a usage that matches the geometry are skipped. Polygons
                     // accept either area or line usage, because borders are drawn with line usage.
                     if ((this.GeometryContext == GeometryContextType.Point && symbolDefinition.PointUsage == null)
-                        || (this.GeometryContext == GeometryContextType.Line && symbolDefinition.LineUsage == null)
+                        || (this.GeometryContext == GeometryContextType.LineString && symbolDefinition.LineUsage == null)
                         || (this.GeometryContext == GeometryContextType.Polygon && (symbolDefinition.AreaUsage == null && symbolDefinition.LineUsage == null)))
                     {
                         continue;
@@ -571,7 +571,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             // centimetres, feet, inches, miles or kilometres. An unsupported unit is reset to
             // millimetres. Because this runs inside a getter, reading SizeContext can change the
             // rule unit.
-            if (_instance.SizeContext == SizeContext.DeviceSize)
+            if (_instance.SizeContext == SizeContext.DeviceUnits)
             {
                 if (Unit == LengthUnit.Meter || Unit == LengthUnit.Kiolmeter)
                 {
@@ -1118,8 +1118,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             {
                 // A conditional usage picks the usage that matches the geometry. Later branches
                 // overwrite earlier ones, but the contexts exclude each other.
-                if (_instance.UsageContext == UsageContextType.PointSymbol
-                    || (_instance.UsageContext == UsageContextType.Conditional
+                if (_instance.UsageContext == UsageContextType.Point
+                    || (_instance.UsageContext == UsageContextType.Unspecified
                     && _instance.GeometryContext == GeometryContextType.Point))
                 {
                     if (SimpleSymbolDefinition.PointUsage != null)
@@ -1130,9 +1130,9 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
 
                     }
                 }
-                if (_instance.UsageContext == UsageContextType.LineSymbol
-                    || (_instance.UsageContext == UsageContextType.Conditional
-                    && _instance.GeometryContext == GeometryContextType.Line))
+                if (_instance.UsageContext == UsageContextType.Line
+                    || (_instance.UsageContext == UsageContextType.Unspecified
+                    && _instance.GeometryContext == GeometryContextType.LineString))
                 {
                     if (SimpleSymbolDefinition.LineUsage != null)
                     {
@@ -1141,13 +1141,13 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
                         sOriginalAngleControlValue = SimpleSymbolDefinition.LineUsage.AngleControl;
                     }
                 }
-                if (_instance.UsageContext == UsageContextType.AreaSymbol
-                    || (_instance.UsageContext == UsageContextType.Conditional
+                if (_instance.UsageContext == UsageContextType.Area
+                    || (_instance.UsageContext == UsageContextType.Unspecified
                     && _instance.GeometryContext == GeometryContextType.Polygon))
                 {
                     // A conditional polygon with a border line takes its angle from line usage
                     // rather than area usage.
-                    if (_instance.UsageContext == UsageContextType.Conditional
+                    if (_instance.UsageContext == UsageContextType.Unspecified
                         && IsPolygonBorderLine)
                     {
                         if (SimpleSymbolDefinition.LineUsage != null)
@@ -2309,13 +2309,13 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
                 }
                 // A conditional usage is decided by which usage the definition provides, so
                 // several of these checks can be true at once.
-                if (_instance.UsageContext == UsageContextType.Conditional)
+                if (_instance.UsageContext == UsageContextType.Unspecified)
                 {
                     return (PointUsage != null);
                 }
                 else
                 {
-                    return _instance.UsageContext == UsageContextType.PointSymbol;
+                    return _instance.UsageContext == UsageContextType.Point;
                 }
             }
         }
@@ -2330,13 +2330,13 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
                 {
                     return false;
                 }
-                if (_instance.UsageContext == UsageContextType.Conditional)
+                if (_instance.UsageContext == UsageContextType.Unspecified)
                 {
                     return (LineUsage != null);
                 }
                 else
                 {
-                    return _instance.UsageContext == UsageContextType.LineSymbol;
+                    return _instance.UsageContext == UsageContextType.Line;
                 }
             }
         }
@@ -2351,13 +2351,13 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
                 {
                     return false;
                 }
-                if (_instance.UsageContext == UsageContextType.Conditional)
+                if (_instance.UsageContext == UsageContextType.Unspecified)
                 {
                     return (AreaUsage != null);
                 }
                 else
                 {
-                    return _instance.UsageContext == UsageContextType.AreaSymbol;
+                    return _instance.UsageContext == UsageContextType.Area;
                 }
             }
         }
@@ -2437,11 +2437,11 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             {
                 if (GeometryContext == GeometryContextType.Polygon)
                 {
-                    if (_instance.UsageContext == UsageContextType.LineSymbol)
+                    if (_instance.UsageContext == UsageContextType.Line)
                     {
                         return true;
                     }
-                    else if (_instance.UsageContext != UsageContextType.Conditional)
+                    else if (_instance.UsageContext != UsageContextType.Unspecified)
                     {
                         return false;
                     }

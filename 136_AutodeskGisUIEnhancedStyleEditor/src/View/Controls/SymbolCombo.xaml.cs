@@ -265,7 +265,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                 }
 
                 // Update the symbol instance use type
-                if (SymbolInstance.Instance != null && SymbolInstance.Instance.UsageContext == UsageContextType.Unknown)
+                if (SymbolInstance.Instance != null && SymbolInstance.Instance.UsageContext == UsageContextType.Unspecified)
                 {
                     if (SymbolInstance.IsPointSymbol)
                     {
@@ -445,7 +445,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         private bool LoadSymbol()
         {
             // Labels are picked from point symbols.
-            GeometryContextType type = GeometryContextType.None;
+            GeometryContextType type = GeometryContextType.Unspecified;
             if (SymbolInstance.IsLabel)
             {
                 type = GeometryContextType.Point;
@@ -456,11 +456,11 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
             }
             else if (SymbolInstance.IsLineSymbol)
             {
-                type = GeometryContextType.Line;
+                type = GeometryContextType.LineString;
             }
             else if (SymbolInstance.IsAreaSymbol)
             {
-                type = GeometryContextType.Area;
+                type = GeometryContextType.Polygon;
             }
 
             SymbolPicker symPicker = new SymbolPicker();
