@@ -1,4 +1,5 @@
 using Renritor.Plot.Data;
+using Renritor.Plot.Data.Model;
 
 namespace Renritor.Plot.Web
 {

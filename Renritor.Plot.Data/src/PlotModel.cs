@@ -142,6 +142,16 @@ namespace Renritor.Plot.Data.Model
         CustomPage = 32,
         Excluding_CustomPage = Geometry | Scale | WorldPoint | Orientation,
         /// <summary>Every part a place holder of the plot tables can have (a map placed as an external drawing needs them all).</summary>
-        All = Excluding_CustomPage | DisplayModel
+        All = Excluding_CustomPage | DisplayModel,
+        // The names the web plot library (156) checks a place holder's capture by.
+        /// <summary>The world point the place holder is inserted at.</summary>
+        InsertionPoint = WorldPoint,
+        CenterX = WorldPoint,
+        CenterY = WorldPoint,
+        Rotation = Orientation,
+        DisplayModels = DisplayModel,
+        /// <summary>What the place holder needs to be printed or drawn as a picture: its paper rectangle, scale, world point and rotation.</summary>
+        Print = Excluding_CustomPage,
+        Image3D = Excluding_CustomPage
     }
 }

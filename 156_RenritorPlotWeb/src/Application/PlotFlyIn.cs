@@ -8,6 +8,7 @@ using Renritor.Forms.Ui.Web;
 using Renritor.Forms.UserControls.CollapsibleGroupBox;
 using Renritor.Forms.UserControls.ToolStripWeb;
 using Renritor.Plot.Data;
+using Renritor.Plot.Data.Model;
 using Renritor.Plot.Data.Events;
 using Renritor.Plot.Web.Components.PlotLibrary;
 using Renritor.Plot.Web.Components.PlotLibrary.Command;

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using Renritor.Forms;
 using System.Text;
 using Renritor.Plot.Data;
+using Renritor.Plot.Data.Model;
 using Renritor.Plot.Web.Components.PlotLibrary.Command;
 using Renritor.Plot.Web.Components.PlotLibrary.Filter;
 using Renritor.Plot.Web.Map;

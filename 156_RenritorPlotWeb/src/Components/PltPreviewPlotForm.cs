@@ -20,6 +20,7 @@ using Renritor.Plot.Web.DisplayModel;
 
 namespace Renritor.Plot.Web.Components
 {
+    using Exception = System.Exception; // System's, not the namespace Renritor.Exception
     public partial class PltPreviewPlotForm : DocumentForm
     {
         // preserve access for these dpi settings

@@ -25,6 +25,8 @@ using log4net;
 
 namespace Renritor.Plot.Web.Map
 {
+    using Exception = System.Exception; // System's, not the namespace Renritor.Exception
+    using Renritor.Collections.Generic; // HashSet is the product's (its multi hash maps'), not System's
     /// <summary>
     /// Class WebPlotMapInterface
     /// </summary>

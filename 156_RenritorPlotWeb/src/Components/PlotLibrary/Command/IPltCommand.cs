@@ -12,7 +12,7 @@ namespace Renritor.Plot.Web.Components.PlotLibrary.Command
         string ResourceKey { get; }
         string ResourceText { get; }
         bool Enabled { get; set; }
-        ICollection<Exception> ExceptionsDuringExecution { get; }
+        ICollection<System.Exception> ExceptionsDuringExecution { get; }
     }
 
     public enum PreviewType { PNG, DWF, None }

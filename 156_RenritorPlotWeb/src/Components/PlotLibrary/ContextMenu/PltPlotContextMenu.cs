@@ -1,6 +1,7 @@
 using Renritor.Data;
 using Renritor.Plot.Web.Properties;
 using Renritor.Plot.Data;
+using Renritor.Plot.Data.Model;
 using Renritor.Plot.Web.Components.PlotLibrary.Command;
 
 
