@@ -1,7 +1,7 @@
 // Stand-in for the map server API (OSGeo.MapGuide): the members the bulk copy program (075) reads
 // beside the rest of this stand-in: a data or geometric property's remaining attributes, a feature
 // reader's values by position, a layer's geometry property (from its layer definition), and the
-// coordinate system catalog's code/WKT conversions (the catalog holds no EPSG table).
+// coordinate system catalog's WKT-to-code conversion.
 using System;
 using System.Linq;
 using System.Xml.Linq;
@@ -56,18 +56,6 @@ namespace OSGeo.MapGuide
 
     public partial class MgCoordinateSystemFactory
     {
-        /// <summary>The WKT of a catalog system: geographic for the Lat Long systems, else projected
-        /// (or local) in meters, named by its code.</summary>
-        public string ConvertCoordinateSystemCodeToWkt(string code)
-        {
-            MgCoordinateSystem cs = CreateFromCode(code);
-            if (cs.GetProjectionCode() == MgCoordinateSystemProjectionCode.LL)
-                return "GEOGCS[\"" + cs.CsCode + "\",DATUM[\"WGS84\",SPHEROID[\"WGS84\",6378137,298.257223563]],PRIMEM[\"Greenwich\",0],UNIT[\"Degree\",0.0174532925199433]]";
-            if (cs.GetProjectionCode() == MgCoordinateSystemProjectionCode.Nerth)
-                return "LOCAL_CS[\"" + cs.CsCode + "\",LOCAL_DATUM[\"Local Datum\",0],UNIT[\"Meter\",1.0],AXIS[\"X\",EAST],AXIS[\"Y\",NORTH]]";
-            return "PROJCS[\"" + cs.CsCode + "\",GEOGCS[\"LL84\",DATUM[\"WGS84\",SPHEROID[\"WGS84\",6378137,298.257223563]],PRIMEM[\"Greenwich\",0],UNIT[\"Degree\",0.0174532925199433]],UNIT[\"Meter\",1.0]]";
-        }
-
         /// <summary>The catalog code a WKT names (its first quoted name); an unknown one throws.</summary>
         public string ConvertWktToCoordinateSystemCode(string wkt)
         {
@@ -77,7 +65,5 @@ namespace OSGeo.MapGuide
                 throw new MgException("Not a coordinate system WKT: " + wkt);
             return CreateFromCode(wkt.Substring(start, end - start)).CsCode;
         }
-
-        public string ConvertEpsgCodeToWkt(int epsgCode) { throw new MgException("No EPSG code in the catalog: " + epsgCode); }
     }
 }

@@ -214,7 +214,7 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>Distances between coordinates of a coordinate system, in its units.</summary>
-    public class MgCoordinateSystemMeasure : MgGuardDisposable
+    public partial class MgCoordinateSystemMeasure : MgGuardDisposable
     {
         internal MgCoordinateSystemMeasure(MgCoordinateSystem coordinateSystem)
         {

@@ -62,15 +62,6 @@ namespace OSGeo.MapGuide
         public const int MgFeatureService = FeatureService;
     }
 
-    public partial class MgCoordinateSystemFactory
-    {
-        /// <summary>The code of the system the well-known text describes.</summary>
-        public string ConvertWktToCoordinateSystemCode(string wkt)
-        {
-            return Create(wkt).GetCsCode();
-        }
-    }
-
     public partial class MgCoordinateSystemMeasure
     {
         public double GetDistance(double x1, double y1, double x2, double y2)

@@ -3,13 +3,13 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Globalization;
+using System.Linq;
 
 namespace Renritor.Data
 {
     /// <summary>
-    /// The feature classes of a data connection: its tables (each with an ID column, its features' FIDs) in
-    /// the database's order, a class's number being its place there. Which class holds a FID the product's
-    /// FID table TB_UFID (FID, TABLE_NAME) says.
+    /// The feature classes of a data connection (TB_FEATURECLASS), by name (the class's or its table's, any
+    /// case) or by id; which class holds a FID is the first whose table has a row of that ID.
     /// </summary>
     public class FeatureClasses : IEnumerable<FeatureClass>
     {
@@ -19,28 +19,49 @@ namespace Renritor.Data
         public FeatureClasses(TBConnection connection)
         {
             this.connection = connection;
-            using (IDbCommand command = connection.TBSysConnection.CreateCommand("SELECT name FROM sqlite_master WHERE type = 'table' ORDER BY rowid"))
+            using (IDbCommand command = connection.TBSysConnection.CreateCommand("SELECT ID, NAME, TYPE, TABLE_NAME FROM TB_FEATURECLASS ORDER BY ID"))
             using (IDataReader reader = command.ExecuteReader())
             {
                 while (reader.Read())
-                    classes.Add(new FeatureClass(connection, reader.GetString(0), FeatureClassType.Unknown) { ID = classes.Count + 1 });
+                    classes.Add(new FeatureClass(connection, reader.GetString(1), FeatureClass.GetFeatureClassType(reader.GetString(2)))
+                    {
+                        ID = reader.GetInt64(0),
+                        TableName = reader.GetString(3)
+                    });
             }
         }
 
-        /// <summary>The class of the table name (any case); null for none.</summary>
+        /// <summary>The class of the name (any case); null for none.</summary>
         public FeatureClass this[string name]
         {
-            get { return classes.Find(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase)); }
+            get
+            {
+                return classes.Find(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase)
+                    || string.Equals(c.TableName, name, StringComparison.OrdinalIgnoreCase));
+            }
         }
 
-        /// <summary>The class TB_UFID names for the FID; null where it names none.</summary>
+        /// <summary>The class of the id; null for none.</summary>
+        public FeatureClass this[long id]
+        {
+            get { return classes.Find(c => c.ID == id); }
+        }
+
+        public bool Contains(string name)
+        {
+            return this[name] != null;
+        }
+
+        /// <summary>The first class whose table holds the FID; null where none does.</summary>
         public FeatureClass GetFeatureClassWithFID(long fid)
         {
-            using (IDbCommand command = connection.TBSysConnection.CreateCommand("SELECT TABLE_NAME FROM TB_UFID WHERE FID = @fid", "@fid", fid))
+            foreach (FeatureClass featureClass in classes)
             {
-                object name = command.ExecuteScalar();
-                return name == null || name is DBNull ? null : this[(string)name];
+                using (IDbCommand command = connection.TBSysConnection.CreateCommand("SELECT COUNT(*) FROM \"" + featureClass.Table.Replace("\"", "\"\"") + "\" WHERE ID = @fid", "@fid", fid))
+                    if (Convert.ToInt64(command.ExecuteScalar()) > 0)
+                        return featureClass;
             }
+            return null;
         }
 
         public IEnumerator<FeatureClass> GetEnumerator()
@@ -56,13 +77,16 @@ namespace Renritor.Data
 
     public partial class FeatureClass
     {
-        /// <summary>The class's number among its connection's classes.</summary>
-        public long ID { get; set; }
+        /// <summary>The table of the class's features: its table name, else its name.</summary>
+        internal string Table
+        {
+            get { return string.IsNullOrEmpty(TableName) ? Name : TableName; }
+        }
 
         /// <summary>The feature of the FID with its columns as attributes (a point where it has X and Y); null where the class has none.</summary>
         public Feature GetFeature(long fid)
         {
-            using (IDbCommand command = Connection.TBSysConnection.CreateCommand("SELECT * FROM \"" + Name.Replace("\"", "\"\"") + "\" WHERE ID = @fid", "@fid", fid))
+            using (IDbCommand command = Connection.TBSysConnection.CreateCommand("SELECT * FROM \"" + Table.Replace("\"", "\"\"") + "\" WHERE ID = @fid", "@fid", fid))
             using (IDataReader reader = command.ExecuteReader())
             {
                 if (!reader.Read())
@@ -78,14 +102,21 @@ namespace Renritor.Data
         }
     }
 
-    /// <summary>The features of FIDs, each from the class that holds it; FIDs of no class are left out.</summary>
+    /// <summary>
+    /// The features of FIDs, each from the class that holds it (FIDs of no class are left out), with the
+    /// class id (TID) of each FID (-1 where no class holds it).
+    /// </summary>
     public class FeatureList : List<Feature>
     {
+        private List<KeyValuePair<long, long>> items = new List<KeyValuePair<long, long>>();
+
         public FeatureList(TBConnection connection, long[] fids, bool withGeometry)
         {
+            Connection = connection;
             foreach (long fid in fids)
             {
                 FeatureClass featureClass = connection.FeatureClasses.GetFeatureClassWithFID(fid);
+                items.Add(new KeyValuePair<long, long>(featureClass == null ? -1 : featureClass.ID, fid));
                 Feature feature = featureClass == null ? null : featureClass.GetFeature(fid);
                 if (feature == null)
                     continue;
@@ -93,6 +124,26 @@ namespace Renritor.Data
                     feature.Geometry = null;
                 Add(feature);
             }
+        }
+
+        public TBConnection Connection { get; private set; }
+
+        public long[] FIDs
+        {
+            get { return items.Select(i => i.Value).ToArray(); }
+        }
+
+        /// <summary>The class id of each FID, in the list's order (-1 where no class holds it).</summary>
+        public long[] TIDs
+        {
+            get { return items.Select(i => i.Key).ToArray(); }
+        }
+
+        /// <summary>Orders the FIDs by class, then FID (descending when told).</summary>
+        public void Sort(bool descending)
+        {
+            items = (descending ? items.OrderByDescending(i => i.Key).ThenByDescending(i => i.Value)
+                                : items.OrderBy(i => i.Key).ThenBy(i => i.Value)).ToList();
         }
     }
 
