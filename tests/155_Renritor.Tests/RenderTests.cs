@@ -8,6 +8,7 @@ using Renritor.Data.Provider;
 using Renritor.Data.Sys;
 using Renritor.Plot.Data;
 using Xunit;
+using Document = Autodesk.AutoCAD.ApplicationServices.Document;
 
 namespace Renritor.Plot.Api.Tests
 {
