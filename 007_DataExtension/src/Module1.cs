@@ -4,52 +4,37 @@ using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
 using System.Security;
 
+// The model accessors were native imports of the map definition format library (MdfModel); they now
+// read and write the model stand-in (MdfModel.cs). A relate property keeps one feature class property
+// name: qualified, unqualified and alias read the same.
 internal static partial class Module1
 {
-    [DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    public static extern unsafe MdfModel.RelatePropertyCollection* GetRelateProperties(MdfModel.AttributeRelate* relate);
+    public static unsafe MdfModel.RelatePropertyCollection* GetRelateProperties(MdfModel.AttributeRelate* relate)
+        => (MdfModel.RelatePropertyCollection*)MdfModel.Cells.Of(relate->Model.RelatePropertys);
 
-    [DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    public static extern unsafe int GetRelatePropertyCount(MdfModel.RelatePropertyCollection* relateProperties);
+    public static unsafe int GetRelatePropertyCount(MdfModel.RelatePropertyCollection* relateProperties)
+        => relateProperties->Model.Count;
 
-    [DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    public static extern unsafe MdfModel.RelateProperty* GetRelatePropertyAt(MdfModel.RelatePropertyCollection* relateProperties, int index);
+    public static unsafe MdfModel.RelateProperty* GetRelatePropertyAt(MdfModel.RelatePropertyCollection* relateProperties, int index)
+        => (MdfModel.RelateProperty*)MdfModel.Cells.Of(relateProperties->Model[index]);
 
-    [DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    public static extern unsafe std.ValueHandle* GetFeatureClassProperty(MdfModel.RelateProperty* relateProperty, [MarshalAs(UnmanagedType.U1)] bool qualified);
+    public static unsafe std.ValueHandle* GetFeatureClassProperty(MdfModel.RelateProperty* relateProperty, [MarshalAs(UnmanagedType.U1)] bool qualified)
+        => std.ValueHandle.Of(relateProperty->Model.FeatureClassProperty);
 
-    [DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    public static extern unsafe std.ValueHandle* GetAttributeClassProperty(MdfModel.RelateProperty* relateProperty);
+    public static unsafe std.ValueHandle* GetAttributeClassProperty(MdfModel.RelateProperty* relateProperty)
+        => std.ValueHandle.Of(relateProperty->Model.AttributeClassProperty);
 
-    [DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    public static extern unsafe std.ValueHandle* GetFeatureClassPropertyAlias(MdfModel.RelateProperty* relateProperty);
+    public static unsafe std.ValueHandle* GetFeatureClassPropertyAlias(MdfModel.RelateProperty* relateProperty)
+        => std.ValueHandle.Of(relateProperty->Model.FeatureClassProperty);
 
-    [DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    public static extern unsafe void SetAttributeClassProperty(MdfModel.RelateProperty* relateProperty, std.ValueHandle* value);
+    public static unsafe void SetAttributeClassProperty(MdfModel.RelateProperty* relateProperty, std.ValueHandle* value)
+        => relateProperty->Model.AttributeClassProperty = value->Text;
 
-    [DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    public static extern unsafe void SetFeatureClassProperty(MdfModel.RelateProperty* relateProperty, std.ValueHandle* value, std.ValueHandle* alias);
+    public static unsafe void SetFeatureClassProperty(MdfModel.RelateProperty* relateProperty, std.ValueHandle* value, std.ValueHandle* alias)
+        => relateProperty->Model.FeatureClassProperty = value->Text;
 
-    [DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
-    [MethodImpl(MethodImplOptions.Unmanaged)]
-    [SuppressUnmanagedCodeSecurity]
-    public static extern unsafe char* GetCharacters(std.ValueHandle* value);
+    public static unsafe char* GetCharacters(std.ValueHandle* value)
+        => MdfModel.Cells.Chars(value->Text);
 
     /// <summary>
     /// Returns the pairs of joined attributes of the named join of an extension,

@@ -7,7 +7,7 @@ namespace Autodesk.Gis.Map
     /// lies in; the derived names add the table, class, extension, layer or survey path and say
     /// which kind they are.
     /// </summary>
-    public abstract class QualifiedDataName
+    public abstract partial class QualifiedDataName
     {
         public enum Type
         {

@@ -99,7 +99,7 @@ namespace Autodesk.Gis.Map.UI.DataExtension
 			qName = QualifiedDataName.newQualifiedFdoDataName(SelectedFeatureSource, SelectedSchema, SelectedTable, null, null, null, null);
 			// Only a feature class or an alias table can be the primary side of a join. Any other
 			// kind of name leaves the dialog in its empty state.
-			if (qName.DataNameType == Autodesk.Gis.Map.QualifiedDataName.Type.FDO_CLASS || qName.DataNameType == QualifiedDataName.Type.ALIAS_TABLE)
+			if (qName.DataNameType == Autodesk.Gis.Map.QualifiedDataName.Type.keFeatureClass || qName.DataNameType == QualifiedDataName.Type.keDataTable)
 			{
 				PrimaryTableName = (Autodesk.Gis.Map.DataTableDataName)qName;
 				Text = Resource.String("DefineJoinCaption");
@@ -128,7 +128,7 @@ namespace Autodesk.Gis.Map.UI.DataExtension
 		{
 			Autodesk.Gis.Map.QualifiedDataName	qName;
 			qName = QualifiedDataName.newQualifiedFdoDataName(SelectedFeatureSource, SelectedSchema, SelectedTable, null, null, null, null);
-			if (qName.DataNameType == Autodesk.Gis.Map.QualifiedDataName.Type.FDO_CLASS || qName.DataNameType == QualifiedDataName.Type.ALIAS_TABLE)
+			if (qName.DataNameType == Autodesk.Gis.Map.QualifiedDataName.Type.keFeatureClass || qName.DataNameType == QualifiedDataName.Type.keDataTable)
 			{
 				PrimaryTableName = (Autodesk.Gis.Map.DataTableDataName)qName;
 				Text = Resource.String("DefineJoinCaption");

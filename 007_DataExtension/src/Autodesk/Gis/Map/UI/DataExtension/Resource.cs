@@ -19,6 +19,8 @@ public class Resource
 	// The following function provide a typesafe way to get hold 
 	// of embedded resources.
 	protected Resource() {}
+	/// <summary>The add-on's native module behind these commands.</summary>
+	public const string AcMapDataExtensionUI = "AcMapDataExtensionUI.arx";
 	/// <summary>
 	/// Returns null when the id is not found; callers pass the result straight into String.Format
 	/// or a caption.
