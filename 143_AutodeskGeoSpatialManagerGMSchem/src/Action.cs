@@ -101,7 +101,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         {
             // the customer will call back to commit everything
             // to the model, or discard everything
-            bool ret = curNode.Accept(Visitor, ActionMode.EXECUTE_FOREGROUND,
+            bool ret = curNode.Accept(Visitor, ActionMode.EXECUTE,
                 new RollbackHandler(Cancel), new CommitHandler(Commit));
 
             return ret;

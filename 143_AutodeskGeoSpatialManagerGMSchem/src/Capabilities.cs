@@ -8,6 +8,7 @@ using OSGeo.FDO.Connections.Capabilities;
 using OSGeo.FDO.Expression;
 using OSGeo.FDO.Common;
 using OSGeo.FDO.Schema;
+using Dimensionality = OSGeo.FDO.Geometry.Dimensionality;
 
 namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 {

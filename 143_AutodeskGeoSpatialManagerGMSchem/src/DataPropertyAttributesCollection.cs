@@ -1,4 +1,5 @@
 using System;
+using System.Windows.Forms;
 using System.Drawing.Design;
 using System.Windows.Forms.Design;
 using System.Collections.Generic;

@@ -33,7 +33,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             NameValidatingError ret = base.ValidateName(input);
             // The length limit applies only after the base checks pass, and it counts the trimmed
             // name. A name of 31 characters plus surrounding spaces is still too long.
-            if ((ret == NameValidatingError.ErrOK) && input.Trim().Length > MAX_NAME)
+            if ((ret == NameValidatingError.ErrNone) && input.Trim().Length > MAX_NAME)
             {
                 return NameValidatingError.ErrTooLong;
             }
@@ -113,7 +113,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         {
             PhysicalSchemaMappingCollection ret = null;
             // Mappings are built only in Edit mode. In any other mode the conversion returns null.
-            if (SchemaEditorForm.Instance().EditorMode == OperatorMode.Edit)
+            if (SchemaEditorForm.Instance().EditorMode == SchemaEditorMode.Edit_Schema_Mode)
             {
                 ret = GetPhyscialSchemaMappingForEditSchema(store);
             }

@@ -33,12 +33,12 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         /// <returns></returns>
         private bool isFiltered(PropertyDescriptor property)
         {
-            if ((SchemaEditorForm.ProviderCapabilities.Dimensionalities & (int)OSGeo.FDO.Schema.Dimensionality.Dimensionality_Z) == 0
+            if ((SchemaEditorForm.ProviderCapabilities.Dimensionalities & (int)OSGeo.FDO.Geometry.Dimensionality.Dimensionality_Z) == 0
                 && property.Name.Equals(PROP_HASELEV))
             {
                 return true;
             }
-            else if ((SchemaEditorForm.ProviderCapabilities.Dimensionalities & (int)OSGeo.FDO.Schema.Dimensionality.Dimensionality_M) == 0
+            else if ((SchemaEditorForm.ProviderCapabilities.Dimensionalities & (int)OSGeo.FDO.Geometry.Dimensionality.Dimensionality_M) == 0
                 && property.Name.Equals(PROP_HASMEASURE))
             {
                 return true;

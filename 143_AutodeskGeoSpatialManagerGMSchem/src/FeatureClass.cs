@@ -38,7 +38,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         public override NameValidatingError ValidateName(string input)
         {
             NameValidatingError type = base.ValidateName(input);
-            if (type == NameValidatingError.ErrSuccess)
+            if (type == NameValidatingError.ErrNone)
             {
                 // The length is measured after trimming, so surrounding spaces do not count toward
                 // the 200-character limit.
@@ -51,7 +51,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         public override NameValidatingError ValidatePhysicalElementName(string input)
         {
             NameValidatingError type = base.ValidatePhysicalElementName(input);
-            if (type == NameValidatingError.ErrSuccess)
+            if (type == NameValidatingError.ErrNone)
             {
                 // The limit depends on the database: for example, a 31-character name fails on
                 // Oracle (30) but passes on MySQL (64).

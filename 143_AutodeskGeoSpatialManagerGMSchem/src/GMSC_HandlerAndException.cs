@@ -18,6 +18,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         }
     }
 
+#if ERROREXCEPTION_SECOND_COPY // built from ErrorException.cs (README)
     /// <summary>
     /// Indicates error
     /// </summary>
@@ -31,5 +32,6 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         {
         }
     }
+#endif
 
 }

@@ -11,6 +11,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         ErrTooLong = 1,
 
     }
+#if OPERATORMODE_SECOND_COPY // built from SchemaEditorEnums.cs (README)
     /// <summary>
     /// the operator mode of visitor pattern.
     /// EXECUTE means accept and execute visitor
@@ -26,6 +27,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         COMMIT = 2,
         CANCEL = 4
     };
+#endif
     /// <summary>
     /// the mode of actor pattern.
     /// EXECUTE means accept and validate actor
@@ -74,6 +76,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
     }
     #endregion
     #region Interfaces
+#if IVISITOR_SECOND_COPY // built from IVisitor.cs (README)
     /// <summary>
     /// Here, the difinition refers to Gof's book.
     /// It is not same as c/c++ visitor pattern.
@@ -147,6 +150,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         /// <returns></returns>
         bool VisitSchemaFileHome(SchemaFileHome home, OperatorMode mode, params object[] args);
     }
+#endif
     /// <summary>
     /// each tree node must has a corresponding visitor that visit item of the node and
     /// tree nodes again.

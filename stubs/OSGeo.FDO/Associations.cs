@@ -6,7 +6,7 @@ namespace OSGeo.FDO.Schema
 {
     public enum DataPropertyDefinitionType { DataPropertyType_String }
 
-    public enum DeleteRule { DeleteRule_None }
+    public enum DeleteRule { DeleteRule_None, DeleteRule_Cascade, DeleteRule_Prevent, DeleteRule_Break }
 
     /// <summary>An association of a schema: the properties on one side matched to the reverse properties on the other.</summary>
     public class AssociationDefinition : SchemaElement

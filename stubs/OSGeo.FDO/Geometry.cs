@@ -282,7 +282,7 @@ namespace OSGeo.FDO.Geometry
                         return a;
                     }
                 default:
-                    throw new Exception("FGF geometry type " + (int)type + " is not supported.");
+                    throw new System.Exception("FGF geometry type " + (int)type + " is not supported.");
             }
         }
 

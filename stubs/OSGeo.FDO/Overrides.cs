@@ -84,7 +84,9 @@ namespace OSGeo.FDO.Providers.Rdbms.Override
 {
     public enum OvGeometricContentType
     {
-        OvGeometricContentType_Default, OvGeometricContentType_OrdinatesSeparateColumns, OvGeometricContentType_Geometry
+        OvGeometricContentType_Default, OvGeometricContentType_OrdinatesSeparateColumns, OvGeometricContentType_Geometry,
+        // The RDBMS providers' contents of a geometry column, as the schema editor (143) names them.
+        Default = OvGeometricContentType_Default, Built_In, AGF, AGF_Text, WKB, WKT
     }
 }
 

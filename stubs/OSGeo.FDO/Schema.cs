@@ -23,7 +23,9 @@ namespace OSGeo.FDO.Schema
     public enum ClassType
     {
         ClassType_Class = 0, ClassType_FeatureClass = 1, ClassType_NetworkClass = 2, ClassType_NetworkLayerClass = 3,
-        ClassType_NetworkNodeClass = 4, ClassType_NetworkLinkClass = 5
+        ClassType_NetworkNodeClass = 4, ClassType_NetworkLinkClass = 5,
+        // The names the schema editor (143) gives the first two.
+        ClassType_NonFeature = ClassType_Class, ClassType_Feature = ClassType_FeatureClass
     }
 
     /// <summary>Bit flags of the geometry kinds a geometric property accepts.</summary>
@@ -186,7 +188,7 @@ namespace OSGeo.FDO.Schema
         public ClassCollection(SchemaElement parent) : base(parent) { }
     }
 
-    public abstract class ClassDefinition : SchemaElement
+    public abstract partial class ClassDefinition : SchemaElement
     {
         protected ClassDefinition() { Init(); }
         protected ClassDefinition(string name, string description) : base(name, description) { Init(); }
@@ -267,7 +269,7 @@ namespace OSGeo.FDO.Schema
         public bool IsSystem { get; set; }
     }
 
-    public class DataPropertyDefinition : PropertyDefinition
+    public partial class DataPropertyDefinition : PropertyDefinition
     {
         public DataPropertyDefinition() { }
         public DataPropertyDefinition(string name, string description) : base(name, description) { }

@@ -34,12 +34,12 @@ namespace OSGeo.FDO.Schema
 
 namespace OSGeo.FDO.Connections.Capabilities
 {
-    public interface IConnectionCapabilities : IDisposable
+    public partial interface IConnectionCapabilities : IDisposable
     {
         bool SupportsFlush();
     }
 
-    internal class ConnectionCapabilitiesImp : IConnectionCapabilities
+    internal partial class ConnectionCapabilitiesImp : IConnectionCapabilities
     {
         public bool SupportsFlush() { return true; }
         public void Dispose() { }
@@ -139,7 +139,7 @@ namespace OSGeo.FDO.Schema
     }
 
     /// <summary>An association between classes (not kept in the data file; the survey schema drops them for SDF).</summary>
-    public class AssociationPropertyDefinition : PropertyDefinition
+    public partial class AssociationPropertyDefinition : PropertyDefinition
     {
         public AssociationPropertyDefinition() { }
         public AssociationPropertyDefinition(string name, string description) : base(name, description) { }

@@ -42,7 +42,7 @@ namespace OSGeo.FDO.Common.Xml
     /// "xmlns" attribute; the document is written to the stream on Close. With a default root the
     /// elements go inside fdo:DataStore.
     /// </summary>
-    public class XmlWriter : IDisposable
+    public partial class XmlWriter : IDisposable
     {
         internal static readonly Dictionary<string, string> Prefixes = new Dictionary<string, string>
         {
@@ -117,7 +117,10 @@ namespace OSGeo.FDO.Common.Xml
                 byte[] bytes = ms.ToArray();
                 stream.Write(bytes, (uint)bytes.Length);
             }
+            CloseStream();
         }
+
+        partial void CloseStream();
 
         private XElement Build(Node n, string defaultNs, bool isRoot)
         {
@@ -237,7 +240,7 @@ namespace OSGeo.FDO.Commands.Schema
         public void Dispose() { }
     }
 
-    public class PhysicalSchemaMappingCollection : IEnumerable
+    public partial class PhysicalSchemaMappingCollection : IEnumerable
     {
         private readonly List<PhysicalSchemaMapping> items = new List<PhysicalSchemaMapping>();
         public PhysicalSchemaMappingCollection() { }

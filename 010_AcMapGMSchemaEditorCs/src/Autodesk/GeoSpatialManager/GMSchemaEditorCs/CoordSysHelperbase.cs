@@ -1,7 +1,7 @@
 namespace Autodesk.GeoSpatialManager.GMSchemaEditorCs {
 	using System;
 
-	public class CoordSysHelperbase {
+	public partial class CoordSysHelperbase {
 		private static string[] _ogcCS =
 			{"COMPD_CS ", "FITTED_CS ", "GEOCCS", "GEOGCS", "LOCAL_CS ",  "PROJCS", "VERT_CS"};
 
