@@ -29,7 +29,7 @@ namespace OSGeo.FDO.Connections.Capabilities
         string ReservedCharactersForName { get; }
     }
 
-    public interface IGeometryCapabilities : IDisposable
+    public partial interface IGeometryCapabilities : IDisposable
     {
         GeometryComponentType[] GeometryComponentTypes { get; }
     }
