@@ -5,6 +5,34 @@ using System.Linq;
 
 namespace Autodesk.Gis.Map.PointCloud.UI
 {
+#if IDATUMWRAPPER_SECOND_COPY // built from Utility.2.cs (README)
+    /// <summary>
+    /// all implementations of DatumWrapper is used for receiving data from Manager.PointCloud_Datum & Manager.GridSurface_Datam externally,
+    /// while all of these implementations are uesd to communicate with internal(in the UI project) implementation (ItemImp)
+    /// </summary>
+    public interface IDatumWrapper
+    {
+        ItemType ItemType {get;}
+        string SourceFile { get; set; }
+        string GroupName { get; set; }
+        IDisposable Datum { get; set; }
+        string OutputFile { get; set; }
+        ValueType CreationTime { get; set; }
+        List<SelectionDef> Filter { get; set; }
+        bool IsPointCloud { get; }
+        bool HasCSColumn { get; }
+        bool HasGridParamsColumn { get; }
+        bool IsFilterEnabled { get; }
+        bool IsCSEnabled { get; }
+        ushort EPSGCode { get; set; }
+        ushort EmbeddedEPSGCode { get; set; }
+        Manager.GridCreateParams GridParams { get; set; }
+        Utility.Range ElevationRange { get; set; }
+        Utility.Range IntensityRange { get; set; }
+    }
+
+#endif
+
     public abstract class DatumWrapper_PointCloud : IDatumWrapper
     {
         protected Manager.PointCloud_Datum datum;

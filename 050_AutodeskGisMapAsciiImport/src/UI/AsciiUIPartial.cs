@@ -14,6 +14,30 @@ using Autodesk.Gis.Map.AsciiImport.Utils;
 
 namespace Autodesk.Gis.Map.AsciiImport.UI
 {
+#if COORDINATESYSTEMTYPE_SECOND_COPY // built from ICoordinateSystemManager.cs (README)
+	/// <summary>
+	/// To hold the coordinate system  types
+	/// </summary>
+	enum CoordinateSystemType
+	{
+		/// <summary>
+		/// For the coordinate from DWG file
+		/// </summary>
+		DWG=0,
+
+		/// <summary>
+		/// For the coordinate from Last used in Map 3D
+		/// </summary>
+		LastUsed,
+
+		/// <summary>
+		/// For the coordinate from data store such as SDF/ARCSDE ...
+		/// </summary>
+		DataStore // such as SDF
+	};
+
+#endif
+
 	/// <summary>
 	/// Combo box entry. ToString gives the display text through a localized format chosen by type.
 	/// </summary>
