@@ -1,5 +1,6 @@
 using System;
 using System.Xml;
+using Autodesk.Gis.ObjectModels.SymbolDefinition.ElementNodes;
 
 namespace Autodesk.Gis.ObjectModels.SymbolDefinition
 {
@@ -8,28 +9,30 @@ namespace Autodesk.Gis.ObjectModels.SymbolDefinition
     /// Content embed. The parent writes the element (SimpleSymbolDefinition or
     /// CompoundSymbolDefinition) and the definition writes its children into it.
     /// </summary>
-    public abstract partial class SymbolDefinitionBase
+    public abstract partial class SymbolDefinitionBase : ElementNode
     {
         /// <summary>
-        /// The children are kept as markup and written back unchanged, as the sibling models keep
-        /// ExtendedData1.
+        /// The children are read into the object model (ElementNode); what it does not model is
+        /// written back as read, as the sibling models keep ExtendedData1.
         /// </summary>
-        private string _Content;
-
-        public SymbolDefinitionBase(XmlNode node)
+        public SymbolDefinitionBase(XmlNode node) : base(node)
         {
-            _Content = node.InnerXml;
         }
 
-        /// <summary>
-        /// Parents hook this to forward changes up their own tree.
-        /// </summary>
-        public event EventHandler ModelChanged;
-
-        public virtual void AddToDom(XmlDocument doc, XmlElement node)
+        protected SymbolDefinitionBase()
         {
-            if (_Content != "")
-                node.InnerXml = _Content;
+        }
+
+        public string Name
+        {
+            get { return GetText("Name"); }
+            set { SetText("Name", value); }
+        }
+
+        public string Description
+        {
+            get { return GetText("Description"); }
+            set { SetText("Description", value); }
         }
 
         public abstract SymbolDefinitionBase Clone();
