@@ -13,6 +13,15 @@ namespace Autodesk.Gis.UI.ExpressionEditor
         public virtual string ActiveCoordinateSystem { get { return ""; } }
         public virtual bool ShowHelp(string keyVal) { return false; }
 
+        /// <summary>What the edited expression must give; the editor shows it and checks literals against it.</summary>
+        public ExpectedResultType ExpectedResultType { get; set; }
+
+        /// <summary>Which of the editor's option sets the host asks for.</summary>
+        public OptionsInterfaceType UIOptions { get; set; }
+
+        /// <summary>The feature classes (ExtendedFdoClass) whose properties an expression may name; the host fills it.</summary>
+        public System.Collections.ArrayList ExtendedFdoClasses { get; } = new System.Collections.ArrayList();
+
         protected virtual void Dispose(bool disposing) { }
 
         public void Dispose()

@@ -3,7 +3,7 @@
 // its display-manager commands, which run their command id on the command line.
 namespace AcMapRibbonWrapper
 {
-    public class RuleEventOption
+    public partial class RuleEventOption
     {
         public delegate void AutoUpdateEditsOptionChangedHandler(bool bAutoUpdate);
 
