@@ -18,7 +18,13 @@ Partial Public Class MapInterface
     Inherits Renritor.Map.MapInterface
     Implements IMap
 
-    Private mSessionID As String
+    ''' <summary>The web session's map server session: the shared value MgSessionId that the main page sets.</summary>
+    Private ReadOnly Property mSessionID As String
+        Get
+            If mApplication Is Nothing Then Return String.Empty
+            Return mApplication.SharedValues.GetValue("MgSessionId")
+        End Get
+    End Property
     Private mSiteConnection As MgSiteConnection
     Private snapEnableWhileDigitizing As Boolean
     Private mSnapRadius As Double

@@ -141,7 +141,6 @@ Partial Public Class MapInterface
 
     Public Sub New(ByVal app As Forms.Application)
         mMapName = ""
-        mSessionID = ""
         mSiteConnection = Nothing
         mCurrentDocument = Nothing
         mMarkSymbol = ""

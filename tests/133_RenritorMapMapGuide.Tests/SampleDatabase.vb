@@ -1,7 +1,7 @@
 Partial Public Class MapInterfaceTests
 
     ''' <summary>A fresh copy of the product's sample database.</summary>
-    Private Shared Function SampleDatabase() As String
+    Friend Shared Function SampleDatabase() As String
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "map133.db")
         IO.File.Delete(file)
         Using connection As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & file)
