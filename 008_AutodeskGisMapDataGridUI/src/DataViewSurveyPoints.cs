@@ -70,6 +70,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI {
 
         // set flag to handle editing the ungrouped points
         m_bShowUnclassifiedPoints = name.ShowUnclassifiedPoints;
+        SetVisibleName();
 
         bSuccess = true;
       }

@@ -35,7 +35,10 @@ namespace Autodesk.Gis.Map.Survey
         DeflectionDistance,
         AngleDistance,
         InverseReport,
-        Last
+        Last,
+        // The names 008's grid gives a new point and a COGO point.
+        AcDbSurveyCogoOpCreatePoint = NewPoint,
+        AcDbSurveyCogoOpCreateBestFitNew = COGOPoint
     }
 
     /// <summary>The long-running engine operation that a heavy-operation event announces.</summary>

@@ -42,7 +42,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
 namespace Autodesk.Internal.Windows
 {
     /// <summary>A tooltip shown at a screen point with its content as text.</summary>
-    public class ToolTip
+    public partial class ToolTip
     {
         private Form window;
 
