@@ -243,4 +243,33 @@ public class DataGridTests
             Assert.Equal(new[] { "Mill Road", "Oak Lane", "Oakwood" }, Column(form, "Name"));
         });
     }
+
+    static Autodesk.Gis.ObjectModels.FeatureSource.FeatureSource ParcelsDocument()
+    {
+        var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
+        return new Autodesk.Gis.ObjectModels.FeatureSource.FeatureSource(resources.GetResourceContent(new MgResourceIdentifier(Folder + "Parcels.FeatureSource")).ToString());
+    }
+
+    [Fact]
+    public void ClassCalculationsDecideTheOptionsMenuAndAreDeletedFromTheExtension()
+    {
+        var doc = ParcelsDocument();
+        var extension = new Autodesk.Gis.ObjectModels.FeatureSource.Extension { Name = "ParcelsExtension", FeatureClass = "Default:Parcels" };
+        extension.CalculatedPropertys.Add(new Autodesk.Gis.ObjectModels.FeatureSource.CalculatedProperty { Name = "DoubleArea", Expression = "Area * 2" });
+        doc.Extensions.Add(extension);
+        var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
+        resources.SetResource(new MgResourceIdentifier(Folder + "Parcels.FeatureSource"), new MgByteReader(doc.ToXml(), MgMimeType.Xml), null);
+
+        Run(File.ReadAllText(Path.Combine(Samples, "MapDataGridPlus.txt")), form =>
+        {
+            Assert.True(form.Storage.HasExtensionWithCalculation(form.DataView));
+            Assert.True(form.Storage.IsCalculatedProperty(form.DataView, "DoubleArea"));
+            Assert.False(form.Storage.IsCalculatedProperty(form.DataView, "Area"));
+            Assert.False(form.Storage.HasExtensionWithJoin(form.DataView));
+
+            form.Storage.PromptDeleteCalculation(form.DataView, "DoubleArea");
+            Assert.Empty(ParcelsDocument().Extensions.Cast<Autodesk.Gis.ObjectModels.FeatureSource.Extension>().Single().CalculatedPropertys.Cast<object>());
+            Assert.False(form.Storage.HasExtensionWithCalculation(form.DataView));
+        });
+    }
 }

@@ -172,7 +172,8 @@ namespace Autodesk.Gis.Map.DataGrid.UI
         }
 
         public void PromptCreateExtension(IDataView view) { SendDataExtensionCommand("MapDefineJoin", view); }
-        public void PromptManageExtension(IDataView view) { SendDataExtensionCommand("MapDefineJoin", view); }
+        /// <summary>The extended properties dialog (007's ManageExtendedProperties) is out of the build.</summary>
+        public void PromptManageExtension(IDataView view) { }
         public void PromptCreateCalculation(IDataView view) { SendDataExtensionCommand("MapDefineCalculation", view); }
 
         /// <summary>The calculation editor is the add-on's native data extension module's (not here).</summary>

@@ -134,7 +134,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI
             return "\"" + text.Replace("\"", "\"\"") + "\"";
         }
 
-        /// <summary>A value typed into a cell is checked when the cell is left (CellValuePushed writes it).</summary>
+        /// <summary>The designer's validation handler: a typed value is checked when CellValuePushed writes it.</summary>
         private void dataGridView_CellValidation(object sender, DataGridViewCellValidatingEventArgs e)
         {
         }
