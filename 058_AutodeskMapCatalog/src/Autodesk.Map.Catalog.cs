@@ -5,6 +5,7 @@ namespace Autodesk.Map.Catalog
     using System.Globalization;
     using System.IO;
     using Autodesk.Map.Catalog.Resource;
+    using Types = Autodesk.Map.Catalog.Resource.ResourceType;
     
     
     /// <summary>

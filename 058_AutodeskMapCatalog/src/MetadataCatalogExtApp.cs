@@ -139,7 +139,7 @@ namespace Autodesk.Map.Catalog
 
                     // Each prompt is asked only if the one before returned OK, so the values are
                     // always filled in order, feature, schema, table, layer.
-                    feName = ed.GetString(ResourceMgr.Instance.GetString("MetadataCatalogExtApp.EnterFeatureNamePrompt "));
+                    feName = ed.GetString(ResourceMgr.Instance.GetString("MetadataCatalogExtApp.EnterFeatureNamePrompt"));
                     if (feName.Status == PromptStatus.OK)
                     {
                         featurename = feName.StringResult;

@@ -144,7 +144,7 @@ namespace Autodesk.Map.Catalog
                 // ShowBegin reconnects the map session storage only when it is disconnected; every
                 // other palette state disconnects it only when connected, so repeated events cause
                 // no double connect or disconnect.
-                if (e.NewState == StateEventIndex.ShowBegin)
+                if (e.NewState == StateEventIndex.Show)
                 {
                     if (_mapSessionResourceStorage.State == ResourceStorageState.Disconnected)
                     {
@@ -629,7 +629,7 @@ namespace Autodesk.Map.Catalog
             node.Text = resource.DisplayName;
 
             //when the parent resource of one class resource is available or not, this class resource should be displayed or not
-            Resource.Resource parentResource = resource.Parent;
+            Resource.Resource parentResource = (Resource.Resource)resource.Parent;
             if (parentResource != null)
             {
                 ResourceTreeNode parentNode = _resourceNodeDictionary[parentResource.Identifer.FullPath];
@@ -1014,7 +1014,7 @@ namespace Autodesk.Map.Catalog
                     itemsCount = resource.Items.Count;
                     for (int i = 0; i < itemsCount; i++)
                     {
-                        childResource = resource.Items[i];
+                        childResource = (Resource.Resource)resource.Items[i];
                         if (childResource.Type == ResourceType.ObjectClassesResource)
                         {
                             MetadataStorage storage = new MetadataStorage();
@@ -1028,7 +1028,7 @@ namespace Autodesk.Map.Catalog
                     itemsCount = resource.Items.Count;
                     for (int i = 0; i < itemsCount; i++)
                     {
-                        childResource = resource.Items[i];
+                        childResource = (Resource.Resource)resource.Items[i];
                         if (childResource.Type == ResourceType.DataServiceResource)
                         {
                             // Data service children are initialized so their own items can be
@@ -1040,7 +1040,7 @@ namespace Autodesk.Map.Catalog
 
                             for (int tempItemsCount = 0; tempItemsCount < childResource.Items.Count; tempItemsCount++)
                             {
-                                Resource.Resource temp = childResource.Items[tempItemsCount];
+                                Resource.Resource temp = (Resource.Resource)childResource.Items[tempItemsCount];
                                 MetadataStorage storage = new MetadataStorage();
                                 resource.Storage.ExportMetadata(temp.Identifer, exportPath, storage, true);
                             }
@@ -1090,7 +1090,7 @@ namespace Autodesk.Map.Catalog
                     int itemsCount = resource.Items.Count;
                     for (int i = 0; i < itemsCount; i++)
                     {
-                        Resource.Resource child = resource.Items[i];
+                        Resource.Resource child = (Resource.Resource)resource.Items[i];
                         this.TryExportMetadata(child, exportPath, filter, existedFiles, existedFilePaths);
                     }
                 }
@@ -2233,7 +2233,7 @@ namespace Autodesk.Map.Catalog
                 Metadata.Metadata metadata = resource.Storage.GetResourceMetadata(resource.Identifer, _metadataService.Standard, resource.Type);
                 if (metadata != null)
                 {
-                    SaveFileDialog sfDlg = new SaveFileDialog();
+                    System.Windows.Forms.SaveFileDialog sfDlg = new System.Windows.Forms.SaveFileDialog();
                     sfDlg.FileName = node.Text;
                     sfDlg.Filter = ResourceMgr.Instance.GetString("MetadataViewer.PublishMetadata.Filter");
                     if (sfDlg.ShowDialog() == DialogResult.OK)

@@ -13,5 +13,23 @@ namespace Autodesk.Map.Catalog.Resource
         {
             return Array.IndexOf(RasterExtensions, Path.GetExtension(filePath).ToLowerInvariant()) >= 0;
         }
+
+        /// <summary>The last part of a resource path ("Object Classes/Parcels" gives "Parcels").</summary>
+        public static string GetDisplayNameFromPath(string path)
+        {
+            return path.Substring(path.LastIndexOfAny(new[] { '/', '\\' }) + 1);
+        }
+
+        /// <summary>
+        /// The icon the system shows for files of the extension; null when it has none (this machine has no shell file
+        /// associations, so there is none).
+        /// </summary>
+        public static System.Drawing.Icon GetIconFromExtension(string extension, IconSize size)
+        {
+            return null;
+        }
+    }
+
+    public enum IconSize { SmallIcon, LargeIcon
     }
 }

@@ -227,6 +227,18 @@ namespace Autodesk.Map.Metadata.Common.UI
         public static void DrawExpandIcon(Graphics g, Point at, Color back) { DrawBox(g, at, back, true); }
         public static void DrawCollapseIcon(Graphics g, Point at, Color back) { DrawBox(g, at, back, false); }
 
+        /// <summary>A section's title bar with its text and a marker that the section is open (collapse) or closed (expand).</summary>
+        public static void DrawCollapseTitleBar(Graphics g, Rectangle bounds, string text, Font font, bool enabled) { DrawTitleBar(g, bounds, text, font, enabled, false); }
+        public static void DrawExpandTitleBar(Graphics g, Rectangle bounds, string text, Font font, bool enabled) { DrawTitleBar(g, bounds, text, font, enabled, true); }
+
+        static void DrawTitleBar(Graphics g, Rectangle bounds, string text, Font font, bool enabled, bool plus)
+        {
+            g.FillRectangle(SystemBrushes.Control, bounds);
+            DrawBox(g, new Point(bounds.Left + 4, bounds.Top + (bounds.Height - 8) / 2), SystemColors.Window, plus);
+            TextRenderer.DrawText(g, text, font, new Rectangle(bounds.Left + 16, bounds.Top, bounds.Width - 16, bounds.Height),
+                enabled ? SystemColors.ControlText : SystemColors.GrayText, TextFormatFlags.VerticalCenter | TextFormatFlags.Left);
+        }
+
         static void DrawBox(Graphics g, Point at, Color back, bool plus)
         {
             Rectangle r = new Rectangle(at.X, at.Y, 8, 8);

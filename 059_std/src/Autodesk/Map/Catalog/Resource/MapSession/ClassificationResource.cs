@@ -6,7 +6,6 @@ using Autodesk.Map.Metadata;
 using Autodesk.Map.Metadata.Common;
 using Autodesk.Map.Metadata.Common.Collections;
 using Autodesk.Map.Catalog.Resource;
-using Autodesk.Map.Metadata.Common.Utility;
 
 namespace Autodesk.Map.Catalog.Resource.MapSession
 {
