@@ -54,4 +54,70 @@ public class ViewerCommandTests
         string output = Run(Sample("MAPMETADATAOPTIONS.txt"));
         Assert.True(shown, output);
     }
+
+    // Export (from the tree of a drawing opened from its file) writes the selected resource's metadata into the folder the export dialog
+    // names, one file named after the resource.
+    [Fact]
+    public void ExportWritesTheSelectedResourcesMetadataToTheFolder()
+    {
+        Start();
+        string target = Path.Combine(Path.GetTempPath(), "export-" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(target);
+        WhenViewerShown(viewer =>
+        {
+            TreeView project = Field<TreeView>(viewer, "_tvCurrentProject");
+            project.Focus();
+            project.SelectedNode = Node(project.Nodes, project.Nodes[0].Text, "Feature Resources");
+            WhenShown(f => f is ExportResourceDialog, f =>
+            {
+                var dialog = (ExportResourceDialog)f;
+                dialog.ExportPath = target;
+                All(dialog).OfType<CheckBox>().Single(c => c.Name == "_cbSelected").Checked = true;
+                All(dialog).OfType<Button>().Single(b => b.Name == "_btnOk").PerformClick();
+            });
+            Field<ToolStripItem>(viewer, "_tsbExportResource").PerformClick();
+        });
+        string drawing = Path.Combine(target, "site.dwg");
+        string output = Run("SAVEAS\n" + drawing + "\nOPEN\n" + drawing + "\nMAPMETADATAVIEWER\n");
+        string file = Path.Combine(target, "Feature Resources.xml");
+        Assert.True(File.Exists(file), output);
+        Metadata exported = Autodesk.Map.Catalog.Resource.MetadataStorage.Load(file).GetMetadata("FGDC");
+        Assert.Equal("Feature Resources", exported.Content.SelectSingleNode("idinfo/citation/citeinfo/title").InnerText);
+    }
+
+    // Import takes a metadata file onto the resource selected in the drawing's tree (opened directly: the file's
+    // metadata replaces the resource's), then lists what it took.
+    [Fact]
+    public void ImportPutsTheFilesMetadataOnTheSelectedResource()
+    {
+        Start();
+        string file = Path.Combine(Path.GetTempPath(), "import-" + Guid.NewGuid().ToString("N") + ".xml");
+        Metadata parcels = MetadataService.Instance.CreateMetadata(new System.Collections.Generic.Dictionary<string, object> { { MetadataConstants.AUTOSYNC_TITLE, "Parcels" } });
+        var storage = new Autodesk.Map.Catalog.Resource.MetadataStorage();
+        storage.SetMetadata(parcels);
+        storage.Save(file);
+        Metadata imported = null;
+        string listed = null;
+        WhenViewerShown(viewer =>
+        {
+            TreeView project = Field<TreeView>(viewer, "_tvCurrentProject");
+            project.Focus();
+            var node = (ResourceTreeNode)Node(project.Nodes, project.Nodes[0].Text, "Feature Resources");
+            project.SelectedNode = node;
+            // The file dialog: the file typed as its name, then Open.
+            WhenShown(f => f.Modal && !(f is ImportResourceDialog) && !(f is ImportMetadataInfoDialog), f =>
+            {
+                WhenShown(g => g is ImportResourceDialog, g => g.DialogResult = DialogResult.OK);
+                WhenShown(g => g is ImportMetadataInfoDialog, g => listed = string.Join(",", All(g).OfType<ListBox>().Single().Items.Cast<object>()));
+                All(f).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
+                All(f).OfType<Button>().First(b => b.Text.Replace("&", "") == "Open").PerformClick();
+            });
+            Field<ToolStripItem>(viewer, "_tsbImportResource").PerformClick();
+            imported = node.Source.Storage.GetResourceMetadata(node.Source.Identifer, "FGDC", node.Source.Type);
+        });
+        string output = Run("MAPMETADATAVIEWER\n");
+        Assert.True(imported != null, output);
+        Assert.Equal("Parcels", imported.Content.SelectSingleNode("idinfo/citation/citeinfo/title").InnerText);
+        Assert.Equal("Feature Resources (FGDC)", listed);
+    }
 }

@@ -41,7 +41,7 @@ namespace Autodesk.Map.Catalog
             AddCommand(Constants.COMMAND_UPDATE_METADATA, UpdateMetadataExecuteCommand, UpdateMetadataUpdateCommand, _tsbUpdateAll, _ctsmiUpdateAll);
             AddCommand(Constants.COMMAND_CRAETE_METADATA_FROM_TEMPLATE, CreateMetadataFromTemplateExecuteCommand, CreateMetadataFromTemplateUpdateCommand, _ctsmiCreateFromTemplate);
             AddCommand(Constants.COMMAND_EXPORT_METADATA, ExportMetadataExecuteCommand, ExportMetadatUpdateCommand, _tsbExportResource, _tsmiExportResource);
-            AddCommand(Constants.COMMAND_IMPORT_METADATA, null, ImportMetadataUpdateCommand, _tsbImportResource, _tsmiImportResource);
+            AddCommand(Constants.COMMAND_IMPORT_METADATA, ImportMetadataExecuteCommand, ImportMetadataUpdateCommand, _tsbImportResource, _tsmiImportResource);
             AddCommand(Constants.COMMAND_REFRESH_RESOURCE, RefreshResourceExecuteCommand, RefreshResourceUpdateCommand, _tsmiRefreshResource);
             AddCommand(Constants.COMMAND_PUBLISH_METADATA, PublishMetadataExecuteCommand, PublishMetadataUpdateCommand, _tsbPublishMetadata, _tsmiPublishMetadata);
             AddCommand(Constants.COMMAND_PRINT_METADATA, PrintMetadataExecuteCommand, PrintMetadataUpdateCommand, _tsbPrintMetadata);
@@ -108,6 +108,70 @@ namespace Autodesk.Map.Catalog
                 UpdateMetadataBrowser(CreateFirstMetadataBrowser());
                 UpdateCommands();
             }
+        }
+
+        /// <summary>
+        /// Imports a metadata file (one an export wrote) onto the resource selected in the drawing's tree, else onto the
+        /// drawing: opened directly, the file's metadata replaces the resource's in each standard it holds; appended,
+        /// it is taken only in the standards the resource has none of. The standards taken are listed afterwards
+        /// unless the user chose not to see that list again.
+        /// </summary>
+        private void ImportMetadataExecuteCommand(Command cmd)
+        {
+            ResourceTreeNode node = _currentSelectedNode as ResourceTreeNode;
+            if (node == null || node.TreeView != _tvCurrentProject)
+                node = _currentProjectNode;
+            if (node == null)
+                return;
+
+            string file;
+            using (OpenFileDialog dlg = new OpenFileDialog())
+            {
+                dlg.Filter = ResourceMgr.Instance.GetString("MetadataViewer.ImportMetadata.Filter");
+                if (dlg.ShowDialog() != DialogResult.OK)
+                    return;
+                file = dlg.FileName;
+            }
+            bool directOpen;
+            using (ImportResourceDialog importDlg = new ImportResourceDialog())
+            {
+                if (importDlg.ShowDialog() != DialogResult.OK)
+                    return;
+                directOpen = importDlg.IsDirectOpen;
+            }
+
+            Resource.Resource resource = node.Source;
+            IResourceStorage storage = resource.Storage;
+            List<string> imported = new List<string>();
+            try
+            {
+                MetadataStorage metadataFile = MetadataStorage.Load(file);
+                foreach (string standard in metadataFile.Standards)
+                {
+                    if (directOpen || storage.GetResourceMetadata(resource.Identifer, standard, resource.Type) == null)
+                    {
+                        storage.SetResourceMetadata(resource.Identifer, metadataFile.GetMetadata(standard), resource.Type);
+                        imported.Add(node.Text + " (" + standard + ")");
+                    }
+                }
+            }
+            catch (System.Exception ex)
+            {
+                MetadataViewerUtils.ReportManagedException(ex);
+                return;
+            }
+
+            if (_isShowImportMetadataInfo)
+            {
+                using (ImportMetadataInfoDialog info = new ImportMetadataInfoDialog(imported))
+                {
+                    info.ShowDialog();
+                    _isShowImportMetadataInfo = info.IsShowAgain;
+                }
+            }
+            if (node == _currentSelectedNode)
+                UpdateMetadataBrowser(storage.GetResourceMetadata(resource.Identifer, _metadataService.Standard, resource.Type));
+            UpdateCommands();
         }
 
         /// <summary>Lets go of the document reactor.</summary>
