@@ -171,7 +171,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
             }
             finally
             {
-                context.Dispose();
+                ((System.IDisposable)context).Dispose();
             }
             return dv;
         }

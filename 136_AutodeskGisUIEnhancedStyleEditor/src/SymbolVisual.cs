@@ -343,7 +343,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
                         _stylePreviewWidth = Width;
                         Width = Width + ft.Width + 5;
                     }
-                    this.HorizontalAlignment = HorizontalAlignment.Left ;
+                    this.HorizontalAlignment = System.Windows.HorizontalAlignment.Left ;
                 }
                 else
                 {
@@ -369,7 +369,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
             }
             finally
             {
-                context.Dispose();
+                ((System.IDisposable)context).Dispose();
             }
             
             return dv;

@@ -10,6 +10,7 @@ using Autodesk.Gis.ObjectModels.SymbolDefinition;
 using Autodesk.Gis.StylePreview;
 using Autodesk.Gis.Utility;
 using Autodesk.Gis.UI.EnhancedStyleEditor.View;
+using Autodesk.Gis.UI.EnhancedStyleEditor.Command;
 using Autodesk.Gis.UI.ExpressionEditor;
 
 namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel

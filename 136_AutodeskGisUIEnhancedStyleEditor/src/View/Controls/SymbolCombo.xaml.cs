@@ -32,7 +32,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         {
             InitializeComponent();
 
-            HorizontalAlignment = HorizontalAlignment.Center;
+            HorizontalAlignment = System.Windows.HorizontalAlignment.Center;
 
             ItemTemplate = null;
             ItemTemplateSelector = new SymbolItemTemplateSelector();
@@ -174,7 +174,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                 SpecificParameterViewModel frameFillColor = SymbolInstance.FrameFillColor;
                 SpecificParameterViewModel frameLineColor = SymbolInstance.FrameLineColor;
                 SpecificParameterViewModel fontName = SymbolInstance.FontName;
-                SpecificParameterViewModel fontHeight1 = SymbolInstance.FontHeight;
+                SymbolParameterViewModel fontHeight1 = SymbolInstance.FontHeight;
                 SpecificParameterViewModel horizontalAlignment = SymbolInstance.HorizontalAlignment;
                 SpecificParameterViewModel verticalAlignment = SymbolInstance.VerticalAlignment;
                 SymbolParameterViewModel lineSpacing = SymbolInstance.LineSpacing;
