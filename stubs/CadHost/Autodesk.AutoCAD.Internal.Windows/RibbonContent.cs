@@ -92,7 +92,7 @@ namespace Autodesk.Windows
 
     public class RibbonButton : RibbonItem { }
 
-    public class RibbonToggleButton : RibbonButton { }
+    public partial class RibbonToggleButton : RibbonButton { }
 
     public class RibbonSplitButton : RibbonButton
     {
