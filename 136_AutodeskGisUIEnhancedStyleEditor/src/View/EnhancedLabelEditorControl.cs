@@ -25,6 +25,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View
         /// </summary>
         public void Initialize(CompositeRuleViewModel rule)
         {
+            EnhancedStyleEditor.IsLabelEditor = true;
             this.WindowContent.Content = rule;
             if (rule.Labels.Count > 0)
             {

@@ -42,6 +42,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View
         public void Initialize(CompositeRuleViewModel rule)
         {
             // The rule becomes the content, and data templates then render its symbols.
+            EnhancedStyleEditor.IsLabelEditor = false;
             WindowContent.Content = rule;
 
             //try to select the first item so that the properties are automatically updated
