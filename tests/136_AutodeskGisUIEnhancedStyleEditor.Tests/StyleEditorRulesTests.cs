@@ -134,4 +134,26 @@ public class StyleEditorRulesTests
         Assert.Same(added, rule.SelectedInstance.SymbolInstance);
         Assert.Equal("0xFFFFFFFF", rule.SelectedInstance.FillColor.Value);
     }
+
+    // The add-text-label command adds a rich text label to a line rule: drawn last along the line,
+    // turning with it, its content, alignments and rotation overridable, stored after the symbols.
+    [Fact]
+    public void AddTextLabelCommandAddsALabelAlongTheLine()
+    {
+        CompositeRuleViewModel rule = Rule("LineString", 1);
+        ICommand add = (ICommand)Activator.CreateInstance(typeof(CompositeRuleViewModel).Assembly
+            .GetType("Autodesk.Gis.UI.EnhancedStyleEditor.Commands.AddTextLabelCommand"), true);
+        add.Execute(rule);
+
+        SymbolInstance label = rule.CompositeRule.CompositeSymbolization.SymbolInstances.Last();
+        Assert.Equal(new[] { "true", "'PathLabels'" }, new[] { label.DrawLast, label.PositioningAlgorithm });
+        Assert.Equal("%ROTATION%", label.SimpleSymbolDefinition.LineUsage.Angle);
+        string[] overridden = label.ParameterOverrides.Overrides.Select(o => o.ParameterIdentifier).ToArray();
+        Assert.Contains("CONTENT", overridden);
+        Assert.Contains("ROTATION", overridden);
+        Assert.Contains("HORIZONTALALIGNMENT", overridden);
+        Assert.True(rule.SelectedInstance.IsTextLabel);
+        Assert.Single(rule.Labels);
+        Assert.Single(rule.Symbols);
+    }
 }
