@@ -211,4 +211,24 @@ public class ViewerActionTests
         Assert.False(takes(ResourceType.FolderResource, sources));
         Assert.True(takes(ResourceType.FolderResource, selected));
     }
+
+    // Refresh on a folder reads it again: a file made since shows, with the files already listed.
+    [Fact]
+    public void RefreshListsAFileMadeSince()
+    {
+        Start();
+        string folder = Folder();
+        string listed = null;
+        WhenViewerShown(viewer =>
+        {
+            TreeNode root = Connect(viewer, folder);
+            File.WriteAllBytes(Path.Combine(folder, "lakes.sdf"), new byte[16]);
+            Select(viewer, root);
+            Click(viewer, "_tsmiRefreshResource");
+            root = Node(Field<TreeView>(viewer, "_tvFolderShotcut").Nodes, Path.GetFullPath(folder));
+            listed = string.Join(",", root.Nodes.Cast<TreeNode>().Select(n => n.Text));
+        });
+        string output = Run("MAPMETADATAVIEWER\n");
+        Assert.True("lakes.sdf,rivers.sdf,roads.sdf" == listed, output + listed);
+    }
 }
