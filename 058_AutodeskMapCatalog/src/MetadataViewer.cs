@@ -144,7 +144,7 @@ namespace Autodesk.Map.Catalog
                 // ShowBegin reconnects the map session storage only when it is disconnected; every
                 // other palette state disconnects it only when connected, so repeated events cause
                 // no double connect or disconnect.
-                if (e.NewState == StateEventIndex.Show)
+                if (e.NewState == StateEventIndex.ShowBegin)
                 {
                     if (_mapSessionResourceStorage.State == ResourceStorageState.Disconnected)
                     {

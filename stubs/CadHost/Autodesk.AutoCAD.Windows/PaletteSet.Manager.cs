@@ -3,7 +3,7 @@
 // task dialog's width (kept; the stand-in's window sizes itself to its text).
 namespace Autodesk.AutoCAD.Windows
 {
-    public enum StateEventIndex { Hide = 0, Show = 1, ThemeChange = 2 }
+    public enum StateEventIndex { Hide = 0, Show = 1, ThemeChange = 2, ShowBegin = 3 }
 
     public partial class PaletteSetStateEventArgs
     {
