@@ -15,6 +15,10 @@ using Renritor.Data.Sys;
 using Renritor.Data.Util;
 using Renritor.Exception;
 using Renritor.Forms;
+// The page's own controls, not the forms' controls of Renritor.Forms.
+using Button = System.Web.UI.WebControls.Button;
+using Label = System.Web.UI.WebControls.Label;
+using TextBox = System.Web.UI.WebControls.TextBox;
 using Renritor.TbpReader;
 using Renritor.Web.App.URLInvoking;
 

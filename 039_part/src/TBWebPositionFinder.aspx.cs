@@ -7,6 +7,7 @@ using Renritor.Web.App;
 using Renritor.Web.App.MapSwitch;
 using Renritor.Web.App.Positionfinder;
 using Renritor.Forms;
+using Control = System.Web.UI.Control; // the page's controls, not the forms' controls of Renritor.Forms
 using Resources;
 
 public partial class TBWebPositionFinder : BasePage

@@ -7,6 +7,9 @@ using System.Web.UI;
 using System.Web.UI.WebControls;
 using Renritor.Data;
 using Renritor.Forms;
+// The page's controls, not the forms' controls of Renritor.Forms.
+using Control = System.Web.UI.Control;
+using Label = System.Web.UI.WebControls.Label;
 using Renritor.Web.App;
 using Renritor.Web.App.Positionfinder;
 using static Renritor.Data.Provider.ConnectionIdentifier;

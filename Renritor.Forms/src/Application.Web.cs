@@ -166,6 +166,8 @@ namespace Renritor.Forms
         /// <summary>The DWF viewer (the 2006 viewer's kind).</summary>
         WebViewerDWF = MapGuide2006,
         /// <summary>The flexible layout as the position finder's page names it.</summary>
-        FusionCustomized = Fusion
+        FusionCustomized = Fusion,
+        /// <summary>The viewer with the map tool bar (the AJAX viewer's).</summary>
+        Map = Ajax
     }
 }

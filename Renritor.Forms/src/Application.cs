@@ -71,7 +71,7 @@ namespace Renritor.Forms
                 InitErrors.Add("No workspace named " + name);
                 return false;
             }
-            Document document = new Document(workspace, new Renritor.Data.TBConnection(Connection));
+            Document document = new Document(workspace, new Renritor.Data.TBConnection(Connection)) { Application = this };
             try
             {
                 document.Load();
@@ -91,7 +91,10 @@ namespace Renritor.Forms
         public void CloseWorkspace()
         {
             if (Document != null)
+            {
+                OnWorkspaceClosing();
                 Document.Close();
+            }
             Document = null;
             Workspace = null;
         }

@@ -11,7 +11,7 @@ namespace Renritor.Forms
     /// An open workspace: its data connection, the document plug-ins it lists (created by type
     /// name, loaded in order, unloaded in reverse) and the commands they register.
     /// </summary>
-    public class Document
+    public partial class Document
     {
         private readonly List<DocumentPlugIn> plugIns = new List<DocumentPlugIn>();
 
@@ -79,6 +79,7 @@ namespace Renritor.Forms
 
         internal void Close()
         {
+            UnloadFlyIns();
             for (int i = plugIns.Count - 1; i >= 0; i--)
                 plugIns[i].OnUnload(this, EventArgs.Empty);
             plugIns.Clear();

@@ -14,7 +14,7 @@ namespace Renritor.Forms
     {
         private readonly Document document;
         private readonly ToolStrip toolStrip = new ToolStrip { Name = "CommandToolStrip" };
-        private readonly ListBox messagesListBox = new ListBox { Name = "MessagesListBox", Dock = DockStyle.Fill };
+        private readonly System.Windows.Forms.ListBox messagesListBox = new System.Windows.Forms.ListBox { Name = "MessagesListBox", Dock = DockStyle.Fill };
         private readonly MapLogic mapLogic;
 
         public DocumentWindow(Document document)

@@ -16,7 +16,7 @@ namespace Renritor.Forms.Events
     }
 
     /// <summary>A web page of the session is loading.</summary>
-    public class WebPageLoadEventArgs : EventArgs
+    public partial class WebPageLoadEventArgs : EventArgs
     {
     }
 }

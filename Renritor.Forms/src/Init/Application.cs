@@ -2,12 +2,13 @@ using System;
 using System.Drawing;
 using System.IO;
 using System.Threading;
-using System.Windows.Forms;
 using Renritor.Data.Provider;
 using Renritor.Data.Sys;
 
 namespace Renritor.Forms.Init
 {
+    using System.Windows.Forms; // its controls, not the web controls of Renritor.Forms
+
     /// <summary>
     /// The product's startup window: sign in on a database (the SQLite file "renritor.db"
     /// beside the program unless another is chosen), choose one of the workspaces, open it.

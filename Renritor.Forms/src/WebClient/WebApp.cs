@@ -66,7 +66,7 @@ namespace Renritor.Forms.WebClient
     }
 
     /// <summary>The web client: one session's <see cref="Application"/>, its page data and its logic objects.</summary>
-    public class WebApp : MarshalByRefObject, IClient
+    public partial class WebApp : MarshalByRefObject, IClient
     {
         private static readonly log4net.ILog logger = log4net.LogManager.GetLogger(typeof(WebApp));
         private readonly Application application = new Application();
@@ -139,6 +139,8 @@ namespace Renritor.Forms.WebClient
             sessionOut.Clear();
             response.Length = 0;
             rawUrl = string.Empty;
+            responseContentType = null;
+            binaryResponse = null;
         }
 
         public void WebSetPageRawUrl(string rawUrl)
@@ -165,12 +167,12 @@ namespace Renritor.Forms.WebClient
 
         public string WebGetPageResponseContentType()
         {
-            return null;
+            return responseContentType;
         }
 
         public byte[] WebGetPageBinaryResponse()
         {
-            return null;
+            return binaryResponse;
         }
 
         /// <summary>The response written so far, which it clears.</summary>
@@ -201,13 +203,13 @@ namespace Renritor.Forms.WebClient
         }
 
         /// <summary>
-        /// Runs the page's request: the command the query names (Command) in the open document, its
-        /// messages going to the response; without one, the fly-in the page session names
-        /// (ExclusiveDocumentFlyInFullName) shown alone for the open document.
+        /// Runs the page's request: a script's event (EventGuid); else the command the query names (Command)
+        /// in the open document, its messages going to the response; without one, the fly-in the page
+        /// session names (ExclusiveDocumentFlyInFullName) shown alone for the open document.
         /// </summary>
         public void WebExecute()
         {
-            if (application.Document == null)
+            if (application.Document == null || ExecuteWebEvent())
                 return;
             string command;
             if (pageQuery.TryGetValue("Command", out command))
@@ -221,11 +223,7 @@ namespace Renritor.Forms.WebClient
             }
             string flyIn;
             if (pageSession.TryGetValue("ExclusiveDocumentFlyInFullName", out flyIn) && !string.IsNullOrEmpty(flyIn))
-            {
-                Renritor.Forms.FlyIns.DocumentFlyIn exclusive = (Renritor.Forms.FlyIns.DocumentFlyIn)Activator.CreateInstance(Renritor.Forms.FlyIns.DocumentFlyIn.FindType(flyIn));
-                exclusive.Document = application.Document;
-                response.Append(exclusive.ToHtml());
-            }
+                ShowExclusiveFlyIn(flyIn);
         }
 
         /// <summary>The result of a page interaction the session asked for, kept for its logic.</summary>
