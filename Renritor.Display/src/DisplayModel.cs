@@ -252,39 +252,6 @@ namespace Renritor.Display.DisplayModelManagement.Schema
         [XmlAttribute]
         public bool Visible = true;
     }
-
-    /// <summary>The names of the plot's own feature classes that display models draw.</summary>
-    public static class DMConst
-    {
-        /// <summary>The plot's vector feature classes (PLT_PLOT_...).</summary>
-        public static bool IsPlotFeatureClass(string featureClassName)
-        {
-            return Starts(featureClassName, "PLT_PLOT") && !IsPlotView(featureClassName);
-        }
-
-        /// <summary>The plot's views (PLT_V_...).</summary>
-        public static bool IsPlotView(string featureClassName)
-        {
-            return Starts(featureClassName, "PLT_V_");
-        }
-
-        /// <summary>The plot's label feature classes (PLT_LBL_...).</summary>
-        public static bool IsPlotLabelFeatureClass(string featureClassName)
-        {
-            return Starts(featureClassName, "PLT_LBL_");
-        }
-
-        /// <summary>Topic feature classes of the plot (PLT_TOPIC_...), held by the connection's data.</summary>
-        public static bool IsPlotTopicFeatureClass(string featureClassName, Renritor.Data.TBConnection connection)
-        {
-            return Starts(featureClassName, "PLT_TOPIC_");
-        }
-
-        private static bool Starts(string name, string prefix)
-        {
-            return null != name && name.StartsWith(prefix, StringComparison.OrdinalIgnoreCase);
-        }
-    }
 }
 
 namespace Renritor.Display.DisplayModelManagement

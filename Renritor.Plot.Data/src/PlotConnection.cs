@@ -42,6 +42,21 @@ namespace Renritor.Plot.Data
         {
             return HasPlotDataModel(connection) ? new PlotConnection(connection) : null;
         }
+
+        /// <summary>The plot connection of the data connection of one of the application's open documents (that document's); null as above.</summary>
+        public IPlotConnection CreateConnection(Renritor.Forms.Application application, TBConnection connection)
+        {
+            PlotConnection plotConnection = (PlotConnection)CreateConnection(connection);
+            if (null != plotConnection && null != application)
+            {
+                foreach (Renritor.Forms.Document document in application.Documents)
+                {
+                    if (document.Connection == connection)
+                        plotConnection.Document = document;
+                }
+            }
+            return plotConnection;
+        }
     }
 
     /// <summary>
@@ -49,7 +64,7 @@ namespace Renritor.Plot.Data
     /// display model and map), their map place holders in PLT_PLOT_MAP (parent plot, draw index,
     /// scale, orientation, world point, paper rectangle, display model and map).
     /// </summary>
-    public sealed class PlotConnection : IPlotConnection
+    public sealed partial class PlotConnection : IPlotConnection
     {
         internal const string PlotTable = "PLT_PLOT";
         internal const string PlotMapTable = "PLT_PLOT_MAP";
@@ -69,11 +84,11 @@ namespace Renritor.Plot.Data
             isPhysical = true;
         }
 
-        /// <summary>The plot of the id with its maps; null where there is none.</summary>
+        /// <summary>The plot (or template) of the id with its maps; null where there is none.</summary>
         public IPlotBase GetPlot(long fid)
         {
             Feature feature = Connection.GetFeature(PlotTable, fid);
-            return null == feature ? null : new Plot(this, feature);
+            return null == feature ? null : CreatePlot(feature, null);
         }
 
         internal List<Feature> ReadMaps(long plotFid)
@@ -109,19 +124,23 @@ namespace Renritor.Plot.Data
     /// <summary>A display model and its map, as a plot or map place holder names them.</summary>
     internal sealed class PlotDisplayModelInfo : IPlotDisplayModelInfo
     {
+        public PlotDisplayModelInfo()
+        {
+        }
+
         public PlotDisplayModelInfo(Feature feature)
         {
             DisplayModel = PlotConnection.Text(feature, "DISPLAYMODEL");
             DisplayModelMap = PlotConnection.Text(feature, "DISPLAYMODEL_MAP");
         }
 
-        public string DisplayModel { get; private set; }
+        public string DisplayModel { get; set; }
 
-        public string DisplayModelMap { get; private set; }
+        public string DisplayModelMap { get; set; }
     }
 
     /// <summary>A plot (or template) of the plot table with its map place holders, the main map (draw index 0) first.</summary>
-    internal sealed partial class Plot : IPlotBase
+    internal partial class Plot : IPlotBase
     {
         private readonly List<IPlotMap> maps = new List<IPlotMap>();
 
@@ -162,13 +181,13 @@ namespace Renritor.Plot.Data
     }
 
     /// <summary>A map place holder of a plot.</summary>
-    internal sealed class PlotMap : IPlotMap
+    internal sealed partial class PlotMap : IPlotMap
     {
         public PlotMap(Plot parent, Feature feature)
         {
             Parent = parent;
             Feature = feature;
-            DisplayModel = new PlotDisplayModelInfo(feature);
+            displayModel = new PlotDisplayModelInfo(feature);
         }
 
         public Feature Feature { get; private set; }
@@ -179,8 +198,6 @@ namespace Renritor.Plot.Data
 
         public int DrawIndex { get { return (int)PlotConnection.Number(Feature, "DRAW_INDEX"); } }
 
-        public IPlotDisplayModelInfo DisplayModel { get; private set; }
-
         public Polygon PlotCapture
         {
             get
@@ -189,13 +206,7 @@ namespace Renritor.Plot.Data
                 double xMax = PlotConnection.Number(Feature, "PAPER_XMAX"), yMax = PlotConnection.Number(Feature, "PAPER_YMAX");
                 if (double.IsNaN(xMin + yMin + xMax + yMax) || xMax <= xMin || yMax <= yMin)
                     return null;
-                Polygon ring = new Polygon();
-                ring.Add(new LinePoint(xMin, yMin));
-                ring.Add(new LinePoint(xMax, yMin));
-                ring.Add(new LinePoint(xMax, yMax));
-                ring.Add(new LinePoint(xMin, yMax));
-                ring.Add(new LinePoint(xMin, yMin));
-                return ring;
+                return Plot.Rectangle(xMin, yMin, xMax, yMax);
             }
         }
 

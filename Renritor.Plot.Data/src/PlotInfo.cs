@@ -6,7 +6,7 @@ using Renritor.Data;
 
 namespace Renritor.Plot.Data
 {
-    internal sealed partial class Plot
+    internal partial class Plot
     {
         public IPlotInfo PlotInfo { get { return new PlotInfo(Feature); } }
 
@@ -15,7 +15,7 @@ namespace Renritor.Plot.Data
         public void Refresh()
         {
             PlotConnection connection = (PlotConnection)Connection;
-            Feature = connection.Connection.GetFeature(PlotConnection.PlotTable, Feature.FID);
+            Feature = connection.Connection.GetFeature(PlotConnection.PlotTable, Feature.FID) ?? Feature;
             DisplayModel = new PlotDisplayModelInfo(Feature);
             maps.Clear();
             foreach (Feature map in connection.ReadMaps(Feature.FID))
@@ -81,6 +81,22 @@ namespace Renritor.Plot.Data
             defaults["PLOT_SCALE"] = plot.PlotScale.IsDefined ? "1:" + plot.PlotScale.Denominator.ToString(CultureInfo.InvariantCulture) : string.Empty;
             defaults["PLOT_DATE"] = DateTime.Today.ToString("d", CultureInfo.CurrentCulture);
             return defaults;
+        }
+
+        /// <summary>Forgets the connection's variables of the names (all of them for null).</summary>
+        public static void ClearTbVariable(IPlotConnection connection, IEnumerable<string> names)
+        {
+            Dictionary<string, string> kept;
+            if (null == connection || null == connection.Connection || !variables.TryGetValue(connection.Connection, out kept))
+                return;
+            lock (kept)
+            {
+                if (null == names)
+                    kept.Clear();
+                else
+                    foreach (string name in names)
+                        kept.Remove(name);
+            }
         }
 
         /// <summary>Keeps the variables for the connection (replacing those of the same name).</summary>

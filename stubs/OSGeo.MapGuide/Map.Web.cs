@@ -63,6 +63,7 @@ namespace OSGeo.MapGuide
         {
             XElement root = XDocument.Parse(resourceService.GetResourceContent(mapDefinition).ToString()).Root;
             this.mapDefinition = mapDefinition;
+            sessionId = resourceService.SessionId ?? string.Empty;
             srs = (string)root.Element("CoordinateSystem") ?? string.Empty;
             backgroundColor = (string)root.Element("BackgroundColor") ?? backgroundColor;
             XElement e = root.Element("Extents");
@@ -86,6 +87,7 @@ namespace OSGeo.MapGuide
                 if (mapName == null || !Saved.TryGetValue(mapName, out saved))
                     throw new MgResourceNotFoundException("Session map " + mapName);
             mapDefinition = saved.mapDefinition;
+            sessionId = saved.sessionId;
             srs = saved.srs;
             backgroundColor = saved.backgroundColor;
             extent = saved.extent;

@@ -126,7 +126,7 @@ namespace OSGeo.MapGuide
         }
     }
 
-    public class MgLayerCollection : MgListCollection<MgLayerBase>
+    public partial class MgLayerCollection : MgListCollection<MgLayerBase>
     {
         public MgLayerCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         public MgLayerCollection() { }

@@ -5,7 +5,7 @@ using System.Globalization;
 
 namespace OSGeo.MapGuide
 {
-    public class MgColor : MgSerializable
+    public partial class MgColor : MgSerializable
     {
         public MgColor(string color)
         {

@@ -59,7 +59,7 @@ namespace OSGeo.MapGuide
         public MgResource() { }
     }
 
-    public class MgService : MgDisposable
+    public partial class MgService : MgDisposable
     {
         public MgService(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         public MgService() { }

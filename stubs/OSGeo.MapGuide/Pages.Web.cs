@@ -9,12 +9,6 @@ namespace OSGeo.MapGuide
 {
     public partial class MgMap
     {
-        /// <summary>The stand-in's maps are saved by name only; they keep no session.</summary>
-        public string GetSessionId()
-        {
-            throw new NotSupportedException("The map server stand-in keeps no session with a runtime map.");
-        }
-
         public MgEnvelope DataExtent { get { return GetDataExtent(); } }
     }
 

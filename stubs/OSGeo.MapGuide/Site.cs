@@ -1,6 +1,6 @@
 // Stand-in for the map server platform API: the site connection that hands out the services (the
 // resource service over the stand-in's repository, the feature service over the feature data
-// library stand-in).
+// library stand-in, the rendering service of Rendering.Plot156.cs).
 using System;
 
 namespace OSGeo.MapGuide
@@ -14,16 +14,22 @@ namespace OSGeo.MapGuide
 
     public class MgSiteConnection : MgGuardDisposable
     {
-        public void Open(MgUserInformation userInformation) { }
+        private MgUserInformation user;
+
+        public void Open(MgUserInformation userInformation) { user = userInformation; }
 
         public MgService CreateService(int serviceType)
         {
+            MgService service;
             switch (serviceType)
             {
-                case MgServiceType.ResourceService: return new MgResourceService();
-                case MgServiceType.FeatureService: return new MgFeatureService();
+                case MgServiceType.ResourceService: service = new MgResourceService(); break;
+                case MgServiceType.FeatureService: service = new MgFeatureService(); break;
+                case MgServiceType.RenderingService: service = new MgRenderingService(); break;
                 default: throw new MgServiceNotSupportedException(serviceType);
             }
+            service.SessionId = user == null ? string.Empty : user.SessionId ?? string.Empty;
+            return service;
         }
     }
 

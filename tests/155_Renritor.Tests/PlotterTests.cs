@@ -14,6 +14,16 @@ namespace Renritor.Plot.Api.Tests
             public TBConnection Connection { get { return null; } }
 
             public void GetDefaultLengthUnit(ref MeasuringUnit lengthUnit, ref bool measuringUnitComplying, ref bool isPhysical) { }
+
+            public Renritor.Forms.Document Document { get { return null; } }
+
+            public IPlotLibrary Library { get { return null; } }
+
+            public System.Collections.Generic.ICollection<IPlotScaleDef> ScaleDefinitions { get { return null; } }
+
+            public bool Valid { get { return false; } }
+
+            public IPlotDisplayModelInfo CreatePlotDisplayModelInfoInstance() { return null; }
         }
 
         [Fact]

@@ -9,7 +9,6 @@ using Renritor.Forms.UserControls.CollapsibleGroupBox;
 using Renritor.Forms.UserControls.ToolStripWeb;
 using Renritor.Plot.Data;
 using Renritor.Plot.Data.Model;
-using Renritor.Plot.Data.Events;
 using Renritor.Plot.Web.Components.PlotLibrary;
 using Renritor.Plot.Web.Components.PlotLibrary.Command;
 using Control=Renritor.Forms.Control;

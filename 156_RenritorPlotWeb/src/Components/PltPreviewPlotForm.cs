@@ -17,6 +17,7 @@ using Renritor.Data.UnitSupport;
 using Renritor.Plot.Data;
 using Renritor.Graphic;
 using Renritor.Plot.Web.DisplayModel;
+using Renritor.Tools;
 
 namespace Renritor.Plot.Web.Components
 {

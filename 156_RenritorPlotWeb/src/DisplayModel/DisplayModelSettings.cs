@@ -5,6 +5,7 @@ using Renritor.Plot.Data;
 
 namespace Renritor.Plot.Web.DisplayModel
 {
+    using Application = Renritor.Forms.Application; // not the namespace Renritor.Plot.Web.Application
     /// <summary>
     /// Helper class to check mapping settings of display model to mapdefinition
     /// </summary>

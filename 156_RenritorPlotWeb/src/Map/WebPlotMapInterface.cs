@@ -21,11 +21,13 @@ using Renritor.Graphic;
 using Renritor.Plot.Data;
 using Renritor.Plot.Data.Model;
 using Renritor.Plot.Web.DisplayModel;
+using Renritor.Tools;
 using log4net;
 
 namespace Renritor.Plot.Web.Map
 {
     using Exception = System.Exception; // System's, not the namespace Renritor.Exception
+    using Application = Renritor.Forms.Application; // not the namespace Renritor.Plot.Web.Application
     using Renritor.Collections.Generic; // HashSet is the product's (its multi hash maps'), not System's
     /// <summary>
     /// Class WebPlotMapInterface

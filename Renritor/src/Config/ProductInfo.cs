@@ -7,7 +7,9 @@ namespace Renritor.Config
         SqlSheet,
         /// <summary>No program has said yet which it is (the web site sets itself in each session domain).</summary>
         None,
-        Web
+        Web,
+        /// <summary>The web site, as the web plot library (156) names it.</summary>
+        GeoWeb = Web
     }
 
     /// <summary>

@@ -27,6 +27,9 @@ namespace Renritor.Data
 
         public string Name { get; private set; }
         public DataType Type { get; private set; }
+
+        /// <summary>The most characters the column takes: the declared type's (VARCHAR(80)), else no limit.</summary>
+        public int Length { get; internal set; } = int.MaxValue;
     }
 
     /// <summary>The columns of a table by name (any case; an unknown one gives null) and its primary key.</summary>
@@ -69,7 +72,11 @@ namespace Renritor.Data
                 {
                     while (reader.Read())
                     {
-                        AttributeDefinition attribute = new AttributeDefinition(reader.GetString(0), TypeOf(reader.IsDBNull(1) ? string.Empty : reader.GetString(1)));
+                        string declared = reader.IsDBNull(1) ? string.Empty : reader.GetString(1);
+                        AttributeDefinition attribute = new AttributeDefinition(reader.GetString(0), TypeOf(declared));
+                        System.Text.RegularExpressions.Match length = System.Text.RegularExpressions.Regex.Match(declared, @"\(\s*(\d+)");
+                        if (length.Success)
+                            attribute.Length = int.Parse(length.Groups[1].Value, System.Globalization.CultureInfo.InvariantCulture);
                         attributes.Add(attribute);
                         if (Convert.ToInt64(reader.GetValue(2)) == 1)
                             attributes.PrimaryKey = attribute;

@@ -163,6 +163,10 @@ namespace Renritor.Data.UnitSupport
             {
                 case MeasuringUnit.Meter:
                     return new UnitDefinition(unit, MeasuringUnitType.Length, 1.0);
+                case MeasuringUnit.Millimeter:
+                    return new UnitDefinition(unit, MeasuringUnitType.Length, 0.001);
+                case MeasuringUnit.Pixel:
+                    return new UnitDefinition(unit, MeasuringUnitType.Length, 0.0254);
                 case MeasuringUnit.Radian:
                     return new UnitDefinition(unit, MeasuringUnitType.Azimuth, 1.0);
                 case MeasuringUnit.Degree:

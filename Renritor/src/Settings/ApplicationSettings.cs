@@ -8,7 +8,10 @@ namespace Renritor.Settings
     {
         Application,
         BasedOnPathDependent,
-        User
+        User,
+        /// <summary>The product's default value, and the value of the application's own qualifier (both read from the same file).</summary>
+        Default,
+        AppQualifier
     }
 
     /// <summary>

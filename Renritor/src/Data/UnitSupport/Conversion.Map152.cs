@@ -10,14 +10,22 @@ namespace Renritor.Data.UnitSupport
         Degree,
         Grad,
         Meter,
-        Unknown
+        Unknown,
+        Millimeter,
+        /// <summary>A length of one pixel at one pixel per inch (an inch): a length in it times the dots per inch gives pixels.</summary>
+        Pixel,
+        /// <summary>The name the web plot library (156) gives radians.</summary>
+        RADIANs = Radian
     }
 
     /// <summary>What a unit measures.</summary>
     public enum MeasuringUnitType
     {
         Azimuth,
-        Length
+        Length,
+        /// <summary>The names the web plot library (156) gives angles and lengths.</summary>
+        Angle = Azimuth,
+        Distance = Length
     }
 
     /// <summary>Conversions between the units and angle conventions of the data and the CAD program.</summary>

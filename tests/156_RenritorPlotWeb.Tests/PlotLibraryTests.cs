@@ -1,0 +1,147 @@
+using System;
+using System.Linq;
+using System.Text.RegularExpressions;
+using Renritor.Data;
+using Renritor.Data.Provider;
+using Renritor.Data.Sys;
+using Renritor.Forms;
+using Renritor.Forms.Logic;
+using Renritor.Forms.WebClient;
+using Renritor.Graphic;
+using Renritor.Plot.Data;
+using Renritor.Plot.Data.Model;
+using Renritor.Plot.Web.Application;
+using Renritor.TestSupport;
+using Xunit;
+
+namespace Renritor.Plot.Web.Tests
+{
+    /// <summary>Opens the sample Wastewater workspace in the web client's application.</summary>
+    public class WorkspaceOpening : ApplicationLogic
+    {
+        public WorkspaceOpening(Renritor.Forms.Application application)
+            : base(application)
+        {
+            Assert.True(application.OpenWorkspace("Wastewater"), application.InitErrors.Description);
+        }
+    }
+
+    public class PlotLibraryTests : IDisposable
+    {
+        private readonly WebApp client = new WebApp();
+        private SysConnection system;
+
+        public void Dispose()
+        {
+            client.WebLogOut();
+            if (system != null)
+                system.Dispose();
+        }
+
+        /// <summary>The plot fly-in for one request, as page 083 has the client show it: posted values in, its page out.</summary>
+        private string Request(params string[] form)
+        {
+            client.WebClearPageData();
+            client.WebSetPageSession("ExclusiveDocumentFlyInFullName", typeof(PlotFlyIn).FullName);
+            for (int i = 0; i + 1 < form.Length; i += 2)
+                client.WebSetPageForm(form[i], form[i + 1]);
+            client.WebExecute();
+            return client.WebGetPageResponse();
+        }
+
+        /// <summary>The event id of the first control the pattern finds (GUID marks the id).</summary>
+        private static string Event(string page, string pattern)
+        {
+            Match match = Regex.Match(page, pattern.Replace("GUID", "WebFormsEvent\\(&quot;([0-9a-f-]+)&quot;"));
+            Assert.True(match.Success, pattern + " not in " + page);
+            return match.Groups[1].Value;
+        }
+
+        private IPlotConnection Plots()
+        {
+            system = new SysConnection(new ConnectionIdentifier.SQLite(FormScript.SampleDatabase("plot-library")));
+            return PlotConnectionFactory.Instance.CreateConnection(new TBConnection(system));
+        }
+
+        [Fact]
+        public void TheFlyInShowsTheLibraryAndOpensTheNewPlotFormForTheChosenTemplate()
+        {
+            string database = FormScript.SampleDatabase("plot-flyin");
+            Assert.Equal(string.Empty, client.WebLogin("sid", new ConnectionIdentifier.SQLite(database), "guest", "guest", "", "127.0.0.1", null, "test", "", "", false, false));
+            client.WebCreateInstance(typeof(WorkspaceOpening).Assembly.Location, typeof(WorkspaceOpening).FullName);
+
+            string page = Request();
+            Assert.Contains(">Plot library</a>", page);
+            Assert.Contains(">Network plans</a>", page);
+            Assert.DoesNotContain(">A4 landscape</a>", page);
+            // A group's items are loaded when it is expanded.
+            page = Request("EventGuid", Event(page, "GUID,&quot;Expand&quot;[^\\n]*?>Templates</a>"), "EventValue", "Expand");
+            page = Request("EventGuid", Event(page, "GUID,&quot;Click&quot;[^\\n]*?>A4 landscape</a>"), "EventValue", "Click");
+            Assert.Contains("class='Selected'", page);
+
+            // With the template chosen, the new plot form takes it; its one map is not captured yet.
+            page = Request("EventGuid", Event(page, "class='ToolStripButton'[^\\n]*?GUID[^\\n]*?>Create New Plot</a>"), "EventValue", "");
+            Assert.Contains("DocumentFormCaption", page);
+            Assert.Contains(@"value='Plot library\Templates\A4 landscape'", page);
+            Assert.Contains("Not Captured", page);
+            // Without a name and a captured map it stays open and says what is wrong.
+            page = Request("EventGuid", Event(page, "value='Create'[^\\n]*?GUID"), "EventValue", "");
+            Assert.Contains("DocumentFormCaption", page);
+            Assert.Contains("The specified plot name contains invalid characters", page);
+            Assert.Contains("You did not capture the map", page);
+        }
+
+        [Fact]
+        public void ATemplateMakesAPlotInAPlotGroupOnceUnderEachName()
+        {
+            IPlotConnection plots = Plots();
+            IPlotGroup root = plots.Library.Root;
+            IPlotTemplateGroup templates = root.Children.OfType<IPlotTemplateGroup>().Single();
+            IPlotGroup plans = root.Children.OfType<IPlotGroup>().Single();
+            Assert.Equal("Network plans", plans.Name);
+            IPlotTemplate template = templates.Children.OfType<IPlotTemplate>().Single();
+            Assert.Same(templates, template.Parent is IPlotTemplateGroup ? templates : null);
+
+            IPlot plot = template.Instantiate("Pump station", plans);
+            Assert.Equal("Pump station", plot.Name);
+            Assert.Equal(template.Feature.FID, plot.PlotTemplate.Feature.FID);
+            Assert.Equal(plans.Feature.FID, ((IPlotLibraryItem)plot.Parent).Feature.FID);
+            Assert.True(plans.ContainsPlotBase("pump STATION"));
+            IPlotMap map = plot.GetMap(0);
+            Assert.NotEqual(template.MainMap.Feature.FID, map.Feature.FID);
+            Assert.False(map.IsCaptureDefined(CaptureDefinitions.Print));
+
+            // A name the group holds or no name is refused; nothing is added.
+            Assert.Throws<ArgumentException>(() => template.Instantiate("Pump station", plans));
+            Assert.Throws<ArgumentException>(() => template.Instantiate(" ", plans));
+            Assert.Equal(2, plans.Children.Count);
+
+            // Capturing the map's world point, orientation and scale makes it printable.
+            map.ResetCapture(new Point(1000, 2000), 0.5, new Scale(250));
+            plot.Refresh();
+            map = plot.GetMap(0);
+            Assert.True(map.IsCaptureDefined(CaptureDefinitions.Print));
+            Assert.Equal(250, map.PlotMapScale.Denominator);
+        }
+
+        [Fact]
+        public void ACaptureNeedsAValidScaleAndTurnsItsOrientationIntoOneTurn()
+        {
+            IPlotConnection plots = Plots();
+            Assert.Equal(new[] { "1:250", "1:500", "1:1000" }, plots.ScaleDefinitions.Select(s => s.Identifier).ToArray());
+            Assert.True(plots.ScaleDefinitions.All(s => s.Scale.IsNumeratorValid && s.Scale.IsDenominatorValid));
+            Assert.False(new Scale(0, 500).IsNumeratorValid);
+            Assert.False(new Scale(double.PositiveInfinity).IsDenominatorValid);
+            Assert.Equal(250, new Scale(2, 500).NormalizedDenominator);
+
+            IPlotMap captured = ((PlotConnection)plots).GetPlot(201).MainMap;
+            PlotCaptureInfo info = new PlotCaptureInfo(captured);
+            Assert.True(info.IsValid);
+            info.Capture.WorldOrientation = -Math.PI / 2;
+            Assert.Equal(3 * Math.PI / 2, info.NormalizedCapture.WorldOrientation, 9);
+            Assert.Equal(new Point(990, 1990).X, info.NormalizedCapture.WorldInsertion.X);
+            // The template's map has no scale: its capture cannot be placed until one is chosen.
+            Assert.False(new PlotCaptureInfo(((PlotConnection)plots).GetPlot(200).MainMap).IsValid);
+        }
+    }
+}
