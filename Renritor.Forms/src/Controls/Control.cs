@@ -195,7 +195,7 @@ namespace Renritor.Forms
         /// <summary>The text as an HTML attribute value (in single quotes).</summary>
         protected static string Attribute(string text)
         {
-            return HttpUtility.HtmlAttributeEncode(text ?? string.Empty).Replace("'", "&#39;");
+            return Tools.ToHtmlAttribute(text);
         }
 
         public event EventHandler Disposed;
@@ -216,6 +216,15 @@ namespace Renritor.Forms
                 if (handler != null)
                     handler(this, EventArgs.Empty);
             }
+        }
+    }
+
+    public static partial class Tools
+    {
+        /// <summary>The text as an HTML attribute value (in single or double quotes).</summary>
+        public static string ToHtmlAttribute(string text)
+        {
+            return HttpUtility.HtmlAttributeEncode(text ?? string.Empty).Replace("'", "&#39;");
         }
     }
 

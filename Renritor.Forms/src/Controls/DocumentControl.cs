@@ -111,10 +111,11 @@ namespace Renritor.Forms
             public override void Render(Page page)
             {
                 page.Register(form);
+                page.WriteLine("<div style='background:#FFFFFF;border:1px solid #808080'>");
                 page.WriteLine("<div class='DocumentFormCaption'>" + Html(form.Text) + " <a href='#' class='Close' onclick='" + Attribute(EventScript(form, string.Empty)) + "'>x</a></div>");
-                page.WriteLine("<div style='position:relative'>");
+                page.WriteLine("<div style='position:relative;height:" + form.ContentSize.Height + "px'>");
                 base.Render(page);
-                page.WriteLine("</div>");
+                page.WriteLine("</div></div>");
                 form.Web.RenderOnLoadJavaScript(page);
             }
         }

@@ -280,7 +280,7 @@ namespace Renritor.Forms
             {
                 page.Register(item);
                 if (item.Enabled)
-                    page.Write("<li><a href='#' onclick='" + HttpUtility.HtmlAttributeEncode(Control.EventScript(item, string.Empty)) + "'>" + HttpUtility.HtmlEncode(item.Text) + "</a></li>");
+                    page.Write("<li><a href='#' onclick='" + Tools.ToHtmlAttribute(Control.EventScript(item, string.Empty)) + "'>" + HttpUtility.HtmlEncode(item.Text) + "</a></li>");
                 else
                     page.Write("<li class='Disabled'>" + HttpUtility.HtmlEncode(item.Text) + "</li>");
             }

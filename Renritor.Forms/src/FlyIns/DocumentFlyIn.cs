@@ -64,7 +64,7 @@ namespace Renritor.Forms.FlyIns
             if (Controls.Count > 0)
             {
                 System.Drawing.Size size = ContentSize;
-                page.WriteLine("<div class='FlyInControls' style='position:relative;width:" + size.Width + "px;height:" + size.Height + "px'>");
+                page.WriteLine("<div class='FlyInControls' style='position:relative;" + (size.Width > 0 ? "width:" + size.Width + "px;" : "") + "height:" + size.Height + "px'>");
                 Gui.Render(page);
                 page.WriteLine("</div>");
             }

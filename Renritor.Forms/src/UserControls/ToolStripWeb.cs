@@ -157,7 +157,7 @@ namespace Renritor.Forms.UserControls.ToolStripWeb
             page.Write("<span class='ToolStripButton" + (enabled ? "" : " Disabled") + "' style='" + style + "'>");
             string content = string.Empty;
             if (!string.IsNullOrEmpty(Icon) && DisplayStyle != ToolStripItemDisplayStyle.Text && DisplayStyle != ToolStripItemDisplayStyle.None)
-                content = "<img src='Pics/" + HttpUtility.HtmlAttributeEncode(Icon) + "' alt='' title='" + HttpUtility.HtmlAttributeEncode(Text ?? "") + "'>";
+                content = "<img src='Pics/" + Tools.ToHtmlAttribute(Icon) + "' alt='' title='" + Tools.ToHtmlAttribute(Text ?? "") + "'>";
             if (DisplayStyle == ToolStripItemDisplayStyle.Text || DisplayStyle == ToolStripItemDisplayStyle.ImageAndText || content.Length == 0)
                 content += HttpUtility.HtmlEncode(Text ?? "");
             if (!enabled)
@@ -167,7 +167,7 @@ namespace Renritor.Forms.UserControls.ToolStripWeb
                 string script = string.IsNullOrEmpty(WebClickCode) ? Control.EventScript(this, string.Empty) : WebClickCode + ";return false;";
                 if (string.IsNullOrEmpty(WebClickCode))
                     page.Register(this);
-                page.Write("<a href='#' onclick='" + HttpUtility.HtmlAttributeEncode(script) + "'>" + content + "</a>");
+                page.Write("<a href='#' onclick='" + Tools.ToHtmlAttribute(script) + "'>" + content + "</a>");
             }
             if (ChildDropDown != null && enabled)
             {
