@@ -13,8 +13,8 @@ namespace Renritor.Config
     }
 
     /// <summary>
-    /// Names of the product's programs and which of them runs in this process (the client
-    /// unless a program says otherwise).
+    /// Names of the product's programs and which of them runs in this process (none until a
+    /// program says, the web site in each session domain; its name is the client's until then).
     /// </summary>
     public static class ProductInfo
     {
@@ -22,7 +22,7 @@ namespace Renritor.Config
         public const string SqlSheetProductName = "Renritor SqlSheet";
         public const string WebProductName = "Renritor Web";
 
-        private static Product currentlyRunning = Product.Client;
+        private static Product currentlyRunning = Product.None;
 
         public static Product CurrentlyRunning
         {
