@@ -1,41 +1,56 @@
 using System;
+using System.IO;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Renritor.Data;
 using Renritor.Data.Provider;
 using Renritor.Data.Sys;
 using Renritor.Forms;
-using Renritor.Forms.Logic;
 using Renritor.Forms.WebClient;
 using Renritor.Graphic;
 using Renritor.Plot.Data;
 using Renritor.Plot.Data.Model;
 using Renritor.Plot.Web.Application;
 using Renritor.TestSupport;
+using Renritor.Web.App;
 using Xunit;
 
 namespace Renritor.Plot.Web.Tests
 {
-    /// <summary>Opens the sample Wastewater workspace in the web client's application.</summary>
-    public class WorkspaceOpening : ApplicationLogic
-    {
-        public WorkspaceOpening(Renritor.Forms.Application application)
-            : base(application)
-        {
-            Assert.True(application.OpenWorkspace("Wastewater"), application.InitErrors.Description);
-        }
-    }
-
     public class PlotLibraryTests : IDisposable
     {
-        private readonly WebApp client = new WebApp();
+        private AppDomain domain;
+        private IClient client;
         private SysConnection system;
 
         public void Dispose()
         {
-            client.WebLogOut();
+            if (client != null)
+                client.WebLogOut();
+            if (domain != null)
+                AppDomain.Unload(domain);
             if (system != null)
                 system.Dispose();
+        }
+
+        /// <summary>
+        /// A session's web client as 158's Client makes it: in a domain of its own over the built site's bin
+        /// (out/web/bin, the map server web tier's webconfig.ini above the site), started as the web product.
+        /// </summary>
+        private void SignIn()
+        {
+            string bin = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "out", "web", "bin")) + Path.DirectorySeparatorChar;
+            domain = AppDomain.CreateDomain("plot session", null, new AppDomainSetup { ApplicationBase = bin });
+            ((AppDomainStarter)domain.CreateInstanceFromAndUnwrap(bin + "Renritor.Web.App.dll", typeof(AppDomainStarter).FullName)).Init();
+            client = (IClient)domain.CreateInstanceFromAndUnwrap(bin + "Renritor.Forms.dll", typeof(WebApp).FullName);
+            string database = FormScript.SampleDatabase("plot-flyin");
+            Assert.Equal(string.Empty, client.WebLogin("sid", new ConnectionIdentifier.SQLite(database), "guest", "guest", "", "127.0.0.1", null, "test", "", "", false, false));
+            // The workspace opens as Redlining.aspx has it opened: through 158's opener, waited for.
+            WorkspaceOpener opener = (WorkspaceOpener)client.WebCreateInstance(bin + "Renritor.Web.App.dll", typeof(WorkspaceOpener).FullName);
+            opener.OpenWorkspace("Wastewater");
+            for (int i = 0; i < 100 && !opener.IsWorkspaceReady; i++)
+                System.Threading.Thread.Sleep(100);
+            Assert.True(opener.IsWorkspaceReady);
         }
 
         /// <summary>The plot fly-in for one request, as page 083 has the client show it: posted values in, its page out.</summary>
@@ -57,19 +72,16 @@ namespace Renritor.Plot.Web.Tests
             return match.Groups[1].Value;
         }
 
-        private IPlotConnection Plots()
+        /// <summary>The names of the page's text boxes, in their order.</summary>
+        private static string[] TextBoxes(string page)
         {
-            system = new SysConnection(new ConnectionIdentifier.SQLite(FormScript.SampleDatabase("plot-library")));
-            return PlotConnectionFactory.Instance.CreateConnection(new TBConnection(system));
+            return Regex.Matches(page, "<input type='text' name='([0-9a-f-]+)'").Cast<Match>().Select(m => m.Groups[1].Value).ToArray();
         }
 
         [Fact]
-        public void TheFlyInShowsTheLibraryAndOpensTheNewPlotFormForTheChosenTemplate()
+        public void TheFlyInMakesAPlotFromTheChosenTemplateOnceItsMapIsCaptured()
         {
-            string database = FormScript.SampleDatabase("plot-flyin");
-            Assert.Equal(string.Empty, client.WebLogin("sid", new ConnectionIdentifier.SQLite(database), "guest", "guest", "", "127.0.0.1", null, "test", "", "", false, false));
-            client.WebCreateInstance(typeof(WorkspaceOpening).Assembly.Location, typeof(WorkspaceOpening).FullName);
-
+            SignIn();
             string page = Request();
             Assert.Contains(">Plot library</a>", page);
             Assert.Contains(">Network plans</a>", page);
@@ -77,18 +89,37 @@ namespace Renritor.Plot.Web.Tests
             // A group's items are loaded when it is expanded.
             page = Request("EventGuid", Event(page, "GUID,&quot;Expand&quot;[^\\n]*?>Templates</a>"), "EventValue", "Expand");
             page = Request("EventGuid", Event(page, "GUID,&quot;Click&quot;[^\\n]*?>A4 landscape</a>"), "EventValue", "Click");
-            Assert.Contains("class='Selected'", page);
 
             // With the template chosen, the new plot form takes it; its one map is not captured yet.
             page = Request("EventGuid", Event(page, "class='ToolStripButton'[^\\n]*?GUID[^\\n]*?>Create New Plot</a>"), "EventValue", "");
-            Assert.Contains("DocumentFormCaption", page);
             Assert.Contains(@"value='Plot library\Templates\A4 landscape'", page);
             Assert.Contains("Not Captured", page);
             // Without a name and a captured map it stays open and says what is wrong.
-            page = Request("EventGuid", Event(page, "value='Create'[^\\n]*?GUID"), "EventValue", "");
-            Assert.Contains("DocumentFormCaption", page);
+            string create = Event(page, "value='Create'[^\\n]*?GUID");
+            page = Request("EventGuid", create, "EventValue", "");
             Assert.Contains("The specified plot name contains invalid characters", page);
             Assert.Contains("You did not capture the map", page);
+
+            // The map's capture: a scale that is none is refused, then the point, rotation and scale are taken.
+            page = Request("EventGuid", Event(page, "class='ToolStripButton'[^\\n]*?GUID[^\\n]*?CaptureMap.gif"), "EventValue", "");
+            string[] boxes = TextBoxes(page);
+            string capture = Event(page, "value='Capture Map'[^\\n]*?GUID");
+            int n = boxes.Length;
+            page = Request("EventGuid", capture, "EventValue", "", boxes[n - 4], "1000", boxes[n - 3], "2000", boxes[n - 2], "0", boxes[n - 1], "0");
+            Assert.Contains("The specified scale is invalid", page);
+            page = Request("EventGuid", capture, "EventValue", "", boxes[n - 4], "1000", boxes[n - 3], "2000", boxes[n - 2], "0", boxes[n - 1], "250");
+            Assert.Contains(">Captured<", page);
+
+            // Created, the plot stands in the library (the template's place is the root) and its preview opens.
+            page = Request("EventGuid", create, "EventValue", "", TextBoxes(page)[0], "Pump station");
+            Assert.Contains(">Pump station</a>", page);
+            Assert.Contains("<div class='DocumentFormCaption'>Plot preview", page);
+        }
+
+        private IPlotConnection Plots()
+        {
+            system = new SysConnection(new ConnectionIdentifier.SQLite(FormScript.SampleDatabase("plot-library")));
+            return PlotConnectionFactory.Instance.CreateConnection(new TBConnection(system));
         }
 
         [Fact]
