@@ -88,16 +88,13 @@ namespace Renritor.Data.DAL
     /// <summary>The kinds of value a condition compares a column with.</summary>
     public enum ParameterType
     {
-        String,
-        Int32,
-        Int64,
-        Double
+        Int64
     }
 
     /// <summary>Builds conditions in the syntax of a connection's database.</summary>
     public interface ISqlBuilder
     {
-        /// <summary>"column IN (v1, v2, ...)" over the values written as the type's literals; a condition nothing meets for no values.</summary>
+        /// <summary>"column IN (v1, v2, ...)" over the values written as numbers (a map layer's filter); a condition nothing meets for no values.</summary>
         string BuildInCondition(string columnName, ParameterType type, System.Collections.IEnumerable values, AttributeDefinition attribute);
     }
 
@@ -124,20 +121,7 @@ namespace Renritor.Data.DAL
             {
                 List<string> literals = new List<string>();
                 foreach (object value in values)
-                {
-                    switch (type)
-                    {
-                        case ParameterType.String:
-                            literals.Add("'" + Convert.ToString(value, CultureInfo.InvariantCulture).Replace("'", "''") + "'");
-                            break;
-                        case ParameterType.Double:
-                            literals.Add(Convert.ToDouble(value, CultureInfo.InvariantCulture).ToString("R", CultureInfo.InvariantCulture));
-                            break;
-                        default:
-                            literals.Add(Convert.ToInt64(value, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture));
-                            break;
-                    }
-                }
+                    literals.Add(Convert.ToInt64(value, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture));
                 string column = attribute == null ? columnName : attribute.Name;
                 return literals.Count == 0 ? "1 = 0" : column + " IN (" + string.Join(", ", literals.Distinct()) + ")";
             }
