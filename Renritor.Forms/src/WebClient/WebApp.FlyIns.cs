@@ -8,8 +8,9 @@ namespace Renritor.Forms.WebClient
 {
     /// <summary>
     /// How the web client shows a page's fly-in and the forms over it, and hands the browser's events
-    /// back: the controls of the page last written answer the events that name their id (EventGuid,
-    /// with EventValue), after the values posted with the event (text typed, choices made) are taken.
+    /// back: the controls last written into the fly-in's page answer the events that name their id
+    /// (EventGuid, with EventValue), after the values posted with the event (text typed, choices made)
+    /// are taken. Each fly-in page (the site's frames show several) keeps its own.
     /// </summary>
     public partial class WebApp
     {
@@ -19,7 +20,7 @@ namespace Renritor.Forms.WebClient
             "function WebFormsEvent(guid, value, e) { var form = document.getElementById('WebFormsForm'); form.EventGuid.value = guid; form.EventValue.value = value; form.submit(); if (e && e.stopPropagation) e.stopPropagation(); return false; }\n" +
             "function WebFormsMenu(id, e) { var menu = document.getElementById(id); menu.style.display = menu.style.display == 'none' ? 'block' : 'none'; if (e && e.stopPropagation) e.stopPropagation(); return false; }\n" +
             "</script>\n";
-        private IDictionary<string, IWebEventTarget> eventTargets = new Dictionary<string, IWebEventTarget>();
+        private readonly Dictionary<string, IDictionary<string, IWebEventTarget>> eventTargets = new Dictionary<string, IDictionary<string, IWebEventTarget>>();
         private string responseContentType;
         private byte[] binaryResponse;
 
@@ -72,8 +73,9 @@ namespace Renritor.Forms.WebClient
                     form.LoadPostData(page);
             }
             flyIn.Web.OnPageLoading(page);
+            IDictionary<string, IWebEventTarget> targets;
             IWebEventTarget target;
-            if (page.IsPostBack && eventTargets.TryGetValue(guid, out target))
+            if (page.IsPostBack && eventTargets.TryGetValue(fullName, out targets) && targets.TryGetValue(guid, out target))
                 target.OnWebEvent(PageValue("EventValue") ?? string.Empty);
 
             page.Write(EventScript);
@@ -86,7 +88,7 @@ namespace Renritor.Forms.WebClient
                 page.WriteLine("</div>");
             }
             page.WriteLine("</form>");
-            eventTargets = page.Targets;
+            eventTargets[fullName] = page.Targets;
             response.Append(page.Text);
             WebExternalWriteCode();
         }
