@@ -7,12 +7,14 @@ namespace Renritor.Config
         SqlSheet,
         /// <summary>No program has said yet which it is (the web site sets itself in each session domain).</summary>
         None,
-        Web
+        Web,
+        /// <summary>The web site, as the web plot library (156) names it.</summary>
+        GeoWeb = Web
     }
 
     /// <summary>
-    /// Names of the product's programs and which of them runs in this process (the client
-    /// unless a program says otherwise).
+    /// Names of the product's programs and which of them runs in this process (none until a
+    /// program says, the web site in each session domain; its name is the client's until then).
     /// </summary>
     public static class ProductInfo
     {
@@ -20,7 +22,7 @@ namespace Renritor.Config
         public const string SqlSheetProductName = "Renritor SqlSheet";
         public const string WebProductName = "Renritor Web";
 
-        private static Product currentlyRunning = Product.Client;
+        private static Product currentlyRunning = Product.None;
 
         public static Product CurrentlyRunning
         {
