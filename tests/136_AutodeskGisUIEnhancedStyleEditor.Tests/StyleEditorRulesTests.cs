@@ -46,6 +46,7 @@ public class StyleEditorRulesTests
         Override written = symbol.SymbolInstance.ParameterOverrides.Overrides.Single();
         Assert.Equal(new[] { "Sq0", "WEIGHT", "3" }, new[] { written.SymbolName, written.ParameterIdentifier, written.ParameterValue });
         Assert.Equal(DataType.LineWeight, symbol.ParameterOverrides.Single().DataType);
+        Assert.Equal("Line weight", symbol.ParameterOverrides.Single().DisplayName);
 
         Assert.Equal("30", symbol.AngleParameter.ValueParameter);
         Assert.False(symbol.AngleParameter.IsEditable);
