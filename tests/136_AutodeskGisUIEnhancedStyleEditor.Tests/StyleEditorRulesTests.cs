@@ -86,6 +86,9 @@ public class StyleEditorRulesTests
 
         symbol.InsertionOffsetXParameter.ValueWithScaleAndUnit = "1.5";
         Assert.Equal("15", symbol.SymbolInstance.InsertionOffsetX);
+        symbol.LineWeight.ScaleStringValue = "Width";
+        symbol.LineWeight.ValueWithScaleAndUnit = "3";
+        Assert.Equal("(30) / (Width)", symbol.SymbolInstance.ParameterOverrides.Overrides.Single().ParameterValue);
         symbol.LineWeight.ValueWithScaleAndUnit = "Width * 2";
         Assert.NotEqual("15", symbol.SymbolInstance.ParameterOverrides.Overrides.Single().ParameterValue);
         Assert.True(symbol.LineWeight.IsExpression);

@@ -279,8 +279,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
         }
 
         /// <summary>
-        /// The value in the rule's unit, multiplied by the scale. Expressions are shown with the
-        /// factors written into them.
+        /// The value in the rule's unit, multiplied by the scale, as the user's locale writes
+        /// numbers. Expressions are shown with the factors written into them.
         /// </summary>
         public string ValueWithScaleAndUnit
         {
@@ -317,10 +317,12 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
                 }
                 double unitFactor = LengthConversion.UnitToMeters(_lengthUnit, 1) * 1000;
                 bool noScale = string.IsNullOrEmpty(_scale);
-                double scale = noScale ? 1 : ParseNumber(_scale);
-                if (IsNumber(value))
+                double scale = noScale || !IsNumber(_scale) ? 1 : ParseNumber(_scale);
+                // The value is typed in the user's locale; the symbol stores it in the invariant form.
+                double typed = DataConversion.LocaleSpecificStringToDouble(value);
+                if (!double.IsNaN(typed))
                 {
-                    double data = ParseNumber(value) * unitFactor;
+                    double data = typed * unitFactor;
                     if (noScale || IsNumber(_scale))
                         ValueParameter = (scale.EqualsZero() ? data : data / scale).ToString(CultureInfo.InvariantCulture);
                     else
