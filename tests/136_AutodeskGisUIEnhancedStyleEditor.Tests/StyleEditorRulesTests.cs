@@ -46,6 +46,7 @@ public class StyleEditorRulesTests
         Override written = symbol.SymbolInstance.ParameterOverrides.Overrides.Single();
         Assert.Equal(new[] { "Sq0", "WEIGHT", "3" }, new[] { written.SymbolName, written.ParameterIdentifier, written.ParameterValue });
         Assert.Equal(DataType.LineWeight, symbol.ParameterOverrides.Single().DataType);
+        Assert.Equal("Line weight", symbol.ParameterOverrides.Single().DisplayName);
 
         Assert.Equal("30", symbol.AngleParameter.ValueParameter);
         Assert.False(symbol.AngleParameter.IsEditable);
@@ -85,6 +86,9 @@ public class StyleEditorRulesTests
 
         symbol.InsertionOffsetXParameter.ValueWithScaleAndUnit = "1.5";
         Assert.Equal("15", symbol.SymbolInstance.InsertionOffsetX);
+        symbol.LineWeight.ScaleStringValue = "Width";
+        symbol.LineWeight.ValueWithScaleAndUnit = "3";
+        Assert.Equal("(30) / (Width)", symbol.SymbolInstance.ParameterOverrides.Overrides.Single().ParameterValue);
         symbol.LineWeight.ValueWithScaleAndUnit = "Width * 2";
         Assert.NotEqual("15", symbol.SymbolInstance.ParameterOverrides.Overrides.Single().ParameterValue);
         Assert.True(symbol.LineWeight.IsExpression);
