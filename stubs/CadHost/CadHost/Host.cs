@@ -234,7 +234,14 @@ namespace CadHost
                 form.FormClosed += (sender, e) => closed(sender, e);
                 form.VisibleChanged += closed;
             }
-            System.Windows.Forms.Application.Run(context);
+            // A form of another thread (a progress window on its own thread) raises these on its
+            // thread, where ExitThread does not end this thread's loop: this thread checks as well.
+            using (System.Windows.Forms.Timer check = new System.Windows.Forms.Timer { Interval = 100 })
+            {
+                check.Tick += closed;
+                check.Start();
+                System.Windows.Forms.Application.Run(context);
+            }
         }
 
         /// <summary>What the program shows when a plug-in throws: the error on the command line.</summary>
