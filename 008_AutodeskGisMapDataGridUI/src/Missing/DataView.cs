@@ -96,7 +96,6 @@ namespace Autodesk.Gis.Map.DataGrid.UI
         internal readonly Dictionary<string, object> Ids;
         internal object[] OrderValues;
         internal Dictionary<string, object> Values;
-        internal string Error;
 
         internal RowId(Dictionary<string, object> ids, Dictionary<string, object> values)
         {
@@ -579,9 +578,11 @@ namespace Autodesk.Gis.Map.DataGrid.UI
             m_pending.Clear();
         }
 
+        // Deleted rows and check-in errors belong to the edit sets of long transactions, which the
+        // feature data stand-in's data stores do not keep.
         public bool IsDeleted(int index) { return false; }
-        public bool HasError(int index) { return index < Rows.Count && Rows[index].Error != null; }
-        public string GetErrorMessage(int index) { return index < Rows.Count ? Rows[index].Error : null; }
+        public bool HasError(int index) { return false; }
+        public string GetErrorMessage(int index) { return null; }
         public virtual bool IsRowCheckedOut(int index) { return false; }
         public virtual int GetCheckedOutCount() { return 0; }
         public virtual unsafe IGWSFeature* GetFeatureByIndex(Int32 index) { return (IGWSFeature*)NativeCells.Of(RowAt(index)); }
