@@ -272,4 +272,20 @@ public class DataGridTests
             Assert.False(form.Storage.HasExtensionWithCalculation(form.DataView));
         });
     }
+
+    [Fact]
+    public void PickingATableInThePaletteDataTreeShowsItsRows()
+    {
+        string[] names = null;
+        Run(File.ReadAllText(Path.Combine(Samples, "MapDataGridPlus.txt")), form =>
+        {
+            var strip = (DataViewComboBoxTreeStrip)typeof(GridForm).GetField("toolStripComboBoxData", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+            strip.ComboTree.Controls.OfType<Button>().Single().PerformClick();
+            var view = (TreeView)typeof(Autodesk.Gis.Map.UI.ComboBoxTree).GetField("m_tree", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(strip.ComboTree);
+            TreeNode site = view.Nodes.Cast<TreeNode>().Single(n => n.Text == "site");
+            view.SelectedNode = site.Nodes.Cast<TreeNode>().Single(n => n.Text == "Survey").Nodes.Cast<TreeNode>().Single(n => n.Text == "Project");
+            names = Column(form, "Name");
+        });
+        Assert.Equal(new[] { "North" }, names);
+    }
 }
