@@ -30,12 +30,6 @@ namespace Renritor.Forms
             Text = string.Empty;
         }
 
-        public Control(string text)
-            : this()
-        {
-            Text = text;
-        }
-
         public ControlCollection Controls
         {
             get { return controls; }
