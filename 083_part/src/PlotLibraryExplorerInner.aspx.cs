@@ -9,6 +9,7 @@ using System.Web.UI.HtmlControls;
 using System.Web.Profile;
 
 
+using ASP;
 using Renritor;
 using Renritor.Web.App;
 using Renritor.Plot.Web.Application;

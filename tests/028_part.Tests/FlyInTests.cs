@@ -1,3 +1,4 @@
+using System.Text.RegularExpressions;
 using Xunit;
 
 namespace Renritor.Web.Site.Tests
@@ -25,6 +26,20 @@ namespace Renritor.Web.Site.Tests
             Assert.Equal("MapStartSSA", browser.Get("WorkflowExplorerInner.aspx?Target=Execute&Command=MapStartSSA"));
             Assert.Contains("<li>2.2.0 Wastewater</li>", browser.Get("featureexplorerinner.aspx"));
             Assert.Contains("<div class='ElectricExplorer'>Wastewater</div>", browser.Get("electricexplorerinner.aspx"));
+        }
+
+        [Fact]
+        public void PlotLibraryExplorerShowsThePlotLibraryAndAnswersAClickOnItsNode()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            LoginTests.OpenWorkspace(browser);
+            string page = browser.Get("PlotLibraryExplorerInner.aspx");
+            Assert.Contains("<div class='FlyIn' id='PlotFlyIn'>", page);
+            // The library's root node, expanded; a click on it selects it (the page posts the click back).
+            Match root = Regex.Match(page, "WebFormsEvent\\(&quot;([0-9a-f-]+)&quot;,&quot;Click&quot;[^>]*>Plot library</a>");
+            Assert.True(root.Success, page);
+            page = browser.PostBody("PlotLibraryExplorerInner.aspx", "EventGuid=" + root.Groups[1].Value + "&EventValue=Click");
+            Assert.Contains("class='Selected' onclick='return WebFormsEvent(&quot;" + root.Groups[1].Value + "&quot;", page);
         }
 
         [Fact]
