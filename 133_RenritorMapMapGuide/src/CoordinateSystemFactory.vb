@@ -45,6 +45,14 @@ Namespace Global.Renritor.CoordinateSystem.Factory
                 Throw New CoordinateSystemException(ex.Message)
             End Try
         End Function
+
+        Public Function CreateFromCode(ByVal code As String) As ICoordinateSystem Implements ICoordinateSystems.CreateFromCode
+            Try
+                Return CreateFromWKT(New MgCoordinateSystemFactory().ConvertCoordinateSystemCodeToWkt(code))
+            Catch ex As MgException
+                Throw New CoordinateSystemException(ex.Message)
+            End Try
+        End Function
     End Class
 
     ''' <summary>
@@ -60,6 +68,14 @@ Namespace Global.Renritor.CoordinateSystem.Factory
             End If
             Return New IdentityTransformation()
         End Function
+
+        Public Function Create(ByVal source As ICoordinateSystem, ByVal target As ICoordinateSystem, ByVal throwWhenNone As Boolean) As ITransformation Implements ITransformations.Create
+            Dim transformation As ITransformation = Create(source, target)
+            If transformation Is Nothing AndAlso throwWhenNone Then
+                Throw New CoordinateSystemException(If(source Is Nothing, "", source.Name) & " -> " & If(target Is Nothing, "", target.Name))
+            End If
+            Return transformation
+        End Function
     End Class
 
     Friend Class IdentityTransformation
@@ -67,6 +83,10 @@ Namespace Global.Renritor.CoordinateSystem.Factory
 
         Public Function Transform(ByVal polygon As Renritor.Graphic.Polygon) As Renritor.Graphic.Polygon Implements ITransformation.Transform
             Return polygon
+        End Function
+
+        Public Function Transform(ByVal point As Renritor.Graphic.Point) As Renritor.Graphic.Point Implements ITransformation.Transform
+            Return point
         End Function
     End Class
 End Namespace

@@ -50,7 +50,7 @@ namespace Renritor.Forms
     }
 
     /// <summary>The open documents of an application by name, and the active one.</summary>
-    public class Documents : IEnumerable<Document>
+    public partial class Documents : IEnumerable<Document>
     {
         private readonly Application application;
 

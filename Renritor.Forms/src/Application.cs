@@ -72,6 +72,7 @@ namespace Renritor.Forms
                 return false;
             }
             Document document = new Document(workspace, new Renritor.Data.TBConnection(Connection)) { Application = this };
+            if (MapInterface != null) Renritor.Map.MapLogicService.GetInstance().CreateMapLogic(MapInterface, document.Connection);
             try
             {
                 document.Load();

@@ -24,7 +24,7 @@ namespace Renritor.Forms.Events
 namespace Renritor.Forms
 {
     /// <summary>A plug-in of the application: told before the application loads.</summary>
-    public abstract class ApplicationPlugIn
+    public abstract partial class ApplicationPlugIn
     {
         public Application Application { get; set; }
 

@@ -91,10 +91,8 @@ Public Class ViewerSession
         If Not application.OpenWorkspace("Wastewater") Then Throw New InvalidOperationException(application.InitErrors.Description)
         ' The workspace's web layout is shown in the AJAX viewer (as 158's workspace opener sets it).
         application.Web.WebViewerType = Renritor.Forms.WebViewerType.Ajax
-        ' The workspace's data connection shown in the map, with its jobs (the core leaves them unset).
-        application.Document.Connection.Jobs = New Renritor.Data.JobCollection()
-        application.Document.Connection.Jobs.Selected = New Renritor.Data.Job() With {.ID = 1}
-        handle = application.MapInterface.AddConnection(application.Document.Connection)
+        ' Opening the workspace added its data connection to the map interface (its map logic's).
+        handle = application.MapInterface.GetConnectionHandle(application.Document.Connection)
 
         Dim resources As MgResourceService = CType(New MgSiteConnection().CreateService(MgServiceType.ResourceService), MgResourceService)
         Dim definition As New MgResourceIdentifier(New MgWebLayout(resources, New MgResourceIdentifier(application.Workspace.WebLayout)).GetMapDefinition())

@@ -113,6 +113,7 @@ namespace Renritor.Forms.WebClient
                 // The map server's map interface (Renritor.Map.MapGuide, from the bin folder) for the name the client gives it.
                 if (string.Equals(mapInterface, "MapGuideWeb", StringComparison.OrdinalIgnoreCase))
                     application.MapInterface = (Renritor.Map.MapInterface)WebCreateInstance(AppDomain.CurrentDomain.BaseDirectory + "Renritor.Map.MapGuide.dll", "Renritor.Map.MapGuide.MapInterface");
+                application.LoadApplicationPlugIns();
                 logger.Info(string.Format("Web login of {0} from {1} ({2}, {3})", userName, remoteIP, browser, applicationKey));
                 return string.Empty;
             }

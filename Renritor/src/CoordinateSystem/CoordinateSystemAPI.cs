@@ -11,19 +11,19 @@ namespace Renritor.CoordinateSystem.API
     }
 
     /// <summary>Makes coordinate systems.</summary>
-    public interface ICoordinateSystems
+    public partial interface ICoordinateSystems
     {
         ICoordinateSystem CreateFromWKT(string wkt);
     }
 
     /// <summary>Moves geometry from one coordinate system into another.</summary>
-    public interface ITransformation
+    public partial interface ITransformation
     {
         Polygon Transform(Polygon polygon);
     }
 
     /// <summary>Makes transformations between coordinate systems; null where none exists.</summary>
-    public interface ITransformations
+    public partial interface ITransformations
     {
         ITransformation Create(ICoordinateSystem source, ICoordinateSystem target);
     }

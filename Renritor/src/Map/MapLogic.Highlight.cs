@@ -1,3 +1,4 @@
+using System.Linq;
 using Renritor.Data;
 using Renritor.Graphic;
 
@@ -14,7 +15,9 @@ namespace Renritor.Map
         {
             All,
             PolygonAndPoint,
-            Line
+            Line,
+            /// <summary>A highlight that replaces the one before (every highlight does): the features selected and shown as the position finder's are.</summary>
+            Replace = PolygonAndPoint
         }
 
         /// <summary>The features highlighted last; null when none.</summary>
@@ -41,17 +44,33 @@ namespace Renritor.Map
             HighlightMode = mode;
             ZoomToHighlighted = zoomGoTo;
             WriteMessage(features.Count + " feature(s) highlighted");
+            if (MapInterface != null)
+            {
+                MapFeatureClassFIDs fcFIDs = new MapFeatureClassFIDs();
+                foreach (Feature feature in features)
+                    fcFIDs.Add(feature.FeatureClass, feature.FID);
+                MapInterface.HighlightFeaturesEx(Handle, fcFIDs, (int)mode, zoomGoTo ? new ZoomInformation() : null);
+            }
+        }
+
+        public void HighlightFeatures(long[] fids, HighlightModes mode, bool zoomGoTo)
+        {
+            HighlightFeatures(new FeatureList(Connection, fids, true), mode, zoomGoTo);
         }
 
         public void MarkPoints(FeatureList features, string symbolName)
         {
             MarkedFeatures = features;
             MarkSymbol = symbolName;
+            if (MapInterface != null)
+                MapInterface.MarkPoints(Handle, features.Select(feature => feature.FID).ToArray(), symbolName);
         }
 
         public void UnmarkPoints()
         {
             MarkedFeatures = null;
+            if (MapInterface != null)
+                MapInterface.UnmarkPoints(Handle);
         }
 
         public void ZoomGoTo(Point lowerLeft, Point upperRight)
@@ -59,6 +78,8 @@ namespace Renritor.Map
             ZoomLowerLeft = lowerLeft;
             ZoomUpperRight = upperRight;
             ZoomToHighlighted = false;
+            if (MapInterface != null)
+                MapInterface.ZoomGoTo(Handle, lowerLeft.X, lowerLeft.Y, upperRight.X, upperRight.Y);
         }
     }
 }

@@ -31,6 +31,8 @@ namespace Renritor.Map
         {
             Context = context;
             Connection = connection;
+            if (MapInterface != null)
+                AddConnectionToMapInterface();
         }
 
         public IMapLogicContext Context { get; private set; }
@@ -48,6 +50,8 @@ namespace Renritor.Map
         {
             logger.Info(message);
             messages.Add(message);
+            if (MapInterface != null)
+                MapInterface.WriteMessage(message);
             EventHandler handler = MessageWritten;
             if (handler != null)
                 handler(this, EventArgs.Empty);

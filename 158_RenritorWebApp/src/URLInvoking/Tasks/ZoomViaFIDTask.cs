@@ -8,7 +8,7 @@ using System.Text.RegularExpressions;
 using Renritor.Forms;
 using Renritor.Graphic;
 using Renritor.Data;
-using Renritor.Map.MapLogic;
+using static Renritor.Map.MapLogic;
 using Renritor.Web.App.Properties;
 using Renritor.Web;
 using OSGeo.MapGuide;
@@ -249,7 +249,7 @@ namespace Renritor.Web.App.URLInvoking.Tasks
             System.Globalization.CultureInfo ci = System.Globalization.CultureInfo.InvariantCulture;
             // The Ajax viewer reads its current scale in the browser. Other viewers use
             // map.ViewScale taken on the server.
-            if (this.mApplication.Web.WebViewerType == WebViewerType.MapGuideAjaxViewer)
+            if (this.mApplication.Web.WebViewerType == WebViewerType.Ajax)
             {
                 // The script finds the main window named "Main" plus the session id and uses its
                 // second frame. It acts only when getViewerStatus(0) is true. The doubled braces
@@ -317,7 +317,7 @@ namespace Renritor.Web.App.URLInvoking.Tasks
             System.Globalization.CultureInfo ci = System.Globalization.CultureInfo.InvariantCulture;
             // In the Ajax viewer the scale is computed in the browser from the viewer's map size.
             // The larger of the two width and height ratios is used so that the whole area fits.
-            if (this.mApplication.Web.WebViewerType == WebViewerType.MapGuideAjaxViewer)
+            if (this.mApplication.Web.WebViewerType == WebViewerType.Ajax)
             {
                 this.mApplication.Web.AddJavaScriptCode(
                     string.Format(

@@ -1,0 +1,87 @@
+using System.Collections.Generic;
+using Xunit;
+
+namespace Renritor.Web.Site.Tests
+{
+    /// <summary>
+    /// urlaction.aspx's map jobs in a session signed in with the map server's map interface, the workspace open:
+    /// the URL-invoking service (158's plug-in, loaded at sign-in) runs the tasks, through the map logic and 133.
+    /// </summary>
+    public class UrlActionTests : IClassFixture<Site>
+    {
+        private readonly Site site;
+
+        public UrlActionTests(Site site)
+        {
+            this.site = site;
+        }
+
+        private Browser OpenWorkspace()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string login = browser.Get("login.aspx?MapInterface=MapGuideWeb");
+            browser.Post("login.aspx?MapInterface=MapGuideWeb", login, new Dictionary<string, string>
+            {
+                { "Txt_Username", "admin" }, { "Txt_Password", "renritor" },
+                { "Txt_SystemUser", "system" }, { "Txt_SystemPassword", "system" }, { "Txt_ServiceName", Site.Service },
+                { "ButtonLogin", "OK" }
+            });
+            browser.Get("Main.aspx?Project=Wastewater");
+            return WaitForWorkspace(browser);
+        }
+
+        private static Browser WaitForWorkspace(Browser browser)
+        {
+            browser.Get("Redlining.aspx");
+            string status = "fail";
+            for (int i = 0; i < 100 && status == "fail"; i++)
+            {
+                System.Threading.Thread.Sleep(100);
+                status = browser.Get("workspaceopenstatus.aspx");
+            }
+            Assert.Equal("success", status);
+            return browser;
+        }
+
+        [Fact]
+        public void ZoomByFidHighlightsTheFeaturesOnTheSessionsMap()
+        {
+            // Highlighting goes through the document's map logic to the map interface, which opens the runtime map
+            // the viewer makes (not here): the job ends there.
+            string answer = OpenWorkspace().Get("urlaction.aspx?ACTION=ZOOM&FIDS=1,2&HIGHLIGHT=true");
+            Assert.Contains("Resource not found: Session map Wastewater", answer);
+            Assert.Contains("Renritor.Map.MapGuide.MapInterface.HighlightFeaturesEx", answer);
+        }
+
+        [Fact]
+        public void ZoomByBoxGoesToTheMapInterface()
+        {
+            string answer = OpenWorkspace().Get("urlaction.aspx?ACTION=ZOOM&BBOX=1000,2000,1100,2100");
+            Assert.Contains("alert('Resource not found: Session map Wastewater');", answer);
+        }
+
+        [Fact]
+        public void MarkMarksThePointsAndWithoutPointsIsRefused()
+        {
+            Browser browser = OpenWorkspace();
+            string answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1050,2050&ZOOMTO=false");
+            Assert.Contains("MapWindow.TB_MGMapName='Wastewater';", answer);
+            Assert.Contains("MapWindow.TBRefreshMap();", answer);
+            Assert.Contains("Exception_ShouldHaveParameters POINTS", browser.Get("urlaction.aspx?ACTION=MARK"));
+            Assert.Contains("Exception_ShouldHaveOneOfParameters BBOX", browser.Get("urlaction.aspx?ACTION=ZOOM"));
+        }
+
+        [Fact]
+        public void LoginByAddressGoesOnThroughMainAndWaitsForTheViewersMap()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string login = browser.Get("urlaction.aspx?ACTION=LOGIN&USER=admin&PWD=renritor&MAPSYS_USER=system&MAPSYS_PWD=system&SERVICE=" + Site.Service + "&PROJECT=Wastewater");
+            // The login page posts itself back and goes on to Main, which keeps the URL-invoking assistant.
+            string main = browser.Post("Login.aspx", login, new Dictionary<string, string>());
+            Assert.EndsWith("/Main.aspx?Project=Wastewater", browser.Url);
+            Assert.Contains("WEBLAYOUT=Library://Renritor/Wastewater.WebLayout", main);
+            // Once the workspace is open, the assistant waits for the runtime map, the viewer's to make (not here).
+            Assert.Equal("Fail", WaitForWorkspace(browser).Get("urlaction.aspx?ACTION=WAITFORMAP"));
+        }
+    }
+}
