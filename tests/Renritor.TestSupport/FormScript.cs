@@ -136,8 +136,14 @@ namespace Renritor.TestSupport
                 connection.Open();
                 using (IDbCommand command = connection.CreateCommand())
                 {
-                    command.CommandText = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "renritor.sql"));
-                    command.ExecuteNonQuery();
+                    // One statement a command: Mono's SQLite provider now and then misparses the rest of a long script.
+                    foreach (string statement in File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "renritor.sql")).Split(new[] { ";\n" }, StringSplitOptions.None))
+                    {
+                        if (!statement.Split('\n').Any(line => line.Trim().Length > 0 && !line.TrimStart().StartsWith("--")))
+                            continue;
+                        command.CommandText = statement;
+                        command.ExecuteNonQuery();
+                    }
                 }
             }
             return file;
