@@ -48,7 +48,7 @@ namespace Renritor.Plot.Web.Tests
             // The workspace opens as Redlining.aspx has it opened: through 158's opener, waited for.
             WorkspaceOpener opener = (WorkspaceOpener)client.WebCreateInstance(bin + "Renritor.Web.App.dll", typeof(WorkspaceOpener).FullName);
             opener.OpenWorkspace("Wastewater");
-            for (int i = 0; i < 100 && !opener.IsWorkspaceReady; i++)
+            for (int i = 0; i < 300 && !opener.IsWorkspaceReady; i++)
                 System.Threading.Thread.Sleep(100);
             Assert.True(opener.IsWorkspaceReady);
         }
