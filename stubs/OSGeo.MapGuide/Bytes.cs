@@ -33,8 +33,6 @@ namespace OSGeo.MapGuide
 
         internal byte[] Bytes { get { return bytes; } }
 
-        public string GetMimeType() { return mimeType; }
-
         public long GetLength() { return bytes.Length - position; }
 
         public int Read(byte[] buffer, int length)
@@ -74,8 +72,6 @@ namespace OSGeo.MapGuide
         }
 
         public void SetMimeType(string mimeType) { this.mimeType = mimeType; }
-
-        public string GetMimeType() { return mimeType; }
 
         public MgByteReader GetReader() { return new MgByteReader(bytes, mimeType); }
     }

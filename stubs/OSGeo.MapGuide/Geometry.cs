@@ -58,8 +58,6 @@ namespace OSGeo.MapGuide
             return new MgEnvelope(e.MinX, e.MinY, e.MaxX, e.MaxY);
         }
 
-        public string ToAwkt(bool is2dOnly) { return Fdo.Text; }
-
         public override string ToString() { return Fdo.Text; }
     }
 

@@ -19,9 +19,7 @@ namespace OSGeo.MapGuide
         public override bool IsVisible() { return visible; }
         public void SetSelectable(bool selectable) { Selectable = selectable; }
         public void SetLegendLabel(string label) { legendLabel = label; }
-        public string GetLegendLabel() { return legendLabel; }
         public void SetDisplayInLegend(bool display) { displayInLegend = display; }
-        public bool GetDisplayInLegend() { return displayInLegend; }
         public override bool GetExpandInLegend() { return false; }
         public override void ForceRefresh() { }
 

@@ -112,12 +112,7 @@ namespace OSGeo.MapGuide
                 Saved[resourceId.GetName()] = (MgMap)MemberwiseClone();
         }
 
-        /// <summary>The viewer's view of the map: its centre, scale and display size.</summary>
-        public void SetViewCenterXY(double x, double y)
-        {
-            center = new MgGeometryFactory().CreatePoint(new MgGeometryFactory().CreateCoordinateXY(x, y));
-        }
-
+        /// <summary>The viewer's view of the map: its scale and display size.</summary>
         public void SetViewScale(double viewScale) { scale = viewScale; }
 
         public void SetDisplaySize(int displayWidth, int displayHeight)

@@ -68,12 +68,9 @@ namespace OSGeo.MapGuide
     public partial class MgServiceType
     {
         public const int ResourceService = 0;
-        public const int DrawingService = 1;
         public const int FeatureService = 2;
         public const int MappingService = 3;
         public const int RenderingService = 4;
-        public const int TileService = 5;
         public const int KmlService = 6;
-        public const int ProfilingService = 10;
     }
 }

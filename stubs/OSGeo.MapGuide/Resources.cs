@@ -65,7 +65,6 @@ namespace OSGeo.MapGuide
         }
 
         public string GetRepositoryType() { return repositoryType; }
-        public string GetRepositoryName() { return repositoryName; }
         public string GetPath() { return path; }
         public string GetName() { return name; }
         public string Name { get { return name; } set { name = value; } }

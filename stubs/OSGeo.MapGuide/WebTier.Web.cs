@@ -89,8 +89,6 @@ namespace OSGeo.MapGuide
         }
 
         public string SessionId { get; private set; }
-
-        public string GetMgSessionId() { return SessionId; }
     }
 
     /// <summary>The site: signs a user in and creates and destroys the sessions.</summary>

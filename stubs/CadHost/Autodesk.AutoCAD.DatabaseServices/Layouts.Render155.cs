@@ -130,17 +130,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return ids;
         }
 
-        public void MoveToBottom(ObjectIdCollection ids)
-        {
-            ObjectIdCollection all = GetFullDrawOrder(0);
-            order.Clear();
-            foreach (ObjectId id in ids)
-                order.Add(id);
-            foreach (ObjectId id in all)
-                if (!order.Contains(id))
-                    order.Add(id);
-        }
-
         /// <summary>Draws the given entities in the given order, in the places they held among the others.</summary>
         public void SetRelativeDrawOrder(ObjectIdCollection ids)
         {
@@ -152,17 +141,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             order.Clear();
             foreach (ObjectId id in all)
                 order.Add(ids.Contains(id) ? reordered.Dequeue() : id);
-        }
-
-        public void MoveToTop(ObjectIdCollection ids)
-        {
-            ObjectIdCollection all = GetFullDrawOrder(0);
-            order.Clear();
-            foreach (ObjectId id in all)
-                if (!ids.Contains(id))
-                    order.Add(id);
-            foreach (ObjectId id in ids)
-                order.Add(id);
         }
     }
 

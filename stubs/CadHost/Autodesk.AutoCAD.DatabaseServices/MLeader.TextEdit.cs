@@ -154,12 +154,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             line[line.Count - 1] = point;
         }
 
-        public Point3d GetFirstVertex(int leaderLineIndex) { return Line(leaderLineIndex).First(); }
-
-        public Point3d GetLastVertex(int leaderLineIndex) { return Line(leaderLineIndex).Last(); }
-
-        public int VerticesCount(int leaderLineIndex) { return Line(leaderLineIndex).Count; }
-
         public override void TransformBy(Matrix3d transform)
         {
             foreach (List<Point3d> line in lines.Values)

@@ -56,24 +56,6 @@ namespace Autodesk.AutoCAD.Runtime
                 list.Insert(0, overrule);
         }
 
-        public static void RemoveOverrule(RXClass targetClass, Overrule overrule)
-        {
-            List<Overrule> list;
-            if (registered.TryGetValue(targetClass, out list))
-                list.Remove(overrule);
-        }
-
-        /// <summary>Whether the overrule is registered for the class (or one it derives from) and applies to the object.</summary>
-        public static bool HasOverrule(RXObject overruledSubject, RXClass targetClass)
-        {
-            foreach (KeyValuePair<RXClass, List<Overrule>> pair in registered)
-                if (targetClass.IsDerivedFrom(pair.Key))
-                    foreach (Overrule overrule in pair.Value)
-                        if (overrule.Applies(overruledSubject))
-                            return true;
-            return false;
-        }
-
         private bool customFilter;
         private string xDataFilter;
 
