@@ -85,8 +85,6 @@ namespace Autodesk.MapGuide.Studio.Site
 
         public MapInfo NewMapInfo(string path) { return new MapInfo(this, path + (path.EndsWith(".MapDefinition") ? "" : ".MapDefinition")); }
 
-        public ResourceInfo NewResourceInfo(string resourceId) { return new ResourceInfo(this, resourceId); }
-
         /// <summary>Writes the package's resources and their data into the site's library.</summary>
         public void ApplyPackage(PackageWriter package)
         {

@@ -95,7 +95,6 @@ namespace OSGeo.FDO.Schema
         public ClassDefinition Parent { get; }
         public bool SupportsLocking { get; set; }
         public bool SupportsLongTransactions { get; set; }
-        public bool SupportsWrite { get; set; } = true;
         public void Dispose() { }
     }
 
@@ -416,7 +415,6 @@ namespace OSGeo.FDO.ClientServices
         public ProviderNameTokens(string name) { tokens = (name ?? "").Split('.'); }
         public string[] GetNameTokens() { return tokens.TakeWhile(t => !t.All(char.IsDigit) || t.Length == 0).ToArray(); }
         public string GetLocalName() { string[] n = GetNameTokens(); return n.Length > 1 ? n[1] : n.FirstOrDefault() ?? ""; }
-        public string GetCompanyName() { return GetNameTokens().FirstOrDefault() ?? ""; }
         public void Dispose() { }
     }
 }

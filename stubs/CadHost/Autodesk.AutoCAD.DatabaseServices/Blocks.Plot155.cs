@@ -37,9 +37,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public bool Visible { get { return !hidden; } set { hidden = !value; } }
 
-        /// <summary>The clip boundary (in block coordinates) the reference is drawn within, or null.</summary>
-        public SpatialFilterDefinition ClipDefinition { get { return clip; } }
-
         /// <summary>Clips the reference by the filter's boundary; a boundary of fewer than three points is InvalidInput.</summary>
         public ErrorStatus SpatialFilter(SpatialFilter filter)
         {

@@ -22,7 +22,6 @@ namespace Autodesk.AutoCAD.GraphicsInterface
     /// <summary>What an object draws for all viewports.</summary>
     public abstract class WorldDraw
     {
-        public abstract bool RegenAbort { get; }
     }
 
     /// <summary>What an object draws in one viewport: the viewport's entity.</summary>
