@@ -4,6 +4,8 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+# Mono reads file names and arguments in the locale's character set; the subassemblies' Korean names need UTF-8.
+export LC_ALL=C.UTF-8
 # The registry values a test writes go into out/, so no test needs to write /etc/mono/registry.
 export MONO_REGISTRY_PATH="$PWD/out/registry"
 passed=0 failed=0
@@ -33,5 +35,7 @@ for dll in tests/*.Tests/bin/*.Tests.dll; do
     failed=$((failed + 1))
   fi
 done
+# The failed tests by name, so the end of the log tells which they are.
+grep -h -o '<test name="[^"]*"[^>]*result="Fail"' out/test-results/*.xml | sed 's/<test name="\([^"]*\)".*/failed: \1/'
 echo "$passed passed, $failed failed"
 [ "$failed" -eq 0 ]
