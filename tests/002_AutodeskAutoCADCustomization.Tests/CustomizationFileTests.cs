@@ -110,4 +110,22 @@ public class CustomizationFileTests : IDisposable
         Assert.Equal("^C^C_circle", ((ToolbarButton)draw.ToolbarItems[2]).MenuMacroReference.macro.Command);
         Assert.Equal("^C^C_new", cs.MenuGroup.Accelerators[0].MenuMacroReference.macro.Command);
     }
+
+    /// <summary>A shortcut key is checked against the keyboard's key names (scan codes and names of
+    /// the host's keyboard) before the model takes it; a reserved one is refused.</summary>
+    [Fact]
+    public void AShortcutKeyIsChangedThroughTheModelAndSaved()
+    {
+        string file = Copy("sample.cuix");
+        CustomizationSection cs = new CustomizationSection(file);
+        MenuAccelerator accelerator = new MenuAccelerator(Macro(cs, "ID_Line"), "CTRL+L", cs.MenuGroup);
+        accelerator.AcceleratorShortcutKey = "CTRL+PAGE DOWN";
+        Assert.Throws<ArgumentOutOfRangeException>(() => accelerator.AcceleratorShortcutKey = "CTRL+F4");
+        Assert.Throws<ArgumentOutOfRangeException>(() => accelerator.AcceleratorShortcutKey = "HOME");
+        accelerator.AcceleratorShortcutKey = "CTRL+SHIFT+NUMPAD7";
+        Assert.True(cs.Save());
+        // Shown with the modifiers' resource text (their names here) and the key's name.
+        Assert.Equal("JT_Key_Ctrl_Shift+NUMPAD7", accelerator.AcceleratorShortcutKey);
+        Assert.Equal(accelerator.AcceleratorShortcutKey, new CustomizationSection(file).MenuGroup.Accelerators[0].AcceleratorShortcutKey);
+    }
 }

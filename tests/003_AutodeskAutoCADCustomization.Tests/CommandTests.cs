@@ -106,6 +106,55 @@ public class CommandTests : IDisposable
         Assert.Equal("Drawing", saved.MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.ElementID == "ID_TbDraw").Name);
     }
 
+    static TreeNode Find(TreeNodeCollection nodes, Func<TreeNode, bool> match)
+    {
+        foreach (TreeNode node in nodes)
+        {
+            node.Expand();
+            TreeNode found = match(node) ? node : Find(node.Nodes, match);
+            if (found != null)
+                return found;
+        }
+        return null;
+    }
+
+    [Fact]
+    public void CuiChangesAShortcutKeyInItsKeysDialogAndOkSavesIt()
+    {
+        CustomizationSection main = new CustomizationSection(MainFile);
+        new MenuAccelerator(main.MenuGroup.MacroGroups[0].MenuMacros[0], "CTRL+L", main.MenuGroup);
+        Assert.True(main.Save());
+        bool done = false;
+        Run("cui\n", f =>
+        {
+            KeysDialog keys = f as KeysDialog;
+            if (keys != null)
+            {
+                // Ctrl+Page Down pressed in the key box: it shows the combination by the keyboard's key names.
+                KeyTextBox box = All(keys).OfType<KeyTextBox>().Single();
+                typeof(KeyTextBox).GetMethod("OnPreviewKeyDown", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(box, new object[] { new PreviewKeyDownEventArgs(Keys.Next | Keys.Control) });
+                Assert.Equal("JT_Key_Ctrl+PAGE DOWN", box.Text);
+                ((Button)keys.AcceptButton).PerformClick();
+                return;
+            }
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            TreeNode node = Find(form.TreeViewControl.TreeView.Nodes, n => n.Tag is MenuAccelerator);
+            form.CustPagePropertyControl.SetProperties((MenuAccelerator)node.Tag, (CUITreeNode)node);
+            // The grid's editor of the Keys property, as its button opens it.
+            PropertyGrid grid = form.CustPagePropertyControl.PropertyGrid;
+            PropertyDescriptor keysProperty = TypeDescriptor.GetProperties(grid.SelectedObject).Cast<PropertyDescriptor>().First(p => p.Name == "PROP_Name_Shortcut_keys");
+            var editor = (System.Drawing.Design.UITypeEditor)keysProperty.GetEditor(typeof(System.Drawing.Design.UITypeEditor));
+            keysProperty.SetValue(grid.SelectedObject, editor.EditValue(null, null, keysProperty.GetValue(grid.SelectedObject)));
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.True(done);
+        Assert.Equal("JT_Key_Ctrl+PAGE DOWN", new CustomizationSection(MainFile).MenuGroup.Accelerators[0].AcceleratorShortcutKey);
+    }
+
     [Fact]
     public void QuickCuiOpensTheDialogWithTheCommandsAndPropertiesOnly()
     {

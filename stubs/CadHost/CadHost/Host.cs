@@ -201,7 +201,7 @@ namespace CadHost
 
         /// <summary>Windows the plug-ins left open (palettes, modeless forms) stay up, working,
         /// until the user closes them. Without a display (no X server under Mono) no form can be open.</summary>
-        private static bool HasDisplay
+        internal static bool HasDisplay
         {
             get { return Type.GetType("Mono.Runtime") == null || !string.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")); }
         }

@@ -87,8 +87,12 @@ namespace CadHost.Native
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate bool Sig_B_PP(IntPtr a0, IntPtr a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate double Sig_D_L(long a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate double Sig_D_P(IntPtr a0);
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate short Sig_H_I(int a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate short Sig_H_P(IntPtr a0);
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate int Sig_I_();
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate int Sig_I_P(IntPtr a0);
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate int Sig_I_PP(IntPtr a0, IntPtr a1);
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate int Sig_I_PPI(IntPtr a0, IntPtr a1, int a2);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate long Sig_L_P(IntPtr a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate long Sig_L_PP(IntPtr a0, IntPtr a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate long Sig_L_PWW(IntPtr a0, [MarshalAs(UnmanagedType.LPWStr)] string a1, [MarshalAs(UnmanagedType.LPWStr)] string a2);
@@ -107,6 +111,8 @@ namespace CadHost.Native
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_PPWW(IntPtr a0, IntPtr a1, [MarshalAs(UnmanagedType.LPWStr)] string a2, [MarshalAs(UnmanagedType.LPWStr)] string a3);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_PW(IntPtr a0, [MarshalAs(UnmanagedType.LPWStr)] string a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_W([MarshalAs(UnmanagedType.LPWStr)] string a0);
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate uint Sig_U_UU(uint a0, uint a1);
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_();
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_L(long a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_LP(long a0, IntPtr a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_P(IntPtr a0);
