@@ -9,15 +9,16 @@ using Xunit;
 
 // The sample script opens the Layer Manager palette with the host's LAYER command; the plug-in's
 // FirstRunESW handler adds its buttons and menu items. Its dialogs and the layer descriptions come
-// from the native AecLayerManagerUI.arx, which is not here.
+// from the native AecLayerManagerUI.arx (the architecture add-on stand-in's); the host's LAYERCLICK
+// clicks on the palette as a user would, and the dialogs ask on the command line.
 public class AecLayerManagerExTests
 {
     static readonly string Plugin = typeof(AecLayerManagerEx).Assembly.Location;
-    static readonly string Sample = File.ReadAllText(Path.Combine(Path.GetDirectoryName(Plugin), "samples", "LAYER.txt"));
+    static readonly string Samples = Path.Combine(Path.GetDirectoryName(Plugin), "samples");
 
     /// <summary>Runs the script; when the palette shows, drive uses it and the palette is closed.
     /// Returns what the command line showed.</summary>
-    static string Layer(Action<LayerManagerControl> drive)
+    static string Layer(Action<LayerManagerControl> drive, string script = "LAYER.txt")
     {
         bool driven = false;
         EventHandler user = (s, e) =>
@@ -31,11 +32,13 @@ public class AecLayerManagerExTests
         };
         StringWriter output = new StringWriter();
         System.Windows.Forms.Application.Idle += user;
-        try { Host.Run(new[] { Plugin }, new StringReader(Sample), output); }
+        try { Host.Run(new[] { Plugin }, new StringReader(File.ReadAllText(Path.Combine(Samples, script)).Replace("LayerFilters.xml", FilterFile)), output); }
         finally { System.Windows.Forms.Application.Idle -= user; }
         Assert.True(driven);
         return output.ToString();
     }
+
+    static readonly string FilterFile = Path.Combine(Path.GetTempPath(), "layerfilters-" + Guid.NewGuid().ToString("N") + ".xml");
 
     [Fact]
     public void FirstRunAddsButtonsAndMenuItemsThenAsksTheNativeModuleForDescriptions()
@@ -58,9 +61,35 @@ public class AecLayerManagerExTests
             "-", "Rename", "strNewStandardFilterMenu", "Delete", "-", "Select Layers" }, treeMenu);
         Assert.Equal(new[] { "New Layer", "strNewStandardLayer", "Set Current" }, listButtons);
         Assert.Equal(new[] { "Set Current", "New Layer", "-", "Select All", "-", "strNewStandardLayerMenu", "strChangeLayerStandardMenu" }, listMenu);
-        // When the plug-in registers its callback, loads the descriptions, is asked for layer 0's
-        // and clears its callback at the end.
-        Assert.Equal(4, output.Split('\n').Count(l => l.StartsWith("; error: System.DllNotFoundException: AecLayerManagerUI.arx")));
+        // The callback is registered, the descriptions are loaded (layer 0 follows no standard, so it has none).
+        Assert.DoesNotContain("; error:", output);
+    }
+
+    [Fact]
+    public void TheButtonsMakeLayersByTheStandardAndTheDialogsAskOnTheCommandLine()
+    {
+        string[] rows = null, standards = null;
+        string output = Layer(control =>
+        {
+            rows = ((ListView)control.Controls["LayerList"]).Items.Cast<ListViewItem>().Select(i => i.Text + ": " + i.SubItems[1].Text).ToArray();
+            System.Windows.Forms.MenuItem changeStandard = control.ListContextMenu.MenuItems.Cast<System.Windows.Forms.MenuItem>().Single(m => m.Text == "strChangeLayerStandardMenu");
+            changeStandard.PerformSelect();
+            standards = changeStandard.MenuItems.Cast<System.Windows.Forms.MenuItem>().Select(m => m.Text + (m.Checked ? " checked" : "") + (m.Enabled ? "" : " disabled")).ToArray();
+        }, "LAYERBUTTONS.txt");
+        try
+        {
+            Assert.DoesNotContain("; error:", output);
+            // By the fields, by a layer key with the Discipline override, and the description given.
+            Assert.Contains("Description <Architectural Walls>: \nLayer A-WALL created.", output);
+            Assert.Contains("Description <Structural Doors>: Structural doors\nLayer S-DOOR created.", output);
+            Assert.Contains("1 layer filters saved.", output);
+            Assert.Contains("<Field Name=\"Major\" Pattern=\"WALL\" />", File.ReadAllText(FilterFile));
+            Assert.Contains("1 layer filters loaded.", output);
+            // After the drawing's standard changed, each layer keeps its own; layer 0 follows neither.
+            Assert.Equal(new[] { "0: ", "A-WALL: Architectural Walls", "S-DOOR: Structural doors", "A-FLOR: Architectural Floors" }, rows);
+            Assert.Equal(new[] { "AIA (256 Color) checked", "BS1192 Descriptive disabled" }, standards);
+        }
+        finally { File.Delete(FilterFile); }
     }
 
     [Fact]

@@ -161,6 +161,7 @@ namespace Autodesk.AutoCAD.LayerManager
         {
             if (filters.Nodes.Count == 0)
                 filters.Nodes.AddRange(LayerViewManager.Filters.Select(f => new TreeNode(f.Name) { Tag = f }).ToArray());
+            ObjectId focused = GetLayerIdInFocus();
             layers.Items.Clear();
             Database db = LayerViewManager.CurrentDatabase;
             using (Transaction tr = db.TransactionManager.StartTransaction())
@@ -177,7 +178,8 @@ namespace Autodesk.AutoCAD.LayerManager
                         PaletteHost.Raise(() => LayerDescriptionMissing(layer, e));
                         description = e.Description;
                     }
-                    layers.Items.Add(new ListViewItem(new[] { layer.Name, description ?? "" }) { Tag = id });
+                    ListViewItem row = layers.Items.Add(new ListViewItem(new[] { layer.Name, description ?? "" }) { Tag = id });
+                    row.Focused = row.Selected = id == focused;
                 }
                 tr.Commit();
             }
@@ -204,6 +206,37 @@ namespace Autodesk.AutoCAD.LayerManager
                     item.OnUpdate(e);
                 button.Enabled = e.Enabled;
             }
+        }
+
+        /// <summary>A user's click on the palette (host command LAYERCLICK): the toolbar button with that
+        /// tooltip, else the context menu item with that text ("menu>item" for an item of its submenu,
+        /// which is built as it opens), else the row of the layer of that name (it takes the focus).
+        /// False when nothing enabled has that name.</summary>
+        internal bool ClickItem(string name)
+        {
+            UpdateUI();
+            ToolBarButton button = TreeToolBar.Buttons.OfType<ToolBarButton>().Concat(ListToolBar.Buttons.OfType<ToolBarButton>()).FirstOrDefault(b => b.ToolTipText == name);
+            System.Windows.Forms.MenuItem item = FindItem(TreeContextMenu.MenuItems, name) ?? FindItem(ListContextMenu.MenuItems, name);
+            ListViewItem row = layers.Items.Cast<ListViewItem>().FirstOrDefault(i => i.Text == name);
+            if (button != null && button.Enabled)
+                ButtonClick(this, new ToolBarButtonClickEventArgs(button));
+            else if (button == null && item != null && item.Enabled)
+                item.PerformClick();
+            else if (button == null && item == null && row != null)
+                row.Focused = row.Selected = true;
+            else
+                return false;
+            return true;
+        }
+
+        private static System.Windows.Forms.MenuItem FindItem(Menu.MenuItemCollection items, string path)
+        {
+            string[] names = path.Split(new[] { '>' }, 2);
+            System.Windows.Forms.MenuItem item = items.Cast<System.Windows.Forms.MenuItem>().FirstOrDefault(i => i.Text == names[0]);
+            if (item == null || names.Length == 1)
+                return item;
+            item.PerformSelect();
+            return FindItem(item.MenuItems, names[1]);
         }
 
         private void ButtonClick(object sender, ToolBarButtonClickEventArgs e)

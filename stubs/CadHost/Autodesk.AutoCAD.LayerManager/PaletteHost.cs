@@ -42,6 +42,9 @@ namespace Autodesk.AutoCAD.LayerManager
 
         public LayerManagerControl LayerManagerControl { get; private set; }
 
+        /// <summary>The palette's control while the palette is open, else null.</summary>
+        internal static LayerManagerControl OpenControl { get { return current != null && current.window.Visible ? current.LayerManagerControl : null; } }
+
         /// <summary>A new run of the program (the tests run the host several times in one process)
         /// starts without the palette and the handlers of the run before it.</summary>
         private static void StartOfSession()
