@@ -1,7 +1,10 @@
 using System;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Runtime.InteropServices;
+using System.Threading;
 using System.Windows.Forms;
 using Autodesk.Gis.Map;
 using Autodesk.Gis.Map.UI;
@@ -41,10 +44,17 @@ public class DataNamePickerTests
         MakeFeatureSource("Wells", "Wells", MgFeatureGeometricType.Point, null);
     }
 
-    // Opens the drop-down with the combo's button and clicks the node at the given path in it.
+    [DllImport("libX11.so.6")] static extern IntPtr XOpenDisplay(string name);
+    [DllImport("libX11.so.6")] static extern int XCloseDisplay(IntPtr display);
+    [DllImport("libXtst.so.6")] static extern int XTestFakeMotionEvent(IntPtr display, int screen, int x, int y, ulong delay);
+    [DllImport("libXtst.so.6")] static extern int XTestFakeButtonEvent(IntPtr display, uint button, bool press, ulong delay);
+
+    // Opens the drop-down with the combo's button (unless open) and clicks the node at the given path in it with the
+    // pointer where it shows on the screen, as a user does (through the X server's test extension).
     static void Pick(ComboBoxTree combo, params string[] path)
     {
-        combo.Controls.OfType<Button>().Single().PerformClick();
+        if (!combo.DroppedDown)
+            combo.Controls.OfType<Button>().Single().PerformClick();
         var tree = (TreeView)typeof(ComboBoxTree).GetField("m_tree", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(combo);
         TreeNodeCollection nodes = tree.Nodes;
         TreeNode node = null;
@@ -53,7 +63,20 @@ public class DataNamePickerTests
             node = nodes.Cast<TreeNode>().Single(n => n.Text == text);
             nodes = node.Nodes;
         }
-        tree.SelectedNode = node;
+        node.EnsureVisible();
+        Application.DoEvents();
+        Point at = tree.PointToScreen(new Point(node.Bounds.X + node.Bounds.Width / 2, node.Bounds.Y + node.Bounds.Height / 2));
+        IntPtr display = XOpenDisplay(null);
+        XTestFakeMotionEvent(display, -1, at.X, at.Y, 0);
+        XTestFakeButtonEvent(display, 1, true, 0);
+        XTestFakeButtonEvent(display, 1, false, 0);
+        XCloseDisplay(display);
+        for (int i = 0; i < 50 && tree.SelectedNode != node; i++)
+        {
+            Thread.Sleep(20);
+            Application.DoEvents();
+        }
+        Application.DoEvents();
     }
 
     static void ShowAndDo(ComboBoxTree combo, Action act)

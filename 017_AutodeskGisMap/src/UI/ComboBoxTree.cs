@@ -45,7 +45,6 @@ namespace Autodesk.Gis.Map.UI
             ToolStripControlHost host = new ToolStripControlHost(m_tree);
             host.Margin = Padding.Empty;
             host.Padding = Padding.Empty;
-            host.AutoSize = false;
             m_dropDown.Padding = Padding.Empty;
             m_dropDown.Items.Add(host);
             m_dropDown.Closed += delegate { Expanded = false; };
@@ -100,7 +99,7 @@ namespace Autodesk.Gis.Map.UI
                     m_dropDown.Close();
                     return;
                 }
-                m_dropDown.Items[0].Size = new Size(m_treeWidth > 0 ? m_treeWidth : Width, m_treeHeight);
+                m_tree.Size = new Size(m_treeWidth > 0 ? m_treeWidth : Width, m_treeHeight);
                 if (AutoExpand && m_selectedNode != null)
                     m_selectedNode.EnsureVisible();
                 m_picking = false;
