@@ -1,8 +1,8 @@
 // Stand-in for the map add-on's coordinate-system dialog (Autodesk.Gis.UI.CoordinateSystem): it takes the
-// code from the command line. There is no coordinate-system catalogue here: a code beginning with LL is
-// taken as latitude/longitude on WGS84, any other as a local system in meters, each named by its code.
+// code from the command line and answers the WKT of the map server stand-in's coordinate-system catalog.
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.EditorInput;
+using OSGeo.MapGuide;
 
 namespace Autodesk.Gis.UI.CoordinateSystem
 {
@@ -19,12 +19,7 @@ namespace Autodesk.Gis.UI.CoordinateSystem
             PromptResult result = Application.DocumentManager.MdiActiveDocument.Editor.GetString("Coordinate system code: ");
             string code = result.Status == PromptStatus.OK ? result.StringResult.Trim() : "";
             codeName = new CoordinateSystemCodeNameClass { Code = code, Name = code };
-            if (code.Length == 0)
-                wkt = "";
-            else if (code.StartsWith("LL", System.StringComparison.OrdinalIgnoreCase))
-                wkt = "GEOGCS[\"" + code + "\",DATUM[\"WGS84\",SPHEROID[\"WGS84\",6378137,298.257223563]],PRIMEM[\"Greenwich\",0],UNIT[\"Degree\",0.0174532925199433]]";
-            else
-                wkt = "LOCAL_CS[\"" + code + "\",LOCAL_DATUM[\"Local Datum\",0],UNIT[\"Meter\",1.0],AXIS[\"X\",EAST],AXIS[\"Y\",NORTH]]";
+            wkt = code.Length == 0 ? "" : new MgCoordinateSystemFactory().ConvertCoordinateSystemCodeToWkt(code);
         }
     }
 }

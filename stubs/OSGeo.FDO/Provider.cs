@@ -507,6 +507,9 @@ namespace OSGeo.FDO.Connections
             var list = Store.Contexts;
             int i = list.FindIndex(s => s.Name == Name);
             if (i >= 0) throw new Exception("Spatial context '" + Name + "' already exists.");
+            // Given a WKT alone, the context's coordinate system is the one the WKT names.
+            if (string.IsNullOrEmpty(CoordinateSystem) && !string.IsNullOrEmpty(CoordinateSystemWkt))
+                CoordinateSystem = CoordinateSystemWkt.Split('"')[1];
             var data = new SpatialContextData
             {
                 Name = Name, Description = Description, CoordinateSystem = CoordinateSystem, CoordinateSystemWkt = CoordinateSystemWkt,

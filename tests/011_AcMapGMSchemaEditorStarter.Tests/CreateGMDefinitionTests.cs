@@ -12,7 +12,7 @@ using Xunit;
 using Application = Autodesk.AutoCAD.ApplicationServices.Application;
 
 // The sample script saves the drawing as <folder>/site.dwg, then makes the SDF, SQLite and SHP stores
-// beside it with the coordinate system LL84 typed at the dialog stand-in's prompt.
+// beside it with the coordinate system LL84 (UTM84-33N for SQLite) typed at the dialog stand-in's prompt.
 public class CreateGMDefinitionTests
 {
     static readonly string Plugin = typeof(AcMapGMSchemaEditorStarter.MyCommands).Assembly.Location;
@@ -45,7 +45,9 @@ public class CreateGMDefinitionTests
             {
                 Assert.True(contexts.ReadNext());
                 Assert.Equal(extension == ".sqlite" ? "site_dwg" : extension == ".shp" ? "ShapeFiles" : "site.dwg", contexts.GetName());
-                Assert.StartsWith("GEOGCS[\"LL84\"", contexts.GetCoordinateSystemWkt());
+                string code = extension == ".sqlite" ? "UTM84-33N" : "LL84";
+                Assert.Equal(code, contexts.GetCoordinateSystem());
+                Assert.StartsWith(extension == ".sqlite" ? "PROJCS[\"UTM84-33N\",GEOGCS[\"LL84\"" : "GEOGCS[\"LL84\"", contexts.GetCoordinateSystemWkt());
             }
             conn.Close();
         }
