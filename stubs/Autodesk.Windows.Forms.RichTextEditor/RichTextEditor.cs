@@ -1,6 +1,7 @@
 // Stand-in for the CAD program's rich text editor control (Autodesk.Windows.Forms.RichTextEditor):
 // a RichTextBox with a small font toolbar. Text can be given whole (MText) or as a list of tokens whose
 // read-only ones (fields) are protected from editing; the edited text is split back into the tokens.
+// Mono's RichTextBox does not enforce SelectionProtected, so an edit that changes a field is undone here.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -29,18 +30,37 @@ namespace Autodesk.Windows.Forms.RichTextEditor
         private readonly RichTextBox textBox = new RichTextBox();
         private readonly ToolStrip toolBar = new ToolStrip();
         private List<StringToken> tokens;
+        private string lockedText = "";
         private Font font;
         private double fontScale = 1.0;
 
         public RichTextEditor()
         {
             textBox.Dock = DockStyle.Fill;
+            textBox.TextChanged += (s, e) => KeepFields();
             toolBar.Dock = DockStyle.Top;
             toolBar.Items.Add(new ToolStripButton("B", null, (s, e) => ToggleStyle(FontStyle.Bold)));
             toolBar.Items.Add(new ToolStripButton("I", null, (s, e) => ToggleStyle(FontStyle.Italic)));
             toolBar.Items.Add(new ToolStripButton("U", null, (s, e) => ToggleStyle(FontStyle.Underline)));
             Controls.Add(textBox);
             Controls.Add(toolBar);
+        }
+
+        /// <summary>Puts back the text as it last held every read-only token, in order, unchanged.</summary>
+        private void KeepFields()
+        {
+            int position = 0;
+            for (int i = 0; tokens != null && i < tokens.Count && position >= 0; i++)
+                if (tokens[i].ReadOnly && (position = textBox.Text.IndexOf(tokens[i].Value, position, StringComparison.Ordinal)) >= 0)
+                    position += tokens[i].Value.Length;
+            if (position >= 0)
+                lockedText = textBox.Text;
+            else
+            {
+                int caret = Math.Min(textBox.SelectionStart, lockedText.Length);
+                textBox.Text = lockedText;
+                textBox.Select(caret, 0);
+            }
         }
 
         private void ToggleStyle(FontStyle style)

@@ -50,6 +50,11 @@ public class TextTokenDialogTests
             box.SelectedText = "Parcel";
             box.Select(box.TextLength, 0);
             box.SelectedText = "(north)";
+            // Typing inside the field or over a part of it changes nothing.
+            box.Select(9, 0);
+            box.SelectedText = "x";
+            box.Select(5, 4);
+            box.SelectedText = "";
         }, true));
         Assert.Equal(new[] { "Parcel ", "%PARCEL%", " (north)" }, tokens.Select(t => t.Token));
     }
