@@ -45,6 +45,43 @@ public class FGDCHandlerTests
         }
     }
 
+    // Selects the tab, starts editing the element's custom cell in the property tree and answers the modal
+    // dialog of the given type as a user would (a timer fills it and saves); answers the dialog's type name.
+    static string EditInDialog(MetadataEditor editor, int tab, string element, string dialogType, Action<Form> fill)
+    {
+        editor.InitializeUI();
+        // 061's editor resources give its main table, panel and tab strip no layout (the grid is 0 wide, 25 high,
+        // and Mono's DataGridView cannot move to a row it must scroll to there): they fill the window as meant.
+        editor.Size = new System.Drawing.Size(600, 500);
+        foreach (Control c in MetadataTestSupport.All(editor).Where(c => c.Name == "_tlpMain" || c.Name == "_mainPanel" || c.Name == "_metadataTabStrip").ToList()) c.Dock = DockStyle.Fill;
+        editor.Show();
+        Application.DoEvents();
+        MetadataTestSupport.All(editor).OfType<TabStrip>().Single().SelectedIndex = tab;
+        MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
+        PropertyTreeNode node = MetadataTestSupport.Find(view.RootNode, element);
+        Assert.Equal(PropertyTreeNodeDataType.Customized, node.DataType);
+
+        view.DataGridView.CurrentCell = view.DataGridView[1, node.RowIndex];
+        Assert.True(view.DataGridView.BeginEdit(true));
+        var cell = Assert.IsType<DataGridViewCustomEditingControl>(view.DataGridView.EditingControl);
+
+        string dialog = null;
+        var timer = new Timer { Interval = 200 };
+        timer.Tick += (s, e) =>
+        {
+            Form form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == dialogType && f.Visible);
+            if (form == null) return;
+            timer.Stop();
+            dialog = form.GetType().Name;
+            fill(form);
+            MetadataTestSupport.All(form).OfType<Button>().Single(b => b.Name == "_btnSave").PerformClick();
+        };
+        timer.Start();
+        cell.PerformEdit(-1);
+        Assert.True(view.DataGridView.EndEdit());
+        return dialog;
+    }
+
     [Fact]
     public void SpatialDataOrganizationEditorOpensFromThePropertyTreeAndItsSaveReachesTheDocument()
     {
@@ -53,36 +90,28 @@ public class FGDCHandlerTests
         using (MetadataEditor editor = service.CreateMetadataEditor())
         {
             editor.Metadata = metadata;
-            editor.InitializeUI();
-            editor.Show();
-            Application.DoEvents();
-            MetadataTestSupport.All(editor).OfType<TabStrip>().Single().SelectedIndex = 2; // spdoinfo
-            MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
-            PropertyTreeNode node = MetadataTestSupport.Find(view.RootNode, "spdoinfo");
-            Assert.Equal(PropertyTreeNodeDataType.Customized, node.DataType);
-
-            view.DataGridView.CurrentCell = view.DataGridView[1, node.RowIndex];
-            Assert.True(view.DataGridView.BeginEdit(true));
-            var cell = Assert.IsType<DataGridViewCustomEditingControl>(view.DataGridView.EditingControl);
-
-            // The dialog is modal: a timer answers it as a user would, then saves.
-            string dialog = null;
-            var timer = new Timer { Interval = 200 };
-            timer.Tick += (s, e) =>
-            {
-                Form form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "FGDCSpatialDataOrganizationInfoEditor" && f.Visible);
-                if (form == null) return;
-                timer.Stop();
-                dialog = form.GetType().Name;
-                MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxIndirectSpatialReference").Text = "County parcel index";
-                MetadataTestSupport.All(form).OfType<Button>().Single(b => b.Name == "_btnSave").PerformClick();
-            };
-            timer.Start();
-            cell.PerformEdit(-1);
-            Assert.Equal("FGDCSpatialDataOrganizationInfoEditor", dialog);
-            Assert.True(view.DataGridView.EndEdit());
-
+            Assert.Equal("FGDCSpatialDataOrganizationInfoEditor", EditInDialog(editor, 2, "spdoinfo", "FGDCSpatialDataOrganizationInfoEditor",
+                form => MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxIndirectSpatialReference").Text = "County parcel index"));
             Assert.Equal("County parcel index", Text(metadata, "spdoinfo/indspref"));
+        }
+    }
+
+    [Fact]
+    public void HorizontalSystemEditorOpensFromTheSpatialReferenceTabBesideTheVerticalDefinition()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            Assert.Equal("FGDCHorizontalEditor", EditInDialog(editor, 3, "horizsys", "FGDCHorizontalEditor",
+                form =>
+                {
+                    MetadataTestSupport.All(form).OfType<RadioButton>().Single(r => r.Name == "radioButtonGeographic").Checked = true;
+                    MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxsemiaxis").Text = "6378137";
+                }));
+            Assert.Equal("6378137", Text(metadata, "spref/horizsys/geodetic/semiaxis"));
+            Assert.NotNull(MetadataTestSupport.Find(MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single().RootNode, "vertdef"));
         }
     }
 }

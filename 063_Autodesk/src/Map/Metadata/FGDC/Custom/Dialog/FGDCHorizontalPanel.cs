@@ -454,6 +454,9 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             // tableLayoutPanel1
             // 
             resources.ApplyResources(this.tableLayoutPanel1, "tableLayoutPanel1");
+            this.tableLayoutPanel1.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle());
+            this.tableLayoutPanel1.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 0F));
+            this.tableLayoutPanel1.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this.tableLayoutPanel1.Controls.Add(this.labelLine, 2, 0);
             this.tableLayoutPanel1.Controls.Add(this.labelType, 0, 0);
             this.tableLayoutPanel1.Controls.Add(this.popupNavigatorPlanar, 1, 0);
