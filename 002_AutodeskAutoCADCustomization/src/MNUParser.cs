@@ -281,14 +281,14 @@ namespace Autodesk.AutoCAD.MNUParser
             return false;
         }
 
-        /// <summary>[CONTROL+SHIFT+"A"] or ["F1"]: modifiers in pAccelKeys, the key in pKey (a quoted key is virtual).</summary>
+        /// <summary>[CONTROL+SHIFT+"A"] or ["F1"]: modifiers in pAccelKeys (CONTROL as the customization's CTRL), the key in pKey (a quoted key is virtual).</summary>
         private static void ParseAccelerator(string label, ManItemData item)
         {
             string[] parts = label.Split('+');
             string key = parts[parts.Length - 1].Trim();
             item.bUseVirtual = key.StartsWith("\"");
             item.pKey = key.Trim('"');
-            item.pAccelKeys = string.Join("+", parts, 0, parts.Length - 1).Trim();
+            item.pAccelKeys = string.Join("+", parts, 0, parts.Length - 1).Trim().ToUpperInvariant().Replace("CONTROL", "CTRL");
             item.pLabel_string = label;
         }
     }

@@ -109,5 +109,8 @@ public class CustomizationFileTests : IDisposable
         Assert.Equal(3, draw.ToolbarItems.Count);
         Assert.Equal("^C^C_circle", ((ToolbarButton)draw.ToolbarItems[2]).MenuMacroReference.macro.Command);
         Assert.Equal("^C^C_new", cs.MenuGroup.Accelerators[0].MenuMacroReference.macro.Command);
+        // [CONTROL+"N"] gives the keys a CTRL+N shortcut has.
+        MenuAccelerator newKeys = cs.MenuGroup.Accelerators[0];
+        Assert.Equal(new MenuAccelerator((MenuMacro)null, "CTRL+N", cs.MenuGroup).AcceleratorShortcutKey, newKeys.AcceleratorShortcutKey);
     }
 }
