@@ -404,7 +404,10 @@ namespace OSGeo.FDO.Connections
 
         protected IEnumerable<Dictionary<string, object>> Matching(ClassDefinition c)
         {
-            return Store.RowsOf(c).Where(r => Evaluator.Matches(Filter, n => r.TryGetValue(n, out var v) ? v : null)).ToList();
+            var props = new HashSet<string>(Store.AllProperties(c).Select(p => p.Name));
+            return Store.RowsOf(c).Where(r => Evaluator.Matches(Filter, n => props.Contains(n)
+                ? (r.TryGetValue(n, out var v) ? v : null)
+                : throw new Exception("Property '" + n + "' is not a property of class '" + c.Name + "'."))).ToList();
         }
 
         /// <summary>Stores the values given for a feature, converted to the types of their properties.</summary>
