@@ -44,13 +44,37 @@ public class DataNamePickerTests
         MakeFeatureSource("Wells", "Wells", MgFeatureGeometricType.Point, null);
     }
 
+    [StructLayout(LayoutKind.Sequential, Size = 192)]
+    struct XButtonEvent
+    {
+        public int type; public IntPtr serial; public int send_event; public IntPtr display;
+        public IntPtr window, root, subwindow, time; public int x, y, x_root, y_root; public uint state, button; public int same_screen;
+    }
     [DllImport("libX11.so.6")] static extern IntPtr XOpenDisplay(string name);
     [DllImport("libX11.so.6")] static extern int XCloseDisplay(IntPtr display);
-    [DllImport("libXtst.so.6")] static extern int XTestFakeMotionEvent(IntPtr display, int screen, int x, int y, ulong delay);
-    [DllImport("libXtst.so.6")] static extern int XTestFakeButtonEvent(IntPtr display, uint button, bool press, ulong delay);
+    [DllImport("libX11.so.6")] static extern IntPtr XDefaultRootWindow(IntPtr display);
+    [DllImport("libX11.so.6")] static extern bool XTranslateCoordinates(IntPtr display, IntPtr src, IntPtr dest, int x, int y, out int destX, out int destY, out IntPtr child);
+    [DllImport("libX11.so.6")] static extern int XSendEvent(IntPtr display, IntPtr window, bool propagate, IntPtr mask, ref XButtonEvent e);
+
+    // Presses and releases the left button on the window the X server shows at a screen point, as a pointer click.
+    static void Click(Point at)
+    {
+        IntPtr display = XOpenDisplay(null), root = XDefaultRootWindow(display), child = root;
+        var e = new XButtonEvent { type = 4, display = display, root = root, x_root = at.X, y_root = at.Y, button = 1, same_screen = 1 };
+        while (child != IntPtr.Zero)
+        {
+            e.window = child;
+            XTranslateCoordinates(display, root, e.window, at.X, at.Y, out e.x, out e.y, out child);
+        }
+        XSendEvent(display, e.window, false, (IntPtr)(1 << 2), ref e);
+        e.type = 5;
+        e.state = 1 << 8;
+        XSendEvent(display, e.window, false, (IntPtr)(1 << 3), ref e);
+        XCloseDisplay(display);
+    }
 
     // Opens the drop-down with the combo's button (unless open) and clicks the node at the given path in it with the
-    // pointer where it shows on the screen, as a user does (through the X server's test extension).
+    // pointer where it shows on the screen, as a user does.
     static void Pick(ComboBoxTree combo, params string[] path)
     {
         if (!combo.DroppedDown)
@@ -65,12 +89,7 @@ public class DataNamePickerTests
         }
         node.EnsureVisible();
         Application.DoEvents();
-        Point at = tree.PointToScreen(new Point(node.Bounds.X + node.Bounds.Width / 2, node.Bounds.Y + node.Bounds.Height / 2));
-        IntPtr display = XOpenDisplay(null);
-        XTestFakeMotionEvent(display, -1, at.X, at.Y, 0);
-        XTestFakeButtonEvent(display, 1, true, 0);
-        XTestFakeButtonEvent(display, 1, false, 0);
-        XCloseDisplay(display);
+        Click(tree.PointToScreen(new Point(node.Bounds.X + node.Bounds.Width / 2, node.Bounds.Y + node.Bounds.Height / 2)));
         for (int i = 0; i < 50 && tree.SelectedNode != node; i++)
         {
             Thread.Sleep(20);
