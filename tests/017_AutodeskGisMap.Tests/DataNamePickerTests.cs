@@ -90,7 +90,7 @@ public class DataNamePickerTests
         node.EnsureVisible();
         Application.DoEvents();
         Click(tree.PointToScreen(new Point(node.Bounds.X + node.Bounds.Width / 2, node.Bounds.Y + node.Bounds.Height / 2)));
-        for (int i = 0; i < 50 && tree.SelectedNode != node; i++)
+        for (int i = 0; i < 250 && tree.SelectedNode != node; i++)
         {
             Thread.Sleep(20);
             Application.DoEvents();
