@@ -404,7 +404,10 @@ namespace OSGeo.FDO.Connections
 
         protected IEnumerable<Dictionary<string, object>> Matching(ClassDefinition c)
         {
-            return Store.RowsOf(c).Where(r => Evaluator.Matches(Filter, n => r.TryGetValue(n, out var v) ? v : null)).ToList();
+            var props = new HashSet<string>(Store.AllProperties(c).Select(p => p.Name));
+            return Store.RowsOf(c).Where(r => Evaluator.Matches(Filter, n => props.Contains(n)
+                ? (r.TryGetValue(n, out var v) ? v : null)
+                : throw new Exception("Property '" + n + "' is not a property of class '" + c.Name + "'."))).ToList();
         }
 
         /// <summary>Stores the values given for a feature, converted to the types of their properties.</summary>
@@ -507,6 +510,9 @@ namespace OSGeo.FDO.Connections
             var list = Store.Contexts;
             int i = list.FindIndex(s => s.Name == Name);
             if (i >= 0) throw new Exception("Spatial context '" + Name + "' already exists.");
+            // Given a WKT alone, the context's coordinate system is the one the WKT names.
+            if (string.IsNullOrEmpty(CoordinateSystem) && !string.IsNullOrEmpty(CoordinateSystemWkt))
+                CoordinateSystem = CoordinateSystemWkt.Split('"')[1];
             var data = new SpatialContextData
             {
                 Name = Name, Description = Description, CoordinateSystem = CoordinateSystem, CoordinateSystemWkt = CoordinateSystemWkt,
