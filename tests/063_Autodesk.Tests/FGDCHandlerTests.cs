@@ -50,10 +50,7 @@ public class FGDCHandlerTests
     static string EditInDialog(MetadataEditor editor, int tab, string element, string dialogType, Action<Form> fill)
     {
         editor.InitializeUI();
-        // 061's editor resources give its main table, panel and tab strip no layout (the grid is 0 wide, 25 high,
-        // and Mono's DataGridView cannot move to a row it must scroll to there): they fill the window as meant.
         editor.Size = new System.Drawing.Size(600, 500);
-        foreach (Control c in MetadataTestSupport.All(editor).Where(c => c.Name == "_tlpMain" || c.Name == "_mainPanel" || c.Name == "_metadataTabStrip").ToList()) c.Dock = DockStyle.Fill;
         editor.Show();
         Application.DoEvents();
         MetadataTestSupport.All(editor).OfType<TabStrip>().Single().SelectedIndex = tab;
