@@ -1,1 +1,1 @@
-<%@ Page Language="C#" AutoEventWireup="true" Inherits="AjaxProcess" %>
+<%@ Page Language="C#" AutoEventWireup="true" Inherits="AjaxProcess" ValidateRequest="false" %>

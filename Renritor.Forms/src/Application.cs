@@ -86,6 +86,7 @@ namespace Renritor.Forms
             }
             Workspace = workspace;
             Document = document;
+            workspace.Documents.Add(new Renritor.Data.Sys.WorkspaceDocument(document.Name, document.Connection));
             return true;
         }
 
@@ -94,6 +95,7 @@ namespace Renritor.Forms
             if (Document != null)
             {
                 OnWorkspaceClosing();
+                Workspace.Documents.Clear();
                 Document.Close();
             }
             Document = null;

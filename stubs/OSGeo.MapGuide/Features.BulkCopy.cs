@@ -56,9 +56,12 @@ namespace OSGeo.MapGuide
 
     public partial class MgCoordinateSystemFactory
     {
-        /// <summary>The catalog code a WKT names (its first quoted name); an unknown one throws.</summary>
+        /// <summary>The catalog code a WKT names (its first quoted name; a local system is the catalog's arbitrary
+        /// X-Y system in metres); an unknown one throws.</summary>
         public string ConvertWktToCoordinateSystemCode(string wkt)
         {
+            if (wkt.TrimStart().StartsWith("LOCAL_CS", StringComparison.Ordinal))
+                return "XY-M";
             int start = wkt.IndexOf('"') + 1;
             int end = start > 0 ? wkt.IndexOf('"', start) : -1;
             if (end <= start)

@@ -13,6 +13,7 @@ using OSGeo.FDO.Commands.Feature;
 using OSGeo.FDO.Commands.Schema;
 using OSGeo.FDO.Commands.SpatialContext;
 using OSGeo.FDO.Connections;
+using OSGeo.FDO.Expression;
 using Fdo = OSGeo.FDO.Schema;
 
 namespace OSGeo.MapGuide
@@ -431,6 +432,14 @@ namespace OSGeo.MapGuide
         public virtual void CreateFeatureSource(MgResourceIdentifier resource, MgFeatureSourceParams sourceParams)
         {
             var file = sourceParams as MgFileFeatureSourceParams;
+            var sdf = sourceParams as MgCreateSdfParams;
+            if (sdf != null)
+                file = new MgFileFeatureSourceParams("OSGeo.SDF", sdf.SpatialContextName, sdf.SrsWkt, sdf.FeatureSchema)
+                {
+                    // The server keeps a session's SDF file with the session's resources.
+                    FileName = System.IO.Path.Combine(System.IO.Directory.CreateDirectory(System.IO.Path.Combine(MgResourceService.SessionFolder, "data")).FullName,
+                        Uri.EscapeDataString(resource.ToString()) + ".sdf")
+                };
             if (file == null)
                 throw new NotSupportedException("The stand-in creates file feature sources only.");
             IConnection connection = FeatureAccessManager.GetConnectionManager().CreateConnection(file.ProviderName);
@@ -473,6 +482,79 @@ namespace OSGeo.MapGuide
             Resources.SetResource(resource, new MgByteReader(new XDocument(document).ToString(), MgMimeType.Xml), null);
         }
 
+        /// <summary>Runs a batch's inserts, updates and deletes on the feature source; the result holds, named by
+        /// the command's index, the reader of an insert's (last) inserted feature, else the count of features changed.</summary>
+        public virtual MgPropertyCollection UpdateFeatures(MgResourceIdentifier resource, MgFeatureCommandCollection commands, bool useTransaction)
+        {
+            var result = new MgPropertyCollection();
+            using (IConnection connection = Connect(resource))
+                for (int i = 0; i < commands.Count; i++)
+                {
+                    int count = 0;
+                    var insert = commands[i] as MgInsertFeatures;
+                    var update = commands[i] as MgUpdateFeatures;
+                    var delete = commands[i] as MgDeleteFeatures;
+                    string name = i.ToString(System.Globalization.CultureInfo.InvariantCulture);
+                    if (insert != null)
+                    {
+                        IFeatureReader inserted = null;
+                        foreach (MgPropertyCollection row in insert.PropertyValues)
+                            using (var command = (IInsert)connection.CreateCommand(CommandType.CommandType_Insert))
+                            {
+                                command.SetFeatureClassName(insert.FeatureClassName);
+                                foreach (MgProperty property in row)
+                                    command.PropertyValues.Add(new PropertyValue(property.GetName(), Value(property)));
+                                if (inserted != null)
+                                    inserted.Close();
+                                inserted = command.Execute();
+                            }
+                        result.Add(new MgFeatureProperty(name, new MgFeatureReader(null, inserted, null)));
+                        continue;
+                    }
+                    else if (update != null)
+                        using (var command = (IUpdate)connection.CreateCommand(CommandType.CommandType_Update))
+                        {
+                            command.SetFeatureClassName(update.FeatureClassName);
+                            if (!string.IsNullOrEmpty(update.FilterText))
+                                command.SetFilter(update.FilterText);
+                            foreach (MgProperty property in update.PropertyValues)
+                                command.PropertyValues.Add(new PropertyValue(property.GetName(), Value(property)));
+                            count = command.Execute();
+                        }
+                    else if (delete != null)
+                        using (var command = (IDelete)connection.CreateCommand(CommandType.CommandType_Delete))
+                        {
+                            command.SetFeatureClassName(delete.FeatureClassName);
+                            if (!string.IsNullOrEmpty(delete.FilterText))
+                                command.SetFilter(delete.FilterText);
+                            count = command.Execute();
+                        }
+                    else
+                        throw new NotSupportedException(commands[i].GetType().Name);
+                    result.Add(new MgInt32Property(name, count));
+                }
+            return result;
+        }
+
+        /// <summary>A property's value as the feature data library takes it (a geometry's AGF bytes are its FGF).</summary>
+        private static ValueExpression Value(MgProperty property)
+        {
+            object value = property.ObjectValue;
+            if (value is MgByteReader) return new GeometryValue(((MgByteReader)value).Bytes);
+            if (value is string) return new StringValue((string)value);
+            if (value is double) return new DoubleValue((double)value);
+            if (value is float) return new SingleValue((float)value);
+            if (value is int) return new Int32Value((int)value);
+            if (value is long) return new Int64Value((long)value);
+            if (value is short) return new Int16Value((short)value);
+            if (value is byte) return new ByteValue((byte)value);
+            if (value is bool) return new BooleanValue((bool)value);
+            if (value is MgDateTime) return new DateTimeValue(((MgDateTime)value).Value);
+            var none = new StringValue();
+            none.SetNull();
+            return none;
+        }
+
         // Members of the platform's server the map add-on's service implements itself; the stand-in
         // does not answer them.
         public virtual MgByteReader GetFeatureProviders() { throw new NotSupportedException(); }
@@ -486,7 +568,6 @@ namespace OSGeo.MapGuide
         public virtual MgFeatureSchemaCollection XmlToSchema(string xml) { throw new NotSupportedException(); }
         public virtual void ApplySchema(MgResourceIdentifier resource, MgFeatureSchema schema) { throw new NotSupportedException(); }
         public virtual MgDataReader SelectAggregate(MgResourceIdentifier resource, string className, MgFeatureAggregateOptions option) { throw new NotSupportedException(); }
-        public virtual MgPropertyCollection UpdateFeatures(MgResourceIdentifier resource, MgFeatureCommandCollection commands, bool useTransaction) { throw new NotSupportedException(); }
         public virtual MgPropertyCollection UpdateFeatures(MgResourceIdentifier resource, MgFeatureCommandCollection commands, MgTransaction transaction) { throw new NotSupportedException(); }
         public virtual MgTransaction BeginTransaction(MgResourceIdentifier resource) { throw new NotSupportedException(); }
         public virtual MgSqlDataReader ExecuteSqlQuery(MgResourceIdentifier resource, string sqlStatement) { throw new NotSupportedException(); }

@@ -1,7 +1,9 @@
 // Stand-in for the map server web tier's runtime layer (MgLayer): a layer of a layer definition that a
-// page adds to a session map, its features read and written through the feature service.
+// page adds to a session map, its features read and written through the feature service; kept with
+// the map in the session repository.
 using System;
 using System.Linq;
+using System.Xml.Linq;
 
 namespace OSGeo.MapGuide
 {
@@ -13,6 +15,34 @@ namespace OSGeo.MapGuide
         public MgLayer(MgResourceIdentifier layerDefinition, MgResourceService resourceService)
             : base(layerDefinition, resourceService)
         {
+        }
+
+        private MgLayer() { }
+
+        internal XElement ToXml()
+        {
+            return new XElement("Layer", new XAttribute("Name", GetName() ?? string.Empty), new XAttribute("Definition", layerDefinition == null ? string.Empty : layerDefinition.ToString()),
+                new XAttribute("FeatureSource", featureSourceId ?? string.Empty), new XAttribute("FeatureClass", featureClassName ?? string.Empty),
+                new XAttribute("Visible", visible), new XAttribute("Selectable", Selectable), new XAttribute("Legend", displayInLegend), new XAttribute("LegendLabel", legendLabel),
+                new XAttribute("Group", GetGroup() == null ? string.Empty : GetGroup().GetName()));
+        }
+
+        internal static MgLayer FromXml(XElement e, MgLayerGroupCollection groups)
+        {
+            var layer = new MgLayer
+            {
+                featureSourceId = (string)e.Attribute("FeatureSource"),
+                featureClassName = (string)e.Attribute("FeatureClass"),
+                visible = (bool)e.Attribute("Visible"),
+                displayInLegend = (bool)e.Attribute("Legend"),
+                legendLabel = (string)e.Attribute("LegendLabel"),
+                Selectable = (bool)e.Attribute("Selectable")
+            };
+            string definition = (string)e.Attribute("Definition");
+            layer.layerDefinition = definition.Length == 0 ? null : new MgResourceIdentifier(definition);
+            layer.SetName((string)e.Attribute("Name"));
+            layer.SetGroup(groups.GetItem((string)e.Attribute("Group")));
+            return layer;
         }
 
         public override void SetVisible(bool bVisible) { visible = bVisible; }
@@ -28,9 +58,12 @@ namespace OSGeo.MapGuide
             this.layerDefinition = layerDefinition;
         }
 
+        /// <summary>The layer's class (Schema:Class, or a class name of any schema) as its feature source describes it.</summary>
         public override MgClassDefinition GetClassDefinition()
         {
-            throw new NotSupportedException("The class definition of a session layer is not kept.");
+            int colon = featureClassName.IndexOf(':');
+            return new MgFeatureService().GetClassDefinition(new MgResourceIdentifier(featureSourceId),
+                colon < 0 ? null : featureClassName.Substring(0, colon), featureClassName.Substring(colon + 1));
         }
 
         public override MgFeatureReader SelectFeatures(MgFeatureQueryOptions options)

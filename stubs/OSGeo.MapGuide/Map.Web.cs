@@ -1,10 +1,11 @@
 // Stand-in for the map server's web tier: the runtime map (MgMap, made from a map definition in the
-// repository, kept by name for the session as the server keeps it in the session repository), its
-// selection, the units of map definitions' coordinate systems, the localizer, and the
+// repository with its layers and groups, kept by session and name in the session repository as
+// Session:<session>//<name>.Map), its selection, the units of map definitions' coordinate systems, the localizer, and the
 // property forms of the platform's getters the web code reads.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
+using System.Linq;
 using System.Xml.Linq;
 
 namespace OSGeo.MapGuide
@@ -26,10 +27,9 @@ namespace OSGeo.MapGuide
         public MgCoordinate Coordinate { get { return GetCoordinate(); } }
     }
 
-    /// <summary>A runtime map: made from a map definition, saved and opened again by name.</summary>
+    /// <summary>A runtime map: made from a map definition, saved and opened again by session and name.</summary>
     public partial class MgMap : MgMapBase
     {
-        private static readonly Dictionary<string, MgMap> Saved = new Dictionary<string, MgMap>(StringComparer.Ordinal);
         private readonly MgLayerCollection layers = new MgLayerCollection();
         private readonly MgLayerGroupCollection groups = new MgLayerGroupCollection();
         private MgResourceIdentifier mapDefinition;
@@ -58,7 +58,7 @@ namespace OSGeo.MapGuide
         public override string GetBackgroundColor() { return backgroundColor; }
         public override string GetName() { return name; }
 
-        /// <summary>Reads the map definition's coordinate system, extents and background colour.</summary>
+        /// <summary>Reads the map definition's coordinate system, extents, background colour, layer groups and layers.</summary>
         public override void Create(MgResourceService resourceService, MgResourceIdentifier mapDefinition, string mapName)
         {
             XElement root = XDocument.Parse(resourceService.GetResourceContent(mapDefinition).ToString()).Root;
@@ -68,6 +68,18 @@ namespace OSGeo.MapGuide
             backgroundColor = (string)root.Element("BackgroundColor") ?? backgroundColor;
             XElement e = root.Element("Extents");
             Create(srs, e == null ? new MgEnvelope(0, 0, 0, 0) : new MgEnvelope(Number(e, "MinX"), Number(e, "MinY"), Number(e, "MaxX"), Number(e, "MaxY")), mapName);
+            foreach (XElement g in root.Elements("MapLayerGroup"))
+                groups.Add(new Group((string)g.Element("Name"), (string)g.Element("Visible") != "false"));
+            foreach (XElement l in root.Elements("MapLayer"))
+            {
+                var layer = new MgLayer(new MgResourceIdentifier((string)l.Element("ResourceId")), resourceService);
+                layer.SetName((string)l.Element("Name"));
+                layer.SetVisible((string)l.Element("Visible") != "false");
+                layer.SetSelectable((string)l.Element("Selectable") != "false");
+                layer.SetLegendLabel((string)l.Element("LegendLabel") ?? string.Empty);
+                layer.SetGroup(groups.GetItem((string)l.Element("Group") ?? string.Empty));
+                layers.Add(layer);
+            }
         }
 
         public override void Create(string mapSRS, MgEnvelope mapExtent, string mapName)
@@ -79,40 +91,58 @@ namespace OSGeo.MapGuide
             center = new MgGeometryFactory().CreatePoint(new MgGeometryFactory().CreateCoordinateXY((ll.X + ur.X) / 2, (ll.Y + ur.Y) / 2));
         }
 
-        /// <summary>Opens the map saved under the name in this session.</summary>
+        /// <summary>Opens the map saved under the name in the service's session, with its layers and groups.</summary>
         public override void Open(MgResourceService resourceService, string mapName)
         {
-            MgMap saved;
-            lock (Saved)
-                if (mapName == null || !Saved.TryGetValue(mapName, out saved))
-                    throw new MgResourceNotFoundException("Session map " + mapName);
-            mapDefinition = saved.mapDefinition;
-            sessionId = saved.sessionId;
-            srs = saved.srs;
-            backgroundColor = saved.backgroundColor;
-            extent = saved.extent;
-            center = saved.center;
-            scale = saved.scale;
-            dpi = saved.dpi;
-            width = saved.width;
-            height = saved.height;
-            name = saved.name;
+            var id = new MgResourceIdentifier(MgRepositoryType.Session + ":" + resourceService.SessionId + "//" + mapName + "." + MgResourceType.Map);
+            if (string.IsNullOrEmpty(mapName) || !resourceService.ResourceExists(id))
+                throw new MgResourceNotFoundException("Session map " + mapName);
+            XElement root = XElement.Parse(resourceService.GetResourceContent(id).ToString());
+            string definition = (string)root.Attribute("MapDefinition");
+            mapDefinition = string.IsNullOrEmpty(definition) ? null : new MgResourceIdentifier(definition);
+            sessionId = resourceService.SessionId;
+            srs = (string)root.Attribute("SRS");
+            backgroundColor = (string)root.Attribute("BackgroundColor");
+            double[] v = ((string)root.Attribute("View")).Split(' ').Select(n => double.Parse(n, CultureInfo.InvariantCulture)).ToArray();
+            extent = new MgEnvelope(v[0], v[1], v[2], v[3]);
+            center = new MgGeometryFactory().CreatePoint(new MgGeometryFactory().CreateCoordinateXY(v[4], v[5]));
+            scale = v[6];
+            dpi = (int)v[7];
+            width = (int)v[8];
+            height = (int)v[9];
+            name = mapName;
+            groups.Clear();
+            foreach (XElement g in root.Elements("Group"))
+                groups.Add(new Group((string)g.Attribute("Name"), (bool)g.Attribute("Visible")));
+            layers.Clear();
+            foreach (XElement l in root.Elements("Layer"))
+                layers.Add(MgLayer.FromXml(l, groups));
         }
 
         public void Save(MgResourceService resourceService)
         {
-            lock (Saved)
-                Saved[name] = (MgMap)MemberwiseClone();
+            Save(resourceService, new MgResourceIdentifier(MgRepositoryType.Session + ":" + sessionId + "//" + name + "." + MgResourceType.Map));
         }
 
-        /// <summary>Saves the map; it opens again under the resource's name.</summary>
+        /// <summary>Saves the map in the session; it opens again under the resource's name.</summary>
         public void Save(MgResourceService resourceService, MgResourceIdentifier resourceId)
         {
-            lock (Saved)
-                Saved[resourceId.GetName()] = (MgMap)MemberwiseClone();
+            MgCoordinate ll = extent.GetLowerLeftCoordinate(), ur = extent.GetUpperRightCoordinate(), c = center.GetCoordinate();
+            var root = new XElement("Map",
+                new XAttribute("MapDefinition", mapDefinition == null ? string.Empty : mapDefinition.ToString()),
+                new XAttribute("SRS", srs), new XAttribute("BackgroundColor", backgroundColor),
+                new XAttribute("View", string.Join(" ", new[] { ll.X, ll.Y, ur.X, ur.Y, c.X, c.Y, scale, dpi, width, height }.Select(n => n.ToString("R", CultureInfo.InvariantCulture)))),
+                groups.Select(g => new XElement("Group", new XAttribute("Name", g.GetName()), new XAttribute("Visible", ((Group)g).Visible))),
+                layers.OfType<MgLayer>().Select(l => l.ToXml()));
+            resourceService.SetResource(resourceId, new MgByteReader(root.ToString(), MgMimeType.Xml), null);
         }
 
-        /// <summary>The viewer's view of the map: its scale and display size.</summary>
+        /// <summary>The viewer's view of the map: its centre, scale and display size.</summary>
+        public void SetViewCenterXY(double x, double y)
+        {
+            center = new MgGeometryFactory().CreatePoint(new MgGeometryFactory().CreateCoordinateXY(x, y));
+        }
+
         public void SetViewScale(double viewScale) { scale = viewScale; }
 
         public void SetDisplaySize(int displayWidth, int displayHeight)
@@ -125,9 +155,25 @@ namespace OSGeo.MapGuide
         {
             return double.Parse((string)parent.Element(name) ?? "0", CultureInfo.InvariantCulture);
         }
+
+        /// <summary>A layer group of the map definition.</summary>
+        private sealed class Group : MgLayerGroup
+        {
+            private readonly string name;
+
+            public Group(string name, bool visible)
+            {
+                this.name = name;
+                Visible = visible;
+            }
+
+            public bool Visible { get; private set; }
+            public override string GetName() { return name; }
+            public override void SetVisible(bool visible) { Visible = visible; }
+        }
     }
 
-    /// <summary>The selection of a runtime map, saved with it.</summary>
+    /// <summary>The selection of a runtime map, saved with it in the session.</summary>
     public class MgSelection : MgSelectionBase
     {
         private readonly MgMap map;
@@ -137,13 +183,14 @@ namespace OSGeo.MapGuide
             this.map = map;
         }
 
-        private static readonly Dictionary<string, string> saved = new Dictionary<string, string>();
+        private static MgResourceIdentifier Id(MgResourceService resourceService, string mapName)
+        {
+            return new MgResourceIdentifier(MgRepositoryType.Session + ":" + resourceService.SessionId + "//" + mapName + ".Selection");
+        }
 
-        /// <summary>Keeps the selection as the map's (by map name) for the process, as the session repository would.</summary>
         public void Save(MgResourceService resourceService, string mapName)
         {
-            lock (saved)
-                saved[mapName] = ToXml();
+            resourceService.SetResource(Id(resourceService, mapName), new MgByteReader("<Selection>" + System.Security.SecurityElement.Escape(ToXml()) + "</Selection>", MgMimeType.Xml), null);
         }
 
         public void Save(MgResourceService resourceService)
@@ -154,10 +201,8 @@ namespace OSGeo.MapGuide
         /// <summary>The selection saved for the map name (none where none was).</summary>
         public void Open(MgResourceService resourceService, string mapName)
         {
-            string xml;
-            lock (saved)
-                saved.TryGetValue(mapName, out xml);
-            FromXml(xml ?? string.Empty);
+            MgResourceIdentifier id = Id(resourceService, mapName);
+            FromXml(resourceService.ResourceExists(id) ? XElement.Parse(resourceService.GetResourceContent(id).ToString()).Value : string.Empty);
         }
 
         public override MgFeatureReader GetSelectedFeatures(MgLayerBase layer, string featureClass, bool mappedOnly)

@@ -1,9 +1,10 @@
 // Stand-in for the map server platform API: the members the web site's snap-circle helper (ajaxprocess.aspx)
 // and redlining export (redliningexport.aspx) call: the session feature source of an SDF file, arcs and
-// curve strings, the mapping (plot) and KML services. The renderers behind plots and KML and curve
-// geometry are not here: those calls end with NotSupportedException.
+// curve strings (stroked, the feature data library stand-in having no curves), the mapping service's
+// plot and the KML of a layer's features.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 
 namespace OSGeo.MapGuide
 {
@@ -115,16 +116,44 @@ namespace OSGeo.MapGuide
             return new MgArcSegment(start, end, control);
         }
 
-        /// <summary>The feature data library stand-in holds no curves: a curve string is not made.</summary>
+        /// <summary>The feature data library stand-in holds no curves: a curve string is kept as the line
+        /// string stroked along its arcs (32 chords an arc).</summary>
         public MgCurveString CreateCurveString(MgCurveSegmentCollection segments)
         {
-            throw new NotSupportedException("The feature data library stand-in has no curve geometry.");
+            var positions = new OSGeo.FDO.Geometry.DirectPositionCollection();
+            for (int i = 0; i < segments.GetCount(); i++)
+            {
+                var arc = (MgArcSegment)segments.GetItem(i);
+                MgCoordinate a = arc.StartCoordinate, b = arc.ControlCoordinate, c = arc.EndCoordinate;
+                // The centre of the circle through the three points.
+                double d = 2 * (a.X * (b.Y - c.Y) + b.X * (c.Y - a.Y) + c.X * (a.Y - b.Y));
+                double a2 = a.X * a.X + a.Y * a.Y, b2 = b.X * b.X + b.Y * b.Y, c2 = c.X * c.X + c.Y * c.Y;
+                double cx = (a2 * (b.Y - c.Y) + b2 * (c.Y - a.Y) + c2 * (a.Y - b.Y)) / d;
+                double cy = (a2 * (c.X - b.X) + b2 * (a.X - c.X) + c2 * (b.X - a.X)) / d;
+                double r = Math.Sqrt((a.X - cx) * (a.X - cx) + (a.Y - cy) * (a.Y - cy));
+                double start = Math.Atan2(a.Y - cy, a.X - cx), mid = Math.Atan2(b.Y - cy, b.X - cx), end = Math.Atan2(c.Y - cy, c.X - cx);
+                // Counter-clockwise from start to end when the control point lies that way, else clockwise.
+                double ccw = Angle(end - start), toMid = Angle(mid - start);
+                double sweep = toMid <= ccw ? ccw : ccw - 2 * Math.PI;
+                for (int k = i == 0 ? 0 : 1; k <= 32; k++)
+                    positions.Add(new OSGeo.FDO.Geometry.DirectPositionImpl(cx + r * Math.Cos(start + sweep * k / 32), cy + r * Math.Sin(start + sweep * k / 32)));
+            }
+            using (var factory = new OSGeo.FDO.Geometry.FgfGeometryFactory())
+                return new MgCurveString(factory.CreateLineString(positions));
+        }
+
+        private static double Angle(double radians)
+        {
+            while (radians < 0) radians += 2 * Math.PI;
+            while (radians >= 2 * Math.PI) radians -= 2 * Math.PI;
+            return radians;
         }
     }
 
     public partial class MgCurveString : MgGeometry
     {
         public MgCurveString(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+        internal MgCurveString(OSGeo.FDO.Geometry.IGeometry geometry) : base(geometry) { }
     }
 
     /// <summary>A plot's sheet: its size, units and margins.</summary>
@@ -169,21 +198,54 @@ namespace OSGeo.MapGuide
         public string SchemaVersion { get; private set; }
     }
 
-    /// <summary>The mapping service: plots a map. The plot renderer is not here.</summary>
+    /// <summary>The mapping service: plots a map. The plot renderer (a DWF package) is not here: the plot is a
+    /// plain stand-in, the DWF header line and then, as text, what the plot shows (map, centre, scale, sheet,
+    /// layout, the visible layers from the top).</summary>
     public class MgMappingService : MgService
     {
         public MgByteReader GeneratePlot(MgMap map, MgCoordinate center, double scale, MgPlotSpecification plotSpec, MgLayout layout, MgDwfVersion dwfVersion)
         {
-            throw new NotSupportedException("The map server stand-in has no plot renderer.");
+            var text = new System.Text.StringBuilder();
+            text.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "(DWF V{0})\n", dwfVersion.FileVersion);
+            text.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "Map: {0} ({1})\nCentre: {2} {3}\nScale: 1:{4}\nSheet: {5} x {6} {7}\nLayout: {8}\n",
+                map.GetName(), map.GetMapDefinition(), center.X, center.Y, scale, plotSpec.PaperWidth, plotSpec.PaperHeight, plotSpec.PageUnits, layout.LayoutDefinition);
+            foreach (MgLayerBase layer in map.GetLayers())
+                if (layer.IsVisible())
+                    text.Append("Layer: ").Append(layer.GetName()).Append('\n');
+            return new MgByteReader(text.ToString(), "model/vnd.dwf");
         }
     }
 
-    /// <summary>The KML service: a layer's features as KML. The KML renderer is not here.</summary>
+    /// <summary>The KML service: a layer's features as a KML document (a folder named after the layer with a
+    /// placemark each: its id and geometry, coordinates as the feature source keeps them). No folder where the
+    /// layer has no features.</summary>
     public class MgKmlService : MgService
     {
         public MgByteReader GetFeaturesKml(MgLayer layer, MgEnvelope extents, int width, int height, double dpi, int drawOrder, string agentUri)
         {
-            throw new NotSupportedException("The map server stand-in has no KML renderer.");
+            System.Xml.Linq.XNamespace kml = "http://www.opengis.net/kml/2.2";
+            var folder = new System.Xml.Linq.XElement(kml + "Folder", new System.Xml.Linq.XElement(kml + "name", new System.Xml.Linq.XCData(layer.GetName())));
+            string geometryName = layer.GetFeatureGeometryName();
+            MgFeatureReader reader = layer.SelectFeatures(new MgFeatureQueryOptions());
+            while (reader.ReadNext())
+                if (!reader.IsNull(geometryName))
+                    folder.Add(new System.Xml.Linq.XElement(kml + "Placemark", Kml(kml, new MgAgfReaderWriter().Read(reader.GetGeometry(geometryName)))));
+            reader.Close();
+            var document = new System.Xml.Linq.XElement(kml + "Document");
+            if (folder.Elements(kml + "Placemark").Any())
+                document.Add(folder);
+            var root = new System.Xml.Linq.XElement(kml + "kml", new System.Xml.Linq.XAttribute("xmlns", kml.NamespaceName), document);
+            return new MgByteReader(new System.Xml.Linq.XDocument(root).ToString(), "application/vnd.google-earth.kml+xml");
+        }
+
+        private static System.Xml.Linq.XElement Kml(System.Xml.Linq.XNamespace kml, MgGeometry geometry)
+        {
+            string coordinates = string.Join(" ", MgGeometry.Positions(geometry.Fdo).Select(p => string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", p.X, p.Y)));
+            string element = geometry.Fdo is OSGeo.FDO.Geometry.IPoint ? "Point" : geometry.Fdo is OSGeo.FDO.Geometry.IPolygon ? "Polygon" : "LineString";
+            var shape = new System.Xml.Linq.XElement(kml + "coordinates", coordinates);
+            if (element == "Polygon")
+                shape = new System.Xml.Linq.XElement(kml + "outerBoundaryIs", new System.Xml.Linq.XElement(kml + "LinearRing", shape));
+            return new System.Xml.Linq.XElement(kml + element, shape);
         }
     }
 }

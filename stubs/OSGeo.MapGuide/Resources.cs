@@ -1,7 +1,10 @@
 // Stand-in for the map server platform API: resource identifiers and the resource service over an
-// in-memory repository (resource content, metadata and named data, enumerated by folder).
+// in-memory library (resource content, metadata and named data, enumerated by folder) and a session
+// repository of the process on disk (one file per resource), which every application domain of the
+// process reaches, as every client of a server reaches its sessions.
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Text;
 using System.Xml.Linq;
@@ -13,6 +16,7 @@ namespace OSGeo.MapGuide
         public const string FeatureSource = "FeatureSource";
         public const string LayerDefinition = "LayerDefinition";
         public const string MapDefinition = "MapDefinition";
+        public const string Map = "Map";
         public const string DrawingSource = "DrawingSource";
         public const string SymbolDefinition = "SymbolDefinition";
         public const string WatermarkDefinition = "WatermarkDefinition";
@@ -25,7 +29,7 @@ namespace OSGeo.MapGuide
         public const string Session = "Session";
     }
 
-    /// <summary>A resource path: <c>Library://Folder/Name.Type</c>, or a folder <c>Library://Folder/</c>.</summary>
+    /// <summary>A resource path: <c>Library://Folder/Name.Type</c> or <c>Session:id//Name.Type</c>, or a folder <c>Library://Folder/</c>.</summary>
     public partial class MgResourceIdentifier : MgSerializable
     {
         private string repositoryType = MgRepositoryType.Library;
@@ -39,16 +43,22 @@ namespace OSGeo.MapGuide
         public MgResourceIdentifier(string resource)
         {
             int scheme = resource.IndexOf(":", StringComparison.Ordinal);
-            if (scheme <= 0 || resource.Length < scheme + 3 || resource.Substring(scheme, 3) != "://")
+            if (scheme <= 0)
                 throw new MgInvalidRepositoryTypeException(resource);
             repositoryType = resource.Substring(0, scheme);
-            string rest = resource.Substring(scheme + 3);
+            string rest;
             if (repositoryType == MgRepositoryType.Session)
             {
-                int colon = rest.IndexOf("//", StringComparison.Ordinal);
-                repositoryName = colon < 0 ? string.Empty : rest.Substring(0, colon);
-                rest = colon < 0 ? rest : rest.Substring(colon + 2);
+                int slashes = resource.IndexOf("//", scheme + 1, StringComparison.Ordinal);
+                if (slashes <= scheme + 1)
+                    throw new MgInvalidRepositoryTypeException(resource);
+                repositoryName = resource.Substring(scheme + 1, slashes - scheme - 1);
+                rest = resource.Substring(slashes + 2);
             }
+            else if (resource.Length < scheme + 3 || resource.Substring(scheme, 3) != "://")
+                throw new MgInvalidRepositoryTypeException(resource);
+            else
+                rest = resource.Substring(scheme + 3);
             if (rest.Length == 0 || rest.EndsWith("/"))
             {
                 path = rest.TrimEnd('/');
@@ -73,9 +83,11 @@ namespace OSGeo.MapGuide
 
         public override string ToString()
         {
-            var sb = new StringBuilder(repositoryType).Append("://");
+            var sb = new StringBuilder(repositoryType);
             if (repositoryType == MgRepositoryType.Session)
-                sb.Append(repositoryName).Append("//");
+                sb.Append(':').Append(repositoryName).Append("//");
+            else
+                sb.Append("://");
             if (path.Length > 0)
                 sb.Append(path).Append('/');
             if (!IsFolder())
@@ -126,39 +138,122 @@ namespace OSGeo.MapGuide
             public string Header;
             public string Metadata;
             public readonly Dictionary<string, KeyValuePair<string, byte[]>> Data = new Dictionary<string, KeyValuePair<string, byte[]>>();
+
+            public XElement ToXml()
+            {
+                return new XElement("Entry", new XElement("Content", Content), new XElement("Header", Header), new XElement("Metadata", Metadata),
+                    Data.Select(d => new XElement("Data", new XAttribute("Name", d.Key), new XAttribute("Type", d.Value.Key), Convert.ToBase64String(d.Value.Value))));
+            }
+
+            public static Entry FromXml(XElement e)
+            {
+                var entry = new Entry { Content = Text(e, "Content"), Header = Text(e, "Header"), Metadata = Text(e, "Metadata") };
+                foreach (XElement d in e.Elements("Data"))
+                    entry.Data[(string)d.Attribute("Name")] = new KeyValuePair<string, byte[]>((string)d.Attribute("Type"), Convert.FromBase64String(d.Value));
+                return entry;
+            }
+
+            private static string Text(XElement e, string name)
+            {
+                XElement child = e.Element(name);
+                return child == null || child.IsEmpty ? null : child.Value;
+            }
         }
 
         private static readonly Dictionary<string, Entry> Repository = new Dictionary<string, Entry>(StringComparer.Ordinal);
 
+        /// <summary>The session repository: a folder of the process, a file per resource named by its id.</summary>
+        internal static readonly string SessionFolder = Path.Combine(Path.GetTempPath(), "mgsession-" + System.Diagnostics.Process.GetCurrentProcess().Id);
+
         protected MgResourceService(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected internal MgResourceService() { }
 
-        private static Entry Find(MgResourceIdentifier resource)
+        private static bool InSession(string id)
+        {
+            return id.StartsWith(MgRepositoryType.Session + ":", StringComparison.Ordinal);
+        }
+
+        private static string FileOf(string id)
+        {
+            return Path.Combine(SessionFolder, Uri.EscapeDataString(id));
+        }
+
+        private static Entry Get(string id)
         {
             Entry entry;
             lock (Repository)
-                if (Repository.TryGetValue(resource.ToString(), out entry))
-                    return entry;
-            throw new MgResourceNotFoundException(resource.ToString());
+            {
+                if (!InSession(id))
+                    return Repository.TryGetValue(id, out entry) ? entry : null;
+                string file = FileOf(id);
+                return File.Exists(file) ? Entry.FromXml(XElement.Load(file)) : null;
+            }
+        }
+
+        private static void Put(string id, Entry entry)
+        {
+            lock (Repository)
+            {
+                if (!InSession(id))
+                {
+                    Repository[id] = entry;
+                    return;
+                }
+                // Written beside and renamed, so a domain reading it meanwhile reads the old or the new file whole.
+                Directory.CreateDirectory(SessionFolder);
+                string file = FileOf(id), temporary = Path.Combine(SessionFolder, "~" + Guid.NewGuid().ToString("N"));
+                entry.ToXml().Save(temporary);
+                if (File.Exists(file))
+                    File.Replace(temporary, file, null);
+                else
+                    File.Move(temporary, file);
+            }
+        }
+
+        private static List<string> Ids()
+        {
+            lock (Repository)
+            {
+                var ids = Repository.Keys.ToList();
+                if (Directory.Exists(SessionFolder))
+                    ids.AddRange(Directory.GetFiles(SessionFolder).Select(Path.GetFileName).Where(f => f[0] != '~').Select(Uri.UnescapeDataString));
+                return ids;
+            }
+        }
+
+        private static void Remove(string id)
+        {
+            lock (Repository)
+                if (!InSession(id))
+                    Repository.Remove(id);
+                else
+                    File.Delete(FileOf(id));
+        }
+
+        private static Entry Find(MgResourceIdentifier resource)
+        {
+            Entry entry = Get(resource.ToString());
+            if (entry == null)
+                throw new MgResourceNotFoundException(resource.ToString());
+            return entry;
         }
 
         public virtual bool ResourceExists(MgResourceIdentifier resource)
         {
-            lock (Repository)
-                return Repository.ContainsKey(resource.ToString());
+            return Get(resource.ToString()) != null;
         }
 
         public virtual void SetResource(MgResourceIdentifier resource, MgByteReader content, MgByteReader header)
         {
             lock (Repository)
             {
-                Entry entry;
-                if (!Repository.TryGetValue(resource.ToString(), out entry))
-                    Repository[resource.ToString()] = entry = new Entry();
+                Entry entry = Get(resource.ToString()) ?? new Entry();
+                // A document ends at a NUL character, as the server reads it (callers send a buffer one byte longer than its text).
                 if (content != null)
-                    entry.Content = content.ToString();
+                    entry.Content = content.ToString().TrimEnd('\0');
                 if (header != null)
                     entry.Header = header.ToString();
+                Put(resource.ToString(), entry);
             }
         }
 
@@ -174,8 +269,8 @@ namespace OSGeo.MapGuide
         {
             string id = resource.ToString();
             lock (Repository)
-                foreach (string key in Repository.Keys.Where(k => k == id || (resource.IsFolder() && k.StartsWith(id, StringComparison.Ordinal))).ToList())
-                    Repository.Remove(key);
+                foreach (string key in Ids().Where(k => k == id || (resource.IsFolder() && k.StartsWith(id, StringComparison.Ordinal))).ToList())
+                    Remove(key);
         }
 
         public virtual void CopyResource(MgResourceIdentifier sourceResource, MgResourceIdentifier destResource, bool overwrite)
@@ -183,12 +278,12 @@ namespace OSGeo.MapGuide
             Entry source = Find(sourceResource);
             lock (Repository)
             {
-                if (!overwrite && Repository.ContainsKey(destResource.ToString()))
+                if (!overwrite && Get(destResource.ToString()) != null)
                     throw new MgDuplicateResourceException(destResource.ToString());
                 var copy = new Entry { Content = source.Content, Header = source.Header, Metadata = source.Metadata };
                 foreach (var data in source.Data)
                     copy.Data[data.Key] = data.Value;
-                Repository[destResource.ToString()] = copy;
+                Put(destResource.ToString(), copy);
             }
         }
 
@@ -198,15 +293,14 @@ namespace OSGeo.MapGuide
             DeleteResource(sourceResource);
         }
 
-        /// <summary>Lists the resources under a folder (depth -1: all levels) as a ResourceList
-        /// document, a ResourceFolder or ResourceDocument element with its ResourceId each.</summary>
+        /// <summary>Lists the resources under a folder as a ResourceList document, a ResourceFolder or
+        /// ResourceDocument element with its ResourceId each. Depth as the callers count it: 1 the folder's
+        /// documents and folders, n down to the n-th level, -1 all levels; 0 the folder's own documents.</summary>
         public virtual MgByteReader EnumerateResources(MgResourceIdentifier resource, int depth, string type)
         {
             string folder = resource.ToString();
             var list = new XElement("ResourceList");
-            List<string> ids;
-            lock (Repository)
-                ids = Repository.Keys.Where(k => k.StartsWith(folder, StringComparison.Ordinal)).OrderBy(k => k, StringComparer.Ordinal).ToList();
+            List<string> ids = Ids().Where(k => k.StartsWith(folder, StringComparison.Ordinal)).OrderBy(k => k, StringComparer.Ordinal).ToList();
             var folders = new SortedSet<string>(StringComparer.Ordinal);
             foreach (string id in ids)
             {
@@ -215,7 +309,7 @@ namespace OSGeo.MapGuide
                 for (int i = 0; i < parts.Length - 1; i++)
                     if (depth < 0 || i < depth)
                         folders.Add(folder + string.Join("/", parts, 0, i + 1) + "/");
-                if (depth >= 0 && parts.Length - 1 > depth)
+                if (depth >= 0 && parts.Length > Math.Max(depth, 1))
                     continue;
                 var rid = new MgResourceIdentifier(id);
                 if (!string.IsNullOrEmpty(type) && rid.GetResourceType() != type)
@@ -230,9 +324,12 @@ namespace OSGeo.MapGuide
 
         public virtual void SetResourceData(MgResourceIdentifier resource, string dataName, string dataType, MgByteReader data)
         {
-            Entry entry = Find(resource);
             lock (Repository)
+            {
+                Entry entry = Find(resource);
                 entry.Data[dataName] = new KeyValuePair<string, byte[]>(dataType, data.Bytes);
+                Put(resource.ToString(), entry);
+            }
         }
 
         public virtual MgByteReader GetResourceData(MgResourceIdentifier resource, string dataName)
@@ -245,20 +342,29 @@ namespace OSGeo.MapGuide
 
         public virtual void DeleteResourceData(MgResourceIdentifier resource, string dataName)
         {
-            if (!Find(resource).Data.Remove(dataName))
-                throw new MgResourceDataNotFoundException(resource + " " + dataName);
+            lock (Repository)
+            {
+                Entry entry = Find(resource);
+                if (!entry.Data.Remove(dataName))
+                    throw new MgResourceDataNotFoundException(resource + " " + dataName);
+                Put(resource.ToString(), entry);
+            }
         }
 
         public virtual void RenameResourceData(MgResourceIdentifier resource, string oldDataName, string newDataName, bool overwrite)
         {
-            Entry entry = Find(resource);
-            KeyValuePair<string, byte[]> data;
-            if (!entry.Data.TryGetValue(oldDataName, out data))
-                throw new MgResourceDataNotFoundException(resource + " " + oldDataName);
-            if (!overwrite && entry.Data.ContainsKey(newDataName))
-                throw new MgDuplicateResourceException(resource + " " + newDataName);
-            entry.Data.Remove(oldDataName);
-            entry.Data[newDataName] = data;
+            lock (Repository)
+            {
+                Entry entry = Find(resource);
+                KeyValuePair<string, byte[]> data;
+                if (!entry.Data.TryGetValue(oldDataName, out data))
+                    throw new MgResourceDataNotFoundException(resource + " " + oldDataName);
+                if (!overwrite && entry.Data.ContainsKey(newDataName))
+                    throw new MgDuplicateResourceException(resource + " " + newDataName);
+                entry.Data.Remove(oldDataName);
+                entry.Data[newDataName] = data;
+                Put(resource.ToString(), entry);
+            }
         }
 
         /// <summary>A ResourceDataList document: Name, Type and Size of each named data item.</summary>
@@ -277,7 +383,12 @@ namespace OSGeo.MapGuide
 
         public virtual void SetResourceMetadata(MgResourceIdentifier resource, MgByteReader content)
         {
-            Find(resource).Metadata = content == null ? null : content.ToString();
+            lock (Repository)
+            {
+                Entry entry = Find(resource);
+                entry.Metadata = content == null ? null : content.ToString();
+                Put(resource.ToString(), entry);
+            }
         }
 
         public virtual MgByteReader GetResourceHeader(MgResourceIdentifier resource)

@@ -1,6 +1,6 @@
 // Stand-in for the map server platform API: the site connection that hands out the services (the
 // resource service over the stand-in's repository, the feature service over the feature data
-// library stand-in, the rendering service of Rendering.Plot156.cs).
+// library stand-in, the rendering service of Rendering.Plot156.cs, the mapping and KML services of Pages.Web.cs).
 using System;
 
 namespace OSGeo.MapGuide
@@ -26,6 +26,8 @@ namespace OSGeo.MapGuide
                 case MgServiceType.ResourceService: service = new MgResourceService(); break;
                 case MgServiceType.FeatureService: service = new MgFeatureService(); break;
                 case MgServiceType.RenderingService: service = new MgRenderingService(); break;
+                case MgServiceType.MappingService: service = new MgMappingService(); break;
+                case MgServiceType.KmlService: service = new MgKmlService(); break;
                 default: throw new MgServiceNotSupportedException(serviceType);
             }
             service.SessionId = user == null ? string.Empty : user.SessionId ?? string.Empty;

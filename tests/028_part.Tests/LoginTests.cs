@@ -13,10 +13,10 @@ namespace Renritor.Web.Site.Tests
             this.site = site;
         }
 
-        internal static string SignIn(Browser browser, string password)
+        internal static string SignIn(Browser browser, string password, string page = "login.aspx")
         {
-            string login = browser.Get("login.aspx");
-            return browser.Post("login.aspx", login, new Dictionary<string, string>
+            string login = browser.Get(page);
+            return browser.Post(page, login, new Dictionary<string, string>
             {
                 { "Txt_Username", "admin" }, { "Txt_Password", password },
                 { "Txt_SystemUser", "system" }, { "Txt_SystemPassword", "system" }, { "Txt_ServiceName", Site.Service },
@@ -50,7 +50,8 @@ namespace Renritor.Web.Site.Tests
         {
             Browser browser = new Browser(site.BaseUrl);
             SignIn(browser, "renritor");
-            browser.Get("Main.aspx?Project=Wastewater");
+            // The browser loads Main's frames: the viewer's makes the session's runtime map.
+            browser.Frame(browser.Get("Main.aspx?Project=Wastewater"), "ViewerFrame");
             string info = browser.Get("info.aspx");
             Assert.Contains("User: admin<br>Workspace: Wastewater<br>", info);
             Assert.Contains("InfoTBClientsInMemory", info);
@@ -126,10 +127,11 @@ namespace Renritor.Web.Site.Tests
             }
         }
 
-        internal static void OpenWorkspace(Browser browser)
+        internal static void OpenWorkspace(Browser browser, string page = "login.aspx")
         {
-            SignIn(browser, "renritor");
-            browser.Get("Main.aspx?Project=Wastewater");
+            SignIn(browser, "renritor", page);
+            // The browser loads Main's frames: the viewer's makes the session's runtime map.
+            browser.Frame(browser.Get("Main.aspx?Project=Wastewater"), "ViewerFrame");
             // The first request starts opening the workspace (with its document plug-in) and waits on WorkspaceOpenStatus.
             Assert.Contains("WorkspaceOpenAJAXRequest('/appext/WorkspaceOpenStatus.aspx'", browser.Get("Redlining.aspx"));
             string status = "fail";
@@ -159,6 +161,19 @@ namespace Renritor.Web.Site.Tests
             Assert.Contains("ComboItemValue : '1,1',\n\tMapName : 'Wastewater',\n\tMapDefinition : 'Library://Renritor/Wastewater.MapDefinition'", maps.Replace("\r\n", "\n"));
             Assert.Contains("minX: 900,", maps);
             Assert.Equal("'Exception_NoDisplayModelMap'", browser.Get("switchmap.aspx?ACTION=SWITCHMAP&DISPLAYMODELMAP=9,9"));
+        }
+
+        [Fact]
+        public void SwitchMapSwitchesToAnotherDisplayModelsMap()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            MapPageTests.OpenMap(browser);
+            string map = browser.Get("switchmap.aspx?ACTION=SWITCHMAP&DISPLAYMODELMAP=2,1").Replace("\r\n", "\n");
+            Assert.Contains("DisplayModel : 'Overview',", map);
+            Assert.Contains("MapDefinition : 'Library://Renritor/Overview.MapDefinition',", map);
+            Assert.Contains("IsDefault: true,", map);
+            // The session's map is the other one now.
+            Assert.Contains("Map: MapOverview0 (Library://Renritor/Overview.MapDefinition)", browser.Get("redliningexport.aspx?format=dwf"));
         }
 
         [Fact]

@@ -139,9 +139,16 @@ namespace Renritor.Web.Site.Tests
             return Send(page, body.ToString(), "multipart/form-data; boundary=" + boundary);
         }
 
+        /// <summary>Requests the named frame of a frameset page, as the browser loads it (its address taken from the page's).</summary>
+        public string Frame(string html, string name)
+        {
+            Match frame = Regex.Match(html, "<frame src='([^']*)' name='" + name + "'>");
+            return Send(new Uri(new Uri(Url), frame.Groups[1].Value).ToString(), null);
+        }
+
         private string Send(string page, string form, string contentType = "application/x-www-form-urlencoded")
         {
-            HttpWebRequest request = (HttpWebRequest)WebRequest.Create(baseUrl + page);
+            HttpWebRequest request = (HttpWebRequest)WebRequest.Create(page.StartsWith("http:") ? page : baseUrl + page);
             request.CookieContainer = cookies;
             request.Timeout = 120000;
             if (form != null)

@@ -26,7 +26,7 @@ namespace Renritor.Web.Site.Tests
                 { "Txt_SystemUser", "system" }, { "Txt_SystemPassword", "system" }, { "Txt_ServiceName", Site.Service },
                 { "ButtonLogin", "OK" }
             });
-            browser.Get("Main.aspx?Project=Wastewater");
+            Assert.Contains("Map Wastewater at 1:", browser.Frame(browser.Get("Main.aspx?Project=Wastewater"), "ViewerFrame"));
             return WaitForWorkspace(browser);
         }
 
@@ -46,18 +46,20 @@ namespace Renritor.Web.Site.Tests
         [Fact]
         public void ZoomByFidHighlightsTheFeaturesOnTheSessionsMap()
         {
-            // Highlighting goes through the document's map logic to the map interface, which opens the runtime map
-            // the viewer makes (not here): the job ends there.
+            // Highlighting goes through the document's map logic to the map interface, which selects the features on the
+            // layer of their class in the runtime map the viewer made and zooms the viewer to the window that fits them.
             string answer = OpenWorkspace().Get("urlaction.aspx?ACTION=ZOOM&FIDS=1,2&HIGHLIGHT=true");
-            Assert.Contains("Resource not found: Session map Wastewater", answer);
-            Assert.Contains("Renritor.Map.MapGuide.MapInterface.HighlightFeaturesEx", answer);
+            Assert.Contains("2 feature(s) highlighted", answer);
+            Assert.Contains("<Class id=\\\"Wastewater:Manhole\\\"><ID>1</ID><ID>2</ID></Class>", answer);
+            Assert.Contains("MapWindow.TB_ZoomToView(1025,2000,scale,true);", answer);
         }
 
         [Fact]
-        public void ZoomByBoxGoesToTheMapInterface()
+        public void ZoomByBoxZoomsTheViewerToTheBox()
         {
             string answer = OpenWorkspace().Get("urlaction.aspx?ACTION=ZOOM&BBOX=1000,2000,1100,2100");
-            Assert.Contains("alert('Resource not found: Session map Wastewater');", answer);
+            Assert.Contains("MapWindow.TB_ZoomToView(1050,2050,scale,refresh);", answer);
+            Assert.DoesNotContain("alert('", answer);
         }
 
         [Fact]
@@ -67,6 +69,9 @@ namespace Renritor.Web.Site.Tests
             string answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1050,2050&ZOOMTO=false");
             Assert.Contains("MapWindow.TB_MGMapName='Wastewater';", answer);
             Assert.Contains("MapWindow.TBRefreshMap();", answer);
+            Assert.DoesNotContain("TB_ZoomToView", answer);
+            answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1060,2060&ZOOMTO=true");
+            Assert.Contains("MapWindow.TB_ZoomToView(1060,2060,scale,refresh);", answer);
             Assert.Contains("Exception_ShouldHaveParameters POINTS", browser.Get("urlaction.aspx?ACTION=MARK"));
             Assert.Contains("Exception_ShouldHaveOneOfParameters BBOX", browser.Get("urlaction.aspx?ACTION=ZOOM"));
         }
@@ -80,8 +85,10 @@ namespace Renritor.Web.Site.Tests
             string main = browser.Post("Login.aspx", login, new Dictionary<string, string>());
             Assert.EndsWith("/Main.aspx?Project=Wastewater", browser.Url);
             Assert.Contains("WEBLAYOUT=Library://Renritor/Wastewater.WebLayout", main);
-            // Once the workspace is open, the assistant waits for the runtime map, the viewer's to make (not here).
+            // Once the workspace is open, the assistant waits for the runtime map, which the viewer's frame makes.
             Assert.Equal("Fail", WaitForWorkspace(browser).Get("urlaction.aspx?ACTION=WAITFORMAP"));
+            browser.Frame(main, "ViewerFrame");
+            Assert.Equal("Success", browser.Get("urlaction.aspx?ACTION=WAITFORMAP"));
         }
     }
 }

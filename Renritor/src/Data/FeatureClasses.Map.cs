@@ -179,10 +179,10 @@ namespace Renritor.Data.Sys
 {
     public partial class Workspace
     {
-        /// <summary>The map server symbol library and the symbol in it the map marks points with.</summary>
-        public string WebSymbolLibrary { get; set; }
+        /// <summary>The map server symbol library and the symbol in it the map marks points with (empty: none, the map's own mark).</summary>
+        public string WebSymbolLibrary { get; set; } = string.Empty;
 
-        public string WebSymbolName { get; set; }
+        public string WebSymbolName { get; set; } = string.Empty;
     }
 }
 
