@@ -440,6 +440,9 @@ namespace OSGeo.MapGuide
                     FileName = System.IO.Path.Combine(System.IO.Directory.CreateDirectory(System.IO.Path.Combine(MgResourceService.SessionFolder, "data")).FullName,
                         Uri.EscapeDataString(resource.ToString()) + ".sdf")
                 };
+            // Made again under a name the session holds (one per map), the feature source is replaced.
+            if (sdf != null)
+                System.IO.File.Delete(file.FileName);
             if (file == null)
                 throw new NotSupportedException("The stand-in creates file feature sources only.");
             IConnection connection = FeatureAccessManager.GetConnectionManager().CreateConnection(file.ProviderName);

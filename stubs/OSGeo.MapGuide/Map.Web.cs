@@ -124,7 +124,7 @@ namespace OSGeo.MapGuide
             Save(resourceService, new MgResourceIdentifier(MgRepositoryType.Session + ":" + sessionId + "//" + name + "." + MgResourceType.Map));
         }
 
-        /// <summary>Saves the map in the session; it opens again under the resource's name.</summary>
+        /// <summary>Saves the map in the session (without a service, through the repository all services share); it opens again under the resource's name.</summary>
         public void Save(MgResourceService resourceService, MgResourceIdentifier resourceId)
         {
             MgCoordinate ll = extent.GetLowerLeftCoordinate(), ur = extent.GetUpperRightCoordinate(), c = center.GetCoordinate();
@@ -134,7 +134,7 @@ namespace OSGeo.MapGuide
                 new XAttribute("View", string.Join(" ", new[] { ll.X, ll.Y, ur.X, ur.Y, c.X, c.Y, scale, dpi, width, height }.Select(n => n.ToString("R", CultureInfo.InvariantCulture)))),
                 groups.Select(g => new XElement("Group", new XAttribute("Name", g.GetName()), new XAttribute("Visible", ((Group)g).Visible))),
                 layers.OfType<MgLayer>().Select(l => l.ToXml()));
-            resourceService.SetResource(resourceId, new MgByteReader(root.ToString(), MgMimeType.Xml), null);
+            (resourceService ?? new MgResourceService()).SetResource(resourceId, new MgByteReader(root.ToString(), MgMimeType.Xml), null);
         }
 
         /// <summary>The viewer's view of the map: its centre, scale and display size.</summary>

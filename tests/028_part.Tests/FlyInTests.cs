@@ -1,3 +1,5 @@
+using System;
+using System.Linq;
 using System.Text.RegularExpressions;
 using Xunit;
 
@@ -40,6 +42,47 @@ namespace Renritor.Web.Site.Tests
             Assert.True(root.Success, page);
             page = browser.PostBody("PlotLibraryExplorerInner.aspx", "EventGuid=" + root.Groups[1].Value + "&EventValue=Click");
             Assert.Contains("class='Selected' onclick='return WebFormsEvent(&quot;" + root.Groups[1].Value + "&quot;", page);
+        }
+
+        private static string Event(string page, string pattern)
+        {
+            Match match = Regex.Match(page, pattern.Replace("GUID", "WebFormsEvent\\(&quot;([0-9a-f-]+)&quot;"));
+            Assert.True(match.Success, pattern + " not in " + page);
+            return match.Groups[1].Value;
+        }
+
+        private static string[] TextBoxes(string page)
+        {
+            return Regex.Matches(page, "<input type='text' name='([0-9a-f-]+)'").Cast<Match>().Select(m => m.Groups[1].Value).ToArray();
+        }
+
+        [Fact]
+        public void PlotFlyInCapturesTheTemplatesMapMakesThePlotAndItsPngPreview()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            MapPageTests.OpenMap(browser);
+            Func<string[], string> post = form => browser.PostBody("PlotLibraryExplorerInner.aspx",
+                string.Join("&", Enumerable.Range(0, form.Length / 2).Select(i => Uri.EscapeDataString(form[2 * i]) + "=" + Uri.EscapeDataString(form[2 * i + 1]))));
+            string page = browser.Get("PlotLibraryExplorerInner.aspx");
+            page = post(new[] { "EventGuid", Event(page, "GUID,&quot;Expand&quot;[^\\n]*?>Templates</a>"), "EventValue", "Expand" });
+            page = post(new[] { "EventGuid", Event(page, "GUID,&quot;Click&quot;[^\\n]*?>A4 landscape</a>"), "EventValue", "Click" });
+            page = post(new[] { "EventGuid", Event(page, "class='ToolStripButton'[^\\n]*?GUID[^\\n]*?>Create New Plot</a>"), "EventValue", "" });
+            Assert.Contains("Not Captured", page);
+            string create = Event(page, "value='Create'[^\\n]*?GUID");
+            // The capture form over the session's map: the point, rotation and scale typed.
+            page = post(new[] { "EventGuid", Event(page, "class='ToolStripButton'[^\\n]*?GUID[^\\n]*?CaptureMap.gif"), "EventValue", "" });
+            string[] boxes = TextBoxes(page);
+            int n = boxes.Length;
+            page = post(new[] { "EventGuid", Event(page, "value='Capture Map'[^\\n]*?GUID"), "EventValue", "", boxes[n - 4], "1000", boxes[n - 3], "2000", boxes[n - 2], "0", boxes[n - 1], "250" });
+            Assert.Contains(">Captured<", page);
+            page = post(new[] { "EventGuid", create, "EventValue", "", TextBoxes(page)[0], "Pump station" });
+            Assert.Contains(">Pump station</a>", page);
+            Assert.Contains("<div class='DocumentFormCaption'>Plot preview", page);
+            // The preview's picture: the plot's maps rendered from the session's runtime maps.
+            string contentType;
+            byte[] png = browser.GetBytes("PlotLibraryExplorerInner.aspx?Target=BinaryStream&EventGuid=" + Regex.Match(page, "Target=BinaryStream&EventGuid=([0-9a-f-]+)").Groups[1].Value, out contentType);
+            Assert.Equal("image/png", contentType);
+            Assert.Equal(new byte[] { 0x89, (byte)'P', (byte)'N', (byte)'G' }, png.Take(4).ToArray());
         }
 
         [Fact]

@@ -95,11 +95,14 @@ namespace Renritor.Web.Site.Tests
         /// <summary>The bytes and content type of an address (an image).</summary>
         public byte[] GetBytes(string page, out string contentType)
         {
-            using (WebClient client = new WebClient())
+            HttpWebRequest request = (HttpWebRequest)WebRequest.Create(baseUrl + page);
+            request.CookieContainer = cookies;
+            using (HttpWebResponse response = (HttpWebResponse)request.GetResponse())
+            using (MemoryStream data = new MemoryStream())
             {
-                byte[] data = client.DownloadData(baseUrl + page);
-                contentType = client.ResponseHeaders["Content-Type"];
-                return data;
+                response.GetResponseStream().CopyTo(data);
+                contentType = response.ContentType;
+                return data.ToArray();
             }
         }
 

@@ -4,8 +4,9 @@ using Xunit;
 namespace Renritor.Web.Site.Tests
 {
     /// <summary>
-    /// urlaction.aspx's map jobs in a session signed in with the map server's map interface, the workspace open:
-    /// the URL-invoking service (158's plug-in, loaded at sign-in) runs the tasks, through the map logic and 133.
+    /// urlaction.aspx's map jobs in a session signed in with the map server's map interface, the workspace open and
+    /// the viewer's frame loaded: the URL-invoking service (158's plug-in, loaded at sign-in) runs the tasks, through
+    /// the map logic and 133, on the runtime map the viewer made.
     /// </summary>
     public class UrlActionTests : IClassFixture<Site>
     {
@@ -58,6 +59,8 @@ namespace Renritor.Web.Site.Tests
         public void ZoomByBoxZoomsTheViewerToTheBox()
         {
             string answer = OpenWorkspace().Get("urlaction.aspx?ACTION=ZOOM&BBOX=1000,2000,1100,2100");
+            // 100 m high on the viewer's 600 pixels (96 dpi) is about 1:630.
+            Assert.Contains("var scale=629.92", answer);
             Assert.Contains("MapWindow.TB_ZoomToView(1050,2050,scale,refresh);", answer);
             Assert.DoesNotContain("alert('", answer);
         }
