@@ -17,7 +17,7 @@ namespace Renritor.Web.Site.Tests
     public sealed class Site : IDisposable
     {
         public const string Service = "sitetest";
-        private readonly Process host;
+        private Process host;
 
         public Site()
         {
@@ -27,35 +27,33 @@ namespace Renritor.Web.Site.Tests
             string database = Path.Combine(out_, Service + ".db");
             File.Copy(Renritor.TestSupport.FormScript.SampleDatabase(Service), database, true);
 
-            TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
-            probe.Start();
-            int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-            probe.Stop();
-            BaseUrl = string.Format("http://127.0.0.1:{0}/appext/", port);
+            // The host is ready when it says it listens. Another program may take the free port before the host
+            // does (the host then ends): it starts again on another port. A busy machine may take minutes.
+            for (int attempt = 0; attempt < 5; attempt++)
+            {
+                TcpListener probe = new TcpListener(IPAddress.Loopback, 0);
+                probe.Start();
+                int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+                probe.Stop();
+                BaseUrl = string.Format("http://127.0.0.1:{0}/appext/", port);
 
-            ProcessStartInfo start = new ProcessStartInfo("mono",  string.Format("\"{0}\" --root \"{1}\" --port {2} --vpath /appext", Path.Combine(out_, "WebHost.exe"), Path.Combine(out_, "web"), port))
-            {
-                UseShellExecute = false,
-                RedirectStandardOutput = true,
-                RedirectStandardError = true
-            };
-            start.EnvironmentVariables["MONO_IOMAP"] = "all";
-            host = Process.Start(start);
-            host.OutputDataReceived += (s, e) => { };
-            host.ErrorDataReceived += (s, e) => { };
-            host.BeginOutputReadLine();
-            host.BeginErrorReadLine();
-            for (int i = 0; i < 100; i++)
-            {
-                try
+                ProcessStartInfo start = new ProcessStartInfo("mono",  string.Format("\"{0}\" --root \"{1}\" --port {2} --vpath /appext", Path.Combine(out_, "WebHost.exe"), Path.Combine(out_, "web"), port))
                 {
-                    using (TcpClient client = new TcpClient("127.0.0.1", port))
+                    UseShellExecute = false,
+                    RedirectStandardOutput = true,
+                    RedirectStandardError = true
+                };
+                start.EnvironmentVariables["MONO_IOMAP"] = "all";
+                ManualResetEvent listening = new ManualResetEvent(false);
+                host = Process.Start(start);
+                host.OutputDataReceived += (s, e) => { if (e.Data != null && e.Data.StartsWith("Listening on")) listening.Set(); };
+                host.ErrorDataReceived += (s, e) => { };
+                host.BeginOutputReadLine();
+                host.BeginErrorReadLine();
+                for (int i = 0; i < 1500 && !host.HasExited; i++)
+                    if (listening.WaitOne(200))
                         return;
-                }
-                catch (SocketException)
-                {
-                    Thread.Sleep(200);
-                }
+                Dispose();
             }
             throw new InvalidOperationException("The site host did not start.");
         }
@@ -65,10 +63,12 @@ namespace Renritor.Web.Site.Tests
         /// <summary>The build's out/ folder (the site is out/web).</summary>
         public string OutFolder { get; private set; }
 
+        /// <summary>Ends the host and waits for it: the next fixture copies the database it may still be writing.</summary>
         public void Dispose()
         {
             if (!host.HasExited)
                 host.Kill();
+            host.WaitForExit();
             host.Dispose();
         }
     }
