@@ -43,7 +43,7 @@ namespace Renritor.Web.Site.Tests
         {
             Browser browser = new Browser(site.BaseUrl);
             Assert.StartsWith("ExecuteNotLogIn<", browser.Get("TBWebPositionFinder.aspx"));
-            LoginTests.OpenWorkspace(browser);
+            MapPageTests.OpenMap(browser);
 
             string page = ChooseEntry(browser, "1");
             Assert.Contains("<option value=\"PVC\">PVC</option>", page);
@@ -57,6 +57,8 @@ namespace Renritor.Web.Site.Tests
             page = PostBack(browser, page, Field(page, "Dropdownlist2"), "3");
             page = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string> { { Field(page, "butOk"), "OK" } });
             Assert.Contains("WebCtrlPositionFinderStandardDisplay", page);
+            // Signed in with the map server's map interface, it is highlighted on the session's map.
+            Assert.Contains("<Class id=\\\"Wastewater:Manhole\\\"><ID>3</ID></Class>", page);
         }
 
         [Fact]
