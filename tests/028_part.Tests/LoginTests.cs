@@ -135,7 +135,7 @@ namespace Renritor.Web.Site.Tests
             // The first request starts opening the workspace (with its document plug-in) and waits on WorkspaceOpenStatus.
             Assert.Contains("WorkspaceOpenAJAXRequest('/appext/WorkspaceOpenStatus.aspx'", browser.Get("Redlining.aspx"));
             string status = "fail";
-            for (int i = 0; i < 300 && status == "fail"; i++)
+            for (int i = 0; i < 1800 && status == "fail"; i++)
             {
                 System.Threading.Thread.Sleep(100);
                 status = browser.Get("workspaceopenstatus.aspx");

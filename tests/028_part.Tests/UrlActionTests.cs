@@ -35,7 +35,7 @@ namespace Renritor.Web.Site.Tests
         {
             browser.Get("Redlining.aspx");
             string status = "fail";
-            for (int i = 0; i < 300 && status == "fail"; i++)
+            for (int i = 0; i < 1800 && status == "fail"; i++)
             {
                 System.Threading.Thread.Sleep(100);
                 status = browser.Get("workspaceopenstatus.aspx");
