@@ -21,7 +21,7 @@ namespace Renritor.Web.Site.Tests
 
         public Site()
         {
-            string repo = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", ".."));
+            string repo = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(Site).Assembly.Location), "..", "..", ".."));
             string out_ = Path.Combine(repo, "out");
             OutFolder = out_;
             string database = Path.Combine(out_, Service + ".db");

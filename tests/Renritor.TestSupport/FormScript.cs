@@ -137,7 +137,7 @@ namespace Renritor.TestSupport
                 using (IDbCommand command = connection.CreateCommand())
                 {
                     // One statement a command: Mono's SQLite provider now and then misparses the rest of a long script.
-                    foreach (string statement in File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "renritor.sql")).Split(new[] { ";\n" }, StringSplitOptions.None))
+                    foreach (string statement in File.ReadAllText(Path.Combine(Path.GetDirectoryName(typeof(FormScript).Assembly.Location), "renritor.sql")).Split(new[] { ";\n" }, StringSplitOptions.None))
                     {
                         if (!statement.Split('\n').Any(line => line.Trim().Length > 0 && !line.TrimStart().StartsWith("--")))
                             continue;
