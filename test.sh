@@ -24,7 +24,12 @@ for dll in tests/*.Tests/bin/*.Tests.dll; do
   name=$(basename "$dll" .dll)
   xml="out/test-results/$name.xml"
   rm -f "$xml"
-  HOME="$PWD/out/home" TMPDIR="$PWD/out/tmp" timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$xml"
+  # Mono's unload of a test domain now and then hangs on its timer thread after the tests have finished
+  # (no result is written then): such an assembly runs once more.
+  for try in 1 2; do
+    HOME="$PWD/out/home" TMPDIR="$PWD/out/tmp" timeout 300 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$xml"
+    [ -s "$xml" ] && break
+  done
   if [ -s "$xml" ]; then
     p=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' passed="[0-9]*"' | grep -o '[0-9]*')
     f=$(grep -o '<assembly [^>]*' "$xml" | grep -o ' failed="[0-9]*"' | grep -o '[0-9]*')
