@@ -21,19 +21,12 @@ namespace AecHost
 {
     public static class NativeBridge
     {
-        private static bool registered;
-
         [DllImport("AecLayerManagerUI", EntryPoint = "Host_Register")]
         private static extern void RegisterLayerManager(string name, IntPtr function);
 
         public static void Register()
         {
-            lock (typeof(NativeBridge))
-            {
-                if (registered) return;
-                registered = true;
-                NativeEntries.Register(RegisterLayerManager, typeof(NativeBridge));
-            }
+            NativeEntries.Register(RegisterLayerManager, typeof(NativeBridge));
         }
 
         private sealed class LayerStandard

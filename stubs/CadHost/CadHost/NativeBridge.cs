@@ -13,19 +13,12 @@ namespace CadHost
 {
     public static class NativeBridge
     {
-        private static bool registered;
-
         [DllImport("HostUser32", EntryPoint = "Host_Register")]
         private static extern void RegisterUser32(string name, IntPtr function);
 
         public static void Register()
         {
-            lock (typeof(NativeBridge))
-            {
-                if (registered) return;
-                registered = true;
-                NativeEntries.Register(RegisterUser32, typeof(NativeBridge));
-            }
+            NativeEntries.Register(RegisterUser32, typeof(NativeBridge));
         }
 
         private static readonly Dictionary<uint, uint> scanCodes = new Dictionary<uint, uint>();

@@ -24,12 +24,16 @@ namespace CadHost.Native
 
         private static readonly Sig_V_S missing = name => { throw new EntryPointNotFoundException(name); };
 
+        /// <summary>The libraries (by their registration function) already given their implementations.</summary>
+        private static readonly HashSet<MethodInfo> registered = new HashSet<MethodInfo>();
+
         /// <summary>Hands the library each [NativeEntry] method of the types given (a static method taking
-        /// and answering pointers, strings (UTF-16), bools, numbers), and the handler of entries left out.</summary>
+        /// and answering pointers, strings (UTF-16), bools, numbers), and the handler of entries left out; once.</summary>
         public static void Register(Action<string, IntPtr> register, params Type[] implementations)
         {
             lock (kept)
             {
+                if (!registered.Add(register.Method)) return;
                 kept.Add(missing);
                 register("missing", Marshal.GetFunctionPointerForDelegate(missing));
                 foreach (MethodInfo method in implementations.SelectMany(t => t.GetMethods(BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic)))

@@ -19,19 +19,12 @@ namespace CivilHost
 {
     public static class NativeBridge
     {
-        private static bool registered;
-
         [DllImport("C3D_BestFit9", EntryPoint = "Host_Register")]
         private static extern void RegisterBestFit(string name, IntPtr function);
 
         public static void Register()
         {
-            lock (typeof(NativeBridge))
-            {
-                if (registered) return;
-                registered = true;
-                NativeEntries.Register(RegisterBestFit, typeof(NativeBridge));
-            }
+            NativeEntries.Register(RegisterBestFit, typeof(NativeBridge));
         }
 
         [NativeEntry("bestfitalignment_dotNET")]
