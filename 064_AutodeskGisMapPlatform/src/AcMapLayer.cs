@@ -78,6 +78,7 @@ public class AcMapLayer : MgLayerBase {
 
   public override void SetName(string layerName) {
     MapApiPINVOKE.AcMapLayer_SetName(swigCPtr, layerName);
+    base.SetName(layerName);
   }
 
   public override void ForceRefresh() {

@@ -34,51 +34,35 @@ public class AsciiImportTests
         return output.ToString();
     }
 
-    [Fact]
-    public void ImportAsciiFileEndsAtTheCurrentMapOfTheNativeEngine()
-    {
-        bool result = true;
-        string output = Run("", () => result = AsciiImportBridge.ImportASCIIFile(Path.Combine(Folder, "samples", "points.penzdc")));
-        Assert.False(result);
-        Assert.Contains("; error: System.DllNotFoundException", output);
-        Assert.Contains("Cannot load spatial context", output);
-    }
-
     static T Field<T>(object owner, string name)
     {
         return (T)owner.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(owner);
     }
 
-    // Behind the map read: the dialog on the drawing's system (the bridge's userCS), the file's
-    // system typed into the coordinate-system dialog, format PENZDC, OK (its progress window); then
-    // the import as the bridge runs it after OK, under its progress window.
+    // The add-on's call: the current map's SRS (the drawing's UTM84-10N) for the dialog, the file's
+    // system typed into the coordinate-system dialog, format PENZDC, OK; then the import under its
+    // progress window.
     [Fact]
-    public void ImportInsertsTheDefaultBlockPerPointConvertedToTheDrawingsSystem()
+    public void ImportAsciiFileInsertsTheDefaultBlockPerPointConvertedToTheMapsSystem()
     {
         var inserted = new System.Collections.Generic.List<string>();
+        bool result = false;
         Run("LL84\n", () =>
         {
-            object processor = Activator.CreateInstance(Part.GetType("Autodesk.Gis.Map.AsciiImport.UI.AsciiImportProcessor"), true);
-            MgCoordinateSystem drawing = new MgCoordinateSystemFactory().CreateFromCode("UTM84-10N");
-            using (Form dialog = (Form)Activator.CreateInstance(Part.GetType("Autodesk.Gis.Map.AsciiImport.UI.AsciiImportUI"),
-                new object[] { Path.Combine(Folder, "samples", "points.penzdc"), processor, drawing }))
+            Autodesk.Gis.Map.HostMapApplicationServices.Application.ActiveProject.Projection = "UTM84-10N";
+            EventHandler answer = null;
+            answer = (s, e) =>
             {
-                dialog.Shown += (s, e) =>
-                {
-                    ComboBox format = Field<ComboBox>(dialog, "cboFormat");
-                    format.SelectedItem = format.Items.Cast<object>().First(f => f.ToString().EndsWith("(*.PENZDC)"));
-                    Field<Button>(dialog, "btnEditCoordSys").PerformClick();
-                    Field<Button>(dialog, "btnOk").PerformClick();
-                };
-                Assert.Equal(DialogResult.OK, dialog.ShowDialog());
-                using (var progress = new ProgressIndicator())
-                {
-                    processor.GetType().GetProperty("CancelHandler").SetValue(processor, Activator.CreateInstance(Part.GetType("Autodesk.Gis.Map.AsciiImport.UI.IOCancelHandler"), progress));
-                    progress.Start("Import ASCII File", "", 1);
-                    Assert.True((bool)processor.GetType().GetMethod("Import").Invoke(processor,
-                        new[] { dialog.GetType().GetProperty("FileName").GetValue(dialog), dialog.GetType().GetProperty("SelectedFormat").GetValue(dialog), 1.0 }));
-                }
-            }
+                Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "AsciiImportUI");
+                if (dialog == null) return;
+                Application.Idle -= answer;
+                ComboBox format = Field<ComboBox>(dialog, "cboFormat");
+                format.SelectedItem = format.Items.Cast<object>().First(f => f.ToString().EndsWith("(*.PENZDC)"));
+                Field<Button>(dialog, "btnEditCoordSys").PerformClick();
+                Field<Button>(dialog, "btnOk").PerformClick();
+            };
+            Application.Idle += answer;
+            result = AsciiImportBridge.ImportASCIIFile(Path.Combine(Folder, "samples", "points.penzdc"));
             Database db = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database;
             using (Transaction tr = db.TransactionManager.StartTransaction())
             {
@@ -91,6 +75,7 @@ public class AsciiImportTests
                 }
             }
         });
+        Assert.True(result);
         Assert.Equal(new[] { "Map_Survey_Point 544047.4 4178195.3 PTNUM=1 ELEV=10.5 DESC=TREE", "Map_Survey_Point 544922.3 4179309.5 PTNUM=2 ELEV=11.25 DESC=POLE" }, inserted);
     }
 }

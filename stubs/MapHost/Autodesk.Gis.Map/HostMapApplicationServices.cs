@@ -35,12 +35,13 @@ namespace Autodesk.Gis.Map
         /// <summary>Raised when a drawing's project is made, the first time it is asked for.</summary>
         public event ProjectOpenedEventHandler ProjectOpened;
 
-        /// <summary>The project of the active drawing.</summary>
+        /// <summary>The project of the active drawing (null where the CAD program has no drawing open).</summary>
         public ProjectModel ActiveProject
         {
             get
             {
-                Document document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
+                DocumentCollection documents = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager;
+                Document document = documents == null ? null : documents.MdiActiveDocument;
                 return document == null ? null : GetProject(document.Database);
             }
         }
@@ -51,8 +52,9 @@ namespace Autodesk.Gis.Map
             get
             {
                 var list = new List<ProjectModel>();
-                foreach (Document document in Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager)
-                    list.Add(GetProject(document.Database));
+                if (Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager != null)
+                    foreach (Document document in Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager)
+                        list.Add(GetProject(document.Database));
                 return list;
             }
         }

@@ -45,7 +45,8 @@ namespace MapHost
             return (T)MgObject.GetTarget(handle);
         }
 
-        // Which wrapper createObject builds for a handle: its class id, namespace and class name.
+        // Which wrapper createObject builds for a handle: its class id (past the ids the wrappers' class map
+        // holds, so that the names decide), namespace and class name.
         private static readonly Dictionary<string, int> classIds = new Dictionary<string, int>();
         private static readonly Dictionary<string, IntPtr> names = new Dictionary<string, IntPtr>();
 
@@ -68,7 +69,7 @@ namespace MapHost
             {
                 int id;
                 if (!classIds.TryGetValue(type, out id))
-                    classIds[type] = id = 30000 + classIds.Count;
+                    classIds[type] = id = 100000 + classIds.Count;
                 return id;
             }
         }

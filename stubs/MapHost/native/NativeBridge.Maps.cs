@@ -1,0 +1,290 @@
+// Stand-in for the map add-on's native engine: each drawing's map (its name, layers and groups, the
+// drawing's coordinate system as its SRS, metres per drawing unit, zooms on the drawing's view) and its
+// layers (a feature class of a feature source in the map server stand-in's library: name, visibility,
+// class definition, features selected and extents read through the feature service stand-in).
+using System;
+using System.Linq;
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+using System.Xml.Linq;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.EditorInput;
+using Autodesk.AutoCAD.Runtime;
+using Autodesk.Gis.Map;
+using Autodesk.Gis.Map.Platform;
+using Autodesk.Gis.Map.Project;
+using CadHost.Native;
+using OSGeo.MapGuide;
+
+namespace MapHost
+{
+    /// <summary>A drawing's map as the engine keeps it.</summary>
+    internal sealed class EngineMap
+    {
+        internal EngineMap(ProjectModel project) { Project = project; }
+
+        public readonly ProjectModel Project;
+        public string Name = "Map";
+        public readonly MgLayerCollection Layers = new MgLayerCollection();
+        public readonly MgLayerGroupCollection Groups = new MgLayerGroupCollection();
+    }
+
+    /// <summary>What the engine keeps of a layer besides what its wrappers carry.</summary>
+    internal sealed class LayerState
+    {
+        public bool Visible = true;
+    }
+
+    /// <summary>A layer group: its name.</summary>
+    internal sealed class EngineGroup
+    {
+        public string Name;
+    }
+
+    /// <summary>The arguments of a map's layer or group event: the layer's or group's name.</summary>
+    internal sealed class MappingEvent
+    {
+        public string Name;
+    }
+
+    public static partial class NativeBridge
+    {
+        private static readonly ConditionalWeakTable<ProjectModel, EngineMap> maps = new ConditionalWeakTable<ProjectModel, EngineMap>();
+        private static readonly ConditionalWeakTable<MgLayerBase, LayerState> layerStates = new ConditionalWeakTable<MgLayerBase, LayerState>();
+
+        /// <summary>The map of a drawing's project (made when first asked for).</summary>
+        internal static EngineMap MapOf(ProjectModel project)
+        {
+            return maps.GetValue(project, p => new EngineMap(p));
+        }
+
+        // The map of a program that runs without a drawing (a program of its own, such as Bulk Copy).
+        private static readonly EngineMap alone = new EngineMap(new ProjectModel(null));
+
+        internal static EngineMap CurrentMap
+        {
+            get
+            {
+                ProjectModel project = HostMapApplicationServices.Application.ActiveProject;
+                return project == null ? alone : MapOf(project);
+            }
+        }
+
+        /// <summary>The engine's layer behind a layer wrapper's handle.</summary>
+        internal static MgLayerBase Layer(IntPtr handle)
+        {
+            return Target<MgLayerBase>(handle);
+        }
+
+        internal static LayerState StateOf(MgLayerBase layer)
+        {
+            return layerStates.GetOrCreateValue(layer);
+        }
+
+        internal static MgFeatureService FeatureService
+        {
+            get { return (MgFeatureService)new MgSiteConnection().CreateService(MgServiceType.FeatureService); }
+        }
+
+        internal static MgResourceService ResourceService
+        {
+            get { return (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService); }
+        }
+
+        [NativeEntry("CSharp_AcMapMap_GetCurrentMapInternal")]
+        private static IntPtr GetCurrentMap()
+        {
+            return Handle(CurrentMap, Platform + "AcMapMap");
+        }
+
+        [NativeEntry("CSharp_AcMapMap_GetName")]
+        private static IntPtr MapGetName(IntPtr map)
+        {
+            return NativeEntries.String(Target<EngineMap>(map).Name);
+        }
+
+        [NativeEntry("CSharp_AcMapMap_GetLayers")]
+        private static IntPtr MapGetLayers(IntPtr map)
+        {
+            return Handle(Target<EngineMap>(map).Layers);
+        }
+
+        [NativeEntry("CSharp_AcMapMap_GetLayerGroups")]
+        private static IntPtr MapGetLayerGroups(IntPtr map)
+        {
+            return Handle(Target<EngineMap>(map).Groups);
+        }
+
+        /// <summary>The WKT of the drawing's coordinate system; empty where the drawing has none.</summary>
+        [NativeEntry("CSharp_AcMapMap_GetMapSRS")]
+        private static IntPtr MapGetSrs(IntPtr map)
+        {
+            string code = Target<EngineMap>(map).Project.Projection;
+            return NativeEntries.String(code.Length == 0 ? string.Empty : new MgCoordinateSystemFactory().ConvertCoordinateSystemCodeToWkt(code));
+        }
+
+        /// <summary>Metres per drawing unit: from the drawing's coordinate system (a degree on the equator for
+        /// longitude/latitude), else from its insertion units.</summary>
+        [NativeEntry("CSharp_AcMapMap_GetMetersPerWorldUnitInternal")]
+        private static double MetersPerWorldUnit(long database)
+        {
+            var drawing = (Database)GCHandle.FromIntPtr(new IntPtr(database)).Target;
+            ProjectModel project = HostMapApplicationServices.Application.Projects.Cast<ProjectModel>().First(p => p.Database == drawing);
+            if (project.Projection.Length > 0)
+                return new MgCoordinateSystemFactory().CreateFromCode(project.Projection).GetProjectionCode() == MgCoordinateSystemProjectionCode.LL ? Math.PI * 6378137.0 / 180 : 1;
+            return drawing.Insunits == UnitsValue.Undefined ? 1 : UnitsConverter.GetConversionFactor(drawing.Insunits, UnitsValue.Meters);
+        }
+
+        /// <summary>Sets the drawing's view on the envelope.</summary>
+        [NativeEntry("CSharp_AcMapMap_ZoomToExtent")]
+        private static void MapZoomToExtent(IntPtr map, IntPtr envelope)
+        {
+            ZoomTo(Target<MgEnvelope>(envelope));
+        }
+
+        private static void ZoomTo(MgEnvelope extent)
+        {
+            if (extent == null || extent.IsNull()) return;
+            Editor editor = Application.DocumentManager.MdiActiveDocument.Editor;
+            ViewTableRecord view = editor.GetCurrentView();
+            view.CenterPoint = new Autodesk.AutoCAD.Geometry.Point2d((extent.LowerLeft.X + extent.UpperRight.X) / 2, (extent.LowerLeft.Y + extent.UpperRight.Y) / 2);
+            view.Width = extent.GetWidth();
+            view.Height = extent.GetHeight();
+            editor.SetCurrentView(view);
+        }
+
+        /// <summary>A layer of a layer definition in the library (its feature source and class), named after it.</summary>
+        [NativeEntry("CSharp_AcMapLayer_Create")]
+        private static IntPtr LayerCreate(IntPtr layerDefinition, IntPtr resourceService)
+        {
+            var definition = Target<MgResourceIdentifier>(layerDefinition);
+            var service = Target<MgResourceService>(resourceService) ?? ResourceService;
+            XElement vector = XDocument.Parse(service.GetResourceContent(definition).ToString()).Root.Elements().First();
+            var layer = new AcMapLayer(IntPtr.Zero, false);
+            layer.Define(definition.GetName(), definition,
+                (string)vector.Elements().FirstOrDefault(e => e.Name.LocalName == "ResourceId"),
+                (string)vector.Elements().FirstOrDefault(e => e.Name.LocalName == "FeatureName"));
+            return Handle(layer, Platform + "AcMapLayer");
+        }
+
+        [NativeEntry("CSharp_AcMapLayer_SetName")]
+        private static void LayerSetName(IntPtr handle, string name)
+        {
+            MgLayerBase layer = Layer(handle);
+            layer.Define(name, layer.GetLayerDefinition(), layer.GetFeatureSourceId(), layer.GetFeatureClassName());
+            RaiseLayerModified(layer);
+        }
+
+        [NativeEntry("CSharp_AcMapLayer_IsVisible")]
+        private static bool LayerIsVisible(IntPtr handle)
+        {
+            return StateOf(Layer(handle)).Visible;
+        }
+
+        [NativeEntry("CSharp_AcMapLayer_SetVisible")]
+        private static void LayerSetVisible(IntPtr handle, bool visible)
+        {
+            StateOf(Layer(handle)).Visible = visible;
+            RaiseLayerModified(Layer(handle));
+        }
+
+        [NativeEntry("CSharp_AcMapLayer_ForceRefresh__SWIG_0")]
+        private static void LayerForceRefresh(IntPtr handle)
+        {
+        }
+
+        private static string[] SchemaAndClass(MgLayerBase layer)
+        {
+            string qualified = layer.GetFeatureClassName();
+            int colon = qualified.IndexOf(':');
+            return colon < 0 ? new[] { string.Empty, qualified } : new[] { qualified.Substring(0, colon), qualified.Substring(colon + 1) };
+        }
+
+        [NativeEntry("CSharp_AcMapLayer_GetClassDefinition")]
+        private static IntPtr LayerGetClassDefinition(IntPtr handle)
+        {
+            MgLayerBase layer = Layer(handle);
+            string[] name = SchemaAndClass(layer);
+            return Handle(FeatureService.GetClassDefinition(new MgResourceIdentifier(layer.GetFeatureSourceId()), name[0], name[1]));
+        }
+
+        [NativeEntry("CSharp_AcMapLayer_SelectFeatures")]
+        private static IntPtr LayerSelectFeatures(IntPtr handle, IntPtr options)
+        {
+            MgLayerBase layer = Layer(handle);
+            return Handle(FeatureService.SelectFeatures(new MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), Target<MgFeatureQueryOptions>(options)));
+        }
+
+        /// <summary>The envelope of the layer's features' geometries.</summary>
+        [NativeEntry("CSharp_AcMapLayer_GetExtents")]
+        private static IntPtr LayerGetExtents(IntPtr handle)
+        {
+            return Handle(Extents(Layer(handle)));
+        }
+
+        internal static MgEnvelope Extents(MgLayerBase layer)
+        {
+            MgFeatureReader reader = FeatureService.SelectFeatures(new MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), null);
+            string geometry = reader.GetClassDefinition().GetDefaultGeometryPropertyName();
+            double minX = double.MaxValue, minY = double.MaxValue, maxX = double.MinValue, maxY = double.MinValue;
+            var agf = new MgAgfReaderWriter();
+            try
+            {
+                while (!string.IsNullOrEmpty(geometry) && reader.ReadNext())
+                {
+                    if (reader.IsNull(geometry)) continue;
+                    MgEnvelope e = agf.Read(reader.GetGeometry(geometry)).Envelope();
+                    minX = Math.Min(minX, e.LowerLeft.X); minY = Math.Min(minY, e.LowerLeft.Y);
+                    maxX = Math.Max(maxX, e.UpperRight.X); maxY = Math.Max(maxY, e.UpperRight.Y);
+                }
+            }
+            finally
+            {
+                reader.Close();
+            }
+            return minX > maxX ? new MgEnvelope() : new MgEnvelope(minX, minY, maxX, maxY);
+        }
+
+        [NativeEntry("CSharp_AcMapLayer_ZoomToLayer")]
+        private static void LayerZoomTo(IntPtr handle)
+        {
+            ZoomTo(Extents(Layer(handle)));
+        }
+
+        [NativeEntry("CSharp_new_AcMapLayerGroup")]
+        private static IntPtr NewLayerGroup(string name)
+        {
+            return Handle(new EngineGroup { Name = name }, Platform + "AcMapLayerGroup");
+        }
+
+        [NativeEntry("CSharp_AcMapLayerGroup_GetName")]
+        private static IntPtr LayerGroupGetName(IntPtr handle)
+        {
+            return NativeEntries.String(Target<EngineGroup>(handle).Name);
+        }
+
+        /// <summary>The map whose layers hold the layer (the current map where none does).</summary>
+        private static EngineMap MapHolding(MgLayerBase layer)
+        {
+            foreach (ProjectModel project in HostMapApplicationServices.Application.Projects)
+            {
+                EngineMap map = MapOf(project);
+                if (map.Layers.Any(l => Target<MgLayerBase>(MgDisposable.getCPtr(l)) == layer))
+                    return map;
+            }
+            return CurrentMap;
+        }
+
+        [NativeEntry("CSharp_AcMapMappingEventArgs_GetName")]
+        private static IntPtr MappingEventGetName(IntPtr handle)
+        {
+            return NativeEntries.String(Target<MappingEvent>(handle).Name);
+        }
+
+        private static void RaiseLayerModified(MgLayerBase layer)
+        {
+            Raise("AcMapMap_LayerModified", MapHolding(layer), new MappingEvent { Name = layer.GetName() }, "AcMapMappingEventArgs");
+        }
+    }
+}
