@@ -4,6 +4,7 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Autodesk.Gis.GeoSpatialPlatform.UI;
+using Autodesk.Gis.Map.Platform;
 using Autodesk.Gis.Map.UI.DataExtension;
 using Autodesk.Gis.ObjectModels.FeatureSource;
 using CadHost;
@@ -55,6 +56,35 @@ public class DataExtensionTests
         var output = new StringWriter();
         Host.Run(new[] { Plugin }, new StringReader(script), output);
         return output.ToString();
+    }
+
+    /// <summary>Runs the script in a drawing whose current map has a layer showing ParcelsExtension.</summary>
+    static string RunWithExtensionLayer(string script)
+    {
+        var output = new StringWriter();
+        bool added = false;
+        var lines = new StringReader(script);
+        Host.Run(new[] { Plugin }, new Script(() =>
+        {
+            if (!added)
+            {
+                added = true;
+                var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
+                var id = new MgResourceIdentifier(Folder + "ParcelsExtension.LayerDefinition");
+                resources.SetResource(id, new MgByteReader("<LayerDefinition><VectorLayerDefinition><ResourceId>" + Folder + "Parcels.FeatureSource</ResourceId>"
+                    + "<FeatureName>Default:ParcelsExtension</FeatureName></VectorLayerDefinition></LayerDefinition>", MgMimeType.Xml), null);
+                AcMapMap.GetCurrentMap().GetLayers().Add(AcMapLayer.Create(id, resources));
+            }
+            return lines.ReadLine();
+        }), output);
+        return output.ToString();
+    }
+
+    sealed class Script : TextReader
+    {
+        private readonly Func<string> next;
+        public Script(Func<string> next) { this.next = next; }
+        public override string ReadLine() { return next(); }
     }
 
     /// <summary>Answers the join dialog when it shows, as a user would.</summary>
@@ -120,33 +150,28 @@ public class DataExtensionTests
         Assert.Equal(RelateTypeEnum.LeftOuter, join.RelateType);
         Assert.Equal(("ID", "Parcel"), (join.RelatePropertys.Single().FeatureClassProperty, join.RelatePropertys.Single().AttributeClassProperty));
 
-        // MapAppendJoin's and MapEditJoin's dialogs (the commands' layer check ends at the native map
-        // engine, see README): a second join to Owners is appended; the edit dialog shows the first as stored.
+        // MapAppendJoin and MapEditJoin on the extension a map layer shows: a second join to Owners is
+        // appended; the edit dialog shows the first as stored.
         AnswerJoinDialog(dialog =>
         {
             JoinOwnersOnParcel(dialog);
             Field<Button>(dialog, "btnOK").PerformClick();
         });
-        using (var append = new JoinsForm())
-        {
-            append.InitializeToAppend("Parcels", "ParcelsExtension");
-            Assert.Equal(DialogResult.OK, append.ShowDialog());
-        }
+        output = RunWithExtensionLayer("MapAppendJoin\nParcels\nParcelsExtension\n");
         Assert.Equal(new[] { "Owners", "Owners2" }, Parcels().Extensions.Single(x => x.Name == "ParcelsExtension").AttributeRelates.Select(r => r.Name).ToArray());
 
+        bool shown = false;
         AnswerJoinDialog(dialog =>
         {
             Assert.Equal("Owners", ((Autodesk.Gis.Map.DataTableDataName)Field<DataNameComboBoxTree>(dialog, "SecondaryDataTableComboBoxTree").SelectedDataName).DataTable);
             Assert.True(Field<RadioButton>(dialog, "LeftOuterJoinRadioButton").Checked);
             var pair = (string[])Field<JoinSecondaryKeyComboBoxGrid>(dialog, "JoinSecondaryKeyComboBoxGrid").SelectedAttributesPairs[0];
             Assert.Equal(new[] { "ID", "Parcel" }, pair);
+            shown = true;
             Field<Button>(dialog, "btnCancel").PerformClick();
         });
-        using (var edit = new JoinsForm())
-        {
-            edit.InitializeToEdit("Parcels", "ParcelsExtension", "Owners");
-            Assert.Equal(DialogResult.Cancel, edit.ShowDialog());
-        }
+        output = RunWithExtensionLayer("MapEditJoin\nParcels\nParcelsExtension\nOwners\n");
+        Assert.True(shown, output);
     }
 
     [Fact]

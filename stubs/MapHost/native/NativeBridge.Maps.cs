@@ -34,6 +34,8 @@ namespace MapHost
     internal sealed class LayerState
     {
         public bool Visible = true;
+        // The ids of the features checked out for editing and not yet saved.
+        public readonly MgBatchPropertyCollection EditSet = new MgBatchPropertyCollection();
     }
 
     /// <summary>A layer group: its name.</summary>
@@ -250,6 +252,31 @@ namespace MapHost
         private static void LayerZoomTo(IntPtr handle)
         {
             ZoomTo(Extents(Layer(handle)));
+        }
+
+        /// <summary>The ids of the layer's features in its edit set (none until features are checked out).</summary>
+        [NativeEntry("CSharp_AcMapLayer_GetIdsOfEditSetFeatures")]
+        private static IntPtr LayerGetIdsOfEditSetFeatures(IntPtr handle)
+        {
+            var ids = new MgBatchPropertyCollection();
+            foreach (MgPropertyCollection id in StateOf(Layer(handle)).EditSet)
+                ids.Add(id);
+            return Handle(ids);
+        }
+
+        /// <summary>The engine's layers write their edits straight to the feature source: edit mode 1
+        /// (direct update).</summary>
+        [NativeEntry("CSharp_AcMapLayer_GetEditMode")]
+        private static int LayerGetEditMode(IntPtr handle)
+        {
+            return 1;
+        }
+
+        /// <summary>The edit set's changes are in the feature source already (the layer writes through): the set empties.</summary>
+        [NativeEntry("CSharp_AcMapLayer_SaveFeatureChanges")]
+        private static void LayerSaveFeatureChanges(IntPtr handle, IntPtr options)
+        {
+            StateOf(Layer(handle)).EditSet.Clear();
         }
 
         [NativeEntry("CSharp_new_AcMapLayerGroup")]
