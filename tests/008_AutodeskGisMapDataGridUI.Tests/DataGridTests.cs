@@ -110,7 +110,7 @@ public class DataGridTests
     }
 
     /// <summary>Runs the script; while the palette shows, the check runs on its form, then the palette is closed.</summary>
-    static string Run(string script, Action<GridForm> check = null)
+    static string Run(string script, Action<GridForm> check = null, Action inDrawing = null)
     {
         var timer = new Timer { Interval = 100 };
         Exception failure = null;
@@ -131,7 +131,12 @@ public class DataGridTests
         };
         timer.Start();
         var output = new StringWriter();
-        Host.Run(new[] { Plugin }, new StringReader(script), output);
+        var lines = new StringReader(script);
+        Host.Run(new[] { Plugin }, new Script(() =>
+        {
+            if (inDrawing != null) { inDrawing(); inDrawing = null; }
+            return lines.ReadLine();
+        }), output);
         timer.Stop();
         if (failure != null)
             throw new Exception(output.ToString(), failure);
@@ -145,6 +150,29 @@ public class DataGridTests
         string output = Run(File.ReadAllText(Path.Combine(Samples, "MapDataGridPlus.txt")), form => names = Column(form, "Name"));
         Assert.Equal(new[] { "Oak Lane", "Mill Road", "Oakwood" }, names);
         Assert.Contains("StringMapDataGridCmdPromptFeatureSource", output);
+    }
+
+    sealed class Script : TextReader
+    {
+        private readonly Func<string> next;
+        public Script(Func<string> next) { this.next = next; }
+        public override string ReadLine() { return next(); }
+    }
+
+    // +MapDataGrid on a layer of the current map (Lots, over the Parcels class): its features.
+    [Fact]
+    public void PlusMapDataGridShowsTheFeaturesOfAMapLayer()
+    {
+        string[] names = null;
+        Run("+MapDataGrid\n\n\n\nLots\n", form => names = Column(form, "Name"), () =>
+        {
+            var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
+            var id = new MgResourceIdentifier(Folder + "Lots.LayerDefinition");
+            resources.SetResource(id, new MgByteReader("<LayerDefinition><VectorLayerDefinition><ResourceId>" + Folder + "Parcels.FeatureSource</ResourceId>"
+                + "<FeatureName>Default:Parcels</FeatureName></VectorLayerDefinition></LayerDefinition>", MgMimeType.Xml), null);
+            Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap().GetLayers().Add(Autodesk.Gis.Map.Platform.AcMapLayer.Create(id, resources));
+        });
+        Assert.Equal(new[] { "Oak Lane", "Mill Road", "Oakwood" }, names);
     }
 
     [Fact]
