@@ -64,6 +64,27 @@ public class MapPublishTests
         }
     }
 
+    // Two layers of one name from different folders, each with its own feature source of one name:
+    // each gets its own id in the site's folder and keeps pointing at its own source.
+    [Fact]
+    public void ResourcesOfOneNameFromDifferentFoldersArePublishedApart()
+    {
+        MgResourceIdentifier map = MakeMap("Port");
+        Put("Library://Work/Other/Roads.FeatureSource", "<FeatureSource><Provider>OSGeo.SHP</Provider></FeatureSource>");
+        Put("Library://Work/Other/Roads.LayerDefinition", "<LayerDefinition><VectorLayerDefinition><ResourceId>Library://Work/Other/Roads.FeatureSource</ResourceId></VectorLayerDefinition></LayerDefinition>");
+        Put(map.ToString(), "<MapDefinition><MapLayer><Name>Roads</Name><ResourceId>Library://Work/Port/Roads.LayerDefinition</ResourceId></MapLayer>"
+            + "<MapLayer><Name>Other roads</Name><ResourceId>Library://Work/Other/Roads.LayerDefinition</ResourceId></MapLayer></MapDefinition>");
+        MapPublisher publisher = MapPublisher.GetMapPublisher();
+        publisher.Connect(Site, "author", "");
+        publisher.UploadMap("Library://Published/", PublishingOptions.Overwrite, new AcMapMgpLog(), Repository, map, "Port");
+        string published = Repository.GetResourceContent(new MgResourceIdentifier("Library://Published/Port/Port.MapDefinition")).ToString();
+        Assert.Contains("Library://Published/Port/Roads.LayerDefinition", published);
+        Assert.Contains("Library://Published/Port/Roads (1).LayerDefinition", published);
+        Assert.Contains("Library://Published/Port/Roads (1).FeatureSource", Repository.GetResourceContent(new MgResourceIdentifier("Library://Published/Port/Roads (1).LayerDefinition")).ToString());
+        Assert.Contains("OSGeo.SHP", Repository.GetResourceContent(new MgResourceIdentifier("Library://Published/Port/Roads (1).FeatureSource")).ToString());
+        Assert.Contains("OSGeo.SDF", Repository.GetResourceContent(new MgResourceIdentifier("Library://Published/Port/Roads.FeatureSource")).ToString());
+    }
+
     [Fact]
     public void ASiteOnAnotherMachineDoesNotConnect()
     {

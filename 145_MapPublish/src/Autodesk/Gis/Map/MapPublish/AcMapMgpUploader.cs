@@ -112,7 +112,11 @@ namespace Autodesk.Gis.Map.MapPublish
         private void NewId(AcMapMgpResource resource)
         {
             var id = new MgResourceIdentifier(resource.ResourceId);
-            m_newIds[resource.ResourceId] = m_folder + id.GetName() + "." + id.GetResourceType();
+            string newId = m_folder + id.GetName() + "." + id.GetResourceType();
+            // A resource of the same name from another folder is numbered, as a new copy's folder is.
+            for (int n = 1; m_newIds.ContainsValue(newId); n++)
+                newId = m_folder + id.GetName() + " (" + n + ")." + id.GetResourceType();
+            m_newIds[resource.ResourceId] = newId;
         }
 
         public override void Visit(AcMapMgpResource resource)

@@ -95,7 +95,8 @@ namespace Autodesk.Gis.Map.MapPublish
         /// <summary>The CAD program's status bar shows publishing progress on its command line here.</summary>
         private void SetStatusBarProgressMeterPos(int pos)
         {
-            var document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
+            var documents = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager;
+            var document = documents == null ? null : documents.MdiActiveDocument;
             if (m_bProgressbarStarted && document != null)
                 document.Editor.WriteMessage("\nPublishing {0}%", pos);
         }
