@@ -101,12 +101,15 @@ public class MapPublishTests
     }
 
     // MAPPUBLISHTOMAPGUIDE through CadHost: log in, make a folder, delete a referenced feature source
-    // (confirmed), publish the current map (which ends at the native map engine), close. Each step
-    // waits for its window; the clicks that open a modal window are posted.
+    // (confirmed), publish the current map (a layer of Bay's roads), close. Each step waits for its
+    // window; the clicks that open a modal window are posted.
     [Fact]
     public void MapPublishToMapGuideLogsInBrowsesAndEditsTheSiteLibrary()
     {
         MakeMap("Harbour");
+        var roads = new MgResourceIdentifier("Library://Work/Bay/Roads.LayerDefinition");
+        MakeMap("Bay");
+        string status = null;
         var steps = new Queue<Func<Form[], bool>>();
         var shown = new List<string>();
         string[] rootNodes = null;
@@ -114,6 +117,7 @@ public class MapPublishTests
         {
             Form main = forms.FirstOrDefault(f => f.Name == "FormMapPublish");
             if (main == null) return false;
+            Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap().GetLayers().Add(Autodesk.Gis.Map.Platform.AcMapLayer.Create(roads, Repository));
             Find<ComboBox>(main, "comboBoxSite").Text = Site;
             main.BeginInvoke((Action)(() => Find<Button>(main, "buttonLogin").PerformClick()));
             return true;
@@ -157,16 +161,14 @@ public class MapPublishTests
         });
         steps.Enqueue(forms =>
         {
-            Form box = forms.FirstOrDefault(f => f.Text == "Map Publish");
-            if (box == null) return false;
-            shown.Add(box.Text);
-            box.Close();
-            return true;
-        });
-        steps.Enqueue(forms =>
-        {
             Form main = forms.First(f => f.Name == "FormMapPublish");
-            if (forms.Any(f => f.Text == "Map Publish")) return false;
+            status = Find<Label>(main, "labelStatus").Text;
+            Form error = forms.FirstOrDefault(f => f.Text == "Map Publish");
+            if (error != null)
+                status = (string)error.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(error);
+            else if (!status.StartsWith("Published "))
+                return false;
+            error?.Close();
             main.Close();
             return true;
         });
@@ -189,7 +191,12 @@ public class MapPublishTests
         Assert.True(Repository.ResourceExists(new MgResourceIdentifier("Library://New Folder/")));
         Assert.Equal("ConfirmationDialog.ReferencedResource", shown[0]);
         Assert.False(Repository.ResourceExists(new MgResourceIdentifier("Library://Work/Harbour/Roads.FeatureSource")));
-        // Publishing reads the current map from the native map engine, which is not here: its error is shown.
-        Assert.Equal("Map Publish", shown[1]);
+        // The current map's definition, its layer and the layer's feature source are in the site's folder.
+        Assert.True(status.StartsWith("Published "), status);
+        string map = status.Substring("Published ".Length);
+        string published = Repository.GetResourceContent(new MgResourceIdentifier(map)).ToString();
+        string layer = map.Substring(0, map.LastIndexOf('/') + 1) + "Roads.LayerDefinition";
+        Assert.Contains(layer, published);
+        Assert.Contains("Roads.FeatureSource", Repository.GetResourceContent(new MgResourceIdentifier(layer)).ToString());
     }
 }

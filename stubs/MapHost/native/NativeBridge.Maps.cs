@@ -118,6 +118,22 @@ namespace MapHost
             return Handle(Target<EngineMap>(map).Groups);
         }
 
+        /// <summary>The map's definition, written for it into the library (the add-on's maps folder): its coordinate
+        /// system and its layers (each layer's definition in the library), top layer first.</summary>
+        [NativeEntry("CSharp_AcMapMap_GetMapDefinition")]
+        private static IntPtr MapGetMapDefinition(IntPtr handle)
+        {
+            EngineMap map = Target<EngineMap>(handle);
+            var definition = new MgResourceIdentifier("Library://AcMap/Maps/" + map.Name + ".MapDefinition");
+            var document = new XElement("MapDefinition", new XElement("Name", map.Name),
+                new XElement("CoordinateSystem", map.Project.Projection.Length == 0 ? "" : new MgCoordinateSystemFactory().ConvertCoordinateSystemCodeToWkt(map.Project.Projection)),
+                map.Layers.Where(l => l.GetLayerDefinition() != null).Select(l => new XElement("MapLayer",
+                    new XElement("Name", l.GetName()), new XElement("ResourceId", l.GetLayerDefinition().ToString()),
+                    new XElement("Selectable", l.Selectable), new XElement("Visible", StateOf(Layer(MgDisposable.getCPtr(l))).Visible))));
+            ResourceService.SetResource(definition, new MgByteReader(document.ToString(), MgMimeType.Xml), null);
+            return Handle(definition);
+        }
+
         /// <summary>The WKT of the drawing's coordinate system; empty where the drawing has none.</summary>
         [NativeEntry("CSharp_AcMapMap_GetMapSRS")]
         private static IntPtr MapGetSrs(IntPtr map)
