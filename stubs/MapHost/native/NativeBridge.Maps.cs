@@ -38,6 +38,12 @@ namespace MapHost
         public readonly MgBatchPropertyCollection EditSet = new MgBatchPropertyCollection();
     }
 
+    /// <summary>A drawing's map management service: the drawing's maps (its one map).</summary>
+    internal sealed class EngineMapService
+    {
+        public EngineMap Map;
+    }
+
     /// <summary>A layer group: its name.</summary>
     internal sealed class EngineGroup
     {
@@ -92,6 +98,24 @@ namespace MapHost
         internal static MgResourceService ResourceService
         {
             get { return (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService); }
+        }
+
+        private static readonly ConditionalWeakTable<EngineMap, EngineMapService> services = new ConditionalWeakTable<EngineMap, EngineMapService>();
+
+        /// <summary>The map management service of a drawing (one per drawing).</summary>
+        [NativeEntry("CSharp_AcMapMapManagementService_GetInstanceInternal")]
+        private static IntPtr GetMapManagementService(long database)
+        {
+            var drawing = (Database)GCHandle.FromIntPtr(new IntPtr(database)).Target;
+            EngineMap map = MapOf(HostMapApplicationServices.Application.Projects.Cast<ProjectModel>().First(p => p.Database == drawing));
+            return Handle(services.GetValue(map, m => new EngineMapService { Map = m }), Platform + "AcMapMapManagementService");
+        }
+
+        /// <summary>The drawing's maps: its one map.</summary>
+        [NativeEntry("CSharp_AcMapMapManagementService_GetMaps")]
+        private static IntPtr MapManagementServiceGetMaps(IntPtr handle)
+        {
+            return Handle(new System.Collections.Generic.List<EngineMap> { Target<EngineMapService>(handle).Map }, Platform + "AcMapMapCollection");
         }
 
         [NativeEntry("CSharp_AcMapMap_GetCurrentMapInternal")]
