@@ -17,7 +17,8 @@ public class TextEditTests
     static readonly string Folder = Path.GetDirectoryName(typeof(TextEditTests).Assembly.Location);
 
     // The commands are registered from the plug-in; their windows are WPF, which Mono lacks, and the
-    // label editor's Lisp function takes two whole numbers (the screen point) to the map engine.
+    // label editor's Lisp function takes two whole numbers (the screen point) to the map engine's label
+    // lookup, which its stand-in (drawing no map) does not have.
     [Fact]
     public void CommandsAreJoinedAndEndAtTheirWindowsOrTheMapEngine()
     {
@@ -27,7 +28,7 @@ public class TextEditTests
         Assert.DoesNotContain(lines, l => l.StartsWith("Unknown command") || l.Contains("no function definition"));
         Assert.Equal(3, lines.Count(l => l.Contains("PresentationFramework")));
         int real = Array.FindIndex(lines, l => l.StartsWith("nil"));
-        Assert.True(real > 0 && lines[real + 1].Contains("MapApiPINVOKE"), output.ToString());
+        Assert.True(real > 0 && lines[real + 1].Contains("EntryPointNotFoundException: CSharp_AcMapMap_GetFeatureLabelFromPointInternal"), output.ToString());
     }
 
     [Fact]
