@@ -1,6 +1,12 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
+using System.Linq;
 using System.Reflection;
+using System.Windows.Forms;
+using Autodesk.Gis.Map.Platform;
+using OSGeo.Map.BulkCopyManager;
+using OSGeo.MapGuide;
 using Autodesk.Fdo.Fdo.Utilities.BulkCopy;
 using OSGeo.FDO.ClientServices;
 using OSGeo.FDO.Commands;
@@ -86,15 +92,121 @@ public class BulkCopyTests
         return copy;
     }
 
-    // The program's start: Main builds the form, whose source picker reads the current map of the
-    // native map engine, which is not here.
-    [Fact]
-    public void TheProgramStartEndsAtTheNativeMapEngine()
+    static readonly MgResourceService Library = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
+
+    /// <summary>Puts a feature source of the store into the library; its name as the pickers show it.</summary>
+    static string InLibrary(IConnection store, string name)
     {
-        Type program = typeof(BulkCopy).Assembly.GetType("OSGeo.Map.BulkCopyManager.Program");
-        var error = Assert.Throws<TargetInvocationException>(() => program.GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null));
-        Assert.IsType<TypeInitializationException>(error.InnerException);
-        Assert.Contains("AcMapApiStubs", error.InnerException.GetBaseException().Message);
+        string folder = "Bulk" + Guid.NewGuid().ToString("N");
+        Library.SetResource(new MgResourceIdentifier("Library://" + folder + "/" + name + ".FeatureSource"), new MgByteReader(
+            "<FeatureSource><Provider>OSGeo.SDF</Provider><Parameter><Name>File</Name><Value>" + store.ConnectionString.Substring("File=".Length)
+            + "</Value></Parameter></FeatureSource>", MgMimeType.Xml), null);
+        return folder + "/" + name;
+    }
+
+    sealed class Script : TextReader
+    {
+        private readonly Func<string> next;
+        public Script(Func<string> next) { this.next = next; }
+        public override string ReadLine() { return next(); }
+    }
+
+    static T Field<T>(object owner, string name)
+    {
+        return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+    }
+
+    // The program's start: the source picker lists the current map's layer and the library's feature
+    // sources, the target picker the library's; the library's Parcels picked, its class checked, the
+    // target picked and Copy clicked (the start warning confirmed): the class is copied into the target.
+    [Fact]
+    public void TheProgramListsTheMapsLayersAndTheLibrarysSourcesAndCopiesAClass()
+    {
+        IConnection source = Source(), target = NewStore("target");
+        string parcels = InLibrary(source, "Parcels"), lots = InLibrary(target, "Lots");
+        var layerDefinition = new MgResourceIdentifier("Library://" + parcels + "Layer.LayerDefinition");
+        Library.SetResource(layerDefinition, new MgByteReader("<LayerDefinition><VectorLayerDefinition><ResourceId>Library://" + parcels
+            + ".FeatureSource</ResourceId><FeatureName>Land:Parcels</FeatureName></VectorLayerDefinition></LayerDefinition>", MgMimeType.Xml), null);
+
+        string[] sources = null, targets = null;
+        string copied = null;
+        var steps = new Queue<Func<Form[], bool>>();
+        steps.Enqueue(forms =>
+        {
+            Form form = forms.FirstOrDefault(f => f.GetType().Name == "BulkCopyForm");
+            if (form == null) return false;
+            var picker = Field<Autodesk.Gis.Map.UI.ComboBoxTree>(form, "sourceConnectionName");
+            var view = (TreeView)typeof(Autodesk.Gis.Map.UI.ComboBoxTree).GetField("m_tree", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(picker);
+            sources = view.Nodes.Cast<TreeNode>().SelectMany(g => g.Nodes.Cast<TreeNode>().Select(n => g.Text + "/" + n.Text)).ToArray();
+            var targetPicker = Field<ComboBox>(form, "targetConnectionName");
+            targets = targetPicker.Items.Cast<object>().Select(i => i.ToString()).ToArray();
+            picker.Controls.OfType<Button>().Single().PerformClick();
+            view.SelectedNode = view.Nodes.Cast<TreeNode>().SelectMany(g => g.Nodes.Cast<TreeNode>()).First(n => n.Text == parcels);
+            var tree = Field<CheckBoxTreeView>(form, "sourceTreeView");
+            tree.SetState((CheckBoxTreeNode)tree.Nodes[0].Nodes[0], CheckBoxTreeNode.CheckState.Checked);
+            targetPicker.SelectedItem = lots;
+            form.BeginInvoke((Action)(() => Field<Button>(form, "startCopyButton").PerformClick()));
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form warning = forms.FirstOrDefault(f => f.GetType().Name == "BulkCopyStartWarningDialog");
+            if (warning == null) return false;
+            warning.Controls.Find("okButton", true).OfType<Button>().Single().PerformClick();
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form result = forms.FirstOrDefault(f => f.GetType().Name == "BulkCopyResultInfoDialog");
+            if (result == null) return false;
+            copied = string.Join(" ", result.Controls.Cast<Control>().Select(c => c.Text));
+            result.Close();
+            return true;
+        });
+        // Closed once the copy's end (after the result dialog's own loop) is through.
+        var closeAfter = new System.Diagnostics.Stopwatch();
+        steps.Enqueue(forms =>
+        {
+            closeAfter.Start();
+            if (closeAfter.ElapsedMilliseconds < 500) return false;
+            forms.Single(f => f.GetType().Name == "BulkCopyForm").Close();
+            return true;
+        });
+        EventHandler drive = (s, e) =>
+        {
+            Form[] forms = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToArray();
+            if (steps.Count > 0 && steps.Peek()(forms)) steps.Dequeue();
+        };
+        Application.Idle += drive;
+        try
+        {
+            // Started in the CAD program's session (after the copy, the program starts a survey engine on
+            // the target in the working drawing).
+            bool started = false;
+            CadHost.Host.Run(new string[0], new Script(() =>
+            {
+                if (started) return null;
+                started = true;
+                AcMapMap.GetCurrentMap().GetLayers().Add(AcMapLayer.Create(layerDefinition, Library));
+                Type program = typeof(BulkCopy).Assembly.GetType("OSGeo.Map.BulkCopyManager.Program");
+                program.GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+                return null;
+            }), new StringWriter());
+        }
+        finally
+        {
+            Application.Idle -= drive;
+        }
+        Assert.Empty(steps);
+        Assert.Contains("BulkCopyForm.Layers/ParcelsLayer", sources);
+        Assert.Contains("BulkCopyForm.FeatureSources/" + parcels, sources);
+        Assert.Contains(lots, targets);
+        var select = (ISelect)target.CreateCommand(CommandType.CommandType_Select);
+        select.SetFeatureClassName("Land:Parcels");
+        IFeatureReader rows = select.Execute();
+        Assert.True(rows.ReadNext(), copied);
+        Assert.True(rows.ReadNext());
+        Assert.False(rows.ReadNext());
     }
 
     [Fact]
