@@ -50,4 +50,44 @@ public class UtilTests
         Assert.Equal("Road", table.Rows.Find(2)["Name"]);
         Assert.Equal(MgFeatureGeometricType.Surface, ((MgGeometricPropertyDefinition)cls.GetProperties()["geometry"]).GeometryTypes);
     }
+
+    // A feature class added to the current map (in a drawing): a layer definition of the class in the
+    // feature source's folder (styled by the enhanced-mode converter), the layer at the top of the map,
+    // named after the class, in its group.
+    [Fact]
+    public void AClassIsAddedToTheCurrentMapAsALayerInItsGroup()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "util135-map.sdf");
+        Util.CreateSdfFile(file, Util.CreateResultsFdoSchema("Results", "Buffers", MgFeatureGeometricType.Surface, "Name", DataType.DataType_String), LL84);
+        var id = new MgResourceIdentifier("Library://Util135Map/Results.FeatureSource");
+        Util.ResourceService.SetResource(id, new MgByteReader(Util.CreateSdfFeatureSourceDefinition(file, true), MgMimeType.Xml), null);
+
+        string[] layers = null;
+        string group = null, definition = null;
+        CadHost.Host.Run(new string[0], new Script(() =>
+        {
+            MgLayerBase layer = Util.AddToMap(id, "Results", "Buffers", null, "Analysis");
+            layers = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap().GetLayers(), l => l.GetName()));
+            group = layer.GetGroup().GetName();
+            definition = Util.ResourceService.GetResourceContent(layer.GetLayerDefinition()).ToString();
+        }), new StringWriter());
+        Assert.Equal(new[] { "Buffers" }, layers);
+        Assert.Equal("Analysis", group);
+        Assert.Contains("<FeatureName>Results:Buffers</FeatureName>", definition);
+        Assert.Contains("CompositeTypeStyle", definition);
+    }
+
+    sealed class Script : TextReader
+    {
+        private System.Action job;
+        public Script(System.Action job) { this.job = job; }
+        public override string ReadLine()
+        {
+            if (job == null) return null;
+            var run = job;
+            job = null;
+            run();
+            return null;
+        }
+    }
 }

@@ -319,6 +319,14 @@ namespace MapHost
             StateOf(Layer(handle)).EditSet.Clear();
         }
 
+        /// <summary>The engine's display management styles layers with composite (enhanced) styles, as the
+        /// style tab and the enhanced style editor edit them.</summary>
+        [NativeEntry("CSharp_AcMapDisplayManagementService_IsEnhancedModeInternal")]
+        private static bool IsEnhancedMode()
+        {
+            return true;
+        }
+
         [NativeEntry("CSharp_new_AcMapLayerGroup")]
         private static IntPtr NewLayerGroup(string name)
         {
