@@ -1,7 +1,8 @@
 // Stand-in for the map add-on's native engine: each drawing's map (its name, layers and groups, the
 // drawing's coordinate system as its SRS, metres per drawing unit, zooms on the drawing's view) and its
 // layers (a feature class of a feature source in the map server stand-in's library: name, visibility,
-// class definition, features selected and extents read through the feature service stand-in).
+// class definition, features selected and extents read through the feature service stand-in, updates
+// saved to its feature source).
 using System;
 using System.Linq;
 using System.Runtime.CompilerServices;
@@ -256,6 +257,14 @@ namespace MapHost
         {
             MgLayerBase layer = Layer(handle);
             return Handle(FeatureService.SelectFeatures(new MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), Target<MgFeatureQueryOptions>(options)));
+        }
+
+        /// <summary>The layer's feature source takes the commands as the add-on's feature service does them.</summary>
+        [NativeEntry("CSharp_AcMapLayer_UpdateFeatures")]
+        private static IntPtr LayerUpdateFeatures(IntPtr handle, IntPtr commands)
+        {
+            var service = (MgFeatureService)AcMapServiceFactory.GetService(MgServiceType.FeatureService);
+            return Handle(service.UpdateFeatures(new MgResourceIdentifier(Layer(handle).GetFeatureSourceId()), Target<MgFeatureCommandCollection>(commands), false));
         }
 
         /// <summary>The envelope of the layer's features' geometries.</summary>
