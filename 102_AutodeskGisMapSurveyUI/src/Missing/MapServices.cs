@@ -1,7 +1,7 @@
 // The map add-on's services that the survey panel calls and the first commit does not hold, written
 // from their callers: the error stack (errors go to the command line), the map's coordinate system
-// (the stand-in map has none), the coordinate-system picker (a code typed in a small dialog; the
-// coordinate system library is not here, so codes are not converted or described), the progress
+// (the stand-in map has none), the coordinate-system picker (a code typed in a small dialog; a code's
+// WKT from the map server's coordinate system catalog, no description), the progress
 // window, the ASCII import's coordinate converter base, and the Win32 calls of the panel.
 using System;
 using System.Drawing;
@@ -45,8 +45,12 @@ namespace Autodesk.Gis.Map.DataConnect.UI
             }
         }
 
-        /// <summary>No coordinate system library: no WKT is known for a code.</summary>
-        public static string CheckForSupportedWktBasedCoordsys(string code) { return null; }
+        /// <summary>The WKT of a coordinate system of the catalog; null for a code it does not hold.</summary>
+        public static string CheckForSupportedWktBasedCoordsys(string code)
+        {
+            try { return new MgCoordinateSystemFactory().ConvertCoordinateSystemCodeToWkt(code); }
+            catch (MgException) { return null; }
+        }
 
         /// <summary>No coordinate system library: a code has no library equivalent.</summary>
         public static string CoordinateSystemCodeToMentorCode(string code, string wkt) { return null; }
