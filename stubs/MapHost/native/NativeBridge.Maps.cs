@@ -37,6 +37,8 @@ namespace MapHost
         public bool Visible = true;
         // The ids of the features checked out for editing and not yet saved.
         public readonly MgBatchPropertyCollection EditSet = new MgBatchPropertyCollection();
+        // The layer's element in its drawing's display map.
+        public ObjectId Element;
     }
 
     /// <summary>A drawing's map management service: the drawing's maps (its one map).</summary>
@@ -334,6 +336,31 @@ namespace MapHost
         private static bool IsEnhancedMode()
         {
             return true;
+        }
+
+        /// <summary>The layer's element in the display map of its drawing (made when first asked for), by the
+        /// handle that stands for its object id; 0 for a layer of no drawing.</summary>
+        [NativeEntry("CSharp_AcMapDisplayManagementService_GetDMElementFromLayerInternal__SWIG_0")]
+        private static long GetDMElementFromLayer(IntPtr handle)
+        {
+            MgLayerBase layer = Layer(handle);
+            LayerState state = StateOf(layer);
+            ProjectModel project = MapHolding(layer).Project;
+            if (state.Element.IsNull && project.Database != null)
+            {
+                ObjectId managerId = Autodesk.Gis.Map.DisplayManagement.DisplayManager.Create(project).MapManagerId(project, true);
+                using (Transaction transaction = project.Database.TransactionManager.StartTransaction())
+                {
+                    var manager = (Autodesk.Gis.Map.DisplayManagement.MapManager)transaction.GetObject(managerId, OpenMode.ForRead);
+                    var displayMap = (Autodesk.Gis.Map.DisplayManagement.Map)transaction.GetObject(manager.CurrentMapId, OpenMode.ForWrite);
+                    var element = Autodesk.Gis.Map.DisplayManagement.LayerElement.Create();
+                    element.Name = layer.GetName();
+                    state.Element = displayMap.AddItem(element, displayMap.NewIterator(true, false));
+                    transaction.AddNewlyCreatedDBObject(element, true);
+                    transaction.Commit();
+                }
+            }
+            return state.Element.IsNull ? 0 : state.Element.Handle.Value;
         }
 
         [NativeEntry("CSharp_new_AcMapLayerGroup")]
