@@ -23,12 +23,47 @@ namespace MapHost
     /// <summary>A drawing's map as the engine keeps it.</summary>
     internal sealed class EngineMap
     {
-        internal EngineMap(ProjectModel project) { Project = project; }
+        internal EngineMap(ProjectModel project)
+        {
+            Project = project;
+            Layers.Map = Groups.Map = this;
+        }
 
         public readonly ProjectModel Project;
         public string Name = "Map";
-        public readonly MgLayerCollection Layers = new MgLayerCollection();
-        public readonly MgLayerGroupCollection Groups = new MgLayerGroupCollection();
+        public readonly EngineLayerCollection Layers = new EngineLayerCollection();
+        public readonly EngineGroupCollection Groups = new EngineGroupCollection();
+    }
+
+    /// <summary>A map's layers: one added raises LayerAdded on the map's listeners (the platform's
+    /// collections' Insert and Remove are not virtual: they raise nothing).</summary>
+    public sealed class EngineLayerCollection : MgLayerCollection
+    {
+        internal EngineMap Map;
+
+        internal EngineLayerCollection() { }
+        public EngineLayerCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+
+        public override void Add(MgLayerBase value)
+        {
+            base.Add(value);
+            NativeBridge.Raise("AcMapMap_LayerAdded", Map, new MappingEvent { Name = value.GetName() }, "AcMapMappingEventArgs");
+        }
+    }
+
+    /// <summary>A map's layer groups: one added raises GroupAdded on the map's listeners.</summary>
+    public sealed class EngineGroupCollection : MgLayerGroupCollection
+    {
+        internal EngineMap Map;
+
+        internal EngineGroupCollection() { }
+        public EngineGroupCollection(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
+
+        public override void Add(MgLayerGroup value)
+        {
+            base.Add(value);
+            NativeBridge.Raise("AcMapMap_GroupAdded", Map, new MappingEvent { Name = value.GetName() }, "AcMapMappingEventArgs");
+        }
     }
 
     /// <summary>What the engine keeps of a layer besides what its wrappers carry.</summary>
