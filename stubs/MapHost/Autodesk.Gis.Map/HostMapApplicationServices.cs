@@ -59,7 +59,8 @@ namespace Autodesk.Gis.Map
             }
         }
 
-        private ProjectModel GetProject(Database database)
+        /// <summary>The project of a drawing (made when first asked for).</summary>
+        internal ProjectModel GetProject(Database database)
         {
             ProjectModel project;
             if (projects.TryGetValue(database, out project))

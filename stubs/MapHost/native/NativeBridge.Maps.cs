@@ -145,7 +145,7 @@ namespace MapHost
         private static IntPtr GetMapManagementService(long database)
         {
             var drawing = (Database)GCHandle.FromIntPtr(new IntPtr(database)).Target;
-            EngineMap map = MapOf(HostMapApplicationServices.Application.Projects.Cast<ProjectModel>().First(p => p.Database == drawing));
+            EngineMap map = MapOf(HostMapApplicationServices.Application.GetProject(drawing));
             return Handle(services.GetValue(map, m => new EngineMapService { Map = m }), Platform + "AcMapMapManagementService");
         }
 
@@ -210,7 +210,7 @@ namespace MapHost
         private static double MetersPerWorldUnit(long database)
         {
             var drawing = (Database)GCHandle.FromIntPtr(new IntPtr(database)).Target;
-            ProjectModel project = HostMapApplicationServices.Application.Projects.Cast<ProjectModel>().First(p => p.Database == drawing);
+            ProjectModel project = HostMapApplicationServices.Application.GetProject(drawing);
             if (project.Projection.Length > 0)
                 return new MgCoordinateSystemFactory().CreateFromCode(project.Projection).GetProjectionCode() == MgCoordinateSystemProjectionCode.LL ? Math.PI * 6378137.0 / 180 : 1;
             return drawing.Insunits == UnitsValue.Undefined ? 1 : UnitsConverter.GetConversionFactor(drawing.Insunits, UnitsValue.Meters);
