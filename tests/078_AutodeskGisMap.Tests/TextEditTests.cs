@@ -62,19 +62,21 @@ public class TextEditTests
         cls.DefaultGeometryPropertyName = "Geometry";
         schema.GetClasses().Add(cls);
         string folder = "Library://Labels" + Guid.NewGuid().ToString("N") + "/";
+        string file = Path.Combine(Path.GetTempPath(), "labels-" + Guid.NewGuid().ToString("N") + ".sdf");
         var source = new OSGeo.MapGuide.MgResourceIdentifier(folder + "Trees.FeatureSource");
         var site = new OSGeo.MapGuide.MgSiteConnection();
         var features = (OSGeo.MapGuide.MgFeatureService)site.CreateService(OSGeo.MapGuide.MgServiceType.FeatureService);
-        features.CreateFeatureSource(source, new OSGeo.MapGuide.MgFileFeatureSourceParams("OSGeo.SDF", "Default", "", schema)
-            { FileName = Path.Combine(Path.GetTempPath(), "labels-" + Guid.NewGuid().ToString("N") + ".sdf") });
-        var row = new OSGeo.MapGuide.MgPropertyCollection();
-        row.Add(new OSGeo.MapGuide.MgStringProperty("Name", "Oak"));
-        var geometry = new OSGeo.MapGuide.MgAgfReaderWriter().Write(new OSGeo.MapGuide.MgWktReaderWriter().Read("POINT (0 0)"));
-        row.Add(new OSGeo.MapGuide.MgGeometryProperty("Geometry", geometry));
-        var batch = new OSGeo.MapGuide.MgBatchPropertyCollection();
-        batch.Add(row);
-        var commands = new OSGeo.MapGuide.MgFeatureCommandCollection();
-        commands.Add(new OSGeo.MapGuide.MgInsertFeatures("Default:Trees", batch));
+        features.CreateFeatureSource(source, new OSGeo.MapGuide.MgFileFeatureSourceParams("OSGeo.SDF", "Default", "", schema) { FileName = file });
+        var connection = OSGeo.FDO.ClientServices.FeatureAccessManager.GetConnectionManager().CreateConnection("OSGeo.SDF");
+        connection.ConnectionString = "File=" + file;
+        connection.Open();
+        var insert = (OSGeo.FDO.Commands.Feature.IInsert)connection.CreateCommand(OSGeo.FDO.Commands.CommandType.CommandType_Insert);
+        insert.SetFeatureClassName("Default:Trees");
+        insert.PropertyValues.Add(new OSGeo.FDO.Commands.PropertyValue("Name", new OSGeo.FDO.Expression.StringValue("Oak")));
+        var fgf = new OSGeo.FDO.Geometry.FgfGeometryFactory();
+        insert.PropertyValues.Add(new OSGeo.FDO.Commands.PropertyValue("Geometry", new OSGeo.FDO.Expression.GeometryValue(fgf.GetFgf(fgf.CreateGeometry("POINT (0 0)")))));
+        insert.Execute();
+        connection.Close();
         var resources = (OSGeo.MapGuide.MgResourceService)site.CreateService(OSGeo.MapGuide.MgServiceType.ResourceService);
         var layer = new OSGeo.MapGuide.MgResourceIdentifier(folder + "Trees.LayerDefinition");
         resources.SetResource(layer, new OSGeo.MapGuide.MgByteReader("<LayerDefinition><VectorLayerDefinition><ResourceId>" + source + "</ResourceId>"
@@ -82,9 +84,7 @@ public class TextEditTests
             + "<SizeContext>DeviceUnits</SizeContext><SizeX>10</SizeX><SizeY>10</SizeY><Text>Name</Text></Label></PointRule></PointTypeStyle>"
             + "</VectorScaleRange></VectorLayerDefinition></LayerDefinition>", OSGeo.MapGuide.MgMimeType.Xml), null);
         var map = Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap();
-        Autodesk.Gis.Map.Platform.AcMapLayer trees = Autodesk.Gis.Map.Platform.AcMapLayer.Create(layer, resources);
-        map.GetLayers().Add(trees);
-        trees.UpdateFeatures(commands);
+        map.GetLayers().Add(Autodesk.Gis.Map.Platform.AcMapLayer.Create(layer, resources));
     }
 
     [Fact]
