@@ -82,6 +82,12 @@ namespace MapHost
         public EngineMap Map;
     }
 
+    /// <summary>A selection of a map.</summary>
+    internal sealed class EngineSelection
+    {
+        public EngineMap Map;
+    }
+
     /// <summary>A layer group: its name.</summary>
     internal sealed class EngineGroup
     {
@@ -396,6 +402,14 @@ namespace MapHost
                 }
             }
             return state.Element.IsNull ? 0 : state.Element.Handle.Value;
+        }
+
+        /// <summary>A selection of a map: its features are kept by the selection's wrapper (the map server
+        /// stand-in's selection); the engine keeps the map it belongs to.</summary>
+        [NativeEntry("CSharp_new_AcMapSelection__SWIG_0")]
+        private static IntPtr NewSelection(IntPtr map)
+        {
+            return Handle(new EngineSelection { Map = Target<EngineMap>(map) }, Platform + "AcMapSelection");
         }
 
         [NativeEntry("CSharp_new_AcMapLayerGroup")]
