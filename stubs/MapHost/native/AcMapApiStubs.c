@@ -128,6 +128,11 @@
   VOID(void, CSharp_delete_AcMapPrintLayout, (void* a0), (a0)) \
   VOID(void, CSharp_delete_AcMapPrintLayoutService, (void* a0), (a0)) \
   VOID(void, CSharp_delete_AcMapSqlDataReader, (void* a0), (a0)) \
-  VOID(void, CSharp_delete_MgAsyncTask, (void* a0), (a0))
+  VOID(void, CSharp_delete_MgAsyncTask, (void* a0), (a0)) \
+  RETURNING(long long, CSharp_AcMapDisplayManagementService_GetDMMapFromMapInternal, (void* a0), (a0)) \
+  RETURNING(int, CSharp_AcMapMapCollection_GetCount, (void* a0), (a0)) \
+  RETURNING(void*, CSharp_AcMapMapCollection_GetItem__SWIG_0, (void* a0, int a1), (a0, a1)) \
+  RETURNING(void*, CSharp_AcMapMapCollection_GetItem__SWIG_1, (void* a0, const unsigned short* a1), (a0, a1)) \
+  RETURNING(int, CSharp_AcMapMapCollection_Contains__SWIG_0, (void* a0, const unsigned short* a1), (a0, a1))
 
 FORWARDERS(ENTRIES)

@@ -162,6 +162,31 @@ namespace MapHost
             return Handle(new System.Collections.Generic.List<EngineMap> { Target<EngineMapService>(handle).Map }, Platform + "AcMapMapCollection");
         }
 
+        [NativeEntry("CSharp_AcMapMapCollection_GetCount")]
+        private static int MapsGetCount(IntPtr handle)
+        {
+            return Target<System.Collections.Generic.List<EngineMap>>(handle).Count;
+        }
+
+        [NativeEntry("CSharp_AcMapMapCollection_GetItem__SWIG_0")]
+        private static IntPtr MapsGetItem(IntPtr handle, int index)
+        {
+            return Handle(Target<System.Collections.Generic.List<EngineMap>>(handle)[index], Platform + "AcMapMap");
+        }
+
+        /// <summary>The map of that name; none (0) where the drawing has no such map.</summary>
+        [NativeEntry("CSharp_AcMapMapCollection_GetItem__SWIG_1")]
+        private static IntPtr MapsGetItem(IntPtr handle, string name)
+        {
+            return Handle(Target<System.Collections.Generic.List<EngineMap>>(handle).FirstOrDefault(m => m.Name == name), Platform + "AcMapMap");
+        }
+
+        [NativeEntry("CSharp_AcMapMapCollection_Contains__SWIG_0")]
+        private static bool MapsContain(IntPtr handle, string name)
+        {
+            return Target<System.Collections.Generic.List<EngineMap>>(handle).Any(m => m.Name == name);
+        }
+
         [NativeEntry("CSharp_AcMapMap_GetCurrentMapInternal")]
         private static IntPtr GetCurrentMap()
         {
@@ -410,6 +435,19 @@ namespace MapHost
         private static IntPtr NewSelection(IntPtr map)
         {
             return Handle(new EngineSelection { Map = Target<EngineMap>(map) }, Platform + "AcMapSelection");
+        }
+
+        /// <summary>The display map of the map's drawing (its display manager's current map, made when first
+        /// asked for), by the handle that stands for its object id; 0 for a map of no drawing.</summary>
+        [NativeEntry("CSharp_AcMapDisplayManagementService_GetDMMapFromMapInternal")]
+        private static long GetDMMapFromMap(IntPtr handle)
+        {
+            ProjectModel project = Target<EngineMap>(handle).Project;
+            if (project.Database == null)
+                return 0;
+            ObjectId managerId = Autodesk.Gis.Map.DisplayManagement.DisplayManager.Create(project).MapManagerId(project, true);
+            using (Transaction transaction = project.Database.TransactionManager.StartTransaction())
+                return ((Autodesk.Gis.Map.DisplayManagement.MapManager)transaction.GetObject(managerId, OpenMode.ForRead)).CurrentMapId.Handle.Value;
         }
 
         [NativeEntry("CSharp_new_AcMapLayerGroup")]
