@@ -1,8 +1,8 @@
 // Stand-in for the map add-on's native engine: each drawing's map (its name, layers and groups, the
-// drawing's coordinate system as its SRS, metres per drawing unit, zooms on the drawing's view) and its
-// layers (a feature class of a feature source in the map server stand-in's library: name, visibility,
-// class definition, features selected and extents read through the feature service stand-in, updates
-// saved to its feature source).
+// drawing's coordinate system as its SRS, metres per drawing unit, the view's scale, zooms on the
+// drawing's view) and its layers (a feature class of a feature source in the map server stand-in's
+// library: name, visibility, class definition, features selected and extents read through the feature
+// service stand-in, updates saved to its feature source).
 using System;
 using System.Linq;
 using System.Runtime.CompilerServices;
@@ -240,11 +240,23 @@ namespace MapHost
         [NativeEntry("CSharp_AcMapMap_GetMetersPerWorldUnitInternal")]
         private static double MetersPerWorldUnit(long database)
         {
-            var drawing = (Database)GCHandle.FromIntPtr(new IntPtr(database)).Target;
-            ProjectModel project = HostMapApplicationServices.Application.GetProject(drawing);
+            return MetersPerUnit(HostMapApplicationServices.Application.GetProject((Database)GCHandle.FromIntPtr(new IntPtr(database)).Target));
+        }
+
+        private static double MetersPerUnit(ProjectModel project)
+        {
             if (project.Projection.Length > 0)
                 return new MgCoordinateSystemFactory().CreateFromCode(project.Projection).GetProjectionCode() == MgCoordinateSystemProjectionCode.LL ? Math.PI * 6378137.0 / 180 : 1;
-            return drawing.Insunits == UnitsValue.Undefined ? 1 : UnitsConverter.GetConversionFactor(drawing.Insunits, UnitsValue.Meters);
+            return project.Database == null || project.Database.Insunits == UnitsValue.Undefined ? 1 : UnitsConverter.GetConversionFactor(project.Database.Insunits, UnitsValue.Meters);
+        }
+
+        /// <summary>The scale of the drawing's view: its height on the ground over its height on the screen
+        /// (CadHost's display at 96 dots per inch).</summary>
+        [NativeEntry("CSharp_AcMapMap_GetViewScale")]
+        private static double MapGetViewScale(IntPtr map)
+        {
+            var document = Application.DocumentManager.MdiActiveDocument;
+            return document.Editor.GetCurrentView().Height * MetersPerUnit(Target<EngineMap>(map).Project) / (document.GraphicsManager.DisplaySize.Height * 0.0254 / 96);
         }
 
         /// <summary>Sets the drawing's view on the envelope.</summary>
