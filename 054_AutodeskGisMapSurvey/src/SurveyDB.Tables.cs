@@ -1,7 +1,8 @@
 // The typed DataSet of the survey data store (the part the first commit lacks): one table per
 // feature class of the survey schema, named after it, with one column per property; a point's
 // geometry is kept as its X, Y, Z columns. Typed getters throw on a null value, as generated
-// typed DataSets do.
+// typed DataSets do. A new row's ObjectId counts down from -1 until the store gives it its own; a new
+// point group is visible.
 using System;
 using System.Data;
 
@@ -9,6 +10,11 @@ namespace Autodesk.Gis.Map.Survey
 {
     public partial class SurveyDB
     {
+        private static DataColumn NewObjectIdColumn()
+        {
+            return new DataColumn("ObjectId", typeof(long)) { AutoIncrement = true, AutoIncrementSeed = -1, AutoIncrementStep = -1 };
+        }
+
         public delegate void ApplicationRowChangeEventHandler(object sender, ApplicationRowChangeEvent e);
         public delegate void CoordinateSystemRowChangeEventHandler(object sender, CoordinateSystemRowChangeEvent e);
         private ProjectDataTable tableProject;
@@ -81,7 +87,7 @@ namespace Autodesk.Gis.Map.Survey
             public ProjectDataTable() : base()
             {
                 TableName = "Project";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("Name", typeof(string)));
                 Columns.Add(new DataColumn("Description", typeof(string)));
                 Columns.Add(new DataColumn("State", typeof(string)));
@@ -149,7 +155,7 @@ namespace Autodesk.Gis.Map.Survey
             public SurveyDataTable() : base()
             {
                 TableName = "Survey";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("Name", typeof(string)));
                 Columns.Add(new DataColumn("Description", typeof(string)));
@@ -286,7 +292,7 @@ namespace Autodesk.Gis.Map.Survey
             public PointGroupDataTable() : base()
             {
                 TableName = "PointGroup";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("SurveyId", typeof(long)));
                 Columns.Add(new DataColumn("Name", typeof(string)));
@@ -295,7 +301,7 @@ namespace Autodesk.Gis.Map.Survey
                 Columns.Add(new DataColumn("Code", typeof(string)));
                 Columns.Add(new DataColumn("DTMAttribute", typeof(string)));
                 Columns.Add(new DataColumn("ZoneNumber", typeof(short)));
-                Columns.Add(new DataColumn("Visible", typeof(bool)));
+                Columns.Add(new DataColumn("Visible", typeof(bool)) { DefaultValue = true });
                 Columns.Add(new DataColumn("ExtendedProperties", typeof(object)));
             }
 
@@ -389,7 +395,7 @@ namespace Autodesk.Gis.Map.Survey
             public SurveyPointDataTable() : base()
             {
                 TableName = "SurveyPoint";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("SurveyId", typeof(long)));
                 Columns.Add(new DataColumn("Name", typeof(string)));
@@ -505,7 +511,7 @@ namespace Autodesk.Gis.Map.Survey
             public ApplicationDataTable() : base()
             {
                 TableName = "Application";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("Name", typeof(string)));
                 Columns.Add(new DataColumn("Description", typeof(string)));
@@ -561,7 +567,7 @@ namespace Autodesk.Gis.Map.Survey
             public CoordinateSystemDataTable() : base()
             {
                 TableName = "CoordinateSystem";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("SurveyId", typeof(long)));
                 Columns.Add(new DataColumn("Name", typeof(string)));
@@ -656,7 +662,7 @@ namespace Autodesk.Gis.Map.Survey
             public FieldNoteDataTable() : base()
             {
                 TableName = "FieldNote";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("SurveyId", typeof(long)));
                 Columns.Add(new DataColumn("Note", typeof(string)));
@@ -700,7 +706,7 @@ namespace Autodesk.Gis.Map.Survey
             public GPSAntennaDetailsDataTable() : base()
             {
                 TableName = "GPSAntennaDetails";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("SurveyId", typeof(long)));
                 Columns.Add(new DataColumn("Manufacturer", typeof(string)));
@@ -768,7 +774,7 @@ namespace Autodesk.Gis.Map.Survey
             public GPSReceiverDetailsDataTable() : base()
             {
                 TableName = "GPSReceiverDetails";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("SurveyId", typeof(long)));
                 Columns.Add(new DataColumn("Manufacturer", typeof(string)));
@@ -821,7 +827,7 @@ namespace Autodesk.Gis.Map.Survey
             public InstrumentDetailsDataTable() : base()
             {
                 TableName = "InstrumentDetails";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("SurveyId", typeof(long)));
                 Columns.Add(new DataColumn("Manufacturer", typeof(string)));
@@ -916,7 +922,7 @@ namespace Autodesk.Gis.Map.Survey
             public UnitsDataTable() : base()
             {
                 TableName = "Units";
-                Columns.Add(new DataColumn("ObjectId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
                 Columns.Add(new DataColumn("ProjectId", typeof(long)));
                 Columns.Add(new DataColumn("SurveyId", typeof(long)));
                 Columns.Add(new DataColumn("AngularUnit", typeof(string)));

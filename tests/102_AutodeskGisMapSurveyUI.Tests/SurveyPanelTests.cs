@@ -10,30 +10,51 @@ using CadHost;
 using Xunit;
 
 // The map add-on's task pane command (MAPSURVEYPANEL) creates the panel through its bridge; the test
-// looks at the pane as a user would and closes it.
+// works the panel as a user would: its New Data Store dialog makes an SDF survey data store in a
+// coordinate system of the catalog and opens it, New Project adds a project to it; the tree shows
+// the store with its project.
 public class SurveyPanelTests
 {
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x))); }
+    static T Field<T>(object o, string name) { return (T)o.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(o); }
+    static IEnumerable<TreeNode> Nodes(TreeNodeCollection nodes) { return nodes.Cast<TreeNode>().SelectMany(n => new[] { n }.Concat(Nodes(n.Nodes))); }
 
     [Fact]
-    public void TheTaskPaneShowsThePanelWithItsTreeAndNoDataStoreWhileNoneIsOpen()
+    public void ANewDataStoreIsCreatedOpenedAndGetsAProject()
     {
+        string file = Path.Combine(Path.GetTempPath(), "panel" + Guid.NewGuid().ToString("N") + ".sdf");
         SurveyManagerPanel panel = null;
-        EventHandler look = (s, e) =>
+        bool started = false;
+        EventHandler drive = (s, e) =>
         {
+            Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "NewDataStoreUI");
+            if (dialog != null && Field<TextBox>(dialog, "txtFileLocation").Text.Length == 0)
+            {
+                Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
+                Field<TextBox>(dialog, "txtFileLocation").Text = file;
+                Field<Button>(dialog, "btnOk").PerformClick();
+            }
+            if (started) return;
+            started = true;
             // The panel is a native child of the pane (its window parent is the handle the bridge got).
             panel = (SurveyManagerPanel)typeof(AcMapSurvey.SurveyBridge).GetField("panel", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+            Field<ToolStripMenuItem>(panel, "tsmNewSvDs").PerformClick();
+            Field<ToolStripMenuItem>(panel, "tsmNewProject").PerformClick();
             foreach (Form pane in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.Text == "Survey").ToList())
                 pane.Close();
         };
-        Application.Idle += look;
+        Application.Idle += drive;
         var output = new StringWriter();
-        try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location }, new StringReader("MAPSURVEYPANEL\n"), output); }
-        finally { Application.Idle -= look; }
-        Assert.DoesNotContain("; error", output.ToString());
-        Assert.NotNull(panel);
-        CustomTreeView tree = All(panel).OfType<CustomTreeView>().First();
-        Assert.Equal(0, tree.Nodes.Count);
-        Assert.Equal(0, All(panel).OfType<ComboBox>().First().Items.Count);
+        try
+        {
+            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location }, new StringReader("MAPSURVEYPANEL\n"), output); }
+            finally { Application.Idle -= drive; }
+            Assert.DoesNotContain("; error", output.ToString());
+            Assert.True(SurveyEngine.IsValidSurveyDataStore(file));
+            CustomTreeView tree = All(panel).OfType<CustomTreeView>().First();
+            Assert.Equal(Path.GetFileNameWithoutExtension(file), All(panel).OfType<ComboBox>().First().Text);
+            Assert.Contains(@"Survey Data File\Project 1", Nodes(tree.Nodes).Select(n => n.FullPath));
+        }
+        finally { File.Delete(file); }
     }
 }

@@ -32,14 +32,11 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
 
         public bool IsContainer { get; set; }
 
+        /// <summary>The state the tree draws (a click's AfterCheck sets it through the tree).</summary>
         public CheckState CheckState
         {
             get { return checkState; }
-            set
-            {
-                checkState = value;
-                Checked = value == CheckState.Checked;
-            }
+            set { checkState = value; }
         }
 
         /// <summary>The lines the tree draws: with children when the node has any.</summary>

@@ -1,7 +1,7 @@
 // The map add-on's services that the survey panel calls and the first commit does not hold, written
 // from their callers: the error stack (errors go to the command line), the map's coordinate system
 // (the stand-in map has none), the coordinate-system picker (a code typed in a small dialog; a code's
-// WKT from the map server's coordinate system catalog, no description), the progress
+// WKT from the map server's coordinate system catalog, which holds the library codes; no description), the progress
 // window, the ASCII import's coordinate converter base, and the Win32 calls of the panel.
 using System;
 using System.Drawing;
@@ -52,8 +52,11 @@ namespace Autodesk.Gis.Map.DataConnect.UI
             catch (MgException) { return null; }
         }
 
-        /// <summary>No coordinate system library: a code has no library equivalent.</summary>
-        public static string CoordinateSystemCodeToMentorCode(string code, string wkt) { return null; }
+        /// <summary>A code the catalog holds is its own library code; null for any other.</summary>
+        public static string CoordinateSystemCodeToMentorCode(string code, string wkt)
+        {
+            return string.IsNullOrEmpty(code) || CheckForSupportedWktBasedCoordsys(code) == null ? null : code;
+        }
 
         public static string GetDescriptionForCoordinateSystem(string code) { return string.Empty; }
     }
