@@ -11,8 +11,8 @@ using Xunit;
 
 // The map add-on's task pane command (MAPSURVEYPANEL) creates the panel through its bridge; the test
 // works the panel as a user would: its New Data Store dialog makes an SDF survey data store in a
-// coordinate system of the catalog and opens it, New Project adds a project to it; the tree shows
-// the store with its project.
+// coordinate system of the catalog and opens it, New Project adds a project to it and New Point Group a
+// point group to the project; the tree shows the store with them.
 public class SurveyPanelTests
 {
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x))); }
@@ -20,7 +20,7 @@ public class SurveyPanelTests
     static IEnumerable<TreeNode> Nodes(TreeNodeCollection nodes) { return nodes.Cast<TreeNode>().SelectMany(n => new[] { n }.Concat(Nodes(n.Nodes))); }
 
     [Fact]
-    public void ANewDataStoreIsCreatedOpenedAndGetsAProject()
+    public void ANewDataStoreIsCreatedOpenedAndGetsAProjectAndAPointGroup()
     {
         string file = Path.Combine(Path.GetTempPath(), "panel" + Guid.NewGuid().ToString("N") + ".sdf");
         SurveyManagerPanel panel = null;
@@ -40,6 +40,8 @@ public class SurveyPanelTests
             panel = (SurveyManagerPanel)typeof(AcMapSurvey.SurveyBridge).GetField("panel", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
             Field<ToolStripMenuItem>(panel, "tsmNewSvDs").PerformClick();
             Field<ToolStripMenuItem>(panel, "tsmNewProject").PerformClick();
+            // New Point Group on the new project (selected in the tree).
+            Field<ToolStripMenuItem>(panel, "tsmrNewObject").PerformClick();
             foreach (Form pane in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.Text == "Survey").ToList())
                 pane.Close();
         };
@@ -53,7 +55,7 @@ public class SurveyPanelTests
             Assert.True(SurveyEngine.IsValidSurveyDataStore(file));
             CustomTreeView tree = All(panel).OfType<CustomTreeView>().First();
             Assert.Equal(Path.GetFileNameWithoutExtension(file), All(panel).OfType<ComboBox>().First().Text);
-            Assert.Contains(@"Survey Data File\Project 1", Nodes(tree.Nodes).Select(n => n.FullPath));
+            Assert.Contains(@"Survey Data File\Project 1\PointGroup 1", Nodes(tree.Nodes).Select(n => n.FullPath));
         }
         finally { File.Delete(file); }
     }

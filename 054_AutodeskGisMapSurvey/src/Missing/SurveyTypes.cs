@@ -119,37 +119,39 @@ namespace Autodesk.Gis.Map.Survey
 
 namespace Autodesk.Gis.Map.Survey.ImportExport
 {
-    /// <summary>The survey object kinds the import/export and the UI wrappers deal with.</summary>
+    /// <summary>The survey object kinds the import/export and the UI wrappers deal with. The wrappers
+    /// (116) and the panel's tree (102) name a kind by its survey name, the writer and the menus by
+    /// its short name: both names are one kind.</summary>
     public enum SurveyObjectType
     {
         Undefined,
         NoneSelected,
         Database,
         DataStore,
-        SurveyDataStore,
-        LandXmlDocument,
+        SurveyDataStore = Database,
+        LandXmlDocument = DataStore + 1,
         Project,
-        SurveyProject,
+        SurveyProject = Project,
         Survey,
         PointGroup,
-        SurveyPointGroup,
+        SurveyPointGroup = PointGroup,
         Point,
-        SurveyPoint,
+        SurveyPoint = Point,
         Application,
-        SurveyApplication,
+        SurveyApplication = Application,
         CoordinateSystem,
-        SurveyCoordinateSystem,
+        SurveyCoordinateSystem = CoordinateSystem,
         Units,
-        SurveyUnits,
+        SurveyUnits = Units,
         FieldBook,
         FieldNote,
         Note,
-        GPSAntenna,
         GPSAntennaDetails,
-        GPSReceiver,
+        GPSAntenna = GPSAntennaDetails,
         GPSReceiverDetails,
-        Instrument,
-        InstrumentDetails
+        GPSReceiver = GPSReceiverDetails,
+        InstrumentDetails,
+        Instrument = InstrumentDetails
     }
 
     /// <summary>The LandXML schema version of a file or of an export: the version number times 100.</summary>
