@@ -12,8 +12,6 @@ namespace MapHost
 {
     public static partial class NativeBridge
     {
-        private static bool registered;
-
         [DllImport("AcMapApiStubs", EntryPoint = "Host_Register")]
         private static extern void RegisterStub(string name, IntPtr function);
 
@@ -23,13 +21,8 @@ namespace MapHost
         /// <summary>Hands both libraries their implementations; the libraries call it on their first use.</summary>
         public static void Register()
         {
-            lock (typeof(NativeBridge))
-            {
-                if (registered) return;
-                registered = true;
-                NativeEntries.Register(RegisterStub, typeof(NativeBridge));
-                NativeEntries.Register(RegisterEvent, typeof(NativeBridge));
-            }
+            NativeEntries.Register(RegisterStub, typeof(NativeBridge));
+            NativeEntries.Register(RegisterEvent, typeof(NativeBridge));
         }
 
         private const string Platform = "Autodesk.Gis.Map.Platform.";
