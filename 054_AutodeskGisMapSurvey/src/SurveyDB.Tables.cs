@@ -2,7 +2,7 @@
 // feature class of the survey schema, named after it, with one column per property; a point's
 // geometry is kept as its X, Y, Z columns. Typed getters throw on a null value, as generated
 // typed DataSets do. A new row's ObjectId counts down from -1 until the store gives it its own; a new
-// point group is visible.
+// point group is visible, a new point not yet fully loaded.
 using System;
 using System.Data;
 
@@ -422,7 +422,7 @@ namespace Autodesk.Gis.Map.Survey
                 Columns.Add(new DataColumn("NorthingStdError", typeof(double)));
                 Columns.Add(new DataColumn("EastingStdError", typeof(double)));
                 Columns.Add(new DataColumn("ElevationStdError", typeof(double)));
-                Columns.Add(new DataColumn("FullyLoaded", typeof(bool)));
+                Columns.Add(new DataColumn("FullyLoaded", typeof(bool)) { DefaultValue = false });
             }
 
             public DataColumn ObjectIdColumn { get { return Columns["ObjectId"]; } }
