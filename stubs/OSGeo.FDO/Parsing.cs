@@ -352,6 +352,7 @@ namespace OSGeo.FDO.Parsing
         {
             switch (e)
             {
+                case null: return null;
                 case Identifier id: return row(id.Text);
                 case DataValue dv: return dv.Raw;
                 case GeometryValue gv: return gv.Geometry;

@@ -1,6 +1,8 @@
 // Stand-in for the CAD program's command line: the command running now, and text sent to the
 // command line by a running command (it runs after that command, before the next typed line).
 using System.IO;
+using System.Linq;
+using System.Text.RegularExpressions;
 
 namespace CadHost
 {
@@ -9,10 +11,13 @@ namespace CadHost
         /// <summary>The name of the command running now; empty between commands.</summary>
         internal static string CommandInProgress { get; private set; } = "";
 
-        /// <summary>Lines that the command line takes before the next input line.</summary>
+        /// <summary>Lines that the command line takes before the next input line; in a line, a space ends a
+        /// word as Enter does (a quoted word keeps its spaces).</summary>
         internal static void SendToCommandLine(string text)
         {
-            input = new QueuedReader(text, input);
+            var words = text.Split('\n').Select(line => line.Length == 0 ? line
+                : string.Join("\n", Regex.Matches(line, "\"[^\"]*\"|[^ \r]+").Cast<Match>().Select(m => m.Value.Trim('"'))));
+            input = new QueuedReader(string.Join("\n", words), input);
         }
 
         private sealed class QueuedReader : TextReader

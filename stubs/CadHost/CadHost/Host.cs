@@ -186,7 +186,8 @@ namespace CadHost
             }
             output.WriteLine("Command: " + name);
             MethodInfo method;
-            if (!commands.TryGetValue(name, out method))
+            // The global-name prefix "_" and the built-in prefix "." name the same command.
+            if (!commands.TryGetValue(name.TrimStart('_', '.'), out method))
             {
                 output.WriteLine("Unknown command \"" + name + "\".");
                 return;
