@@ -46,8 +46,8 @@ namespace OSGeo.FDO.ClientServices
         public static IProviderRegistry GetProviderRegistry() { return registry; }
 
         /// <summary>
-        /// The providers this stand-in answers to; all three keep their data in one file (or, for
-        /// SHP, in a folder) through the in-memory provider.
+        /// The providers this stand-in answers to; the first three keep their data in one file (or, for
+        /// SHP, in a folder) through the in-memory provider, the raster provider reads raster files.
         /// </summary>
         private partial class Registry : IConnectionManager, IProviderRegistry
         {
@@ -56,6 +56,7 @@ namespace OSGeo.FDO.ClientServices
                 new Provider("OSGeo.SDF.3.6", "OSGeo FDO Provider for SDF", "Read/write access to Autodesk's spatial database format, a file-based geodatabase."),
                 new Provider("OSGeo.SHP.3.6", "OSGeo FDO Provider for SHP", "Read/write access to spatial and attribute data in an ESRI SHP file."),
                 new Provider("OSGeo.SQLite.3.6", "OSGeo FDO Provider for SQLite (Spatial)", "FDO Access to SQLite Data Sources"),
+                new Provider("Autodesk.Raster.3.6", "Autodesk FDO Provider for Raster", "Read-only access to raster and grid files (Raster.cs)."),
             };
 
             public ProviderCollection GetProviders() { var c = new ProviderCollection(); c.AddRange(providers); return c; }

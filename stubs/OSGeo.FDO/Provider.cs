@@ -1,6 +1,6 @@
-// Stand-in for the feature data access library's file providers (SDF, SHP, SQLite): one in-memory
-// provider that keeps schemas, spatial contexts and features and saves them, as XML of its own, in the
-// file (or, for SHP, the folder) its connection string names.
+// Stand-in for the feature data access library's file providers (SDF, SHP, SQLite; the raster provider's
+// store is read in Raster.cs): one in-memory provider that keeps schemas, spatial contexts and features
+// and saves them, as XML of its own, in the file (or, for SHP, the folder) its connection string names.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -31,7 +31,7 @@ namespace OSGeo.FDO.Connections
         internal IConnectionImp(Provider provider)
         {
             this.provider = provider;
-            properties = IsShp ? new PropertyDictionary("DefaultFileLocation") : new PropertyDictionary("File", "ReadOnly");
+            properties = IsShp ? new PropertyDictionary("DefaultFileLocation") : IsRaster ? new PropertyDictionary("DefaultRasterFileLocation") : new PropertyDictionary("File", "ReadOnly");
         }
 
         /// <summary>
@@ -70,6 +70,11 @@ namespace OSGeo.FDO.Connections
 
         public ConnectionState Open()
         {
+            if (IsRaster)
+            {
+                Store = Store.OfRasters(properties.GetProperty("DefaultRasterFileLocation"), Configuration);
+                return state = ConnectionState.ConnectionState_Open;
+            }
             string path = StorePath(properties);
             if (path == null) throw new Exception("Connection property 'File' is required.");
             string folder = properties.GetProperty("DefaultFileLocation");
@@ -113,7 +118,7 @@ namespace OSGeo.FDO.Connections
     }
 
     /// <summary>One data file's content: schemas, spatial contexts and the features of each class.</summary>
-    internal class Store
+    internal partial class Store
     {
         private static readonly Dictionary<string, Store> open = new Dictionary<string, Store>(StringComparer.OrdinalIgnoreCase);
 

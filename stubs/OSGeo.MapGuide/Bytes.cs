@@ -20,7 +20,7 @@ namespace OSGeo.MapGuide
         private readonly string mimeType;
         private int position;
 
-        public MgByteReader(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { bytes = new byte[0]; }
+        public MgByteReader(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { bytes = bytes ?? new byte[0]; }
 
         public MgByteReader(string contents, string mimeType)
             : this(Encoding.UTF8.GetBytes(contents ?? string.Empty), mimeType) { }

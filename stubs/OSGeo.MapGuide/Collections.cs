@@ -19,9 +19,9 @@ namespace OSGeo.MapGuide
         public T this[int index] { get { return items[index]; } set { items[index] = value; } }
         public T GetItem(int index) { return items[index]; }
         public virtual void Add(T value) { items.Add(value); }
-        public void Insert(int index, T value) { items.Insert(index, value); }
-        public bool Remove(T value) { return items.Remove(value); }
-        public void RemoveAt(int index) { items.RemoveAt(index); }
+        public virtual void Insert(int index, T value) { items.Insert(index, value); }
+        public virtual bool Remove(T value) { return items.Remove(value); }
+        public virtual void RemoveAt(int index) { items.RemoveAt(index); }
         public void Clear() { items.Clear(); }
         public bool Contains(T value) { return items.Contains(value); }
         public int IndexOf(T value) { return items.IndexOf(value); }

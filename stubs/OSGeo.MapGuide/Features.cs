@@ -319,13 +319,20 @@ namespace OSGeo.MapGuide
         private static readonly MgResourceService Resources = new MgResourceService();
 
         /// <summary>Opens the connection a FeatureSource document describes: its Provider and each
-        /// Parameter (Name, Value) as a connection property.</summary>
+        /// Parameter (Name, Value) as a connection property; where it names a ConfigurationDocument,
+        /// the source's data "config.xml" (where its callers attach it) as the configuration.</summary>
         internal static IConnection Connect(MgResourceIdentifier resource)
         {
             XElement root = XDocument.Parse(Resources.GetResourceContent(resource).ToString()).Root;
             IConnection connection = FeatureAccessManager.GetConnectionManager().CreateConnection(root.Element("Provider").Value);
             connection.ConnectionString = string.Join(";", root.Elements("Parameter")
                 .Select(p => p.Element("Name").Value + "=" + p.Element("Value").Value));
+            if (!string.IsNullOrEmpty((string)root.Element("ConfigurationDocument")) && Resources.EnumerateResourceData(resource).ToString().Contains("<Name>config.xml</Name>"))
+            {
+                byte[] configuration = Resources.GetResourceData(resource, "config.xml").Bytes;
+                connection.Configuration = new OSGeo.FDO.Common.Io.IoMemoryStream();
+                connection.Configuration.Write(configuration, (uint)configuration.Length);
+            }
             connection.Open();
             return connection;
         }
@@ -381,11 +388,12 @@ namespace OSGeo.MapGuide
             return names;
         }
 
+        /// <summary>The class of that name; also by the qualified name GetClasses answers.</summary>
         public virtual MgClassDefinition GetClassDefinition(MgResourceIdentifier resource, string schemaName, string className)
         {
             foreach (MgFeatureSchema schema in DescribeSchema(resource, schemaName))
                 foreach (MgClassDefinition cls in schema.GetClasses())
-                    if (cls.Name == className)
+                    if (cls.Name == className || schema.Name + ":" + cls.Name == className)
                         return cls;
             throw new MgClassNotFoundException(schemaName + ":" + className);
         }

@@ -53,6 +53,53 @@ public class PointCloudTaskTests : IDisposable
 
     static string[] ReadIndex(string file) { return File.ReadAllLines(file).Skip(1).ToArray(); }
 
+    // Add to Map of the surface manager (in a drawing; its rows are WPF-bound, so the helper's steps are called as
+    // AddGridLayersToMap calls them for a folder of grids): the folder is connected as a raster feature source and
+    // its class becomes a grid layer at the top of the current map, which tells its listeners.
+    [Fact]
+    public void GridsAreAddedToTheMapAsGridLayers()
+    {
+        var gp = new GridCreateParams { Type = FileType.ESRIAsc, CellSize = 1, SearchRadius = 2, Units = CellUnits.METER };
+        string index = Path.Combine(dir, "s.isd");
+        new ImportTask(Points("s.xyz", "0 0 1", "1 0 2", "0 1 3", "1 1 4"), index, 32610).Do();
+        foreach (string grid in new[] { "two/a.asc", "two/b.asc" })
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(dir, grid)));
+            Assert.Equal(ErrCode.NoError, new GridCreateTask(index, Path.Combine(dir, grid), gp, false).Do());
+        }
+        Func<string, object[], object> helper = (name, args) => typeof(AddGridLayerHelper).GetMethod(name, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static,
+            null, args.Select(a => a.GetType()).ToArray(), null).Invoke(null, args);
+
+        var added = new List<string>();
+        string[] layers = null, definitions = null;
+        CadHost.Host.Run(new string[0], new Script(() =>
+        {
+            var map = Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap();
+            map.LayerAdded += (sender, e) => added.Add(e.Name);
+            helper("AddToMap", new[] { helper("ConnectToRasterFolder", new object[] { Path.Combine(dir, "two") }), true });
+            layers = map.GetLayers().Select(l => l.GetName()).ToArray();
+            definitions = map.GetLayers().Select(l => Autodesk.Gis.Map.Platform.Utils.Util.ResourceService.GetResourceContent(l.GetLayerDefinition()).ToString()).ToArray();
+        }), new StringWriter());
+        Assert.Equal(new[] { "default:default" }, layers);
+        Assert.Equal(layers, added);
+        Assert.Contains("GridLayerDefinition", definitions[0]);
+        Assert.Contains("<ResourceId>Library://two.FeatureSource</ResourceId>", definitions[0]);
+    }
+
+    sealed class Script : TextReader
+    {
+        private Action job;
+        public Script(Action job) { this.job = job; }
+        public override string ReadLine()
+        {
+            if (job == null) return null;
+            var run = job;
+            job = null;
+            run();
+            return null;
+        }
+    }
+
     // A group's files are merged into one index that takes the group's coordinate system.
     [Fact]
     public void MergeJoinsTheGroupsFiles()

@@ -77,6 +77,41 @@ public class UtilTests
         Assert.Contains("CompositeTypeStyle", definition);
     }
 
+    // A raster feature source with its configuration (an image of the class "ortho" in LL84) added to the
+    // current map: the configuration is read back for the image, written anew from the source's spatial
+    // context, and the class becomes a grid layer in its group; the map tells its listeners.
+    [Fact]
+    public void ARasterSourcesImageIsAddedToTheMapFromItsConfiguration()
+    {
+        string image = Path.Combine(Path.GetTempPath(), "util135-raster", "ortho.jpg");
+        Directory.CreateDirectory(Path.GetDirectoryName(image));
+        File.WriteAllBytes(image, new byte[] { 0xFF, 0xD8, 0xFF, 0xD9 });
+        var id = new MgResourceIdentifier("Library://Util135Raster/Ortho.FeatureSource");
+        Util.ResourceService.SetResource(id, new MgByteReader(Util.CreateRasterFeatureSourceDefinition(image, "ortho.jpg"), MgMimeType.Xml), null);
+        var context = new SpatialContextInfo(LL84);
+        var config = new RasterConfigDocument();
+        config.SpatailContexts.Add(context);
+        config.AddOverrideInfo(new RasterFileItem(image) { FeatureClassName = "ortho", SpatialContextAssociation = context.Name });
+        Util.ResourceService.SetResourceData(id, "config.xml", "Stream", new MgByteSource(config.ToXML(), config.ToXML().Length).GetReader());
+
+        var added = new System.Collections.Generic.List<string>();
+        string[] layers = null;
+        string definition = null;
+        CadHost.Host.Run(new string[0], new Script(() =>
+        {
+            var map = Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap();
+            map.LayerAdded += (sender, e) => added.Add(e.Name);
+            MgLayerBase layer = Util.AddFirstFeatureClassToMap(id, "Images");
+            layers = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(map.GetLayers(), l => l.GetName()));
+            definition = Util.ResourceService.GetResourceContent(layer.GetLayerDefinition()).ToString();
+        }), new StringWriter());
+        Assert.Equal(layers, added);
+        Assert.Single(layers);
+        Assert.Contains("GridLayerDefinition", definition);
+        Assert.Contains("<ResourceId>Library://Util135Raster/Ortho.FeatureSource</ResourceId>", definition);
+        Assert.Equal(new[] { Path.GetDirectoryName(image) + "\\ortho.jpg" }, Util.GetRasterFeatureClassesFromConfig(id));
+    }
+
     sealed class Script : TextReader
     {
         private System.Action job;

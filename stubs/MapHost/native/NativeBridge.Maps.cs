@@ -35,8 +35,7 @@ namespace MapHost
         public readonly EngineGroupCollection Groups = new EngineGroupCollection();
     }
 
-    /// <summary>A map's layers: one added raises LayerAdded on the map's listeners (the platform's
-    /// collections' Insert and Remove are not virtual: they raise nothing).</summary>
+    /// <summary>A map's layers: one added raises LayerAdded on the map's listeners, one removed LayerRemoved.</summary>
     public sealed class EngineLayerCollection : MgLayerCollection
     {
         internal EngineMap Map;
@@ -48,6 +47,24 @@ namespace MapHost
         {
             base.Add(value);
             NativeBridge.Raise("AcMapMap_LayerAdded", Map, new MappingEvent { Name = value.GetName() }, "AcMapMappingEventArgs");
+        }
+
+        public override void Insert(int index, MgLayerBase value)
+        {
+            base.Insert(index, value);
+            NativeBridge.Raise("AcMapMap_LayerAdded", Map, new MappingEvent { Name = value.GetName() }, "AcMapMappingEventArgs");
+        }
+
+        public override bool Remove(MgLayerBase value)
+        {
+            if (!base.Remove(value)) return false;
+            NativeBridge.Raise("AcMapMap_LayerRemoved", Map, new MappingEvent { Name = value.GetName() }, "AcMapMappingEventArgs");
+            return true;
+        }
+
+        public override void RemoveAt(int index)
+        {
+            Remove(this[index]);
         }
     }
 
