@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.Gis.Map.Platform;
 using Renritor.Collections.Generic;
 using Renritor.Display.DisplayModelManagement;
 
@@ -34,8 +35,9 @@ namespace Renritor.Display.GraphicsGeneration
         event EventHandler<GraphicsGeneratorLayerEventArgs> LayerGenerating;
 
         /// <summary>
-        /// Draws the maps into the document, each layer onto a drawing layer of its feature class
-        /// (frozen where the layer is hidden); gives the names of the maps drawn for each display model map.
+        /// Draws the maps into the document, each into the drawing's map of its name (made where the drawing
+        /// has none), each layer onto a drawing layer of its feature class (frozen where the layer is hidden);
+        /// gives the names of the maps drawn for each display model map.
         /// </summary>
         MultiHashMap<IDisplayModelMap, string, List<string>> DrawMapsToDwg(ICollection<IDisplayModelMap> maps, Document document, bool addCurrentMap);
     }
@@ -91,6 +93,9 @@ namespace Renritor.Display.GraphicsGeneration
                         layers.Add(record);
                         transaction.AddNewlyCreatedDBObject(record, true);
                     }
+                    AcMapMapManagementService service = AcMapMapManagementService.GetInstance(database);
+                    if (!service.GetMaps().Contains(map.Definition.Name))
+                        service.CreateNewMap(map.Definition.Name);
                     drawn.Add(map, map.Definition.Name);
                 }
                 transaction.Commit();

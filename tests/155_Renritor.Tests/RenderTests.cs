@@ -25,7 +25,8 @@ namespace Renritor.Plot.Api.Tests
             "CREATE TABLE PLT_PLOT_MAP (ID INTEGER PRIMARY KEY, FID_PARENT_PLOT INTEGER REFERENCES PLT_PLOT (ID), DRAW_INDEX INTEGER, SCALE REAL, ORIENTATION REAL," +
             " WORLD_X REAL, WORLD_Y REAL, PAPER_XMIN REAL, PAPER_YMIN REAL, PAPER_XMAX REAL, PAPER_YMAX REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT);" +
             "INSERT INTO PLT_PLOT VALUES (7, 'Town', 0.5, 1000, NULL, NULL, 'Default Windows System Printer.pc3', 'A4', 1);" +
-            "INSERT INTO PLT_PLOT VALUES (8, NULL, 0, 500, NULL, NULL, NULL, NULL, 0);";
+            "INSERT INTO PLT_PLOT VALUES (8, NULL, 0, 500, NULL, NULL, NULL, NULL, 0);" +
+            "INSERT INTO PLT_PLOT VALUES (9, 'Town', 0, 1000, 'Library://Plots/Town.DisplayModel', 'Town', 'Default Windows System Printer.pc3', 'A4', 0);";
 
         /// <summary>Runs the job in the host's drawing with plot 7 or 8 of a plot database made for it; gives the host's output.</summary>
         private static string WithPlot(long fid, Action<IPlotBase> job)
@@ -112,6 +113,34 @@ namespace Renritor.Plot.Api.Tests
                     Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null));
                 Assert.False(renderer.Canceled);
             });
+        }
+
+        // A plot with a display model (of a folder repository) is rendered without a paper space layout: its map
+        // drawn by the graphics generator into a map of the plot drawing named after the display model map, and the
+        // rendered event raised.
+        [Fact]
+        public void RenderDrawsThePlotsDisplayModelMap()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "plt155-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            File.WriteAllText(Path.Combine(folder, "Town.xml"), TownModel);
+            string[] maps = null;
+            bool rendered = false;
+            WithPlot(9, plot =>
+            {
+                PltAutoCadConnector.GetCurrent(plot.Connection).PlottingRendered += (sender, e) => rendered = true;
+                PltPlotRenderer renderer = new PltPlotRenderer(plot, Application.DocumentManager.MdiActiveDocument);
+                renderer.ShowProgressBar = false;
+                renderer.DisplayModelLookupRepositories.Add(DisplayModelsRepositoryFactory.Create(folder));
+                renderer.CreatePaperspaceLayout = false;
+                plot.Connection.Connection.SetUnit(Renritor.Data.UnitSupport.MeasuringUnitType.Length, Renritor.Data.UnitSupport.MeasuringUnit.Meter);
+                Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null);
+                var service = Autodesk.Gis.Map.Platform.AcMapMapManagementService.GetInstance(renderer.PlotDwg.QuadatorDocument.Database);
+                maps = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(service.GetMaps(), m => m.GetName()));
+            });
+            Directory.Delete(folder, true);
+            Assert.Contains("Town", maps);
+            Assert.True(rendered);
         }
 
         [Fact]

@@ -93,10 +93,11 @@ namespace MapHost
         public ObjectId Element;
     }
 
-    /// <summary>A drawing's map management service: the drawing's maps (its one map).</summary>
+    /// <summary>A drawing's map management service: the drawing's maps (its current map first, then those made).</summary>
     internal sealed class EngineMapService
     {
         public EngineMap Map;
+        public System.Collections.Generic.List<EngineMap> Maps;
     }
 
     /// <summary>A selection of a map.</summary>
@@ -111,10 +112,11 @@ namespace MapHost
         public string Name;
     }
 
-    /// <summary>The arguments of a map's layer or group event: the layer's or group's name.</summary>
+    /// <summary>The arguments of a map's layer or group event (the layer's or group's name) or of a map added.</summary>
     internal sealed class MappingEvent
     {
         public string Name;
+        public EngineMap Map;
     }
 
     public static partial class NativeBridge
@@ -131,13 +133,25 @@ namespace MapHost
         // The map of a program that runs without a drawing (a program of its own, such as Bulk Copy).
         private static readonly EngineMap alone = new EngineMap(new ProjectModel(null));
 
+        // The map a drawing's map service made current (where it is not the drawing's first map).
+        private static readonly ConditionalWeakTable<ProjectModel, EngineMap> currentMaps = new ConditionalWeakTable<ProjectModel, EngineMap>();
+
         internal static EngineMap CurrentMap
         {
             get
             {
                 ProjectModel project = HostMapApplicationServices.Application.ActiveProject;
-                return project == null ? alone : MapOf(project);
+                EngineMap current;
+                return project == null ? alone : currentMaps.TryGetValue(project, out current) ? current : MapOf(project);
             }
+        }
+
+        [NativeEntry("CSharp_AcMapMapManagementService_SetCurrentMap")]
+        private static void MapManagementServiceSetCurrentMap(IntPtr handle, IntPtr map)
+        {
+            EngineMap current = Target<EngineMap>(map);
+            currentMaps.Remove(current.Project);
+            currentMaps.Add(current.Project, current);
         }
 
         /// <summary>The engine's layer behind a layer wrapper's handle.</summary>
@@ -169,14 +183,30 @@ namespace MapHost
         {
             var drawing = (Database)GCHandle.FromIntPtr(new IntPtr(database)).Target;
             EngineMap map = MapOf(HostMapApplicationServices.Application.GetProject(drawing));
-            return Handle(services.GetValue(map, m => new EngineMapService { Map = m }), Platform + "AcMapMapManagementService");
+            return Handle(services.GetValue(map, m => new EngineMapService { Map = m, Maps = new System.Collections.Generic.List<EngineMap> { m } }), Platform + "AcMapMapManagementService");
         }
 
-        /// <summary>The drawing's maps: its one map.</summary>
         [NativeEntry("CSharp_AcMapMapManagementService_GetMaps")]
         private static IntPtr MapManagementServiceGetMaps(IntPtr handle)
         {
-            return Handle(new System.Collections.Generic.List<EngineMap> { Target<EngineMapService>(handle).Map }, Platform + "AcMapMapCollection");
+            return Handle(new System.Collections.Generic.List<EngineMap>(Target<EngineMapService>(handle).Maps), Platform + "AcMapMapCollection");
+        }
+
+        /// <summary>A new map of the drawing under that name; MapAdded tells the service's listeners.</summary>
+        [NativeEntry("CSharp_AcMapMapManagementService_CreateNewMap")]
+        private static IntPtr MapManagementServiceCreateNewMap(IntPtr handle, string name)
+        {
+            EngineMapService service = Target<EngineMapService>(handle);
+            var map = new EngineMap(service.Map.Project) { Name = name };
+            service.Maps.Add(map);
+            Raise("AcMapMapManagementService_MapAdded", service, new MappingEvent { Name = name, Map = map }, "AcMapMappingEventArgs");
+            return Handle(map, Platform + "AcMapMap");
+        }
+
+        [NativeEntry("CSharp_AcMapMappingEventArgs_GetMap")]
+        private static IntPtr MappingEventGetMap(IntPtr handle)
+        {
+            return Handle(Target<MappingEvent>(handle).Map, Platform + "AcMapMap");
         }
 
         [NativeEntry("CSharp_AcMapMapCollection_GetCount")]
