@@ -104,13 +104,6 @@ public class BulkCopyTests
         return folder + "/" + name;
     }
 
-    sealed class Script : TextReader
-    {
-        private readonly Func<string> next;
-        public Script(Func<string> next) { this.next = next; }
-        public override string ReadLine() { return next(); }
-    }
-
     static T Field<T>(object owner, string name)
     {
         return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
@@ -180,18 +173,11 @@ public class BulkCopyTests
         Application.Idle += drive;
         try
         {
-            // Started in the CAD program's session (after the copy, the program starts a survey engine on
-            // the target in the working drawing).
-            bool started = false;
-            CadHost.Host.Run(new string[0], new Script(() =>
-            {
-                if (started) return null;
-                started = true;
-                AcMapMap.GetCurrentMap().GetLayers().Add(AcMapLayer.Create(layerDefinition, Library));
-                Type program = typeof(BulkCopy).Assembly.GetType("OSGeo.Map.BulkCopyManager.Program");
-                program.GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
-                return null;
-            }), new StringWriter());
+            // Started alone, as the program is (after the copy, it starts a survey engine on the target in the
+            // working drawing, which the CAD stand-in makes when no host started one).
+            AcMapMap.GetCurrentMap().GetLayers().Add(AcMapLayer.Create(layerDefinition, Library));
+            Type program = typeof(BulkCopy).Assembly.GetType("OSGeo.Map.BulkCopyManager.Program");
+            program.GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
         }
         finally
         {

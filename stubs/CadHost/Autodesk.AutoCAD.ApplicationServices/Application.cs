@@ -13,7 +13,14 @@ namespace Autodesk.AutoCAD.ApplicationServices
     {
         private static Interop.QuadatorApplication quadatorApplication;
 
-        public static DocumentCollection DocumentManager { get; internal set; }
+        private static DocumentCollection documentManager;
+
+        /// <summary>The open drawings; where no host started them (a program of its own), one new drawing, the working one.</summary>
+        public static DocumentCollection DocumentManager
+        {
+            get { return documentManager ?? (documentManager = new DocumentCollection(new Document(HostApplicationServices.WorkingDatabase = new Database(true, false)))); }
+            internal set { documentManager = value; }
+        }
 
         /// <summary>The program's COM automation object (Autodesk.AutoCAD.Interop.QuadatorApplication).</summary>
         public static object QuadatorApplication
