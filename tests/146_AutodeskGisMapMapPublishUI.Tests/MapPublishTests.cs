@@ -112,7 +112,7 @@ public class MapPublishTests
         string status = null;
         var steps = new Queue<Func<Form[], bool>>();
         var shown = new List<string>();
-        string[] rootNodes = null;
+        string[] rootNodes = null, workNodes = null;
         steps.Enqueue(forms =>
         {
             Form main = forms.FirstOrDefault(f => f.Name == "FormMapPublish");
@@ -139,6 +139,7 @@ public class MapPublishTests
             Find<Button>(main, "buttonNewFolder").PerformClick();
             TreeNode work = tree.Nodes[0].Nodes.Cast<TreeNode>().First(n => n.Text == "Work");
             work.Expand();
+            workNodes = work.Nodes.Cast<TreeNode>().Select(n => n.Text).ToArray();
             TreeNode harbour = work.Nodes.Cast<TreeNode>().First(n => n.Text == "Harbour");
             harbour.Expand();
             tree.SelectedNode = harbour.Nodes.Cast<TreeNode>().First(n => n.Text == "Roads.FeatureSource");
@@ -188,6 +189,9 @@ public class MapPublishTests
         }
         Assert.Empty(steps);
         Assert.Contains("Work", rootNodes);
+        // A folder shows its own subfolders and documents, not its subfolders' documents.
+        Assert.Contains("Harbour", workNodes);
+        Assert.DoesNotContain("Roads.FeatureSource", workNodes);
         Assert.True(Repository.ResourceExists(new MgResourceIdentifier("Library://New Folder/")));
         Assert.Equal("ConfirmationDialog.ReferencedResource", shown[0]);
         Assert.False(Repository.ResourceExists(new MgResourceIdentifier("Library://Work/Harbour/Roads.FeatureSource")));
