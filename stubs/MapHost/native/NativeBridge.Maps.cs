@@ -1,4 +1,4 @@
-// Stand-in for the map add-on's native engine: each drawing's map (its name, layers and groups, the
+// Stand-in for the map add-on's native engine: each drawing's maps (name, layers and groups, the
 // drawing's coordinate system as its SRS, metres per drawing unit, the view's scale, zooms on the
 // drawing's view) and its layers (a feature class of a feature source in the map server stand-in's
 // library: name, visibility, class definition, features selected and extents read through the feature
