@@ -115,9 +115,9 @@ namespace Renritor.Plot.Api.Tests
             });
         }
 
-        // A plot with a display model (of a folder repository) is rendered without a paper space layout: its map
-        // drawn by the graphics generator into a map of the plot drawing named after the display model map, and the
-        // rendered event raised.
+        // A plot with a display model (of a folder repository) is rendered: its map drawn by the graphics generator
+        // into a map of the plot drawing named after the display model map, the plot's paper space layout made with
+        // its map viewport, and the rendered event raised.
         [Fact]
         public void RenderDrawsThePlotsDisplayModelMap()
         {
@@ -125,6 +125,7 @@ namespace Renritor.Plot.Api.Tests
             Directory.CreateDirectory(folder);
             File.WriteAllText(Path.Combine(folder, "Town.xml"), TownModel);
             string[] maps = null;
+            string viewport = null;
             bool rendered = false;
             WithPlot(9, plot =>
             {
@@ -132,15 +133,20 @@ namespace Renritor.Plot.Api.Tests
                 PltPlotRenderer renderer = new PltPlotRenderer(plot, Application.DocumentManager.MdiActiveDocument);
                 renderer.ShowProgressBar = false;
                 renderer.DisplayModelLookupRepositories.Add(DisplayModelsRepositoryFactory.Create(folder));
-                renderer.CreatePaperspaceLayout = false;
                 plot.Connection.Connection.SetUnit(Renritor.Data.UnitSupport.MeasuringUnitType.Length, Renritor.Data.UnitSupport.MeasuringUnit.Meter);
                 Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null);
                 var service = Autodesk.Gis.Map.Platform.AcMapMapManagementService.GetInstance(renderer.PlotDwg.QuadatorDocument.Database);
                 maps = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(service.GetMaps(), m => m.GetName()));
+                Assert.True(renderer.PlotDwg.GetPlotLayout(false, null).LayoutExists);
+                var resources = (OSGeo.MapGuide.MgResourceService)Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.ResourceService);
+                viewport = resources.GetResourceContent(new OSGeo.MapGuide.MgResourceIdentifier("Library://MapViewport.PrintLayoutElementDefinition")).ToString();
             });
             Directory.Delete(folder, true);
             Assert.Contains("Town", maps);
             Assert.True(rendered);
+            // The plot's map viewport on its layout is defined over the plot map, in metres.
+            Assert.Contains("<MapName>Town</MapName>", viewport);
+            Assert.Contains("<LengthUnitCode>1</LengthUnitCode>", viewport);
         }
 
         [Fact]

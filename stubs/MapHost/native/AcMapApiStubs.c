@@ -136,6 +136,14 @@
   RETURNING(int, CSharp_AcMapMapCollection_Contains__SWIG_0, (void* a0, const unsigned short* a1), (a0, a1)) \
   RETURNING(void*, CSharp_AcMapMapManagementService_CreateNewMap, (void* a0, const unsigned short* a1), (a0, a1)) \
   RETURNING(void*, CSharp_AcMapMappingEventArgs_GetMap, (void* a0), (a0)) \
-  VOID(void, CSharp_AcMapMapManagementService_SetCurrentMap, (void* a0, void* a1), (a0, a1))
+  VOID(void, CSharp_AcMapMapManagementService_SetCurrentMap, (void* a0, void* a1), (a0, a1)) \
+  RETURNING(void*, CSharp_AcMapMapViewportToMgMapViewportBase, (void* a0), (a0)) \
+  RETURNING(void*, CSharp_MgMapViewportBaseToMgPrintLayoutElementBase, (void* a0), (a0)) \
+  RETURNING(void*, CSharp_MgPrintLayoutElementBaseToMgNamedSerializable, (void* a0), (a0)) \
+  RETURNING(void*, CSharp_AcMapPrintLayoutServiceToMgPrintLayoutServiceBase, (void* a0), (a0)) \
+  RETURNING(void*, CSharp_MgPrintLayoutServiceBaseToMgService, (void* a0), (a0)) \
+  RETURNING(void*, CSharp_AcMapMapViewport_CreateResourceDefinitionXmlInternal__SWIG_1, (long long a0, void* a1, void* a2, int a3), (a0, a1, a2, a3)) \
+  RETURNING(void*, CSharp_AcMapPrintLayoutService_GetInstance, (void), ()) \
+  RETURNING(void*, CSharp_AcMapPrintLayoutService_CreateMapViewportFromQuadatorViewportInternal, (void* a0, long long a1, void* a2, void* a3, void* a4), (a0, a1, a2, a3, a4))
 
 FORWARDERS(ENTRIES)
