@@ -159,18 +159,36 @@ public class DataGridTests
         public override string ReadLine() { return next(); }
     }
 
+    /// <summary>Adds the layer Lots (over the Parcels class) to the drawing's current map.</summary>
+    static Autodesk.Gis.Map.Platform.AcMapLayer AddLots()
+    {
+        var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
+        var id = new MgResourceIdentifier(Folder + "Lots.LayerDefinition");
+        resources.SetResource(id, new MgByteReader("<LayerDefinition><VectorLayerDefinition><ResourceId>" + Folder + "Parcels.FeatureSource</ResourceId>"
+            + "<FeatureName>Default:Parcels</FeatureName></VectorLayerDefinition></LayerDefinition>", MgMimeType.Xml), null);
+        var layer = Autodesk.Gis.Map.Platform.AcMapLayer.Create(id, resources);
+        Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap().GetLayers().Add(layer);
+        return layer;
+    }
+
     // +MapDataGrid on a layer of the current map (Lots, over the Parcels class): its features.
     [Fact]
     public void PlusMapDataGridShowsTheFeaturesOfAMapLayer()
     {
         string[] names = null;
-        Run("+MapDataGrid\n\n\n\nLots\n", form => names = Column(form, "Name"), () =>
+        Run("+MapDataGrid\n\n\n\nLots\n", form => names = Column(form, "Name"), () => AddLots());
+        Assert.Equal(new[] { "Oak Lane", "Mill Road", "Oakwood" }, names);
+    }
+
+    // MapDataGrid with the entity drawing the layer Lots picked first opens on that layer's features.
+    [Fact]
+    public void MapDataGridOpensOnTheLayerOfThePickfirstObject()
+    {
+        string[] names = null;
+        Run("MapDataGrid\n", form => names = Column(form, "Name"), () =>
         {
-            var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
-            var id = new MgResourceIdentifier(Folder + "Lots.LayerDefinition");
-            resources.SetResource(id, new MgByteReader("<LayerDefinition><VectorLayerDefinition><ResourceId>" + Folder + "Parcels.FeatureSource</ResourceId>"
-                + "<FeatureName>Default:Parcels</FeatureName></VectorLayerDefinition></LayerDefinition>", MgMimeType.Xml), null);
-            Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap().GetLayers().Add(Autodesk.Gis.Map.Platform.AcMapLayer.Create(id, resources));
+            var entity = Autodesk.Gis.Map.Platform.Interop.AcMapFeatureEntityService.GetBulkEntity(AddLots());
+            Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.SetImpliedSelection(new[] { entity });
         });
         Assert.Equal(new[] { "Oak Lane", "Mill Road", "Oakwood" }, names);
     }

@@ -1,5 +1,4 @@
 using System;
-using System.Linq;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.EditorInput;
 using Autodesk.AutoCAD.Windows;
@@ -44,8 +43,8 @@ namespace Autodesk.Gis.Map.DataGrid.UI
         }
 
         /// <summary>
-        /// The map layer of the pickfirst selection's first object (none without a selection); the
-        /// layer of a drawing object is the map's (AcMapMap.GetCurrentMap, native).
+        /// The map layer of the pickfirst selection's first object (none without a selection, or for an
+        /// object no map layer drew): the feature entity service's layer of the entity.
         /// </summary>
         private static string GetPickfirstLayer()
         {
@@ -53,7 +52,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI
             if (result.Status != PromptStatus.OK || result.Value == null || result.Value.Count == 0)
                 return null;
             Autodesk.AutoCAD.DatabaseServices.ObjectId id = result.Value.GetObjectIds()[0];
-            AcMapLayer layer = AcMapMap.GetCurrentMap().GetLayers().Cast<AcMapLayer>().FirstOrDefault(l => l.GetObjectId() == id.Handle.ToString());
+            AcMapLayer layer = Autodesk.Gis.Map.Platform.Interop.AcMapFeatureEntityService.GetLayer(id);
             return layer == null ? null : layer.Name;
         }
     }

@@ -144,6 +144,8 @@
   RETURNING(void*, CSharp_MgPrintLayoutServiceBaseToMgService, (void* a0), (a0)) \
   RETURNING(void*, CSharp_AcMapMapViewport_CreateResourceDefinitionXmlInternal__SWIG_1, (long long a0, void* a1, void* a2, int a3), (a0, a1, a2, a3)) \
   RETURNING(void*, CSharp_AcMapPrintLayoutService_GetInstance, (void), ()) \
-  RETURNING(void*, CSharp_AcMapPrintLayoutService_CreateMapViewportFromQuadatorViewportInternal, (void* a0, long long a1, void* a2, void* a3, void* a4), (a0, a1, a2, a3, a4))
+  RETURNING(void*, CSharp_AcMapPrintLayoutService_CreateMapViewportFromQuadatorViewportInternal, (void* a0, long long a1, void* a2, void* a3, void* a4), (a0, a1, a2, a3, a4)) \
+  RETURNING(long long, CSharp_AcMapFeatureEntityService_GetBulkEntityIdInternal, (void* a0), (a0)) \
+  RETURNING(void*, CSharp_AcMapFeatureEntityService_GetLayerInternal, (long long a0), (a0))
 
 FORWARDERS(ENTRIES)

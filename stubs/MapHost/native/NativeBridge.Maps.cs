@@ -91,6 +91,8 @@ namespace MapHost
         public readonly MgBatchPropertyCollection EditSet = new MgBatchPropertyCollection();
         // The layer's element in its drawing's display map.
         public ObjectId Element;
+        // The entity drawing the layer's features in its drawing.
+        public ObjectId BulkEntity;
     }
 
     /// <summary>A drawing's map management service: the drawing's maps (its current map first, then those made).</summary>

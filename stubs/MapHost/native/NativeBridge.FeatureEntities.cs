@@ -1,0 +1,50 @@
+// Stand-in for the map add-on's native engine: the feature entity service's layer entities. A layer's
+// features are drawn in its drawing as one entity (its bulk entity, made when first asked for): a point
+// at the centre of the features' extents in model space. The layer of an entity is the drawing's map
+// layer it draws, none for any other entity.
+using System;
+using System.Linq;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+using Autodesk.Gis.Map;
+using Autodesk.Gis.Map.Project;
+using CadHost.Native;
+using OSGeo.MapGuide;
+
+namespace MapHost
+{
+    public static partial class NativeBridge
+    {
+        [NativeEntry("CSharp_AcMapFeatureEntityService_GetBulkEntityIdInternal")]
+        private static long GetBulkEntity(IntPtr handle)
+        {
+            MgLayerBase layer = Layer(handle);
+            LayerState state = StateOf(layer);
+            Database drawing = MapHolding(layer).Project.Database;
+            if (state.BulkEntity.IsNull && drawing != null)
+            {
+                MgEnvelope extents = Extents(layer);
+                var point = new DBPoint(extents.IsNull() ? Point3d.Origin
+                    : new Point3d((extents.LowerLeft.X + extents.UpperRight.X) / 2, (extents.LowerLeft.Y + extents.UpperRight.Y) / 2, 0));
+                using (Transaction transaction = drawing.TransactionManager.StartTransaction())
+                {
+                    var model = (BlockTableRecord)transaction.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(drawing), OpenMode.ForWrite);
+                    state.BulkEntity = model.AppendEntity(point);
+                    transaction.AddNewlyCreatedDBObject(point, true);
+                    transaction.Commit();
+                }
+            }
+            return state.BulkEntity.IsNull ? 0 : state.BulkEntity.Handle.Value;
+        }
+
+        [NativeEntry("CSharp_AcMapFeatureEntityService_GetLayerInternal")]
+        private static IntPtr GetLayerOfEntity(long entity)
+        {
+            var id = new ObjectId(new IntPtr(entity));
+            MgLayerBase layer = HostMapApplicationServices.Application.Projects.Cast<ProjectModel>()
+                .SelectMany(p => MapOf(p).Layers).Select(l => Target<MgLayerBase>(MgDisposable.getCPtr(l)))
+                .FirstOrDefault(l => l != null && StateOf(l).BulkEntity == id);
+            return Handle(layer, Platform + "AcMapLayer");
+        }
+    }
+}
