@@ -217,8 +217,8 @@ namespace OSGeo.MapGuide
     }
 
     /// <summary>The KML service: a layer's features as a KML document (a folder named after the layer with a
-    /// placemark each: its id and geometry, coordinates as the feature source keeps them). No folder where the
-    /// layer has no features.</summary>
+    /// placemark each: its geometry in longitude and latitude, from the feature source's coordinate system). No
+    /// folder where the layer has no features.</summary>
     public class MgKmlService : MgService
     {
         public MgByteReader GetFeaturesKml(MgLayer layer, MgEnvelope extents, int width, int height, double dpi, int drawOrder, string agentUri)
@@ -226,10 +226,14 @@ namespace OSGeo.MapGuide
             System.Xml.Linq.XNamespace kml = "http://www.opengis.net/kml/2.2";
             var folder = new System.Xml.Linq.XElement(kml + "Folder", new System.Xml.Linq.XElement(kml + "name", new System.Xml.Linq.XCData(layer.GetName())));
             string geometryName = layer.GetFeatureGeometryName();
+            MgSpatialContextReader context = new MgFeatureService().GetSpatialContexts(new MgResourceIdentifier(layer.GetFeatureSourceId()), true);
+            context.ReadNext();
+            var factory = new MgCoordinateSystemFactory();
+            MgCoordinateSystemTransform toLonLat = factory.GetTransform(factory.Create(context.GetCoordinateSystemWkt()), factory.CreateFromCode("LL84"));
             MgFeatureReader reader = layer.SelectFeatures(new MgFeatureQueryOptions());
             while (reader.ReadNext())
                 if (!reader.IsNull(geometryName))
-                    folder.Add(new System.Xml.Linq.XElement(kml + "Placemark", Kml(kml, new MgAgfReaderWriter().Read(reader.GetGeometry(geometryName)))));
+                    folder.Add(new System.Xml.Linq.XElement(kml + "Placemark", Kml(kml, new MgAgfReaderWriter().Read(reader.GetGeometry(geometryName)), toLonLat)));
             reader.Close();
             var document = new System.Xml.Linq.XElement(kml + "Document");
             if (folder.Elements(kml + "Placemark").Any())
@@ -238,9 +242,10 @@ namespace OSGeo.MapGuide
             return new MgByteReader(new System.Xml.Linq.XDocument(root).ToString(), "application/vnd.google-earth.kml+xml");
         }
 
-        private static System.Xml.Linq.XElement Kml(System.Xml.Linq.XNamespace kml, MgGeometry geometry)
+        private static System.Xml.Linq.XElement Kml(System.Xml.Linq.XNamespace kml, MgGeometry geometry, MgCoordinateSystemTransform toLonLat)
         {
-            string coordinates = string.Join(" ", MgGeometry.Positions(geometry.Fdo).Select(p => string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", p.X, p.Y)));
+            string coordinates = string.Join(" ", MgGeometry.Positions(geometry.Fdo).Select(p => toLonLat.Transform(p.X, p.Y))
+                .Select(p => string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1}", p.X, p.Y)));
             string element = geometry.Fdo is OSGeo.FDO.Geometry.IPoint ? "Point" : geometry.Fdo is OSGeo.FDO.Geometry.IPolygon ? "Polygon" : "LineString";
             var shape = new System.Xml.Linq.XElement(kml + "coordinates", coordinates);
             if (element == "Polygon")

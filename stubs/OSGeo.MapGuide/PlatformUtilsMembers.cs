@@ -1,6 +1,6 @@
 // Stand-in for the map server platform API: the members the platform utilities (135) call beyond the
 // rest of this stand-in: envelope corners, the spatial context's description, extent type and extent,
-// and coordinate systems made from WKT.
+// and coordinate systems made from WKT (the catalog's where it holds the WKT's name).
 using System;
 using System.Collections.Generic;
 using System.Text.RegularExpressions;
@@ -42,6 +42,10 @@ namespace OSGeo.MapGuide
         {
             Match m = Regex.Match(wkt ?? "", @"^\s*(PROJCS|GEOGCS|LOCAL_CS)\s*\[\s*""([^""]*)""");
             if (!m.Success) throw new ArgumentException("'" + wkt + "' is not a coordinate system WKT.");
+            // A system the catalog holds by that name is the catalog's (its projection and zone).
+            MgCoordinateSystem known = m.Groups[1].Value == "LOCAL_CS" ? null : MgCoordinateSystemDictionary.Find(m.Groups[2].Value);
+            if (known != null)
+                return known.WithWkt(wkt);
             int projection = m.Groups[1].Value == "GEOGCS" ? MgCoordinateSystemProjectionCode.LL
                 : m.Groups[1].Value == "LOCAL_CS" ? MgCoordinateSystemProjectionCode.Nerth : MgCoordinateSystemProjectionCode.Unknown;
             return new MgCoordinateSystem(m.Groups[2].Value, m.Groups[2].Value, projection, 0, false) { Wkt = wkt };
@@ -54,6 +58,8 @@ namespace OSGeo.MapGuide
     /// </summary>
     public partial class MgCoordinateSystem
     {
+        internal MgCoordinateSystem WithWkt(string wkt) { return new MgCoordinateSystem(CsCode, Description, projectionCode, zone, south) { Wkt = wkt }; }
+
         private double Half(double geographic) { return GetProjectionCode() == MgCoordinateSystemProjectionCode.LL ? geographic : 1e7; }
 
         public double MinX { get { return -Half(180); } }

@@ -1,7 +1,7 @@
 // Stand-in for the map server platform API: resource identifiers and the resource service over an
 // in-memory library (resource content, metadata and named data, enumerated by folder) and a session
-// repository of the process on disk (one file per resource), which every application domain of the
-// process reaches, as every client of a server reaches its sessions.
+// repository on disk (one file per resource), which every application domain and process on the temporary
+// folder reaches, as every client of a server reaches its sessions.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -162,8 +162,8 @@ namespace OSGeo.MapGuide
 
         private static readonly Dictionary<string, Entry> Repository = new Dictionary<string, Entry>(StringComparer.Ordinal);
 
-        /// <summary>The session repository: a folder of the process, a file per resource named by its id.</summary>
-        internal static readonly string SessionFolder = Path.Combine(Path.GetTempPath(), "mgsession-" + System.Diagnostics.Process.GetCurrentProcess().Id);
+        /// <summary>The session repository: a folder of the temporary folder, a file per resource named by its id.</summary>
+        internal static readonly string SessionFolder = Path.Combine(Path.GetTempPath(), "mgsession");
 
         protected MgResourceService(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected internal MgResourceService() { }

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Text.RegularExpressions;
+using OSGeo.MapGuide;
 using Xunit;
 
 namespace Renritor.Web.Site.Tests
@@ -92,6 +93,69 @@ namespace Renritor.Web.Site.Tests
             Assert.Contains("Layer: Manholes", plot);
             // KML is in longitude and latitude: a map of a local coordinate system is not exported.
             Assert.Contains("alert('RedliningExportAlert');", browser.Get("redliningexport.aspx?format=kml"));
+        }
+
+        /// <summary>
+        /// The session's map in UTM zone 32 north (the viewer's map of a session web layout) with a redlining line layer of the
+        /// session, made through the map server's API as the redlining page (not in the first commit) makes it: its KML.
+        /// </summary>
+        [Fact]
+        public void RedliningExportWritesTheSessionsRedliningLayersAsKmlInLongitudeAndLatitude()
+        {
+            Browser browser = new Browser(site.BaseUrl);
+            string session = OpenMap(browser);
+            MgSiteConnection connection = new MgSiteConnection();
+            connection.Open(new MgUserInformation(session));
+            MgResourceService resources = (MgResourceService)connection.CreateService(MgServiceType.ResourceService);
+            string utm = new MgCoordinateSystemFactory().ConvertCoordinateSystemCodeToWkt("UTM84-32N");
+            string prefix = "Session:" + session + "//";
+            Put(resources, prefix + "Wastewater.MapDefinition", "<MapDefinition><Name>Wastewater</Name><CoordinateSystem>" + utm
+                + "</CoordinateSystem><Extents><MinX>500000</MinX><MaxX>501000</MaxX><MinY>5000000</MinY><MaxY>5001000</MaxY></Extents></MapDefinition>");
+            Put(resources, prefix + "Redlining.WebLayout", "<WebLayout><Map><ResourceId>" + prefix + "Wastewater.MapDefinition</ResourceId></Map></WebLayout>");
+            browser.Get(new Uri(new Uri(site.BaseUrl), "/mapguide/mapviewerajax/?SESSION=" + session + "&WEBLAYOUT=" + Uri.EscapeDataString(prefix + "Redlining.WebLayout")).ToString());
+
+            string layerName = "Redlining_LineStringLayer_" + session;
+            MgClassDefinition line = new MgClassDefinition();
+            line.SetName("Line");
+            MgDataPropertyDefinition id = new MgDataPropertyDefinition("ID");
+            id.SetDataType(MgPropertyType.Int32);
+            id.SetAutoGeneration(true);
+            line.GetProperties().Add(id);
+            line.GetIdentityProperties().Add(id);
+            MgGeometricPropertyDefinition geometry = new MgGeometricPropertyDefinition("Geometry");
+            geometry.SetGeometryTypes(MgFeatureGeometricType.Curve);
+            geometry.SetSpatialContextAssociation("UTM84-32N");
+            line.GetProperties().Add(geometry);
+            line.SetDefaultGeometryPropertyName("Geometry");
+            MgFeatureSchema schema = new MgFeatureSchema("Redlining", "");
+            schema.GetClasses().Add(line);
+            MgFeatureService features = (MgFeatureService)connection.CreateService(MgServiceType.FeatureService);
+            MgResourceIdentifier source = new MgResourceIdentifier(prefix + layerName + ".FeatureSource");
+            features.CreateFeatureSource(source, new MgCreateSdfParams("UTM84-32N", utm, schema));
+            MgPropertyCollection row = new MgPropertyCollection();
+            row.Add(new MgGeometryProperty("Geometry", new MgAgfReaderWriter().Write(new MgWktReaderWriter().Read("LINESTRING (500000 5000000, 500500 5000500)"))));
+            MgFeatureCommandCollection commands = new MgFeatureCommandCollection();
+            commands.Add(new MgInsertFeatures("Line", row));
+            features.UpdateFeatures(source, commands, false);
+            Put(resources, prefix + layerName + ".LayerDefinition", "<LayerDefinition><VectorLayerDefinition><ResourceId>" + source
+                + "</ResourceId><FeatureName>Redlining:Line</FeatureName><Geometry>Geometry</Geometry></VectorLayerDefinition></LayerDefinition>");
+            MgMap map = new MgMap();
+            map.Open(resources, "Wastewater");
+            MgLayer layer = new MgLayer(new MgResourceIdentifier(prefix + layerName + ".LayerDefinition"), resources);
+            layer.SetName(layerName);
+            map.GetLayers().Add(layer);
+            map.Save(resources);
+
+            string kml = browser.Get("redliningexport.aspx?format=kml");
+            Assert.Contains("<name><![CDATA[LineString]]></name>", kml);
+            // The line from the zone's central meridian (9 degrees east) at 45.15 degrees north, half a kilometre to the north-east.
+            Match coordinates = Regex.Match(kml, @"<LineString>\s*<coordinates>9,45\.15\d* 9\.006\d*,45\.15\d*</coordinates>");
+            Assert.True(coordinates.Success, kml);
+        }
+
+        private static void Put(MgResourceService resources, string id, string content)
+        {
+            resources.SetResource(new MgResourceIdentifier(id), new MgByteReader(content, MgMimeType.Xml), null);
         }
     }
 }
