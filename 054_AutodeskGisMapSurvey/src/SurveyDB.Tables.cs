@@ -422,7 +422,7 @@ namespace Autodesk.Gis.Map.Survey
                 Columns.Add(new DataColumn("NorthingStdError", typeof(double)));
                 Columns.Add(new DataColumn("EastingStdError", typeof(double)));
                 Columns.Add(new DataColumn("ElevationStdError", typeof(double)));
-                Columns.Add(new DataColumn("FullyLoaded", typeof(bool)) { DefaultValue = false });
+                Columns.Add(new DataColumn("FullyLoaded", typeof(bool)) { DefaultValue = true });
             }
 
             public DataColumn ObjectIdColumn { get { return Columns["ObjectId"]; } }

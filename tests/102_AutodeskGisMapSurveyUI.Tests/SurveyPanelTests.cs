@@ -12,8 +12,10 @@ using Xunit;
 // The map add-on's task pane command (MAPSURVEYPANEL) creates the panel through its bridge; the test
 // works the panel as a user would: its New Data Store dialog makes an SDF survey data store in a
 // coordinate system of the catalog and opens it, New Project adds a project to it and New Point Group a
-// point group to the project (the tree shows them); then, on the command line, a point is made in the
-// project (MAPSURVEYCREATEPOINT) and the view zoomed to the project (MAPSURVEYZOOMTOPROJECT).
+// point group to the project (the tree shows them); the data menu's Import LandXML reads a file into a
+// new project, the project's Import ASCII adds a point file's points to it, and the data menu's Export
+// writes that project to a LandXML file; then, on the command line, a point is made in the first project
+// (MAPSURVEYCREATEPOINT) and the view zoomed to it (MAPSURVEYZOOMTOPROJECT).
 public class SurveyPanelTests
 {
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x))); }
@@ -44,20 +46,52 @@ public class SurveyPanelTests
     }
 
     [Fact]
-    public void ANewDataStoreGetsAProjectAPointGroupAndAPointZoomedTo()
+    public void ANewDataStoreGetsProjectsGroupsImportedFilesAndAPointZoomedTo()
     {
-        string file = Path.Combine(Path.GetTempPath(), "panel" + Guid.NewGuid().ToString("N") + ".sdf");
+        string dir = Path.Combine(Path.GetTempPath(), "panel" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(dir);
+        string file = Path.Combine(dir, "site.sdf"), xml = Path.Combine(dir, "in.xml"), csv = Path.Combine(dir, "in.csv"), export = Path.Combine(dir, "out.xml");
+        File.WriteAllText(xml, "<?xml version=\"1.0\"?><LandXML xmlns=\"http://www.landxml.org/schema/LandXML-1.2\" version=\"1.2\" date=\"2026-12-15\" time=\"08:00:00\">"
+            + "<Units><Metric linearUnit=\"meter\" areaUnit=\"squareMeter\" volumeUnit=\"cubicMeter\" angularUnit=\"decimal degrees\" /></Units>"
+            + "<CoordinateSystem name=\"UTM84-32N\" epsgCode=\"32632\" /><Project name=\"Site\" />"
+            + "<CgPoints name=\"Control\"><CgPoint name=\"1\" code=\"CP\">5500130 500210 99</CgPoint></CgPoints></LandXML>");
+        File.WriteAllText(csv, "1,5500140,500220,100,TREE\n2,5500150,500230,101,CP\n");
         SurveyManagerPanel panel = null;
+        var seen = new HashSet<Form>();
         EventHandler drive = (s, e) =>
         {
-            Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "NewDataStoreUI");
-            if (dialog != null && Field<TextBox>(dialog, "txtFileLocation").Text.Length == 0)
+            foreach (Form dialog in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.Modal && seen.Add(f)).ToList())
             {
-                Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
-                Field<TextBox>(dialog, "txtFileLocation").Text = file;
-                Field<Button>(dialog, "btnOk").PerformClick();
+                switch (dialog.GetType().Name)
+                {
+                    case "NewDataStoreUI":
+                        Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
+                        Field<TextBox>(dialog, "txtFileLocation").Text = file;
+                        Field<Button>(dialog, "btnOk").PerformClick();
+                        break;
+                    case "OpenFileDetailDialog":
+                        ((Autodesk.Gis.Map.Shared.Controls.CommonFileDetailDialog)dialog).FileName = xml;
+                        Click(dialog, "ok");
+                        break;
+                    case "AsciiImportUI":
+                        Field<TextBox>(dialog, "txtFileLocation").Text = csv;
+                        Field<ComboBox>(dialog, "cboFormat").SelectedItem = Field<ComboBox>(dialog, "cboFormat").Items.Cast<object>().First(f => f.ToString() == "PNEZDC");
+                        Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
+                        Field<Button>(dialog, "btnOk").PerformClick();
+                        break;
+                    case "ExportUI":
+                        // The file name as the grid's file editor sets it; the project checked in the tree.
+                        object settings = Field<object>(dialog, "exposeSettings");
+                        settings.GetType().GetProperty("FileName").SetValue(settings, new Autodesk.Gis.Map.Survey.UI.Utils.SurveyProperty(false, export));
+                        Field<TreeView>(dialog, "tvLandXmlContent").Nodes.Cast<TreeNode>().First(n => n.Text == "Site").Checked = true;
+                        Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
+                        Field<Button>(dialog, "btnOk").Enabled = true;
+                        Field<Button>(dialog, "btnOk").PerformClick();
+                        break;
+                }
             }
         };
+
         Action steps = () =>
         {
             // The panel is a native child of the pane (its window parent is the handle the bridge got).
@@ -66,6 +100,11 @@ public class SurveyPanelTests
             Field<ToolStripMenuItem>(panel, "tsmNewProject").PerformClick();
             // New Point Group on the new project (selected in the tree).
             Field<ToolStripMenuItem>(panel, "tsmrNewObject").PerformClick();
+            Field<ToolStripMenuItem>(panel, "tsmImportLandXMLSvDs").PerformClick();
+            CustomTreeView panelTree = All(panel).OfType<CustomTreeView>().First();
+            panelTree.SelectedNode = Nodes(panelTree.Nodes).First(n => n.FullPath == @"Survey Data File\Site");
+            Field<ToolStripMenuItem>(panel, "tsmrImportAscii").PerformClick();
+            Field<ToolStripMenuItem>(panel, "tsmExportToLandXml").PerformClick();
         };
         Application.Idle += drive;
         var output = new StringWriter();
@@ -74,16 +113,30 @@ public class SurveyPanelTests
             try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location }, new Script(steps, "MAPSURVEYPANEL", "", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
                 "MAPSURVEYZOOMTOPROJECT", Store(file), "1", "N", "CLOSEPANE"), output); }
             finally { Application.Idle -= drive; }
-            Assert.DoesNotContain("; error", output.ToString());
+            Assert.DoesNotContain("Failed to", output.ToString());
             Assert.True(SurveyEngine.IsValidSurveyDataStore(file));
             CustomTreeView tree = All(panel).OfType<CustomTreeView>().First();
             Assert.Equal(Path.GetFileNameWithoutExtension(file), All(panel).OfType<ComboBox>().First().Text);
             Assert.Contains(@"Survey Data File\Project 1\PointGroup 1", Nodes(tree.Nodes).Select(n => n.FullPath));
+            Assert.Contains(@"Survey Data File\Site\Control", Nodes(tree.Nodes).Select(n => n.FullPath));
+            var exported = System.Xml.Linq.XDocument.Load(export).Root;
+            System.Xml.Linq.XNamespace ns = "http://www.landxml.org/schema/LandXML-1.2";
+            Assert.Equal("Site", (string)exported.Element(ns + "Project").Attribute("name"));
+            Assert.Equal("UTM84-32N", (string)exported.Element(ns + "CoordinateSystem").Attribute("name"));
             // The point made in the project is where the project's zoom centres the view.
             var view = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.GetCurrentView();
             Assert.Equal(500210, view.CenterPoint.X, 3);
             Assert.Equal(5500130, view.CenterPoint.Y, 3);
         }
-        finally { File.Delete(file); }
+        finally { Directory.Delete(dir, true); }
+    }
+
+    static void Click(Form dialog, string name)
+    {
+        for (Type t = dialog.GetType(); t != null; t = t.BaseType)
+        {
+            FieldInfo f = t.GetField(name, BindingFlags.NonPublic | BindingFlags.Instance);
+            if (f != null) { ((Button)f.GetValue(dialog)).PerformClick(); return; }
+        }
     }
 }

@@ -123,6 +123,9 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
         {
             this.transform = transform;
             this.isImport = isImport;
+            MgCoordinateSystem target = transform != null ? transform.GetTarget() : null;
+            if (target != null)
+                DestinationCoordSys = new SvCoordinateSystem(target.GetCsCode()) { Description = target.GetDescription() };
         }
 
         protected abstract MgCoordinateSystemFactory CoordinateSystemFactory { get; }
