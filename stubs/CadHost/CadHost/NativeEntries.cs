@@ -128,4 +128,5 @@ namespace CadHost.Native
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PPWWP(IntPtr a0, IntPtr a1, [MarshalAs(UnmanagedType.LPWStr)] string a2, [MarshalAs(UnmanagedType.LPWStr)] string a3, IntPtr a4);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PW(IntPtr a0, [MarshalAs(UnmanagedType.LPWStr)] string a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PWWWB(IntPtr a0, [MarshalAs(UnmanagedType.LPWStr)] string a1, [MarshalAs(UnmanagedType.LPWStr)] string a2, [MarshalAs(UnmanagedType.LPWStr)] string a3, bool a4);
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PPIB(IntPtr a0, IntPtr a1, int a2, bool a3);
 }

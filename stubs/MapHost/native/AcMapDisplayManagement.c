@@ -7,6 +7,7 @@
 #include "forwarders.h"
 
 #define ENTRIES(RETURNING, VOID) \
-  RETURNING(long long, LayerEditableFeaturesCount, (const char* a0), (a0))
+  RETURNING(long long, LayerEditableFeaturesCount, (const char* a0), (a0)) \
+  VOID(void, SetFeatureVisibility, (const char* a0, void* a1, int a2, int a3), (a0, a1, a2, a3))
 
 FORWARDERS(ENTRIES)

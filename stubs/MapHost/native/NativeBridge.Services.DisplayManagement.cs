@@ -9,20 +9,13 @@ namespace MapHost.DisplayManagement
 {
     public static class NativeBridge
     {
-        private static bool registered;
-
         [DllImport("AcMapDisplayManagement", EntryPoint = "Host_Register")]
         private static extern void RegisterEntry(string name, IntPtr function);
 
         /// <summary>Hands the library its implementations; the library calls it on its first use.</summary>
         public static void Register()
         {
-            lock (typeof(NativeBridge))
-            {
-                if (registered) return;
-                registered = true;
-                NativeEntries.Register(RegisterEntry, typeof(NativeBridge));
-            }
+            NativeEntries.Register(RegisterEntry, typeof(NativeBridge));
         }
 
         /// <summary>The features of the current map's layer shown by the display element (its handle)
@@ -38,6 +31,13 @@ namespace MapHost.DisplayManagement
                     return state.EditSet.Count;
             }
             return 0;
+        }
+
+        /// <summary>Shows or hides features of a display element's layer: the engine stand-in draws no
+        /// features (a layer's one entity stands for them all), so there is nothing to show or hide.</summary>
+        [NativeEntry("SetFeatureVisibility")]
+        private static void SetFeatureVisibility(IntPtr elementText, IntPtr ids, int count, bool visible)
+        {
         }
     }
 }
