@@ -80,7 +80,7 @@ public class SurveyTests
         Assert.Equal(expected, version);
         var items = (object[])landXml.GetType().GetProperty("Items").GetValue(landXml);
         object points = items.Single(i => i.GetType().Name == "CgPoints");
-        object point = ((object[])points.GetType().GetProperty("Items").GetValue(points)).Single();
+        object point = ((object[])points.GetType().GetProperty("CgPoint").GetValue(points)).Single();
         Assert.Equal(landXml.GetType().Namespace, point.GetType().Namespace);
         Assert.Equal(firstPoint, string.Join(" ", (double[])point.GetType().GetProperty("Points").GetValue(point)));
     }

@@ -75,7 +75,7 @@ public class SurveyPanelTests
                         break;
                     case "AsciiImportUI":
                         Field<TextBox>(dialog, "txtFileLocation").Text = csv;
-                        Field<ComboBox>(dialog, "cboFormat").SelectedItem = Field<ComboBox>(dialog, "cboFormat").Items.Cast<object>().First(f => f.ToString() == "PNEZDC");
+                        Field<ComboBox>(dialog, "cboFormat").SelectedItem = Field<ComboBox>(dialog, "cboFormat").Items.Cast<Autodesk.Gis.Map.Survey.ImportExport.SvIoFormat>().First(f => f.Name == "PNEZDC");
                         Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
                         Field<Button>(dialog, "btnOk").PerformClick();
                         break;
@@ -123,6 +123,10 @@ public class SurveyPanelTests
             System.Xml.Linq.XNamespace ns = "http://www.landxml.org/schema/LandXML-1.2";
             Assert.Equal("Site", (string)exported.Element(ns + "Project").Attribute("name"));
             Assert.Equal("UTM84-32N", (string)exported.Element(ns + "CoordinateSystem").Attribute("name"));
+            // The file's point stays in its group; the two ASCII points are the project's own.
+            var groups = exported.Elements(ns + "CgPoints").ToList();
+            Assert.Equal(new[] { "1 5500130 500210 99" }, groups.Single(g => (string)g.Attribute("name") == "Control").Elements(ns + "CgPoint").Select(p => (string)p.Attribute("name") + " " + p.Value.Trim()));
+            Assert.Equal(new[] { "1 5500140 500220 100", "2 5500150 500230 101" }, groups.Single(g => g.Attribute("name") == null).Elements(ns + "CgPoint").Select(p => (string)p.Attribute("name") + " " + p.Value.Trim()));
             // The point made in the project is where the project's zoom centres the view.
             var view = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.GetCurrentView();
             Assert.Equal(500210, view.CenterPoint.X, 3);

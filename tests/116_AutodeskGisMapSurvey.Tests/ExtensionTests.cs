@@ -43,7 +43,7 @@ public class ExtensionTests
 
         var point = new SurveyPoint(db.SurveyPoint.NewSurveyPointRow());
         SurveyIoObject io = SvObjectLoader.SurveyObjectCreator.GenerateIoObject(point, null, false);
-        SvObjectLoader.SurveyObjectUpdater.UpdateFromTo(landXml.Items.OfType<LX.CgPoints>().Single().Items.OfType<LX.CgPoint>().Single(), io);
+        SvObjectLoader.SurveyObjectUpdater.UpdateFromTo(landXml.Items.OfType<LX.CgPoints>().Single().CgPoint.Single(), io);
         Assert.Equal(new object[] { "1", "CP", 1000.5, 5000.25, 101.5 }, new object[] { point.Name, point.Code, point.X, point.Y, point.Z });
 
         point.FullyLoaded = true; // as the engine's data layer marks a point read from the store

@@ -247,9 +247,8 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
     [XmlRoot(Namespace = "http://www.landxml.org/schema/LandXML-1.0", IsNullable = false)]
     public class CgPoints
     {
-        [XmlElement("CgPoint", typeof(CgPoint))]
-        [XmlElement("CgPoints", typeof(CgPoints))]
-        public object[] Items { get; set; }
+        [XmlElement("CgPoint")] public CgPoint[] CgPoint { get; set; }
+        [XmlElement("CgPoints")] public CgPoints[] CgPoints1 { get; set; }
         [XmlAttribute("name")] public string name { get; set; }
         [XmlAttribute("desc")] public string desc { get; set; }
         [XmlAttribute("code")] public string code { get; set; }
