@@ -99,7 +99,6 @@ namespace CadHost.Native
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate int Sig_I_PPI(IntPtr a0, IntPtr a1, int a2);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate long Sig_L_P(IntPtr a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate long Sig_L_PP(IntPtr a0, IntPtr a1);
-    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate long Sig_L_PWW(IntPtr a0, [MarshalAs(UnmanagedType.LPWStr)] string a1, [MarshalAs(UnmanagedType.LPWStr)] string a2);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_();
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_I(int a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_II(int a0, int a1);
@@ -117,8 +116,6 @@ namespace CadHost.Native
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_W([MarshalAs(UnmanagedType.LPWStr)] string a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate uint Sig_U_UU(uint a0, uint a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_();
-    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_L(long a0);
-    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_LP(long a0, IntPtr a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_P(IntPtr a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PB(IntPtr a0, bool a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PP(IntPtr a0, IntPtr a1);
@@ -127,6 +124,5 @@ namespace CadHost.Native
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PPPP(IntPtr a0, IntPtr a1, IntPtr a2, IntPtr a3);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PPWWP(IntPtr a0, IntPtr a1, [MarshalAs(UnmanagedType.LPWStr)] string a2, [MarshalAs(UnmanagedType.LPWStr)] string a3, IntPtr a4);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PW(IntPtr a0, [MarshalAs(UnmanagedType.LPWStr)] string a1);
-    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PWWWB(IntPtr a0, [MarshalAs(UnmanagedType.LPWStr)] string a1, [MarshalAs(UnmanagedType.LPWStr)] string a2, [MarshalAs(UnmanagedType.LPWStr)] string a3, bool a4);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_PPIB(IntPtr a0, IntPtr a1, int a2, bool a3);
 }
