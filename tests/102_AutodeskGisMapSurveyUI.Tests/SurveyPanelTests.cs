@@ -123,6 +123,7 @@ public class SurveyPanelTests
             System.Xml.Linq.XNamespace ns = "http://www.landxml.org/schema/LandXML-1.2";
             Assert.Equal("Site", (string)exported.Element(ns + "Project").Attribute("name"));
             Assert.Equal("UTM84-32N", (string)exported.Element(ns + "CoordinateSystem").Attribute("name"));
+            Assert.Equal("meter", (string)exported.Element(ns + "Units").Element(ns + "Metric").Attribute("linearUnit"));
             // The file's point stays in its group; the two ASCII points are the project's own.
             var groups = exported.Elements(ns + "CgPoints").ToList();
             Assert.Equal(new[] { "1 5500130 500210 99" }, groups.Single(g => (string)g.Attribute("name") == "Control").Elements(ns + "CgPoint").Select(p => (string)p.Attribute("name") + " " + p.Value.Trim()));

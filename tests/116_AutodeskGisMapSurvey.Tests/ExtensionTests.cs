@@ -67,5 +67,14 @@ public class ExtensionTests
         SvObjectLoader.SurveyObjectUpdater.UpdateFromTo(imperial, SvObjectLoader.SurveyObjectCreator.GenerateIoObject(units, false));
         Assert.Equal("USSurveyFoot", units.LinearUnit);
         Assert.Throws<Exception>(() => SvObjectLoader.SurveyObjectUpdater.UpdateFromTo(imperial, units));
+
+        // The import then sets the file's units its converter holds; the export writes the record back.
+        SvObjectLoader.SurveyObjectUpdater.UpdateFromTo(new SvUnits { LinearType = Autodesk.Gis.Map.Shared.AsciiImport.LinearType.USSurveyFoot }, SvObjectLoader.SurveyObjectCreator.GenerateIoObject(units, false));
+        var written = new LX.Imperial();
+        SvObjectLoader.SurveyObjectUpdater.UpdateFromTo(SvObjectLoader.SurveyObjectCreator.GenerateIoObject(units, false), written);
+        var text = new StringWriter();
+        new XmlSerializer(typeof(LX.Imperial)).Serialize(text, written);
+        Assert.Contains("areaUnit=\"squareFoot\" linearUnit=\"USSurveyFoot\" volumeUnit=\"cubicYard\"", text.ToString());
+        Assert.Contains("angularUnit=\"decimal degrees\"", text.ToString());
     }
 }

@@ -241,7 +241,9 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
     {
         radians,
         grads,
+        [System.Xml.Serialization.XmlEnum("decimal degrees")]
         decimal_degrees,
+        [System.Xml.Serialization.XmlEnum("decimal dd.mm.ss")]
         decimal_dd_mm_ss
     }
 

@@ -69,15 +69,10 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML11
     public class Metric
     {
         [XmlAttribute("areaUnit")] public metArea areaUnit { get; set; }
-        [XmlIgnore] public bool areaUnitSpecified { get; set; }
         [XmlAttribute("linearUnit")] public metLinear linearUnit { get; set; }
-        [XmlIgnore] public bool linearUnitSpecified { get; set; }
         [XmlAttribute("volumeUnit")] public metVolume volumeUnit { get; set; }
-        [XmlIgnore] public bool volumeUnitSpecified { get; set; }
         [XmlAttribute("temperatureUnit")] public metTemperature temperatureUnit { get; set; }
-        [XmlIgnore] public bool temperatureUnitSpecified { get; set; }
         [XmlAttribute("pressureUnit")] public metPressure pressureUnit { get; set; }
-        [XmlIgnore] public bool pressureUnitSpecified { get; set; }
         [XmlAttribute("diameterUnit")] public metDiameter diameterUnit { get; set; }
         [XmlIgnore] public bool diameterUnitSpecified { get; set; }
         [XmlAttribute("widthUnit")] public metWidth widthUnit { get; set; }
@@ -89,13 +84,9 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML11
         [XmlAttribute("flowUnit")] public metFlow flowUnit { get; set; }
         [XmlIgnore] public bool flowUnitSpecified { get; set; }
         [XmlAttribute("angularUnit")] public angularType angularUnit { get; set; }
-        [XmlIgnore] public bool angularUnitSpecified { get; set; }
         [XmlAttribute("directionUnit")] public angularType directionUnit { get; set; }
-        [XmlIgnore] public bool directionUnitSpecified { get; set; }
-        [XmlAttribute("latLongAngularUnit")] public latLongAngularType latLongAngularUnit { get; set; }
-        [XmlIgnore] public bool latLongAngularUnitSpecified { get; set; }
+        [XmlAttribute("latLongAngularUnit")] public latLongAngularType latLongAngularUnit { get; set; } = latLongAngularType.decimaldegrees;
         [XmlAttribute("elevationUnit")] public elevationType elevationUnit { get; set; }
-        [XmlIgnore] public bool elevationUnitSpecified { get; set; }
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://www.landxml.org/schema/LandXML-1.1")]
@@ -103,15 +94,10 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML11
     public class Imperial
     {
         [XmlAttribute("areaUnit")] public impArea areaUnit { get; set; }
-        [XmlIgnore] public bool areaUnitSpecified { get; set; }
         [XmlAttribute("linearUnit")] public impLinear linearUnit { get; set; }
-        [XmlIgnore] public bool linearUnitSpecified { get; set; }
         [XmlAttribute("volumeUnit")] public impVolume volumeUnit { get; set; }
-        [XmlIgnore] public bool volumeUnitSpecified { get; set; }
         [XmlAttribute("temperatureUnit")] public impTemperature temperatureUnit { get; set; }
-        [XmlIgnore] public bool temperatureUnitSpecified { get; set; }
         [XmlAttribute("pressureUnit")] public impPressure pressureUnit { get; set; }
-        [XmlIgnore] public bool pressureUnitSpecified { get; set; }
         [XmlAttribute("diameterUnit")] public impDiameter diameterUnit { get; set; }
         [XmlIgnore] public bool diameterUnitSpecified { get; set; }
         [XmlAttribute("widthUnit")] public impWidth widthUnit { get; set; }
@@ -123,13 +109,9 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML11
         [XmlAttribute("flowUnit")] public impFlow flowUnit { get; set; }
         [XmlIgnore] public bool flowUnitSpecified { get; set; }
         [XmlAttribute("angularUnit")] public angularType angularUnit { get; set; }
-        [XmlIgnore] public bool angularUnitSpecified { get; set; }
         [XmlAttribute("directionUnit")] public angularType directionUnit { get; set; }
-        [XmlIgnore] public bool directionUnitSpecified { get; set; }
-        [XmlAttribute("latLongAngularUnit")] public latLongAngularType latLongAngularUnit { get; set; }
-        [XmlIgnore] public bool latLongAngularUnitSpecified { get; set; }
+        [XmlAttribute("latLongAngularUnit")] public latLongAngularType latLongAngularUnit { get; set; } = latLongAngularType.decimaldegrees;
         [XmlAttribute("elevationUnit")] public elevationType elevationUnit { get; set; }
-        [XmlIgnore] public bool elevationUnitSpecified { get; set; }
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://www.landxml.org/schema/LandXML-1.1")]
