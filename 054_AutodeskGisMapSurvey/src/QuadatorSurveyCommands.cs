@@ -555,7 +555,7 @@ namespace Autodesk.Gis.Map.Survey
             // The arguments are space-separated quoted strings followed by a 1 or 0 flag. A name
             // that contains a double quote would break the quoting.
             StringBuilder stb = new StringBuilder("+MAPSURVEYPOINTSTABLE");
-            stb.Append(" \"" + engine.FeatureSourceURI + "\"");
+            stb.Append(" \"" + engine.FeatureSourceId.Name + "\"");
             stb.Append(" \"" + projectName + "\"");
             stb.Append(" \"" + surveyName + "\"");
             stb.Append(" \"" + groupName + "\"");

@@ -13,9 +13,10 @@ using Xunit;
 // works the panel as a user would: its New Data Store dialog makes an SDF survey data store in a
 // coordinate system of the catalog and opens it, New Project adds a project to it and New Point Group a
 // point group to the project (the tree shows them); the data menu's Import LandXML reads a file into a
-// new project, the project's Import ASCII adds a point file's points to it, and the data menu's Export
-// writes that project to a LandXML file; then, on the command line, a point is made in the first project
-// (MAPSURVEYCREATEPOINT) and the view zoomed to it (MAPSURVEYZOOMTOPROJECT).
+// new project, the project's Import ASCII adds a point file's points to it, the data menu's Export
+// writes that project to a LandXML file and its table button shows its points in 008's grid palette;
+// then, on the command line, a point is made in the first project (MAPSURVEYCREATEPOINT) and the view
+// zoomed to it (MAPSURVEYZOOMTOPROJECT).
 public class SurveyPanelTests
 {
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x))); }
@@ -24,22 +25,23 @@ public class SurveyPanelTests
 
     static string Store(string file) { return "fsd://" + Path.GetFileNameWithoutExtension(file); }
 
-    /// <summary>The command lines; the pane's steps run before the second (as a user works the pane, then types on).</summary>
+    /// <summary>The command lines; the pane's steps run before the second (as a user works the pane, then types on),
+    /// the next steps before the third (once the commands the pane sent have run).</summary>
     class Script : TextReader
     {
-        Action steps;
+        readonly Queue<Action> steps;
         readonly Queue<string> lines;
         bool first = true;
-        public Script(Action steps, params string[] lines) { this.steps = steps; this.lines = new Queue<string>(lines); }
+        public Script(Action[] steps, params string[] lines) { this.steps = new Queue<Action>(steps); this.lines = new Queue<string>(lines); }
         public override string ReadLine()
         {
-            if (!first && steps != null) { steps(); steps = null; }
+            if (!first && steps.Count > 0) steps.Dequeue()();
             first = false;
             if (lines.Count > 0 && lines.Peek() == "CLOSEPANE")
             {
                 lines.Dequeue();
-                foreach (Form pane in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.Text == "Survey").ToList())
-                    pane.Close();
+                foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList())
+                    form.Close();
             }
             return lines.Count == 0 ? null : lines.Dequeue();
         }
@@ -57,6 +59,7 @@ public class SurveyPanelTests
             + "<CgPoints name=\"Control\"><CgPoint name=\"1\" code=\"CP\">5500130 500210 99</CgPoint></CgPoints></LandXML>");
         File.WriteAllText(csv, "1,5500140,500220,100,TREE\n2,5500150,500230,101,CP\n");
         SurveyManagerPanel panel = null;
+        string[] points = null;
         var seen = new HashSet<Form>();
         EventHandler drive = (s, e) =>
         {
@@ -105,15 +108,24 @@ public class SurveyPanelTests
             panelTree.SelectedNode = Nodes(panelTree.Nodes).First(n => n.FullPath == @"Survey Data File\Site");
             Field<ToolStripMenuItem>(panel, "tsmrImportAscii").PerformClick();
             Field<ToolStripMenuItem>(panel, "tsmExportToLandXml").PerformClick();
+            Field<ToolStripMenuItem>(panel, "tsmrShowPointTable").PerformClick();
+        };
+        // The table button's command (008's +MAPSURVEYPOINTSTABLE) shows the project's points in the grid palette.
+        Action table = () =>
+        {
+            DataGridView grid = Application.OpenForms.Cast<Form>().Where(f => f.Visible).SelectMany(All).OfType<DataGridView>().Single();
+            points = Enumerable.Range(0, grid.RowCount).Select(r => grid["Name", r].Value + " " + grid["Description", r].Value + grid["Code", r].Value).ToArray();
         };
         Application.Idle += drive;
         var output = new StringWriter();
         try
         {
-            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location }, new Script(steps, "MAPSURVEYPANEL", "", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
+            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location, typeof(Autodesk.Gis.Map.DataGrid.UI.GridApp).Assembly.Location }, new Script(new[] { steps, table }, "MAPSURVEYPANEL", "", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
                 "MAPSURVEYZOOMTOPROJECT", Store(file), "1", "N", "CLOSEPANE"), output); }
             finally { Application.Idle -= drive; }
             Assert.DoesNotContain("Failed to", output.ToString());
+            // The project's points: the file's (a code) and the two ASCII points (a description).
+            Assert.Equal(new[] { "1 CP", "1 TREE", "2 CP" }, points);
             Assert.True(SurveyEngine.IsValidSurveyDataStore(file));
             CustomTreeView tree = All(panel).OfType<CustomTreeView>().First();
             Assert.Equal(Path.GetFileNameWithoutExtension(file), All(panel).OfType<ComboBox>().First().Text);
