@@ -88,7 +88,6 @@ public class SurveyPanelTests
                         settings.GetType().GetProperty("FileName").SetValue(settings, new Autodesk.Gis.Map.Survey.UI.Utils.SurveyProperty(false, export));
                         Field<TreeView>(dialog, "tvLandXmlContent").Nodes.Cast<TreeNode>().First(n => n.Text == "Site").Checked = true;
                         Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
-                        Field<Button>(dialog, "btnOk").Enabled = true;
                         Field<Button>(dialog, "btnOk").PerformClick();
                         break;
                 }
@@ -136,6 +135,7 @@ public class SurveyPanelTests
             Assert.Equal("Site", (string)exported.Element(ns + "Project").Attribute("name"));
             Assert.Equal("UTM84-32N", (string)exported.Element(ns + "CoordinateSystem").Attribute("name"));
             Assert.Equal("meter", (string)exported.Element(ns + "Units").Element(ns + "Metric").Attribute("linearUnit"));
+            Assert.Equal("decimal degrees", (string)exported.Element(ns + "Units").Element(ns + "Metric").Attribute("angularUnit"));
             // The file's point stays in its group; the two ASCII points are the project's own.
             var groups = exported.Elements(ns + "CgPoints").ToList();
             Assert.Equal(new[] { "1 5500130 500210 99" }, groups.Single(g => (string)g.Attribute("name") == "Control").Elements(ns + "CgPoint").Select(p => (string)p.Attribute("name") + " " + p.Value.Trim()));

@@ -45,7 +45,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             get { return Nodes.Count > 0 ? NodeLineType.WithChildren : NodeLineType.WithoutChildren; }
         }
 
-        /// <summary>Sets the state on this node and its children, then updates its parents.</summary>
+        /// <summary>Sets the state on this node and its children, then updates its parents and tells the tree.</summary>
         public void SetCheckedState(CheckState state)
         {
             SetDown(this, state);
@@ -60,6 +60,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                 }
                 parent.CheckState = anyChecked && anyUnchecked ? CheckState.Indeterminate : (anyChecked ? CheckState.Checked : CheckState.Unchecked);
             }
+            (TreeView as CustomTreeView)?.OnItemStateChanged(TreeView, new CustomTreeViewEventArgs(this));
         }
 
         private static void SetDown(CheckTreeNode node, CheckState state)
