@@ -12,7 +12,8 @@ using Xunit;
 // The map add-on's task pane command (MAPSURVEYPANEL) creates the panel through its bridge; the test
 // works the panel as a user would: its New Data Store dialog makes an SDF survey data store in a
 // coordinate system of the catalog and opens it, New Project adds a project to it and New Point Group a
-// point group to the project (the tree shows them); the data menu's Import LandXML reads a file into a
+// point group to the project (the tree shows them), the project is renamed in the tree and the data menu's
+// Import ASCII reads a point file into the store; the data menu's Import LandXML reads a file into a
 // new project, the project's Import ASCII adds a point file's points to it, the data menu's Export
 // writes that project to a LandXML file and its table button shows its points in 008's grid palette;
 // then, on the command line, a point is made in the first project (MAPSURVEYCREATEPOINT) and the view
@@ -52,12 +53,13 @@ public class SurveyPanelTests
     {
         string dir = Path.Combine(Path.GetTempPath(), "panel" + Guid.NewGuid().ToString("N"));
         Directory.CreateDirectory(dir);
-        string file = Path.Combine(dir, "site.sdf"), xml = Path.Combine(dir, "in.xml"), csv = Path.Combine(dir, "in.csv"), export = Path.Combine(dir, "out.xml");
+        string file = Path.Combine(dir, "site.sdf"), xml = Path.Combine(dir, "in.xml"), csv = Path.Combine(dir, "in.csv"), store = Path.Combine(dir, "store.csv"), ascii = csv, export = Path.Combine(dir, "out.xml");
         File.WriteAllText(xml, "<?xml version=\"1.0\"?><LandXML xmlns=\"http://www.landxml.org/schema/LandXML-1.2\" version=\"1.2\" date=\"2026-12-15\" time=\"08:00:00\">"
             + "<Units><Metric linearUnit=\"meter\" areaUnit=\"squareMeter\" volumeUnit=\"cubicMeter\" angularUnit=\"decimal degrees\" /></Units>"
             + "<CoordinateSystem name=\"UTM84-32N\" epsgCode=\"32632\" /><Project name=\"Site\" />"
             + "<CgPoints name=\"Control\"><CgPoint name=\"1\" code=\"CP\">5500130 500210 99</CgPoint></CgPoints></LandXML>");
         File.WriteAllText(csv, "1,5500140,500220,100,TREE\n2,5500150,500230,101,CP\n");
+        File.WriteAllText(store, "11,5500160,500240,102,FENCE\n12,5500170,500250,103,FENCE\n");
         SurveyManagerPanel panel = null;
         string[] points = null;
         var seen = new HashSet<Form>();
@@ -77,7 +79,7 @@ public class SurveyPanelTests
                         Click(dialog, "ok");
                         break;
                     case "AsciiImportUI":
-                        Field<TextBox>(dialog, "txtFileLocation").Text = csv;
+                        Field<TextBox>(dialog, "txtFileLocation").Text = ascii;
                         Field<ComboBox>(dialog, "cboFormat").SelectedItem = Field<ComboBox>(dialog, "cboFormat").Items.Cast<Autodesk.Gis.Map.Survey.ImportExport.SvIoFormat>().First(f => f.Name == "PNEZDC");
                         Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
                         Field<Button>(dialog, "btnOk").PerformClick();
@@ -102,12 +104,20 @@ public class SurveyPanelTests
             Field<ToolStripMenuItem>(panel, "tsmNewProject").PerformClick();
             // New Point Group on the new project (selected in the tree).
             Field<ToolStripMenuItem>(panel, "tsmrNewObject").PerformClick();
-            Field<ToolStripMenuItem>(panel, "tsmImportLandXMLSvDs").PerformClick();
+            // The project renamed in the tree (its menu's Rename, a name typed, Enter).
             CustomTreeView panelTree = All(panel).OfType<CustomTreeView>().First();
+            panelTree.SelectedNode = Nodes(panelTree.Nodes).First(n => n.FullPath == @"Survey Data File\Project 1");
+            Field<ToolStripMenuItem>(panel, "tsmrRenameObject").PerformClick();
+            panelTree.Controls.OfType<TextBox>().Single().Text = "Lot 4";
+            panelTree.SelectedNode.EndEdit(false);
+            Field<ToolStripMenuItem>(panel, "tsmImportLandXMLSvDs").PerformClick();
             panelTree.SelectedNode = Nodes(panelTree.Nodes).First(n => n.FullPath == @"Survey Data File\Site");
             Field<ToolStripMenuItem>(panel, "tsmrImportAscii").PerformClick();
             Field<ToolStripMenuItem>(panel, "tsmExportToLandXml").PerformClick();
             Field<ToolStripMenuItem>(panel, "tsmrShowPointTable").PerformClick();
+            // The data menu's Import ASCII: a point file into the store itself.
+            ascii = store;
+            Field<ToolStripMenuItem>(panel, "tsmImportAsciiSvDs").PerformClick();
         };
         // The table button's command (008's +MAPSURVEYPOINTSTABLE) shows the project's points in the grid palette.
         Action table = () =>
@@ -128,7 +138,9 @@ public class SurveyPanelTests
             Assert.True(SurveyEngine.IsValidSurveyDataStore(file));
             CustomTreeView tree = All(panel).OfType<CustomTreeView>().First();
             Assert.Equal(Path.GetFileNameWithoutExtension(file), All(panel).OfType<ComboBox>().First().Text);
-            Assert.Contains(@"Survey Data File\Project 1\PointGroup 1", Nodes(tree.Nodes).Select(n => n.FullPath));
+            Assert.Contains(@"Survey Data File\Lot 4\PointGroup 1", Nodes(tree.Nodes).Select(n => n.FullPath));
+            // The store's own (ungrouped) points: its point file's two.
+            Assert.Equal(2, ((SurveyEngine)typeof(SurveyManagerPanel).GetProperty("ActiveSurveyEngine", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(panel)).UnclassifiedPoints.Count);
             Assert.Contains(@"Survey Data File\Site\Control", Nodes(tree.Nodes).Select(n => n.FullPath));
             var exported = System.Xml.Linq.XDocument.Load(export).Root;
             System.Xml.Linq.XNamespace ns = "http://www.landxml.org/schema/LandXML-1.2";

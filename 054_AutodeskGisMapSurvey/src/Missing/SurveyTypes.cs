@@ -16,7 +16,9 @@ namespace Autodesk.Gis.Map.Survey
         Survey,
         PointGroup,
         Point,
-        ReferencePoint
+        ReferencePoint,
+        // The panel's name (SurveyObjectType) for the data store's ungrouped points, sent with id 0.
+        Undefined = None
     }
 
     /// <summary>The COGO function a create-point command is followed by.</summary>
@@ -121,16 +123,18 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
 {
     /// <summary>The survey object kinds the import/export and the UI wrappers deal with. The wrappers
     /// (116) and the panel's tree (102) name a kind by its survey name, the writer and the menus by
-    /// its short name: both names are one kind.</summary>
+    /// its short name: both names are one kind. The panel reads its data store root under five names
+    /// and a project also as LandXmlDocument. (Mono names these two values Undefined and Project, as
+    /// the panel's visibility command reads them.)</summary>
     public enum SurveyObjectType
     {
-        Undefined,
-        NoneSelected,
         Database,
-        DataStore,
         SurveyDataStore = Database,
-        LandXmlDocument = DataStore + 1,
-        Project,
+        Undefined = Database,
+        NoneSelected = Database,
+        DataStore = Database,
+        LandXmlDocument,
+        Project = LandXmlDocument,
         SurveyProject = Project,
         Survey,
         PointGroup,

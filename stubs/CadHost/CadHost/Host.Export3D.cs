@@ -1,5 +1,6 @@
 // Stand-in for the CAD program's command line: the command running now, and text sent to the
 // command line by a running command (it runs after that command, before the next typed line).
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Text.RegularExpressions;
@@ -17,21 +18,33 @@ namespace CadHost
         {
             var words = text.Split('\n').Select(line => line.Length == 0 ? line
                 : string.Join("\n", Regex.Matches(line, "\"[^\"]*\"|[^ \r]+").Cast<Match>().Select(m => m.Value.Trim('"'))));
-            input = new QueuedReader(string.Join("\n", words), input);
+            // Text sent while earlier text is queued goes after it, as the command line runs them in turn.
+            var earlier = input as QueuedReader;
+            if (earlier != null)
+                earlier.Add(string.Join("\n", words));
+            else
+                input = new QueuedReader(string.Join("\n", words), input);
         }
 
         private sealed class QueuedReader : TextReader
         {
-            private readonly StringReader queued;
+            private readonly Queue<string> queued = new Queue<string>();
             private readonly TextReader rest;
 
             public QueuedReader(string text, TextReader rest)
             {
-                queued = new StringReader(text);
+                Add(text);
                 this.rest = rest;
             }
 
-            public override string ReadLine() { return queued.ReadLine() ?? rest.ReadLine(); }
+            public void Add(string text)
+            {
+                var lines = new StringReader(text);
+                for (string line; (line = lines.ReadLine()) != null;)
+                    queued.Enqueue(line);
+            }
+
+            public override string ReadLine() { return queued.Count > 0 ? queued.Dequeue() : rest.ReadLine(); }
         }
     }
 }
