@@ -61,11 +61,6 @@ namespace MapHost
             NativeBridge.Raise("AcMapMap_LayerRemoved", Map, new MappingEvent { Name = value.GetName() }, "AcMapMappingEventArgs");
             return true;
         }
-
-        public override void RemoveAt(int index)
-        {
-            Remove(this[index]);
-        }
     }
 
     /// <summary>A map's layer groups: one added raises GroupAdded on the map's listeners.</summary>
@@ -100,12 +95,6 @@ namespace MapHost
     {
         public EngineMap Map;
         public System.Collections.Generic.List<EngineMap> Maps;
-    }
-
-    /// <summary>A selection of a map.</summary>
-    internal sealed class EngineSelection
-    {
-        public EngineMap Map;
     }
 
     /// <summary>A layer group: its name.</summary>
@@ -491,11 +480,11 @@ namespace MapHost
         }
 
         /// <summary>A selection of a map: its features are kept by the selection's wrapper (the map server
-        /// stand-in's selection); the engine keeps the map it belongs to.</summary>
+        /// stand-in's selection); the engine keeps nothing of it.</summary>
         [NativeEntry("CSharp_new_AcMapSelection__SWIG_0")]
         private static IntPtr NewSelection(IntPtr map)
         {
-            return Handle(new EngineSelection { Map = Target<EngineMap>(map) }, Platform + "AcMapSelection");
+            return Handle(new object(), Platform + "AcMapSelection");
         }
 
         /// <summary>The display map of the map's drawing (its display manager's current map, made when first

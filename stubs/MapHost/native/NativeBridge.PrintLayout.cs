@@ -18,26 +18,8 @@ namespace MapHost
         public static readonly EnginePrintLayoutService Instance = new EnginePrintLayoutService();
     }
 
-    /// <summary>A map viewport: the viewport entity and the definition it was made from.</summary>
-    internal sealed class EngineMapViewport
-    {
-        public long ViewportEntity;
-        public MgResourceIdentifier Definition;
-        public XElement Content;
-    }
-
     public static partial class NativeBridge
     {
-        [NativeEntry("CSharp_AcMapMapViewportToMgMapViewportBase")]
-        [NativeEntry("CSharp_MgMapViewportBaseToMgPrintLayoutElementBase")]
-        [NativeEntry("CSharp_MgPrintLayoutElementBaseToMgNamedSerializable")]
-        [NativeEntry("CSharp_AcMapPrintLayoutServiceToMgPrintLayoutServiceBase")]
-        [NativeEntry("CSharp_MgPrintLayoutServiceBaseToMgService")]
-        private static IntPtr PrintLayoutUpcast(IntPtr handle)
-        {
-            return handle;
-        }
-
         private static Viewport OpenViewport(long viewportEntity)
         {
             ObjectId id = new ObjectId(new IntPtr(viewportEntity));
@@ -83,7 +65,7 @@ namespace MapHost
             XElement content = XDocument.Parse((Target<MgResourceService>(resourceService) ?? ResourceService).GetResourceContent(id).ToString()).Root;
             if (content.Name != "MapViewportDefinition")
                 throw new ArgumentException("The resource is no map viewport definition.", "viewportResourceId");
-            return Handle(new EngineMapViewport { ViewportEntity = viewportEntity, Definition = id, Content = content }, Platform + "AcMapMapViewport");
+            return Handle(new object(), Platform + "AcMapMapViewport");
         }
     }
 }

@@ -100,6 +100,11 @@ namespace MapHost
         [NativeEntry("CSharp_AcMapResourceEventArgsToAcMapEventArgs")]
         [NativeEntry("CSharp_AcMapResourceServiceToMgResourceService")]
         [NativeEntry("CSharp_AcMapSelectionToMgSelectionBase")]
+        [NativeEntry("CSharp_AcMapMapViewportToMgMapViewportBase")]
+        [NativeEntry("CSharp_MgMapViewportBaseToMgPrintLayoutElementBase")]
+        [NativeEntry("CSharp_MgPrintLayoutElementBaseToMgNamedSerializable")]
+        [NativeEntry("CSharp_AcMapPrintLayoutServiceToMgPrintLayoutServiceBase")]
+        [NativeEntry("CSharp_MgPrintLayoutServiceBaseToMgService")]
         private static IntPtr Upcast(IntPtr handle)
         {
             return handle;
@@ -137,14 +142,11 @@ namespace MapHost
             MgObject.ReleaseHandle(handle);
         }
 
-        // The engine's errors: the wrappers' exception callback is kept; this stand-in throws managed
+        // The engine's errors: the wrappers' exception callback is not needed; this stand-in throws managed
         // exceptions itself, which reach the caller through the forwarders.
-        private static IntPtr exceptionCallback;
-
         [NativeEntry("SWIGRegisterCustomExceptionCallbacks_MapApi")]
         private static void RegisterExceptionCallback(IntPtr callback)
         {
-            exceptionCallback = callback;
         }
     }
 }
