@@ -1,8 +1,8 @@
 // Stand-in for the map server platform API: what the map add-on's engine (MapHost's stand-in) takes
 // from the feature service stand-in for its own feature service: a feature source's open provider
-// connection, a schema in the provider's form, and a reader over features the engine inserted.
-using OSGeo.FDO.Commands.Feature;
+// connection, a schema in the provider's form, and a property's value in the provider's form.
 using OSGeo.FDO.Connections;
+using OSGeo.FDO.Expression;
 
 namespace OSGeo.MapGuide
 {
@@ -24,10 +24,23 @@ namespace OSGeo.MapGuide
             return SchemaConversion.ToFdo(schema);
         }
 
-        /// <summary>A reader over the provider reader's features; closing it closes the connection.</summary>
-        public static MgFeatureReader Reader(IConnection connection, IFeatureReader reader)
+        /// <summary>A property's value as the feature data library takes it (a geometry's AGF bytes are its FGF).</summary>
+        public static ValueExpression Value(MgProperty property)
         {
-            return new MgFeatureReader(connection, reader, SchemaConversion.ToMg(reader.GetClassDefinition()));
+            object value = property.ObjectValue;
+            if (value is MgByteReader) return new GeometryValue(((MgByteReader)value).Bytes);
+            if (value is string) return new StringValue((string)value);
+            if (value is double) return new DoubleValue((double)value);
+            if (value is float) return new SingleValue((float)value);
+            if (value is int) return new Int32Value((int)value);
+            if (value is long) return new Int64Value((long)value);
+            if (value is short) return new Int16Value((short)value);
+            if (value is byte) return new ByteValue((byte)value);
+            if (value is bool) return new BooleanValue((bool)value);
+            if (value is MgDateTime) return new DateTimeValue(((MgDateTime)value).Value);
+            var none = new StringValue();
+            none.SetNull();
+            return none;
         }
     }
 }

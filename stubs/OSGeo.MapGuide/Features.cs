@@ -13,7 +13,6 @@ using OSGeo.FDO.Commands.Feature;
 using OSGeo.FDO.Commands.Schema;
 using OSGeo.FDO.Commands.SpatialContext;
 using OSGeo.FDO.Connections;
-using OSGeo.FDO.Expression;
 using Fdo = OSGeo.FDO.Schema;
 
 namespace OSGeo.MapGuide
@@ -514,7 +513,7 @@ namespace OSGeo.MapGuide
                             {
                                 command.SetFeatureClassName(insert.FeatureClassName);
                                 foreach (MgProperty property in row)
-                                    command.PropertyValues.Add(new PropertyValue(property.GetName(), Value(property)));
+                                    command.PropertyValues.Add(new PropertyValue(property.GetName(), MgFeatureSourceConnection.Value(property)));
                                 if (inserted != null)
                                     inserted.Close();
                                 inserted = command.Execute();
@@ -529,7 +528,7 @@ namespace OSGeo.MapGuide
                             if (!string.IsNullOrEmpty(update.FilterText))
                                 command.SetFilter(update.FilterText);
                             foreach (MgProperty property in update.PropertyValues)
-                                command.PropertyValues.Add(new PropertyValue(property.GetName(), Value(property)));
+                                command.PropertyValues.Add(new PropertyValue(property.GetName(), MgFeatureSourceConnection.Value(property)));
                             count = command.Execute();
                         }
                     else if (delete != null)
@@ -545,25 +544,6 @@ namespace OSGeo.MapGuide
                     result.Add(new MgInt32Property(name, count));
                 }
             return result;
-        }
-
-        /// <summary>A property's value as the feature data library takes it (a geometry's AGF bytes are its FGF).</summary>
-        private static ValueExpression Value(MgProperty property)
-        {
-            object value = property.ObjectValue;
-            if (value is MgByteReader) return new GeometryValue(((MgByteReader)value).Bytes);
-            if (value is string) return new StringValue((string)value);
-            if (value is double) return new DoubleValue((double)value);
-            if (value is float) return new SingleValue((float)value);
-            if (value is int) return new Int32Value((int)value);
-            if (value is long) return new Int64Value((long)value);
-            if (value is short) return new Int16Value((short)value);
-            if (value is byte) return new ByteValue((byte)value);
-            if (value is bool) return new BooleanValue((bool)value);
-            if (value is MgDateTime) return new DateTimeValue(((MgDateTime)value).Value);
-            var none = new StringValue();
-            none.SetNull();
-            return none;
         }
 
         // Members of the platform's server the map add-on's service implements itself; the stand-in

@@ -2,9 +2,9 @@
 // Mono 6.8: its server class needs TLS types that Mono.Security no longer holds. This host does what
 // xsp4 does for a site on this machine: it listens on 127.0.0.1 and hands each request to the
 // site's ASP.NET application (Mono's System.Web, the same runtime xsp4 uses).
-//   mono out/WebHost.exe --root <site folder> --port <port> [--vpath <virtual path, default />] [--viewer <path, default /mapguide>]
-// The site's bin folder must hold WebHost.exe (ASP.NET loads the host class from there). Addresses under the
-// viewer path go to the map server's viewer stand-in (Viewer.cs), which runs in the site's domain.
+//   mono out/WebHost.exe --root <site folder> --port <port> [--vpath <virtual path, default />]
+// The site's bin folder must hold WebHost.exe (ASP.NET loads the host class from there). Addresses under
+// /mapguide (the site's MapGuide_WebApp_Root) go to the map server's viewer stand-in (Viewer.cs), which runs in the site's domain.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -21,7 +21,6 @@ namespace WebHost
         {
             string root = ".";
             string vpath = "/";
-            string viewer = "/mapguide";
             int port = 8080;
             for (int i = 0; i + 1 < args.Length; i += 2)
             {
@@ -31,8 +30,6 @@ namespace WebHost
                     port = int.Parse(args[i + 1]);
                 else if (args[i] == "--vpath")
                     vpath = args[i + 1];
-                else if (args[i] == "--viewer")
-                    viewer = args[i + 1];
             }
             root = Path.GetFullPath(root);
             Host host = (Host)ApplicationHost.CreateApplicationHost(typeof(Host), vpath, root);
@@ -43,11 +40,11 @@ namespace WebHost
             while (true)
             {
                 HttpListenerContext context = listener.GetContext();
-                System.Threading.ThreadPool.QueueUserWorkItem(_ => Serve(host, context, viewer));
+                System.Threading.ThreadPool.QueueUserWorkItem(_ => Serve(host, context));
             }
         }
 
-        private static void Serve(Host host, HttpListenerContext context, string viewer)
+        private static void Serve(Host host, HttpListenerContext context)
         {
             try
             {
@@ -60,8 +57,8 @@ namespace WebHost
                 List<string> headers = new List<string>();
                 foreach (string name in context.Request.Headers.AllKeys)
                     headers.Add(name + ": " + context.Request.Headers[name]);
-                Response response = context.Request.Url.AbsolutePath.StartsWith(viewer + "/", StringComparison.OrdinalIgnoreCase)
-                    ? host.Viewer(context.Request.Url.AbsolutePath, context.Request.Url.Query.TrimStart('?')) : host.Process(context.Request.HttpMethod, context.Request.Url.AbsolutePath, context.Request.Url.Query.TrimStart('?'),
+                Response response = context.Request.Url.AbsolutePath.StartsWith("/mapguide/", StringComparison.OrdinalIgnoreCase)
+                    ? host.Viewer(context.Request.Url.Query.TrimStart('?')) : host.Process(context.Request.HttpMethod, context.Request.Url.AbsolutePath, context.Request.Url.Query.TrimStart('?'),
                     context.Request.RawUrl, headers.ToArray(), body, context.Request.RemoteEndPoint.Address.ToString(), context.Request.RemoteEndPoint.Port,
                     context.Request.LocalEndPoint.Port);
                 context.Response.StatusCode = response.Status;
@@ -107,9 +104,9 @@ namespace WebHost
             return null;
         }
 
-        public Response Viewer(string path, string query)
+        public Response Viewer(string query)
         {
-            return WebHost.Viewer.Serve(path, query);
+            return WebHost.Viewer.Serve(query);
         }
 
         public Response Process(string verb, string path, string query, string rawUrl, string[] headers, byte[] body, string remoteAddress, int remotePort, int localPort)

@@ -19,7 +19,7 @@ namespace WebHost
     {
         private const int Width = 800, Height = 600, Dpi = 96;
 
-        public static Response Serve(string path, string query)
+        public static Response Serve(string query)
         {
             Response response = new Response();
             NameValueCollection values = HttpUtility.ParseQueryString(query);
@@ -54,7 +54,7 @@ namespace WebHost
                     double unitsPerPixel = Math.Max(extent.GetWidth() / Width, extent.GetHeight() / Height);
                     map.SetViewScale(unitsPerPixel * metersPerUnit * Dpi / 0.0254);
                 }
-                map.Save(resources, new MgResourceIdentifier("Session:" + session + "//" + map.GetName() + "." + MgResourceType.Map));
+                map.Save(resources);
                 page = string.Format(CultureInfo.InvariantCulture, "<html><head><title>{0}</title></head><body>Map {0} at 1:{1:0} ({2} layers)</body></html>",
                     HttpUtility.HtmlEncode(map.GetName()), map.GetViewScale(), map.GetLayers().GetCount());
             }
