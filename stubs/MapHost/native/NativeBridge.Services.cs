@@ -168,7 +168,7 @@ namespace MapHost
                             var add = (IInsert)connection.CreateCommand(CommandType.CommandType_Insert);
                             add.SetFeatureClassName(insert.FeatureClassName);
                             foreach (MgProperty property in row)
-                                add.PropertyValues.Add(new PropertyValue(property.Name, Value(property)));
+                                add.PropertyValues.Add(new PropertyValue(property.Name, MgFeatureSourceConnection.Value(property)));
                             using (IFeatureReader made = add.Execute())
                                 while (made.ReadNext())
                                 {
@@ -189,7 +189,7 @@ namespace MapHost
                         if (!string.IsNullOrEmpty(update.FilterText))
                             change.SetFilter(update.FilterText);
                         foreach (MgProperty property in update.PropertyValues)
-                            change.PropertyValues.Add(new PropertyValue(property.Name, Value(property)));
+                            change.PropertyValues.Add(new PropertyValue(property.Name, MgFeatureSourceConnection.Value(property)));
                         results.Add(new MgInt32Property(name, change.Execute()));
                         events.AddRange(features.Select(f => new KeyValuePair<string, EngineFeature>("AcMapFeatureService_FeatureUpdated", f)));
                     }
@@ -241,45 +241,7 @@ namespace MapHost
 
         private static string IdentityFilter(EngineFeature feature)
         {
-            return string.Join(" AND ", feature.Class.GetIdentityProperties().Select(id => id.Name + " = " + Value(feature.Properties[id.Name])));
-        }
-
-        /// <summary>A property's value in the provider's form.</summary>
-        private static ValueExpression Value(MgProperty property)
-        {
-            object value = property.ObjectValue;
-            var geometry = value as MgByteReader;
-            if (property is MgGeometryProperty)
-            {
-                if (geometry == null) return new GeometryValue();
-                var bytes = new byte[geometry.GetLength()];
-                geometry.Read(bytes, bytes.Length);
-                geometry.Rewind();
-                return new GeometryValue(bytes);
-            }
-            if (value is MgDateTime) return new DateTimeValue(((MgDateTime)value).Value);
-            if (value is string) return new StringValue((string)value);
-            if (value is double) return new DoubleValue((double)value);
-            if (value is int) return new Int32Value((int)value);
-            if (value is short) return new Int16Value((short)value);
-            if (value is long) return new Int64Value((long)value);
-            if (value is float) return new SingleValue((float)value);
-            if (value is bool) return new BooleanValue((bool)value);
-            if (value is byte) return new ByteValue((byte)value);
-            DataValue empty;
-            switch (property.GetPropertyType())
-            {
-                case MgPropertyType.Double: empty = new DoubleValue(); break;
-                case MgPropertyType.Int32: empty = new Int32Value(); break;
-                case MgPropertyType.Int16: empty = new Int16Value(); break;
-                case MgPropertyType.Int64: empty = new Int64Value(); break;
-                case MgPropertyType.Single: empty = new SingleValue(); break;
-                case MgPropertyType.Boolean: empty = new BooleanValue(); break;
-                case MgPropertyType.DateTime: empty = new DateTimeValue(); break;
-                default: empty = new StringValue(); break;
-            }
-            empty.SetNull();
-            return empty;
+            return string.Join(" AND ", feature.Class.GetIdentityProperties().Select(id => id.Name + " = " + MgFeatureSourceConnection.Value(feature.Properties[id.Name])));
         }
 
         // The feature and resource events' arguments.
