@@ -2,6 +2,7 @@ using System;
 using System.Linq;
 using System.Text.RegularExpressions;
 using Xunit;
+using static Renritor.TestSupport.FormScript;
 
 namespace Renritor.Web.Site.Tests
 {
@@ -42,18 +43,6 @@ namespace Renritor.Web.Site.Tests
             Assert.True(root.Success, page);
             page = browser.PostBody("PlotLibraryExplorerInner.aspx", "EventGuid=" + root.Groups[1].Value + "&EventValue=Click");
             Assert.Contains("class='Selected' onclick='return WebFormsEvent(&quot;" + root.Groups[1].Value + "&quot;", page);
-        }
-
-        private static string Event(string page, string pattern)
-        {
-            Match match = Regex.Match(page, pattern.Replace("GUID", "WebFormsEvent\\(&quot;([0-9a-f-]+)&quot;"));
-            Assert.True(match.Success, pattern + " not in " + page);
-            return match.Groups[1].Value;
-        }
-
-        private static string[] TextBoxes(string page)
-        {
-            return Regex.Matches(page, "<input type='text' name='([0-9a-f-]+)'").Cast<Match>().Select(m => m.Groups[1].Value).ToArray();
         }
 
         [Fact]

@@ -132,6 +132,11 @@ namespace Renritor.Web.Site.Tests
             SignIn(browser, "renritor", page);
             // The browser loads Main's frames: the viewer's makes the session's runtime map.
             browser.Frame(browser.Get("Main.aspx?Project=Wastewater"), "ViewerFrame");
+            WaitForWorkspace(browser);
+        }
+
+        internal static Browser WaitForWorkspace(Browser browser)
+        {
             // The first request starts opening the workspace (with its document plug-in) and waits on WorkspaceOpenStatus.
             Assert.Contains("WorkspaceOpenAJAXRequest('/appext/WorkspaceOpenStatus.aspx'", browser.Get("Redlining.aspx"));
             string status = "fail";
@@ -141,6 +146,7 @@ namespace Renritor.Web.Site.Tests
                 status = browser.Get("workspaceopenstatus.aspx");
             }
             Assert.Equal("success", status);
+            return browser;
         }
 
         [Fact]

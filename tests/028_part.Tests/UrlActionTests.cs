@@ -20,27 +20,7 @@ namespace Renritor.Web.Site.Tests
         private Browser OpenWorkspace()
         {
             Browser browser = new Browser(site.BaseUrl);
-            string login = browser.Get("login.aspx?MapInterface=MapGuideWeb");
-            browser.Post("login.aspx?MapInterface=MapGuideWeb", login, new Dictionary<string, string>
-            {
-                { "Txt_Username", "admin" }, { "Txt_Password", "renritor" },
-                { "Txt_SystemUser", "system" }, { "Txt_SystemPassword", "system" }, { "Txt_ServiceName", Site.Service },
-                { "ButtonLogin", "OK" }
-            });
-            Assert.Contains("Map Wastewater at 1:", browser.Frame(browser.Get("Main.aspx?Project=Wastewater"), "ViewerFrame"));
-            return WaitForWorkspace(browser);
-        }
-
-        private static Browser WaitForWorkspace(Browser browser)
-        {
-            browser.Get("Redlining.aspx");
-            string status = "fail";
-            for (int i = 0; i < 1800 && status == "fail"; i++)
-            {
-                System.Threading.Thread.Sleep(100);
-                status = browser.Get("workspaceopenstatus.aspx");
-            }
-            Assert.Equal("success", status);
+            LoginTests.OpenWorkspace(browser, "login.aspx?MapInterface=MapGuideWeb");
             return browser;
         }
 
@@ -89,7 +69,7 @@ namespace Renritor.Web.Site.Tests
             Assert.EndsWith("/Main.aspx?Project=Wastewater", browser.Url);
             Assert.Contains("WEBLAYOUT=Library://Renritor/Wastewater.WebLayout", main);
             // Once the workspace is open, the assistant waits for the runtime map, which the viewer's frame makes.
-            Assert.Equal("Fail", WaitForWorkspace(browser).Get("urlaction.aspx?ACTION=WAITFORMAP"));
+            Assert.Equal("Fail", LoginTests.WaitForWorkspace(browser).Get("urlaction.aspx?ACTION=WAITFORMAP"));
             browser.Frame(main, "ViewerFrame");
             Assert.Equal("Success", browser.Get("urlaction.aspx?ACTION=WAITFORMAP"));
         }

@@ -1,7 +1,6 @@
 using System;
 using System.IO;
 using System.Linq;
-using System.Text.RegularExpressions;
 using Renritor.Data;
 using Renritor.Data.Provider;
 using Renritor.Data.Sys;
@@ -12,6 +11,7 @@ using Renritor.Plot.Data;
 using Renritor.Plot.Data.Model;
 using Renritor.Plot.Web.Application;
 using Renritor.TestSupport;
+using static Renritor.TestSupport.FormScript;
 using Renritor.Web.App;
 using Xunit;
 
@@ -62,20 +62,6 @@ namespace Renritor.Plot.Web.Tests
                 client.WebSetPageForm(form[i], form[i + 1]);
             client.WebExecute();
             return client.WebGetPageResponse();
-        }
-
-        /// <summary>The event id of the first control the pattern finds (GUID marks the id).</summary>
-        private static string Event(string page, string pattern)
-        {
-            Match match = Regex.Match(page, pattern.Replace("GUID", "WebFormsEvent\\(&quot;([0-9a-f-]+)&quot;"));
-            Assert.True(match.Success, pattern + " not in " + page);
-            return match.Groups[1].Value;
-        }
-
-        /// <summary>The names of the page's text boxes, in their order.</summary>
-        private static string[] TextBoxes(string page)
-        {
-            return Regex.Matches(page, "<input type='text' name='([0-9a-f-]+)'").Cast<Match>().Select(m => m.Groups[1].Value).ToArray();
         }
 
         [Fact]

@@ -4,8 +4,10 @@ using System.Data;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using Mono.Data.Sqlite;
+using Xunit;
 
 namespace Renritor.TestSupport
 {
@@ -124,6 +126,20 @@ namespace Renritor.TestSupport
         public static void Click(Form form, string name)
         {
             Find<Button>(form, name).PerformClick();
+        }
+
+        /// <summary>The event id of the first control of a web forms page the pattern finds (GUID marks the id).</summary>
+        public static string Event(string page, string pattern)
+        {
+            Match match = Regex.Match(page, pattern.Replace("GUID", "WebFormsEvent\\(&quot;([0-9a-f-]+)&quot;"));
+            Assert.True(match.Success, pattern + " not in " + page);
+            return match.Groups[1].Value;
+        }
+
+        /// <summary>The names of a web forms page's text boxes, in their order.</summary>
+        public static string[] TextBoxes(string page)
+        {
+            return Regex.Matches(page, "<input type='text' name='([0-9a-f-]+)'").Cast<Match>().Select(m => m.Groups[1].Value).ToArray();
         }
 
         /// <summary>A fresh copy of the product's sample database (Renritor/sample/renritor.sql) under the temporary folder.</summary>
