@@ -1,7 +1,5 @@
 // Stand-in for the CAD program's command line: the command running now, and text sent to the
 // command line by a running command (it runs after that command, before the next typed line).
-using System.Collections.Generic;
-using System.IO;
 using System.Linq;
 using System.Text.RegularExpressions;
 
@@ -19,32 +17,10 @@ namespace CadHost
             var words = text.Split('\n').Select(line => line.Length == 0 ? line
                 : string.Join("\n", Regex.Matches(line, "\"[^\"]*\"|[^ \r]+").Cast<Match>().Select(m => m.Value.Trim('"'))));
             // Text sent while earlier text is queued goes after it, as the command line runs them in turn.
-            var earlier = input as QueuedReader;
-            if (earlier != null)
-                earlier.Add(string.Join("\n", words));
-            else
-                input = new QueuedReader(string.Join("\n", words), input);
-        }
-
-        private sealed class QueuedReader : TextReader
-        {
-            private readonly Queue<string> queued = new Queue<string>();
-            private readonly TextReader rest;
-
-            public QueuedReader(string text, TextReader rest)
-            {
-                Add(text);
-                this.rest = rest;
-            }
-
-            public void Add(string text)
-            {
-                var lines = new StringReader(text);
-                for (string line; (line = lines.ReadLine()) != null;)
-                    queued.Enqueue(line);
-            }
-
-            public override string ReadLine() { return queued.Count > 0 ? queued.Dequeue() : rest.ReadLine(); }
+            var queued = input as MacroReader;
+            if (queued == null)
+                input = queued = new MacroReader(new string[0], input);
+            queued.Add(string.Join("\n", words));
         }
     }
 }

@@ -5,6 +5,7 @@ using System.Runtime.InteropServices;
 
 namespace CadHost.Native
 {
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate bool Sig_B_PW(IntPtr a0, [MarshalAs(UnmanagedType.LPWStr)] string a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_LPPI(long a0, IntPtr a1, IntPtr a2, int a3);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_PLPPP(IntPtr a0, long a1, IntPtr a2, IntPtr a3, IntPtr a4);
 }

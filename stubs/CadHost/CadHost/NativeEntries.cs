@@ -59,19 +59,14 @@ namespace CadHost.Native
         private static string Code(ParameterInfo parameter)
         {
             Type type = parameter.ParameterType;
-            var marshal = (MarshalAsAttribute)parameter.GetCustomAttributes(typeof(MarshalAsAttribute), false).FirstOrDefault();
-            if (type == typeof(string))
-                return marshal != null && marshal.Value == UnmanagedType.LPStr ? "S" : "W";
-            if (type == typeof(bool))
-                return marshal != null && marshal.Value == UnmanagedType.I1 ? "C" : "B";
+            if (type == typeof(string)) return "W";
+            if (type == typeof(bool)) return "B";
             if (type == typeof(void)) return "V";
             if (type == typeof(int)) return "I";
             if (type == typeof(uint)) return "U";
             if (type == typeof(long)) return "L";
             if (type == typeof(double)) return "D";
-            if (type == typeof(float)) return "F";
             if (type == typeof(short)) return "H";
-            if (type == typeof(byte)) return "Y";
             return "P";
         }
 
@@ -83,8 +78,7 @@ namespace CadHost.Native
     }
 
     // The entries' signatures: the letters of the return and the parameters (P pointer, W UTF-16 string,
-    // S 8-bit string, B 4-byte bool, C 1-byte bool, I int, U unsigned, L 64-bit, D double, F float,
-    // H short, Y byte, V void).
+    // S 8-bit string, B 4-byte bool, I int, U unsigned, L 64-bit, D double, H short, V void).
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate void Sig_V_S([MarshalAs(UnmanagedType.LPStr)] string a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate bool Sig_B_();
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate bool Sig_B_P(IntPtr a0);

@@ -71,10 +71,8 @@ static void resolve(void** slot, const char* name)
     boot();
     if (!*slot && missing)
         missing(name);
-    if (!*slot) {
+    if (!*slot)
         fprintf(stderr, "native stand-in: %s is not implemented\n", name);
-        return;
-    }
 }
 
 #define DECLARE_RETURNING(type, name, params, args) \
