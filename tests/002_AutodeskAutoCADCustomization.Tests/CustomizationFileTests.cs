@@ -112,6 +112,19 @@ public class CustomizationFileTests : IDisposable
         // [CONTROL+"N"] gives the keys a CTRL+N shortcut has.
         MenuAccelerator newKeys = cs.MenuGroup.Accelerators[0];
         Assert.Equal(new MenuAccelerator((MenuMacro)null, "CTRL+N", cs.MenuGroup).AcceleratorShortcutKey, newKeys.AcceleratorShortcutKey);
+        // Untagged items keep a command each, also in the file saved and read again.
+        AssertUntaggedItems(cs);
+        Assert.True(cs.Save());
+        AssertUntaggedItems(new CustomizationSection(cs.CUIFileName));
+    }
+
+    static void AssertUntaggedItems(CustomizationSection cs)
+    {
+        PopMenuItemCollection draw = cs.MenuGroup.PopMenus[1].PopMenuItems;
+        Assert.Equal(new[] { "^C^C_line", "^C^C_polygon", "^C^C_ellipse" },
+            draw.OfType<PopMenuItem>().Select(i => i.MenuMacroReference.macro.Command));
+        Assert.Equal("&Arc", cs.getPopMenu(((PopMenuRef)draw[3]).MenuReference).Name);
+        Assert.Equal("^C^C_snap", cs.MenuGroup.Accelerators[1].MenuMacroReference.macro.Command);
     }
 
     /// <summary>A shortcut key is checked against the keyboard's key names (scan codes and names of
