@@ -16,7 +16,8 @@ namespace Autodesk.Map.Metadata.Common.UI
         Collection
     }
     public enum PropertyTreeNodeConditionality { Optional, Mandatory, Required, Conditional, ConditionalForced }
-    public enum PropertyTreeNodeDataType { Text, Combobox, Custom, CustomEditor, Customized, DateEditor, DateTimeEditor, DecimalEditor, DeclareType, Double, Enum, Enumeration, IntegerEditor, Select, TextEditor }
+    /// <summary>Kinds of a row's value. A row edited by the handler's custom control is Custom (063 says Customized).</summary>
+    public enum PropertyTreeNodeDataType { Text, Combobox, Custom, CustomEditor, DateEditor, DateTimeEditor, DecimalEditor, DeclareType, Double, Enum, Enumeration, IntegerEditor, Select, TextEditor, Customized = Custom }
     public enum PopupResult { None, Ok, Cancel }
     public enum TabStripPageState { Normal, Error }
 }

@@ -72,14 +72,32 @@ namespace Autodesk.Map.Metadata.Common.Xml
             }
         }
 
-        /// <summary>Adds child under parent after the last child of the same name.</summary>
+        /// <summary>
+        /// Adds child under parent after the last child of the same name, else before the first child that the
+        /// parent's schema declaration orders after it (at the end where the schema does not order it).
+        /// </summary>
         public void InsertXmlElement(XmlElement child, XmlElement parent)
         {
             XmlNode after = null;
             foreach (XmlNode n in parent.ChildNodes)
                 if (n is XmlElement && n.LocalName == child.LocalName) after = n;
-            if (after != null) parent.InsertAfter(child, after);
-            else parent.AppendChild(child);
+            if (after != null) { parent.InsertAfter(child, after); return; }
+            List<string> order = new List<string>();
+            XmlSchemaElement declaration = FindSchemaElement(parent);
+            XmlSchemaComplexType type = declaration == null ? null : declaration.ElementSchemaType as XmlSchemaComplexType;
+            if (type != null) AddElementNames(type.ContentTypeParticle, order);
+            int rank = order.IndexOf(child.LocalName);
+            foreach (XmlNode n in parent.ChildNodes)
+                if (rank >= 0 && n is XmlElement && order.IndexOf(n.LocalName) > rank) { parent.InsertBefore(child, n); return; }
+            parent.AppendChild(child);
+        }
+
+        /// <summary>The names of the elements a content model declares, in its order.</summary>
+        static void AddElementNames(XmlSchemaParticle particle, List<string> names)
+        {
+            if (particle is XmlSchemaElement) names.Add(((XmlSchemaElement)particle).QualifiedName.Name);
+            else if (particle is XmlSchemaGroupBase)
+                foreach (XmlSchemaObject item in ((XmlSchemaGroupBase)particle).Items) AddElementNames(item as XmlSchemaParticle, names);
         }
 
         /// <summary>Removes elements without text, attributes or child elements, deepest first.</summary>

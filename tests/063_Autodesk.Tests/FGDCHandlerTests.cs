@@ -45,16 +45,26 @@ public class FGDCHandlerTests
         }
     }
 
-    // Selects the tab, starts editing the element's custom cell in the property tree and answers the modal
-    // dialog of the given type as a user would (a timer fills it and saves); answers the dialog's type name.
-    static string EditInDialog(MetadataEditor editor, int tab, string element, string dialogType, Action<Form> fill)
+    // Shows the editor on the tab; answers its property tree.
+    static MetadataPropertyTreeView Show(MetadataEditor editor, int tab)
     {
         editor.InitializeUI();
         editor.Size = new System.Drawing.Size(600, 500);
         editor.Show();
         Application.DoEvents();
+        return Tab(editor, tab);
+    }
+
+    static MetadataPropertyTreeView Tab(MetadataEditor editor, int tab)
+    {
         MetadataTestSupport.All(editor).OfType<TabStrip>().Single().SelectedIndex = tab;
-        MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
+        return MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
+    }
+
+    // Starts editing the element's custom cell in the property tree and answers the modal dialog of the given
+    // type as a user would (a timer fills it and clicks the button); answers the dialog's type name.
+    static string EditInDialog(MetadataPropertyTreeView view, string element, string dialogType, Action<Form> fill, string button = "_btnSave")
+    {
         PropertyTreeNode node = MetadataTestSupport.Find(view.RootNode, element);
         Assert.Equal(PropertyTreeNodeDataType.Customized, node.DataType);
 
@@ -71,7 +81,7 @@ public class FGDCHandlerTests
             timer.Stop();
             dialog = form.GetType().Name;
             fill(form);
-            MetadataTestSupport.All(form).OfType<Button>().Single(b => b.Name == "_btnSave").PerformClick();
+            MetadataTestSupport.All(form).OfType<Button>().Single(b => b.Name == button).PerformClick();
         };
         timer.Start();
         cell.PerformEdit(-1);
@@ -87,28 +97,46 @@ public class FGDCHandlerTests
         using (MetadataEditor editor = service.CreateMetadataEditor())
         {
             editor.Metadata = metadata;
-            Assert.Equal("FGDCSpatialDataOrganizationInfoEditor", EditInDialog(editor, 2, "spdoinfo", "FGDCSpatialDataOrganizationInfoEditor",
+            Assert.Equal("FGDCSpatialDataOrganizationInfoEditor", EditInDialog(Show(editor, 2), "spdoinfo", "FGDCSpatialDataOrganizationInfoEditor",
                 form => MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxIndirectSpatialReference").Text = "County parcel index"));
             Assert.Equal("County parcel index", Text(metadata, "spdoinfo/indspref"));
         }
     }
 
     [Fact]
-    public void HorizontalSystemEditorOpensFromTheSpatialReferenceTabBesideTheVerticalDefinition()
+    public void HorizontalSystemEditorOpensFromTheSpatialReferenceTabAndTheDocumentSavedShowsItAgain()
     {
         MetadataService service = Start();
         Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
         using (MetadataEditor editor = service.CreateMetadataEditor())
         {
             editor.Metadata = metadata;
-            Assert.Equal("FGDCHorizontalEditor", EditInDialog(editor, 3, "horizsys", "FGDCHorizontalEditor",
+            MetadataPropertyTreeView view = Show(editor, 3);
+            Assert.Equal("FGDCHorizontalEditor", EditInDialog(view, "horizsys", "FGDCHorizontalEditor",
                 form =>
                 {
                     MetadataTestSupport.All(form).OfType<RadioButton>().Single(r => r.Name == "radioButtonGeographic").Checked = true;
                     MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxsemiaxis").Text = "6378137";
                 }));
             Assert.Equal("6378137", Text(metadata, "spref/horizsys/geodetic/semiaxis"));
-            Assert.NotNull(MetadataTestSupport.Find(MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single().RootNode, "vertdef"));
+            Assert.NotNull(MetadataTestSupport.Find(view.RootNode, "vertdef"));
+            // Cancelled, the dialog leaves the system as it was.
+            EditInDialog(view, "horizsys", "FGDCHorizontalEditor", form => { }, "_btnCancel");
+            Assert.Equal("6378137", Text(metadata, "spref/horizsys/geodetic/semiaxis"));
+        }
+
+        // The document saved and opened again shows its values in the editor.
+        using (var stream = new MemoryStream())
+        {
+            service.SerializerMetadata(stream, metadata);
+            stream.Position = 0;
+            using (MetadataEditor editor = service.CreateMetadataEditor())
+            {
+                editor.Metadata = service.DeserializerMetadata(stream);
+                MetadataPropertyTreeView view = Show(editor, 0);
+                Assert.Equal("Parcels", MetadataTestSupport.Find(view.RootNode, "citeinfo").Value);
+                Assert.Equal("6378137", MetadataTestSupport.Find(Tab(editor, 3).RootNode, "horizsys").Value);
+            }
         }
     }
 }
