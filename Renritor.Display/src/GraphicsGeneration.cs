@@ -1,9 +1,12 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Xml.Linq;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.Gis.Map.Platform;
+using OSGeo.MapGuide;
+using Renritor.Display.DisplayModelManagement.Schema;
 using Renritor.Collections.Generic;
 using Renritor.Display.DisplayModelManagement;
 
@@ -36,7 +39,7 @@ namespace Renritor.Display.GraphicsGeneration
 
         /// <summary>
         /// Draws the maps into the document, each into the drawing's map of its name (made where the drawing
-        /// has none), each layer onto a drawing layer of its feature class (frozen where the layer is hidden);
+        /// has none) with a map layer per layer, each layer onto a drawing layer of its feature class (frozen where the layer is hidden);
         /// gives the names of the maps drawn for each display model map.
         /// </summary>
         MultiHashMap<IDisplayModelMap, string, List<string>> DrawMapsToDwg(ICollection<IDisplayModelMap> maps, Document document, bool addCurrentMap);
@@ -94,13 +97,33 @@ namespace Renritor.Display.GraphicsGeneration
                         transaction.AddNewlyCreatedDBObject(record, true);
                     }
                     AcMapMapManagementService service = AcMapMapManagementService.GetInstance(database);
-                    if (!service.GetMaps().Contains(map.Definition.Name))
-                        service.CreateNewMap(map.Definition.Name);
+                    MgMapBase drawnMap = service.GetMaps().Contains(map.Definition.Name)
+                        ? service.GetMaps().GetItem(map.Definition.Name) : service.CreateNewMap(map.Definition.Name);
+                    foreach (IDisplayModelMapLayer layer in map.Layers)
+                        AddMapLayer(drawnMap, layer.DisplayModelMapLayerType);
                     drawn.Add(map, map.Definition.Name);
                 }
                 transaction.Commit();
             }
             return drawn;
+        }
+
+        /// <summary>Adds the display model layer to the map (unless the map has a layer of its name): a layer of
+        /// its feature source and class with its filter, defined in the library, named and shown as its map layer.</summary>
+        private static void AddMapLayer(MgMapBase map, DisplayModelMapLayerType layer)
+        {
+            string name = string.IsNullOrEmpty(layer.MapLayer.Name) ? layer.FeatureClass : layer.MapLayer.Name;
+            if (string.IsNullOrEmpty(name) || map.GetLayers().Contains(name))
+                return;
+            MgResourceService resources = (MgResourceService)AcMapServiceFactory.GetService(MgServiceType.ResourceService);
+            MgResourceIdentifier id = new MgResourceIdentifier("Library://Renritor/Maps/" + map.GetName() + "/" + name + ".LayerDefinition");
+            XElement definition = new XElement("LayerDefinition", new XElement(layer.Raster ? "GridLayerDefinition" : "VectorLayerDefinition",
+                new XElement("ResourceId", layer.FeatureSourceResourceId), new XElement("FeatureName", layer.FeatureClass), new XElement("Filter", layer.Filter)));
+            resources.SetResource(id, new MgByteReader(definition.ToString(), MgMimeType.Xml), null);
+            AcMapLayer mapLayer = AcMapLayer.Create(id, resources);
+            mapLayer.SetName(name);
+            mapLayer.SetVisible(layer.MapLayer.Visible);
+            map.GetLayers().Add(mapLayer);
         }
     }
 

@@ -180,15 +180,24 @@ public class DataGridTests
         Assert.Equal(new[] { "Oak Lane", "Mill Road", "Oakwood" }, names);
     }
 
-    // MapDataGrid with the entity drawing the layer Lots picked first opens on that layer's features.
+    // MapDataGrid with the entity drawing the layer Lots (of a map made current, not the drawing's first) picked
+    // first opens on that layer's features; the layer's entity is the one the drawing gained when it was added.
     [Fact]
     public void MapDataGridOpensOnTheLayerOfThePickfirstObject()
     {
         string[] names = null;
         Run("MapDataGrid\n", form => names = Column(form, "Name"), () =>
         {
-            var entity = Autodesk.Gis.Map.Platform.Interop.AcMapFeatureEntityService.GetBulkEntity(AddLots());
-            Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.SetImpliedSelection(new[] { entity });
+            var document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
+            var service = Autodesk.Gis.Map.Platform.AcMapMapManagementService.GetInstance(document.Database);
+            service.SetCurrentMap(service.CreateNewMap("Plan"));
+            AddLots();
+            using (var transaction = document.Database.TransactionManager.StartTransaction())
+            {
+                var model = (Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)transaction.GetObject(
+                    Autodesk.AutoCAD.DatabaseServices.SymbolUtilityServices.GetBlockModelSpaceId(document.Database), Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead);
+                document.Editor.SetImpliedSelection(model.Cast<Autodesk.AutoCAD.DatabaseServices.ObjectId>().ToArray());
+            }
         });
         Assert.Equal(new[] { "Oak Lane", "Mill Road", "Oakwood" }, names);
     }

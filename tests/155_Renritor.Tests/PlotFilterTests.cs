@@ -26,7 +26,7 @@ namespace Renritor.Plot.Api.Tests
 
         private const string TownModel =
             "<DisplayModel><Map Name='Town' CoordinateSystem='UTM84-32N'>" +
-            "<Layer FeatureClass='PLT_PLOT_COVER' /><Layer FeatureClass='PLT_V_FRAME' /><Layer FeatureClass='WW_PIPE' />" +
+            "<Layer FeatureClass='PLT_PLOT_COVER' /><Layer FeatureClass='PLT_V_FRAME' /><Layer FeatureClass='WW_PIPE'><MapLayer Name='Pipes' Visible='false' /></Layer>" +
             "</Map></DisplayModel>";
 
         [Fact]

@@ -26,7 +26,8 @@ namespace Renritor.Plot.Api.Tests
             " WORLD_X REAL, WORLD_Y REAL, PAPER_XMIN REAL, PAPER_YMIN REAL, PAPER_XMAX REAL, PAPER_YMAX REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT);" +
             "INSERT INTO PLT_PLOT VALUES (7, 'Town', 0.5, 1000, NULL, NULL, 'Default Windows System Printer.pc3', 'A4', 1);" +
             "INSERT INTO PLT_PLOT VALUES (8, NULL, 0, 500, NULL, NULL, NULL, NULL, 0);" +
-            "INSERT INTO PLT_PLOT VALUES (9, 'Town', 0, 1000, 'Library://Plots/Town.DisplayModel', 'Town', 'Default Windows System Printer.pc3', 'A4', 0);";
+            "INSERT INTO PLT_PLOT VALUES (9, 'Town', 0, 1000, 'Library://Plots/Town.DisplayModel', 'Town', 'Default Windows System Printer.pc3', 'A4', 0);" +
+            "INSERT INTO PLT_PLOT_MAP VALUES (90, 9, 0, 500, 1.5707963267948966, 1000, 2000, 10, 10, 410, 287, NULL, NULL);";
 
         /// <summary>Runs the job in the host's drawing with plot 7 or 8 of a plot database made for it; gives the host's output.</summary>
         private static string WithPlot(long fid, Action<IPlotBase> job)
@@ -115,17 +116,19 @@ namespace Renritor.Plot.Api.Tests
             });
         }
 
-        // A plot with a display model (of a folder repository) is rendered: its map drawn by the graphics generator
-        // into a map of the plot drawing named after the display model map, the plot's paper space layout made with
-        // its map viewport, and the rendered event raised.
+        // A plot with a display model (of a folder repository) and a place holder (400 x 277 mm at 1:500, the world
+        // turned a quarter) is rendered: its map drawn by the graphics generator into a map of the plot drawing named
+        // after the display model map, with a layer per display model layer, the plot's paper space layout made with
+        // the place holder's viewport showing its world capture, and the rendered event raised.
         [Fact]
         public void RenderDrawsThePlotsDisplayModelMap()
         {
             string folder = Path.Combine(Path.GetTempPath(), "plt155-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);
             File.WriteAllText(Path.Combine(folder, "Town.xml"), TownModel);
-            string[] maps = null;
-            string viewport = null;
+            string[] maps = null, layers = null, window = null, sheet = null;
+            string viewport = null, frame = null, source = null;
+            double viewHeight = 0;
             bool rendered = false;
             WithPlot(9, plot =>
             {
@@ -137,14 +140,34 @@ namespace Renritor.Plot.Api.Tests
                 Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null);
                 var service = Autodesk.Gis.Map.Platform.AcMapMapManagementService.GetInstance(renderer.PlotDwg.QuadatorDocument.Database);
                 maps = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(service.GetMaps(), m => m.GetName()));
-                Assert.True(renderer.PlotDwg.GetPlotLayout(false, null).LayoutExists);
+                var town = service.GetMaps().GetItem("Town").GetLayers();
+                layers = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(town, l => l.GetName() + " " + l.GetFeatureClassName() + " " + l.IsVisible()));
+                source = plot.Connection.Connection.DocumentName;
+                Assert.True(System.Linq.Enumerable.All(town, l => l.GetFeatureSourceId() == source));
                 var resources = (OSGeo.MapGuide.MgResourceService)Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.ResourceService);
-                viewport = resources.GetResourceContent(new OSGeo.MapGuide.MgResourceIdentifier("Library://MapViewport.PrintLayoutElementDefinition")).ToString();
+                frame = resources.GetResourceContent(town.GetItem("PLT_V_FRAME").GetLayerDefinition()).ToString();
+                PltPlotLayout layout = renderer.PlotDwg.GetPlotLayout(false, null);
+                PltPlotViewport placeHolder = System.Linq.Enumerable.Last(layout.Viewports);
+                window = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(placeHolder.ModelSpaceViewExtents, p => Math.Round(p.X, 3) + "," + Math.Round(p.Y, 3)));
+                using (Transaction transaction = renderer.PlotDwg.QuadatorDocument.TransactionManager.StartTransaction())
+                    viewHeight = ((Viewport)transaction.GetObject(placeHolder.ViewportObjectId, OpenMode.ForRead)).ViewHeight;
+                viewport = resources.GetResourceContent(new OSGeo.MapGuide.MgResourceIdentifier("Library://MapViewport.PrintLayoutElementDefinition")).ToString()
+                    + resources.GetResourceContent(new OSGeo.MapGuide.MgResourceIdentifier("Library://MapViewport1.PrintLayoutElementDefinition")).ToString();
+                sheet = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(System.Linq.Enumerable.First(layout.Viewports).ModelSpaceViewExtents, p => Math.Round(p.X, 3) + "," + Math.Round(p.Y, 3)));
             });
             Directory.Delete(folder, true);
             Assert.Contains("Town", maps);
             Assert.True(rendered);
-            // The plot's map viewport on its layout is defined over the plot map, in metres.
+            // The map holds the display model's layers over the plot connection's classes, with their names, visibility and filters.
+            Assert.Equal(new[] { "PLT_PLOT_COVER PLT_PLOT_COVER True", "PLT_V_FRAME PLT_V_FRAME True", "Pipes WW_PIPE False" }, layers);
+            Assert.Contains("<Filter>FID_PARENT_PLOT = 9</Filter>", frame);
+            // The place holder's viewport shows its world capture: 200 m x 138.5 m from (1000, 2000), turned a quarter.
+            Assert.Equal(138.5, viewHeight, 9);
+            Assert.Equal(new[] { "1000,2000", "1000,2200", "861.5,2200", "861.5,2000", "1000,2000" }, window);
+            // The main viewport shows the A4 sheet at the plot's 1:1000, the place holder's corner at its world point.
+            Assert.Equal(new[] { "990,1990", "1200,1990", "1200,2287", "990,2287", "990,1990" }, sheet);
+            // The place holder's map viewport is defined over a map of its own, the plot's over the plot map, in metres.
+            Assert.Contains("<MapName>Map 1</MapName>", viewport);
             Assert.Contains("<MapName>Town</MapName>", viewport);
             Assert.Contains("<LengthUnitCode>1</LengthUnitCode>", viewport);
         }

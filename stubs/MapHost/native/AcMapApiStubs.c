@@ -134,6 +134,7 @@
   RETURNING(void*, CSharp_AcMapMapCollection_GetItem__SWIG_0, (void* a0, int a1), (a0, a1)) \
   RETURNING(void*, CSharp_AcMapMapCollection_GetItem__SWIG_1, (void* a0, const unsigned short* a1), (a0, a1)) \
   RETURNING(int, CSharp_AcMapMapCollection_Contains__SWIG_0, (void* a0, const unsigned short* a1), (a0, a1)) \
+  VOID(void, CSharp_AcMapMapCollection_Add, (void* a0, void* a1), (a0, a1)) \
   RETURNING(void*, CSharp_AcMapMapManagementService_CreateNewMap, (void* a0, const unsigned short* a1), (a0, a1)) \
   RETURNING(void*, CSharp_AcMapMappingEventArgs_GetMap, (void* a0), (a0)) \
   VOID(void, CSharp_AcMapMapManagementService_SetCurrentMap, (void* a0, void* a1), (a0, a1)) \

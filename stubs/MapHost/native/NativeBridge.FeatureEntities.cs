@@ -1,9 +1,10 @@
 // Stand-in for the map add-on's native engine: the feature entity service's layer entities. A layer's
-// features are drawn in its drawing as one entity (its bulk entity, made when first asked for): a point
-// at the centre of the features' extents in model space. The layer of an entity is the drawing's map
-// layer it draws, none for any other entity.
+// features are drawn in its drawing as one entity (its bulk entity, made when the layer is added to a
+// map of the drawing): a point at the centre of the features' extents in model space. The layer of an
+// entity is the drawing's map layer it draws, none for any other entity.
 using System;
 using System.Linq;
+using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.Gis.Map;
@@ -19,22 +20,37 @@ namespace MapHost
         private static long GetBulkEntity(IntPtr handle)
         {
             MgLayerBase layer = Layer(handle);
+            Draw(layer, MapHolding(layer));
+            return StateOf(layer).BulkEntity.IsNull ? 0 : StateOf(layer).BulkEntity.Handle.Value;
+        }
+
+        /// <summary>Draws the layer of the map in the map's drawing (none for a map of no drawing), once. A layer
+        /// whose features cannot be read is drawn where it has none, at the origin; the display tells why.</summary>
+        internal static void Draw(MgLayerBase layer, EngineMap map)
+        {
             LayerState state = StateOf(layer);
-            Database drawing = MapHolding(layer).Project.Database;
-            if (state.BulkEntity.IsNull && drawing != null)
+            Database drawing = map.Project.Database;
+            if (!state.BulkEntity.IsNull || drawing == null)
+                return;
+            MgEnvelope extents;
+            try
             {
-                MgEnvelope extents = Extents(layer);
-                var point = new DBPoint(extents.IsNull() ? Point3d.Origin
-                    : new Point3d((extents.LowerLeft.X + extents.UpperRight.X) / 2, (extents.LowerLeft.Y + extents.UpperRight.Y) / 2, 0));
-                using (Transaction transaction = drawing.TransactionManager.StartTransaction())
-                {
-                    var model = (BlockTableRecord)transaction.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(drawing), OpenMode.ForWrite);
-                    state.BulkEntity = model.AppendEntity(point);
-                    transaction.AddNewlyCreatedDBObject(point, true);
-                    transaction.Commit();
-                }
+                extents = Extents(layer);
             }
-            return state.BulkEntity.IsNull ? 0 : state.BulkEntity.Handle.Value;
+            catch (Exception e)
+            {
+                Application.DocumentManager.MdiActiveDocument?.Editor.WriteMessage("\n" + layer.GetName() + ": " + e.Message);
+                extents = new MgEnvelope();
+            }
+            var point = new DBPoint(extents.IsNull() ? Point3d.Origin
+                : new Point3d((extents.LowerLeft.X + extents.UpperRight.X) / 2, (extents.LowerLeft.Y + extents.UpperRight.Y) / 2, 0));
+            using (Transaction transaction = drawing.TransactionManager.StartTransaction())
+            {
+                var model = (BlockTableRecord)transaction.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(drawing), OpenMode.ForWrite);
+                state.BulkEntity = model.AppendEntity(point);
+                transaction.AddNewlyCreatedDBObject(point, true);
+                transaction.Commit();
+            }
         }
 
         [NativeEntry("CSharp_AcMapFeatureEntityService_GetLayerInternal")]
@@ -42,7 +58,7 @@ namespace MapHost
         {
             var id = new ObjectId(new IntPtr(entity));
             MgLayerBase layer = HostMapApplicationServices.Application.Projects.Cast<ProjectModel>()
-                .SelectMany(p => MapOf(p).Layers).Select(l => Target<MgLayerBase>(MgDisposable.getCPtr(l)))
+                .SelectMany(p => MapsOf(p)).SelectMany(m => m.Layers).Select(l => Target<MgLayerBase>(MgDisposable.getCPtr(l)))
                 .FirstOrDefault(l => l != null && StateOf(l).BulkEntity == id);
             return Handle(layer, Platform + "AcMapLayer");
         }

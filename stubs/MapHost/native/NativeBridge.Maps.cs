@@ -46,12 +46,14 @@ namespace MapHost
         public override void Add(MgLayerBase value)
         {
             base.Add(value);
+            NativeBridge.Draw(NativeBridge.Layer(MgDisposable.getCPtr(value)), Map);
             NativeBridge.Raise("AcMapMap_LayerAdded", Map, new MappingEvent { Name = value.GetName() }, "AcMapMappingEventArgs");
         }
 
         public override void Insert(int index, MgLayerBase value)
         {
             base.Insert(index, value);
+            NativeBridge.Draw(NativeBridge.Layer(MgDisposable.getCPtr(value)), Map);
             NativeBridge.Raise("AcMapMap_LayerAdded", Map, new MappingEvent { Name = value.GetName() }, "AcMapMappingEventArgs");
         }
 
@@ -223,6 +225,15 @@ namespace MapHost
         private static bool MapsContain(IntPtr handle, string name)
         {
             return Target<System.Collections.Generic.List<EngineMap>>(handle).Any(m => m.Name == name);
+        }
+
+        /// <summary>Adds the map to the collection (a drawing's maps as they were listed), unless it holds it.</summary>
+        [NativeEntry("CSharp_AcMapMapCollection_Add")]
+        private static void MapsAdd(IntPtr handle, IntPtr map)
+        {
+            var list = Target<System.Collections.Generic.List<EngineMap>>(handle);
+            if (!list.Contains(Target<EngineMap>(map)))
+                list.Add(Target<EngineMap>(map));
         }
 
         [NativeEntry("CSharp_AcMapMap_GetCurrentMapInternal")]
@@ -512,15 +523,20 @@ namespace MapHost
             return NativeEntries.String(Target<EngineGroup>(handle).Name);
         }
 
+        /// <summary>The maps of a drawing's project: its first map and those its map service made.</summary>
+        internal static System.Collections.Generic.IEnumerable<EngineMap> MapsOf(ProjectModel project)
+        {
+            EngineMapService service;
+            return services.TryGetValue(MapOf(project), out service) ? service.Maps : new System.Collections.Generic.List<EngineMap> { MapOf(project) };
+        }
+
         /// <summary>The map whose layers hold the layer (the current map where none does).</summary>
         private static EngineMap MapHolding(MgLayerBase layer)
         {
             foreach (ProjectModel project in HostMapApplicationServices.Application.Projects)
-            {
-                EngineMap map = MapOf(project);
-                if (map.Layers.Any(l => Target<MgLayerBase>(MgDisposable.getCPtr(l)) == layer))
-                    return map;
-            }
+                foreach (EngineMap map in MapsOf(project))
+                    if (map.Layers.Any(l => Target<MgLayerBase>(MgDisposable.getCPtr(l)) == layer))
+                        return map;
             return CurrentMap;
         }
 

@@ -178,7 +178,7 @@ namespace MapHost
                                 }
                         }
                         var options = new MgFeatureQueryOptions();
-                        options.SetFilter(string.Join(" OR ", filters.Select(f => "(" + f + ")")));
+                        options.SetFilter(filters.Count == 0 ? "1 = 0" : string.Join(" OR ", filters.Select(f => "(" + f + ")")));
                         results.Add(new MgFeatureProperty(name, FeatureService.SelectFeatures(resource, insert.FeatureClassName, options)));
                     }
                     else if (update != null)

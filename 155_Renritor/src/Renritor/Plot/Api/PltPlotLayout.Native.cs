@@ -4,6 +4,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.PlottingServices;
 using Autodesk.Gis.Map.Platform;
+using Renritor.Data.UnitSupport;
 using Renritor.Graphic;
 using Renritor.Plot.Data;
 using TransactionManager = Autodesk.AutoCAD.DatabaseServices.TransactionManager;
@@ -12,7 +13,7 @@ namespace Renritor.Plot.Api
 {
     // The layout's halves that were native code (not in the first commit), written here: the plot
     // rotation, the switch that refreshes the layout, sending it to the plot engine, and the map
-    // viewports.
+    // viewports with the world window each shows.
     public partial class PltPlotLayout
     {
         /// <summary>
@@ -90,6 +91,11 @@ namespace Renritor.Plot.Api
                     Layout layout = (Layout)transactionManager.GetObject(m_LayoutId, OpenMode.ForRead);
                     Point2d paper = layout.PlotPaperSize;
                     Viewport created = _ViewportCreate(layout, viewportLayer, -1, paper.X, paper.Y, new Point3d(paper.X / 2, paper.Y / 2, 0));
+                    // The plot's world turns clockwise by its rotation (in the connection's azimuth unit).
+                    IPlotMap mainMap = m_Plot.MainMap;
+                    if (null != mainMap && null != mainMap.PlotCapture)
+                        _ViewportSetView(created, mainMap.WorldCapture, mainMap.PlotCapture.Bounds,
+                            -Conversion.FromUnitToUnit(m_Plot.Rotation, m_Plot.Connection.Connection.GetUnit(MeasuringUnitType.Azimuth), MeasuringUnit.Radian), m_Plot.PlotScale);
                     viewport = new PltPlotViewport(m_Plot, m_Document, layout, created.ObjectId);
                     transaction.Commit();
                 }
@@ -118,12 +124,36 @@ namespace Renritor.Plot.Api
                     Viewport created = _ViewportCreate(layout, viewportLayer, plotMap.Feature.FID,
                         bounds.MaxX - bounds.MinX, bounds.MaxY - bounds.MinY,
                         new Point3d((bounds.MinX + bounds.MaxX) / 2, (bounds.MinY + bounds.MaxY) / 2, 0));
+                    _ViewportSetView(created, plotMap.WorldCapture, bounds, plotMap.Orientation, plotMap.PlotMapScale);
                     viewport = new PltPlotViewport(plotMap, m_Document, layout, created.ObjectId);
                     transaction.Commit();
                 }
             }
             viewport.DmMap = map;
             return viewport;
+        }
+
+        /// <summary>
+        /// Sets the world window the viewport shows (in the plot's length unit): the world point lies at the
+        /// corner of the paper bounds, the world turned counter-clockwise by orientation (radians) and drawn at
+        /// the scale, so the view is the bounds' world capture (a 277 mm high viewport at 1:500 shows 138.5 m).
+        /// Left unset where the world point or the scale is not known.
+        /// </summary>
+        private void _ViewportSetView(Viewport viewport, Point world, BoundingCube bounds, double orientation, Scale scale)
+        {
+            if (null == world || !scale.IsDefined)
+                return;
+            if (double.IsNaN(orientation))
+                orientation = 0.0;
+            MeasuringUnit unit = MeasuringUnit.Meter;
+            bool complying = false, isPhysical = false;
+            m_Plot.Connection.GetDefaultLengthUnit(ref unit, ref complying, ref isPhysical);
+            double factor = scale.NormalizedDenominator / 1000.0 / UnitDefinitions.UnitDef(unit).Factor;
+            Vector2d toCenter = new Vector2d(viewport.CenterPoint.X - bounds.MinX, viewport.CenterPoint.Y - bounds.MinY) * factor;
+            // The view's centre and twist are those of the display: the world turned by the twist.
+            viewport.ViewCenter = (new Point2d(world.X, world.Y) + toCenter.RotateBy(orientation)).RotateBy(-orientation, Point2d.Origin);
+            viewport.ViewHeight = viewport.Height * factor;
+            viewport.TwistAngle = -orientation;
         }
     }
 }
