@@ -207,7 +207,7 @@ public class RedliningExport : BasePage, IRequiresSessionState
                         using (var writer = new StringWriter())
                         {
                             xDoc.Save(writer);
-                            result = Encoding.Default.GetBytes(writer.ToString());
+                            result = Encoding.Unicode.GetBytes("\uFEFF" + writer.ToString());
                         }
                     }
                     Response.ContentType = "application/octet-stream";

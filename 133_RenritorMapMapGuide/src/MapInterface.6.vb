@@ -794,7 +794,8 @@ Partial Public Class MapInterface
                     Dim scale As Double
 
                     If spanX = 0 And spanY = 0 Then
-                        spanX = CDbl(spanY = 30)
+                        spanX = 30
+                        spanY = 30
                     End If
                     javaScriptCodeStream.AppendFormatLine("var MainWindow=window.open('','Main{0}');", Application.SessionId)
                     javaScriptCodeStream.AppendLine("var MapWindow=MainWindow.frames[1];")

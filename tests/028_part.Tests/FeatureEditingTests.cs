@@ -42,6 +42,7 @@ namespace Renritor.Web.Site.Tests
             // A layer of another provider (the session's marker layer, an SDF feature source) is written through the feature service.
             browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1050,2050&ZOOMTO=false");
             Assert.Equal(string.Empty, browser.Get("featureeditingupdate.aspx?mapname=Wastewater&session=" + session + "&id=1&geometry=POINT(1051%202051)&layername=symbolMarker"));
+            Assert.Equal(new[] { "POINT (1051 2051)" }, MapPageTests.Features(session, "symbolMarker"));
         }
     }
 }

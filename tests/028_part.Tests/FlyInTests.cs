@@ -1,5 +1,8 @@
 using System;
+using System.Drawing;
+using System.IO;
 using System.Linq;
+using Mono.Data.Sqlite;
 using System.Text.RegularExpressions;
 using Xunit;
 using static Renritor.TestSupport.FormScript;
@@ -50,6 +53,13 @@ namespace Renritor.Web.Site.Tests
         {
             Browser browser = new Browser(site.BaseUrl);
             MapPageTests.OpenMap(browser);
+            // The template's map drawn on green, so the preview shows where the template puts it.
+            using (SqliteConnection connection = new SqliteConnection("Data Source=" + Path.Combine(site.OutFolder, Site.Service + ".db")))
+            using (SqliteCommand command = new SqliteCommand("UPDATE PLT_PLOT_MAP SET BACKGROUND_COLOR = '#00FF00' WHERE ID = 300", connection))
+            {
+                connection.Open();
+                command.ExecuteNonQuery();
+            }
             Func<string[], string> post = form => browser.PostBody("PlotLibraryExplorerInner.aspx",
                 string.Join("&", Enumerable.Range(0, form.Length / 2).Select(i => Uri.EscapeDataString(form[2 * i]) + "=" + Uri.EscapeDataString(form[2 * i + 1]))));
             string page = browser.Get("PlotLibraryExplorerInner.aspx");
@@ -71,7 +81,17 @@ namespace Renritor.Web.Site.Tests
             string contentType;
             byte[] png = browser.GetBytes("PlotLibraryExplorerInner.aspx?Target=BinaryStream&EventGuid=" + Regex.Match(page, "Target=BinaryStream&EventGuid=([0-9a-f-]+)").Groups[1].Value, out contentType);
             Assert.Equal("image/png", contentType);
-            Assert.Equal(new byte[] { 0x89, (byte)'P', (byte)'N', (byte)'G' }, png.Take(4).ToArray());
+            using (Bitmap picture = new Bitmap(new MemoryStream(png)))
+            {
+                // The A4 landscape sheet (297 x 210 mm) with the map in its frame 10 mm within the edges.
+                Assert.Equal(297.0 / 210, (double)picture.Width / picture.Height, 2);
+                Func<double, double, Color> at = (x, y) => picture.GetPixel((int)(x / 297 * picture.Width), (int)((210 - y) / 210 * picture.Height));
+                Assert.Equal(Color.Lime.ToArgb(), at(148, 105).ToArgb());
+                Assert.Equal(Color.Lime.ToArgb(), at(12, 12).ToArgb());
+                Assert.Equal(Color.Lime.ToArgb(), at(285, 198).ToArgb());
+                Assert.Equal(Color.White.ToArgb(), at(8, 105).ToArgb());
+                Assert.Equal(Color.White.ToArgb(), at(148, 202).ToArgb());
+            }
         }
 
         [Fact]

@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Text.RegularExpressions;
+using System.Xml.Linq;
 using OSGeo.MapGuide;
 using Xunit;
 
@@ -37,6 +39,21 @@ namespace Renritor.Web.Site.Tests
             browser.Get("switchmap.aspx");
             browser.Get("urlaction.aspx?ACTION=ZOOM&BBOX=900,1900,1200,2100");
             return session;
+        }
+
+        /// <summary>The features of a layer of the session's map as WKT, read back through the map server's API.</summary>
+        internal static string[] Features(string session, string layerName)
+        {
+            MgSiteConnection connection = new MgSiteConnection();
+            connection.Open(new MgUserInformation(session));
+            MgMap map = new MgMap();
+            map.Open((MgResourceService)connection.CreateService(MgServiceType.ResourceService), "Wastewater");
+            MgLayerBase layer = map.GetLayers().GetItem(layerName);
+            MgFeatureReader reader = layer.SelectFeatures(new MgFeatureQueryOptions());
+            List<string> features = new List<string>();
+            while (reader.ReadNext())
+                features.Add(new MgWktReaderWriter().Write(new MgAgfReaderWriter().Read(reader.GetGeometry(layer.GetFeatureGeometryName()))));
+            return features.ToArray();
         }
 
         [Fact]
@@ -146,7 +163,9 @@ namespace Renritor.Web.Site.Tests
             map.GetLayers().Add(layer);
             map.Save(resources);
 
-            string kml = browser.Get("redliningexport.aspx?format=kml");
+            // The file as an XML reader reads it: its bytes agree with its declaration.
+            string type;
+            string kml = XDocument.Load(new MemoryStream(browser.GetBytes("redliningexport.aspx?format=kml", out type))).ToString();
             Assert.Contains("<name><![CDATA[LineString]]></name>", kml);
             // The line from the zone's central meridian (9 degrees east) at 45.15 degrees north, half a kilometre to the north-east.
             Match coordinates = Regex.Match(kml, @"<LineString>\s*<coordinates>9,45\.15\d* 9\.006\d*,45\.15\d*</coordinates>");

@@ -38,23 +38,34 @@ namespace Renritor.Web.Site.Tests
         [Fact]
         public void ZoomByBoxZoomsTheViewerToTheBox()
         {
-            string answer = OpenWorkspace().Get("urlaction.aspx?ACTION=ZOOM&BBOX=1000,2000,1100,2100");
+            Browser browser = OpenWorkspace();
+            // A task that fails after its highlight leaves no script for the next answer.
+            Assert.Contains("<Exception>", browser.Get("urlaction.aspx?ACTION=ZOOM&FIDS=1&HIGHLIGHT=true&FACTOR=&SCALE=x"));
+            string answer = browser.Get("urlaction.aspx?ACTION=ZOOM&BBOX=1000,2000,1100,2100");
             // 100 m high on the viewer's 600 pixels (96 dpi) is about 1:630.
             Assert.Contains("var scale=629.92", answer);
             Assert.Contains("MapWindow.TB_ZoomToView(1050,2050,scale,refresh);", answer);
             Assert.DoesNotContain("alert('", answer);
+            Assert.DoesNotContain("highlighted", answer);
         }
 
         [Fact]
-        public void MarkMarksThePointsAndWithoutPointsIsRefused()
+        public void MarkMarksAndUnmarksThePointsOnTheSymbolLayer()
         {
-            Browser browser = OpenWorkspace();
+            Browser browser = new Browser(site.BaseUrl);
+            string session = MapPageTests.OpenMap(browser);
             string answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1050,2050&ZOOMTO=false");
-            Assert.Contains("MapWindow.TB_MGMapName='Wastewater';", answer);
             Assert.Contains("MapWindow.TBRefreshMap();", answer);
             Assert.DoesNotContain("TB_ZoomToView", answer);
+            // A single point is zoomed to with 30 m around it: about 1:189 on the viewer's 600 pixels.
             answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1060,2060&ZOOMTO=true");
+            Assert.Contains("var scale=188.97", answer);
             Assert.Contains("MapWindow.TB_ZoomToView(1060,2060,scale,refresh);", answer);
+            Assert.Equal(new[] { "POINT (1050 2050)", "POINT (1060 2060)" }, MapPageTests.Features(session, "symbolMarker"));
+            // Unmarking removes the symbols within the tolerance (10 m) of the points.
+            answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1052,2050&MARKING=OFF&ZOOMTO=false");
+            Assert.DoesNotContain("alert(", answer);
+            Assert.Equal(new[] { "POINT (1060 2060)" }, MapPageTests.Features(session, "symbolMarker"));
             Assert.Contains("Exception_ShouldHaveParameters POINTS", browser.Get("urlaction.aspx?ACTION=MARK"));
             Assert.Contains("Exception_ShouldHaveOneOfParameters BBOX", browser.Get("urlaction.aspx?ACTION=ZOOM"));
         }

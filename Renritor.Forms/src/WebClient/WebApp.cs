@@ -146,6 +146,7 @@ namespace Renritor.Forms.WebClient
             rawUrl = string.Empty;
             responseContentType = null;
             binaryResponse = null;
+            application.Web.TakeJavaScriptCode();
         }
 
         public void WebSetPageRawUrl(string rawUrl)
