@@ -65,12 +65,12 @@ namespace OSGeo.MapGuide
 
     public abstract partial class MgLayerBase
     {
-        private readonly string objectId = Guid.NewGuid().ToString();
+        internal string objectId = Guid.NewGuid().ToString();
 
         public bool Visible { get { return IsVisible(); } set { SetVisible(value); } }
         public string LegendLabel { get; set; }
 
-        /// <summary>The layer's unique id in its map.</summary>
+        /// <summary>The layer's unique id in its map (kept with the map when it is saved).</summary>
         public string GetObjectId() { return objectId; }
     }
 

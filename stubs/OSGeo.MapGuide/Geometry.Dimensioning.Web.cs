@@ -1,7 +1,7 @@
 // Stand-in for the map server platform API's geometry as the web site's dimensioning page (dimensioninginner.aspx)
 // uses it: geometry kinds, coordinate collections and iterators, line strings, rings and polygons (over the
 // feature data library stand-in's geometry), the curve and multi geometries, and a coordinate system's
-// distance measure. The stand-in makes no curve geometry.
+// distance measure. Curve rings and polygons are kept as the points of their arcs.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -124,15 +124,17 @@ namespace OSGeo.MapGuide
                 return new MgPolygon(factory.CreateGeometry("POLYGON (" + string.Join(", ", rings.Select(r => "(" + MgGeometry.Text(r.Coordinates) + ")")) + ")"));
         }
 
-        /// <summary>The feature data library stand-in holds no curves: a curve ring is not made.</summary>
+        /// <summary>The feature data library stand-in holds no curves: a curve ring keeps the points of its
+        /// arcs, stroked as a curve string's are, and a curve polygon is the polygon of its ring's points.</summary>
         public MgCurveRing CreateCurveRing(MgCurveSegmentCollection segments)
         {
-            throw new NotSupportedException("The feature data library stand-in has no curve geometry.");
+            return new MgCurveRing(Stroke(segments));
         }
 
         public MgCurvePolygon CreateCurvePolygon(MgCurveRing outerRing, MgCurveRingCollection innerRings)
         {
-            throw new NotSupportedException("The feature data library stand-in has no curve geometry.");
+            using (var factory = new FgfGeometryFactory())
+                return new MgCurvePolygon(factory.CreateGeometry("POLYGON ((" + MgGeometry.Text(outerRing.Coordinates) + "))"));
         }
     }
 
@@ -152,7 +154,9 @@ namespace OSGeo.MapGuide
 
     public class MgCurveRing : MgGeometryComponent
     {
-        public MgCoordinateIterator GetCoordinates() { return new MgCoordinateIterator(new MgCoordinate[0]); }
+        internal MgCurveRing(IEnumerable<MgCoordinate> coordinates) { Coordinates = coordinates.ToList(); }
+        internal List<MgCoordinate> Coordinates { get; private set; }
+        public MgCoordinateIterator GetCoordinates() { return new MgCoordinateIterator(Coordinates); }
     }
 
     public class MgCurveRingCollection : MgGuardDisposable
@@ -162,8 +166,8 @@ namespace OSGeo.MapGuide
     public class MgCurvePolygon : MgGeometry
     {
         public MgCurvePolygon(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
-        public MgCurveRing GetExteriorRing() { return new MgCurveRing(); }
-        public override MgCoordinateIterator GetCoordinates() { return new MgCoordinateIterator(new MgCoordinate[0]); }
+        internal MgCurvePolygon(IGeometry geometry) : base(geometry) { }
+        public MgCurveRing GetExteriorRing() { return new MgCurveRing(((IPolygon)Fdo).ExteriorRing.Positions.Select(p => new MgCoordinate(p.X, p.Y, p.Z, p.Dimensionality != 0))); }
     }
 
     public class MgMultiCurvePolygon : MgGeometry
@@ -184,7 +188,7 @@ namespace OSGeo.MapGuide
     {
         internal MgMultiGeometry(IGeometry geometry) : base(geometry) { }
         public int GetCount() { return ((IMultiGeometry)Fdo).Count; }
-        public MgGeometry GetGeometry(int index) { return new MgGeometry(((IMultiGeometry)Fdo).GetItem(index)); }
+        public MgGeometry GetGeometry(int index) { return Geometries.Wrap(((IMultiGeometry)Fdo).GetItem(index)); }
     }
 
     public class MgMultiLineString : MgGeometry

@@ -91,7 +91,13 @@ namespace OSGeo.MapGuide
     {
         internal static MgGeometry Wrap(IGeometry geometry)
         {
-            return geometry is IPoint ? new MgPoint(geometry) : new MgGeometry(geometry);
+            if (geometry is IPoint) return new MgPoint(geometry);
+            if (geometry is ILineString) return new MgLineString(geometry);
+            if (geometry is IPolygon) return new MgPolygon(geometry);
+            if (geometry is IMultiPoint) return new MgMultiPoint(geometry);
+            if (geometry is IMultiLineString) return new MgMultiLineString(geometry);
+            if (geometry is IMultiPolygon) return new MgMultiPolygon(geometry);
+            return geometry is IMultiGeometry ? new MgMultiGeometry(geometry) : new MgGeometry(geometry);
         }
     }
 

@@ -1,6 +1,6 @@
 // Stand-in for the map server web tier's runtime layer (MgLayer): a layer of a layer definition that a
 // page adds to a session map, its features read and written through the feature service; kept with
-// the map in the session repository.
+// the map in the session repository, with its id.
 using System;
 using System.Linq;
 using System.Xml.Linq;
@@ -21,7 +21,7 @@ namespace OSGeo.MapGuide
 
         internal XElement ToXml()
         {
-            return new XElement("Layer", new XAttribute("Name", GetName() ?? string.Empty), new XAttribute("Definition", layerDefinition == null ? string.Empty : layerDefinition.ToString()),
+            return new XElement("Layer", new XAttribute("Id", objectId), new XAttribute("Name", GetName() ?? string.Empty), new XAttribute("Definition", layerDefinition == null ? string.Empty : layerDefinition.ToString()),
                 new XAttribute("FeatureSource", featureSourceId ?? string.Empty), new XAttribute("FeatureClass", featureClassName ?? string.Empty),
                 new XAttribute("Visible", visible), new XAttribute("Selectable", Selectable), new XAttribute("Legend", displayInLegend), new XAttribute("LegendLabel", legendLabel),
                 new XAttribute("Group", GetGroup() == null ? string.Empty : GetGroup().GetName()));
@@ -31,6 +31,7 @@ namespace OSGeo.MapGuide
         {
             var layer = new MgLayer
             {
+                objectId = (string)e.Attribute("Id"),
                 featureSourceId = (string)e.Attribute("FeatureSource"),
                 featureClassName = (string)e.Attribute("FeatureClass"),
                 visible = (bool)e.Attribute("Visible"),

@@ -121,6 +121,16 @@ namespace OSGeo.MapGuide
         public MgCurveString CreateCurveString(MgCurveSegmentCollection segments)
         {
             var positions = new OSGeo.FDO.Geometry.DirectPositionCollection();
+            foreach (MgCoordinate p in Stroke(segments))
+                positions.Add(new OSGeo.FDO.Geometry.DirectPositionImpl(p.X, p.Y));
+            using (var factory = new OSGeo.FDO.Geometry.FgfGeometryFactory())
+                return new MgCurveString(factory.CreateLineString(positions));
+        }
+
+        /// <summary>The points of the arcs, each stroked in 32 chords, ending on each arc's own end.</summary>
+        internal static List<MgCoordinate> Stroke(MgCurveSegmentCollection segments)
+        {
+            var points = new List<MgCoordinate>();
             for (int i = 0; i < segments.GetCount(); i++)
             {
                 var arc = (MgArcSegment)segments.GetItem(i);
@@ -136,10 +146,9 @@ namespace OSGeo.MapGuide
                 double ccw = Angle(end - start), toMid = Angle(mid - start);
                 double sweep = toMid <= ccw ? ccw : ccw - 2 * Math.PI;
                 for (int k = i == 0 ? 0 : 1; k <= 32; k++)
-                    positions.Add(new OSGeo.FDO.Geometry.DirectPositionImpl(cx + r * Math.Cos(start + sweep * k / 32), cy + r * Math.Sin(start + sweep * k / 32)));
+                    points.Add(k == 32 ? c : new MgCoordinate(cx + r * Math.Cos(start + sweep * k / 32), cy + r * Math.Sin(start + sweep * k / 32), 0, false));
             }
-            using (var factory = new OSGeo.FDO.Geometry.FgfGeometryFactory())
-                return new MgCurveString(factory.CreateLineString(positions));
+            return points;
         }
 
         private static double Angle(double radians)
