@@ -41,14 +41,20 @@ namespace Renritor.Web.Site.Tests
             return session;
         }
 
-        /// <summary>The features of a layer of the session's map as WKT, read back through the map server's API.</summary>
-        internal static string[] Features(string session, string layerName)
+        /// <summary>The session's map as the site saved it, opened through the map server's API.</summary>
+        internal static MgMap Map(string session)
         {
             MgSiteConnection connection = new MgSiteConnection();
             connection.Open(new MgUserInformation(session));
             MgMap map = new MgMap();
             map.Open((MgResourceService)connection.CreateService(MgServiceType.ResourceService), "Wastewater");
-            MgLayerBase layer = map.GetLayers().GetItem(layerName);
+            return map;
+        }
+
+        /// <summary>The features of a layer of the session's map as WKT.</summary>
+        internal static string[] Features(string session, string layerName)
+        {
+            MgLayerBase layer = Map(session).GetLayers().GetItem(layerName);
             MgFeatureReader reader = layer.SelectFeatures(new MgFeatureQueryOptions());
             List<string> features = new List<string>();
             while (reader.ReadNext())
@@ -74,8 +80,15 @@ namespace Renritor.Web.Site.Tests
         {
             Browser browser = new Browser(site.BaseUrl);
             Assert.Contains("SetWebStatusMsg('ExecuteNotLogIn');", browser.Get("dimensioninginner.aspx"));
-            OpenMap(browser);
+            string session = OpenMap(browser);
+            // The map's own layers turned off, as in the viewer's legend: the map server stand-in does not read their provider
+            // (Autodesk.Renritor), so snapping finds no feature to snap to.
+            MgMap map = Map(session);
+            map.GetLayers().GetItem("Manholes").SetVisible(false);
+            map.GetLayers().GetItem("Pipes").SetVisible(false);
+            map.Save();
             string page = browser.Get("dimensioninginner.aspx");
+            // Snapping on, as the page has it.
             Dictionary<string, string> fields = new Dictionary<string, string>
             {
                 { "rblLineMarking", "DimensionLine" }, { "ckbSnap", "on" }, { "tbSnapRatio", "5" }, { "listPattern", "Solid" },
@@ -88,10 +101,14 @@ namespace Renritor.Web.Site.Tests
             // The viewer's digitized line: kind, point count and the points' coordinates.
             fields["dimensionInfo"] = "LineString,2,1000,2000,1050,2000";
             Assert.Contains("SetWebStatusMsg('');", browser.Post("dimensioninginner.aspx", page, fields));
-            // The line, its arrows and label on session layers of the map (as its plot lists them).
-            string plot = browser.Get("redliningexport.aspx?format=dwf");
-            Assert.Contains("_DimensionLine_Sewer\n", plot);
-            Assert.Contains("_DimensionLine_Sewer_ArrowLayer\n", plot);
+            // The line, its arrows and label on session layers of the map.
+            string layer = "Dimensioning_" + session + "_DimensionLine_Sewer";
+            Assert.Equal(new[] { "LINESTRING (1000 2000, 1050 2000)" }, Features(session, layer));
+            string[] arrows = Features(session, layer + "_ArrowLayer");
+            Assert.Equal(2, arrows.Length);
+            Assert.Contains(", 1050 2000, ", arrows[0]);
+            Assert.Contains(", 1000 2000, ", arrows[1]);
+            Assert.Equal(new[] { "POINT (1025 2000.5)" }, Features(session, layer + "_LabelLayer"));
         }
 
         [Fact]

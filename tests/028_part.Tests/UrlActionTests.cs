@@ -29,9 +29,13 @@ namespace Renritor.Web.Site.Tests
         {
             // Highlighting goes through the document's map logic to the map interface, which selects the features on the
             // layer of their class in the runtime map the viewer made and zooms the viewer to the window that fits them.
-            string answer = OpenWorkspace().Get("urlaction.aspx?ACTION=ZOOM&FIDS=1,2&HIGHLIGHT=true");
+            Browser browser = new Browser(site.BaseUrl);
+            string session = MapPageTests.OpenMap(browser);
+            string answer = browser.Get("urlaction.aspx?ACTION=ZOOM&FIDS=1,2&HIGHLIGHT=true");
             Assert.Contains("2 feature(s) highlighted", answer);
-            Assert.Contains("<Class id=\\\"Wastewater:Manhole\\\"><ID>1</ID><ID>2</ID></Class>", answer);
+            // The viewer finds the layer by the id the session's map keeps for it.
+            string layer = MapPageTests.Map(session).GetLayers().GetItem("Manholes").GetObjectId();
+            Assert.Contains("<Layer id=\\\"" + layer + "\\\"><Class id=\\\"Wastewater:Manhole\\\"><ID>1</ID><ID>2</ID></Class>", answer);
             Assert.Contains("MapWindow.TB_ZoomToView(1025,2000,scale,true);", answer);
         }
 
@@ -63,8 +67,8 @@ namespace Renritor.Web.Site.Tests
             Assert.Contains("MapWindow.TB_ZoomToView(1060,2060,scale,refresh);", answer);
             Assert.Equal(new[] { "POINT (1050 2050)", "POINT (1060 2060)" }, MapPageTests.Features(session, "symbolMarker"));
             // Unmarking removes the symbols within the tolerance (10 m) of the points.
-            answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1052,2050&MARKING=OFF&ZOOMTO=false");
-            Assert.DoesNotContain("alert(", answer);
+            answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1048,2051&MARKING=OFF&ZOOMTO=false");
+            Assert.DoesNotContain("alert('", answer);
             Assert.Equal(new[] { "POINT (1060 2060)" }, MapPageTests.Features(session, "symbolMarker"));
             Assert.Contains("Exception_ShouldHaveParameters POINTS", browser.Get("urlaction.aspx?ACTION=MARK"));
             Assert.Contains("Exception_ShouldHaveOneOfParameters BBOX", browser.Get("urlaction.aspx?ACTION=ZOOM"));
