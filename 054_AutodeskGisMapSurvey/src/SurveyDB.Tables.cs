@@ -359,6 +359,7 @@ namespace Autodesk.Gis.Map.Survey
                 TableName = "PointGroupList";
                 Columns.Add(new DataColumn("PointId", typeof(long)));
                 Columns.Add(new DataColumn("GroupId", typeof(long)));
+                Columns.Add(NewObjectIdColumn());
             }
 
             public DataColumn PointIdColumn { get { return Columns["PointId"]; } }

@@ -24,7 +24,7 @@ public class SurveyTests
         Assert.DoesNotContain("; error", text);
         Assert.Equal(15, text.Split('\n').Count(l => l.Contains("Enter the File Server Dialog:")));
         Assert.Contains("Enter the Survey ID: 1", text);
-        Assert.Equal(2, text.Split('\n').Count(l => l.Contains("engCmdPromptZoomTo N")));
+        Assert.Equal(2, text.Split('\n').Count(l => l.Contains("Zoom to the unclassified points only? [Y/N]: N")));
     }
 
     [Fact]

@@ -17,7 +17,8 @@ using Xunit;
 // new project, the project's Import ASCII adds a point file's points to it, the data menu's Export
 // writes that project to a LandXML file and its table button shows its points in 008's grid palette;
 // then, on the command line, a point is made in the first project (MAPSURVEYCREATEPOINT) and the view
-// zoomed to it (MAPSURVEYZOOMTOPROJECT).
+// zoomed to it (MAPSURVEYZOOMTOPROJECT); last the store (whose groups hold points) is disconnected and opened
+// again, and the panel's Zoom To on the file's point group centres the drawing (in LL84) on its point.
 public class SurveyPanelTests
 {
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x))); }
@@ -26,23 +27,26 @@ public class SurveyPanelTests
 
     static string Store(string file) { return "fsd://" + Path.GetFileNameWithoutExtension(file); }
 
-    /// <summary>The command lines; the pane's steps run before the second (as a user works the pane, then types on),
-    /// the next steps before the third (once the commands the pane sent have run).</summary>
+    /// <summary>The command lines; a line STEP runs the next step (the user's work in the pane, whose commands run
+    /// after it) and is read as an empty line.</summary>
     class Script : TextReader
     {
         readonly Queue<Action> steps;
         readonly Queue<string> lines;
-        bool first = true;
         public Script(Action[] steps, params string[] lines) { this.steps = new Queue<Action>(steps); this.lines = new Queue<string>(lines); }
         public override string ReadLine()
         {
-            if (!first && steps.Count > 0) steps.Dequeue()();
-            first = false;
             if (lines.Count > 0 && lines.Peek() == "CLOSEPANE")
             {
                 lines.Dequeue();
                 foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList())
                     form.Close();
+            }
+            if (lines.Count > 0 && lines.Peek() == "STEP")
+            {
+                lines.Dequeue();
+                steps.Dequeue()();
+                return "";
             }
             return lines.Count == 0 ? null : lines.Dequeue();
         }
@@ -75,7 +79,7 @@ public class SurveyPanelTests
                         Field<Button>(dialog, "btnOk").PerformClick();
                         break;
                     case "OpenFileDetailDialog":
-                        ((Autodesk.Gis.Map.Shared.Controls.CommonFileDetailDialog)dialog).FileName = xml;
+                        ((Autodesk.Gis.Map.Shared.Controls.CommonFileDetailDialog)dialog).FileName = dialog.Text == "Open Data File" ? file : xml;
                         Click(dialog, "ok");
                         break;
                     case "AsciiImportUI":
@@ -125,14 +129,31 @@ public class SurveyPanelTests
             DataGridView grid = Application.OpenForms.Cast<Form>().Where(f => f.Visible).SelectMany(All).OfType<DataGridView>().Single();
             points = Enumerable.Range(0, grid.RowCount).Select(r => grid["Name", r].Value + " " + grid["Description", r].Value + grid["Code", r].Value).ToArray();
         };
+        // The store disconnected (its command runs), then opened again and the file's point group zoomed to in a drawing in LL84.
+        double[] projectView = null;
+        Action disconnect = () =>
+        {
+            var center = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.GetCurrentView().CenterPoint;
+            projectView = new[] { center.X, center.Y };
+            Field<ToolStripMenuItem>(panel, "tsmDisconnectSvDs").PerformClick();
+        };
+        Action reopen = () =>
+        {
+            Field<ToolStripMenuItem>(panel, "tsmConnectToSvDs").PerformClick();
+            Autodesk.Gis.Map.HostMapApplicationServices.Application.ActiveProject.Projection = "LL84";
+            CustomTreeView panelTree = All(panel).OfType<CustomTreeView>().First();
+            panelTree.SelectedNode = Nodes(panelTree.Nodes).First(n => n.FullPath == @"Survey Data File\Site\Control");
+            Field<ToolStripMenuItem>(panel, "tsmrZoomTo").PerformClick();
+        };
         Application.Idle += drive;
         var output = new StringWriter();
         try
         {
-            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location, typeof(Autodesk.Gis.Map.DataGrid.UI.GridApp).Assembly.Location }, new Script(new[] { steps, table }, "MAPSURVEYPANEL", "", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
-                "MAPSURVEYZOOMTOPROJECT", Store(file), "1", "N", "CLOSEPANE"), output); }
+            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location, typeof(Autodesk.Gis.Map.DataGrid.UI.GridApp).Assembly.Location }, new Script(new[] { steps, table, disconnect, reopen }, "MAPSURVEYPANEL", "STEP", "STEP", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
+                "MAPSURVEYZOOMTOPROJECT", Store(file), "1", "N", "STEP", "STEP", "CLOSEPANE"), output); }
             finally { Application.Idle -= drive; }
             Assert.DoesNotContain("Failed to", output.ToString());
+            Assert.DoesNotContain("; error", output.ToString());
             // The project's points: the file's (a code) and the two ASCII points (a description).
             Assert.Equal(new[] { "1 CP", "1 TREE", "2 CP" }, points);
             Assert.True(SurveyEngine.IsValidSurveyDataStore(file));
@@ -152,10 +173,13 @@ public class SurveyPanelTests
             var groups = exported.Elements(ns + "CgPoints").ToList();
             Assert.Equal(new[] { "1 5500130 500210 99" }, groups.Single(g => (string)g.Attribute("name") == "Control").Elements(ns + "CgPoint").Select(p => (string)p.Attribute("name") + " " + p.Value.Trim()));
             Assert.Equal(new[] { "1 5500140 500220 100", "2 5500150 500230 101" }, groups.Single(g => g.Attribute("name") == null).Elements(ns + "CgPoint").Select(p => (string)p.Attribute("name") + " " + p.Value.Trim()));
-            // The point made in the project is where the project's zoom centres the view.
+            // The point made in the project is where the project's zoom centres the view; the group's point
+            // (UTM84-32N 500210 E, 5500130 N) where the panel's Zoom To centres the drawing in LL84.
+            Assert.Equal(500210, projectView[0], 3);
+            Assert.Equal(5500130, projectView[1], 3);
             var view = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.GetCurrentView();
-            Assert.Equal(500210, view.CenterPoint.X, 3);
-            Assert.Equal(5500130, view.CenterPoint.Y, 3);
+            Assert.Equal(9.002909, view.CenterPoint.X, 6);
+            Assert.Equal(49.653712, view.CenterPoint.Y, 6);
         }
         finally { Directory.Delete(dir, true); }
     }

@@ -576,7 +576,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                                 if (project != null && project.Name != label)
                                 {
                                     if (!this.ActiveSurveyEngine.IsUniqueProjectName(label))
-                                        throw new Exception(ResourcesApi.GetString("ExcDuplicatedSurveyNodeName"));
+                                        throw new Exception(string.Format(ResourcesApi.GetString("ExcDuplicatedSurveyNodeName"), node.Text, label, node.Parent.Text));
 
                                     project.Name = label;
 
@@ -596,7 +596,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                                     if (project != null && survey.Name != label)
                                     {
                                         if (!this.ActiveSurveyEngine.IsUniqueSurveyName(label, project.ObjectId))
-                                            throw new Exception(ResourcesApi.GetString("ExcDuplicatedSurveyNodeName"));
+                                            throw new Exception(string.Format(ResourcesApi.GetString("ExcDuplicatedSurveyNodeName"), node.Text, label, node.Parent.Text));
 
                                         survey.Name = label;
 
@@ -619,7 +619,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                                         if (project != null)
                                         {
                                             if (!this.ActiveSurveyEngine.IsUniquePointGroupNameInProject(label, project.ObjectId))
-                                                throw new Exception(ResourcesApi.GetString("ExcDuplicatedSurveyNodeName"));
+                                                throw new Exception(string.Format(ResourcesApi.GetString("ExcDuplicatedSurveyNodeName"), node.Text, label, node.Parent.Text));
 
                                             group.Name = label;
 
@@ -634,7 +634,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                                         if (survey != null)
                                         {
                                             if (!this.ActiveSurveyEngine.IsUniquePointGroupNameInSurvey(label, survey.ObjectId))
-                                                throw new Exception(ResourcesApi.GetString("ExcDuplicatedSurveyNodeName"));
+                                                throw new Exception(string.Format(ResourcesApi.GetString("ExcDuplicatedSurveyNodeName"), node.Text, label, node.Parent.Text));
 
                                             group.Name = label;
 

@@ -1,7 +1,7 @@
 // The map add-on's services that the survey panel calls and the first commit does not hold, written
-// from their callers: the error stack (errors go to the command line), the map's coordinate system
-// (the stand-in map has none), the coordinate-system picker (a code typed in a small dialog; a code's
-// WKT from the map server's coordinate system catalog, which holds the library codes; no description), the progress
+// from their callers: the error stack (errors go to the command line), the current map's coordinate system,
+// the coordinate-system picker (a code typed in a small dialog; a code's WKT and description from the map
+// server's coordinate system catalog, which holds the library codes), the progress
 // window, the ASCII import's coordinate converter base, and the Win32 calls of the panel.
 using System;
 using System.Drawing;
@@ -23,15 +23,18 @@ namespace Autodesk.Gis.Map.DataConnect.UI
             PushError(exception.Message);
         }
 
-        /// <summary>The current map's coordinate system (code, description); null when it has none,
-        /// as the map of this stand-in.</summary>
-        public static string[] GetMapCurrentCoordinateSystem() { return null; }
+        /// <summary>The current map's coordinate system (its catalog code and WKT); null when it has none.</summary>
+        public static string[] GetMapCurrentCoordinateSystem()
+        {
+            string wkt = Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap().GetMapSRS();
+            return string.IsNullOrEmpty(wkt) ? null : new[] { new MgCoordinateSystemFactory().ConvertWktToCoordinateSystemCode(wkt), wkt };
+        }
     }
 
     public static class CoordSysUtils
     {
         /// <summary>Asks for a coordinate system code, the given one proposed: the code and its
-        /// description (none without the library), or null when cancelled.</summary>
+        /// description, or null when cancelled.</summary>
         public static string[] ShowCsCoordSystemDialog(IntPtr owner, string title, string filter, string code)
         {
             using (var form = new Form { Text = title ?? "Coordinate System", Size = new Size(360, 120), StartPosition = FormStartPosition.CenterParent })
@@ -58,7 +61,12 @@ namespace Autodesk.Gis.Map.DataConnect.UI
             return string.IsNullOrEmpty(code) || CheckForSupportedWktBasedCoordsys(code) == null ? null : code;
         }
 
-        public static string GetDescriptionForCoordinateSystem(string code) { return string.Empty; }
+        /// <summary>The description of a coordinate system of the catalog; empty for a code it does not hold.</summary>
+        public static string GetDescriptionForCoordinateSystem(string code)
+        {
+            try { return new MgCoordinateSystemFactory().CreateFromCode(code).GetDescription(); }
+            catch (MgException) { return string.Empty; }
+        }
     }
 }
 

@@ -85,8 +85,9 @@ namespace Autodesk.Windows
         public System.Drawing.Icon WindowIcon { get; set; }
         public List<TaskDialogButton> Buttons { get; } = new List<TaskDialogButton>();
 
-        /// <summary>A dialog of a task-dialog resource of the program; those resources are not here, so it has only its id.</summary>
-        public static TaskDialog CreateFromFile(Uri uri, string id, object owner) { return new TaskDialog(id, null); }
+        /// <summary>A dialog of a task-dialog resource of the program (those resources are not here): its id and the
+        /// messages its placeholders take (a dictionary of names and texts, as the callers give it).</summary>
+        public static TaskDialog CreateFromFile(Uri uri, string id, object substitutions) { return new TaskDialog(id, substitutions as IDictionary<string, string>); }
 
         public static TaskDialog CreateFromFile(string source, string id) { return new TaskDialog(id, null); }
 
