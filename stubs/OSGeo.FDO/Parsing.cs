@@ -338,6 +338,21 @@ namespace OSGeo.FDO.Parsing
             throw new Exception("Unsupported filter " + filter.GetType().Name + ".");
         }
 
+        /// <summary>Hands every property name of the filter, in each of its conditions, to the check.</summary>
+        internal static void Names(Filter.Filter filter, Action<string> check)
+        {
+            Func<string, object> named = n => { check(n); return null; };
+            switch (filter)
+            {
+                case BinaryLogicalOperator b: Names(b.LeftOperand, check); Names(b.RightOperand, check); break;
+                case UnaryLogicalOperator u: Names(u.Operand, check); break;
+                case NullCondition n: check(n.PropertyName.Text); break;
+                case InCondition i: check(i.PropertyName.Text); break;
+                case SpatialCondition s: check(s.PropertyName.Text); break;
+                case ComparisonCondition c: Value(c.LeftExpression, named); Value(c.RightExpression, named); break;
+            }
+        }
+
         static bool IsNumber(object o) { return o is int || o is long || o is short || o is byte || o is double || o is float || o is decimal; }
 
         internal static int Compare(object a, object b)

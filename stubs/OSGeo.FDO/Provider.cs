@@ -18,6 +18,9 @@ using OSGeo.FDO.Expression;
 using OSGeo.FDO.Parsing;
 using OSGeo.FDO.Schema;
 
+// The map server stand-in serves feature source extensions from the provider's rows, classes and evaluator.
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("OSGeo.MapGuide")]
+
 namespace OSGeo.FDO.Connections
 {
     /// <summary>The provider's connection.</summary>
@@ -410,9 +413,9 @@ namespace OSGeo.FDO.Connections
         protected IEnumerable<Dictionary<string, object>> Matching(ClassDefinition c)
         {
             var props = new HashSet<string>(Store.AllProperties(c).Select(p => p.Name));
-            return Store.RowsOf(c).Where(r => Evaluator.Matches(Filter, n => props.Contains(n)
-                ? (r.TryGetValue(n, out var v) ? v : null)
-                : throw new Exception("Property '" + n + "' is not a property of class '" + c.Name + "'."))).ToList();
+            // The filter's property names are checked as it is applied, whatever rows the class holds.
+            Evaluator.Names(Filter, n => { if (!props.Contains(n)) throw new Exception("Property '" + n + "' is not a property of class '" + c.Name + "'."); });
+            return Store.RowsOf(c).Where(r => Evaluator.Matches(Filter, n => r.TryGetValue(n, out var v) ? v : null)).ToList();
         }
 
         /// <summary>Stores the values given for a feature, converted to the types of their properties.</summary>
@@ -656,6 +659,7 @@ namespace OSGeo.FDO.Connections
         private int at = -1;
 
         public FeatureReader(ClassDefinition cls, List<Dictionary<string, object>> rows) { this.cls = cls; this.rows = rows; }
+        internal List<Dictionary<string, object>> Rows { get { return rows; } }
 
         public bool ReadNext() { return ++at < rows.Count; }
         public void Close() { at = rows.Count; }

@@ -1,7 +1,7 @@
 // Stand-in for the map server platform's coordinate systems (OSGeo.MapGuide), the members the
 // point-cloud manager (065) uses: the EPSG codes of the catalog's systems (WGS84 latitude/longitude
-// 4326, web Mercator 3857, WGS84 UTM zones 32601-32660 and 32701-32760; the arbitrary X-Y system
-// has none), their WKT, lookup by code, and code-to-code conversion between EPSG codes and the
+// 4326, web Mercator 3857, WGS84 UTM zones 32601-32660 and 32701-32760; the arbitrary X-Y systems
+// have none), their WKT, lookup by code, and code-to-code conversion between EPSG codes and the
 // catalog's own codes. The resource data type names.
 using System;
 using System.Globalization;

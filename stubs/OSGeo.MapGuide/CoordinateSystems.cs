@@ -1,6 +1,6 @@
 // Stand-in for the map server platform's coordinate systems (OSGeo.MapGuide MgCoordinateSystem*): a
-// small catalog (WGS84 latitude/longitude, the 120 WGS84 UTM zones, the spherical web Mercator, an
-// arbitrary X-Y system) with its categories, conversions to and from longitude/latitude, transforms
+// small catalog (WGS84 latitude/longitude, the 120 WGS84 UTM zones, the spherical web Mercator, the
+// arbitrary X-Y systems, one per linear unit) with its categories, conversions to and from longitude/latitude, transforms
 // between systems, and MGRS grid references. Datum shifts are not applied: every earth system here is
 // on WGS84.
 using System;
@@ -323,7 +323,7 @@ namespace OSGeo.MapGuide
             new MgCoordinateSystemCategory("Lat Longs", new[] { "LL84" }),
             new MgCoordinateSystemCategory("UTM, WGS84 Datum", Systems.Where(s => s.GetProjectionCode() == MgCoordinateSystemProjectionCode.Utm).Select(s => s.CsCode)),
             new MgCoordinateSystemCategory("World/Continental", new[] { "WGS84.PseudoMercator" }),
-            new MgCoordinateSystemCategory("Arbitrary X-Y Coordinate Systems", new[] { "XY-M" }),
+            new MgCoordinateSystemCategory("Arbitrary X-Y Coordinate Systems", Systems.Where(s => !s.IsEarth).Select(s => s.CsCode)),
         };
 
         private static List<MgCoordinateSystem> MakeSystems()
@@ -332,8 +332,15 @@ namespace OSGeo.MapGuide
             {
                 new MgCoordinateSystem("LL84", "WGS84 datum, Latitude-Longitude; Degrees", MgCoordinateSystemProjectionCode.LL, 0, false),
                 new MgCoordinateSystem("WGS84.PseudoMercator", "WGS84 Popular Visualisation Pseudo Mercator", MgCoordinateSystemProjectionCode.PseudoMercator, 0, false),
-                new MgCoordinateSystem("XY-M", "Arbitrary X-Y Coordinates (Meter)", MgCoordinateSystemProjectionCode.Nerth, 0, false),
             };
+            // The arbitrary X-Y systems, one per linear unit: code, unit name, metres per unit.
+            foreach (var unit in new[] { Tuple.Create("M", "Meter", 1.0), Tuple.Create("FT", "US Survey Foot", 1200.0 / 3937), Tuple.Create("IFT", "Foot", 0.3048),
+                Tuple.Create("IN", "Inch", 0.0254), Tuple.Create("YD", "Yard", 0.9144), Tuple.Create("MI", "Mile", 1609.344),
+                Tuple.Create("MM", "Millimeter", 0.001), Tuple.Create("CM", "Centimeter", 0.01), Tuple.Create("KM", "Kilometer", 1000.0) })
+                systems.Add(new MgCoordinateSystem("XY-" + unit.Item1, "Arbitrary X-Y Coordinates (" + unit.Item2 + ")", MgCoordinateSystemProjectionCode.Nerth, 0, false)
+                {
+                    Wkt = string.Format(CultureInfo.InvariantCulture, "LOCAL_CS[\"XY-{0}\",LOCAL_DATUM[\"Local Datum\",0],UNIT[\"{1}\",{2:R}]]", unit.Item1, unit.Item2, unit.Item3)
+                });
             foreach (bool south in new[] { false, true })
                 for (int zone = 1; zone <= 60; zone++)
                     systems.Add(new MgCoordinateSystem("UTM84-" + zone + (south ? "S" : "N"), "UTM with WGS84, zone " + zone + ", " + (south ? "South" : "North") + ", Meter", MgCoordinateSystemProjectionCode.Utm, zone, south));

@@ -57,11 +57,17 @@ namespace OSGeo.MapGuide
     public partial class MgCoordinateSystemFactory
     {
         /// <summary>The catalog code a WKT names (its first quoted name; a local system is the catalog's arbitrary
-        /// X-Y system in metres); an unknown one throws.</summary>
+        /// X-Y system in its unit); an unknown one throws.</summary>
         public string ConvertWktToCoordinateSystemCode(string wkt)
         {
             if (wkt.TrimStart().StartsWith("LOCAL_CS", StringComparison.Ordinal))
-                return "XY-M";
+            {
+                double metres = new MgCoordinateSystem(wkt, wkt, MgCoordinateSystemProjectionCode.Nerth, 0, false) { Wkt = wkt }.ConvertCoordinateSystemUnitsToMeters(1);
+                MgCoordinateSystem local = MgCoordinateSystemCatalog.Systems.FirstOrDefault(s => !s.IsEarth && Math.Abs(s.ConvertCoordinateSystemUnitsToMeters(1) - metres) < 1e-9 * metres);
+                if (local == null)
+                    throw new MgException("No arbitrary X-Y system of the catalog has the unit of: " + wkt);
+                return local.CsCode;
+            }
             int start = wkt.IndexOf('"') + 1;
             int end = start > 0 ? wkt.IndexOf('"', start) : -1;
             if (end <= start)

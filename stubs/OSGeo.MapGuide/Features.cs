@@ -219,7 +219,8 @@ namespace OSGeo.MapGuide
     /// <summary>Rows of a select: read one at a time, values by property name.</summary>
     public partial class MgFeatureReader : MgGuardDisposable
     {
-        private readonly IFeatureReader reader;
+        private IFeatureReader reader;
+        private readonly Queue<IFeatureReader> following = new Queue<IFeatureReader>();
         private readonly IConnection connection;
         private readonly MgClassDefinition classDefinition;
 
@@ -232,7 +233,23 @@ namespace OSGeo.MapGuide
             this.classDefinition = classDefinition;
         }
 
-        public virtual bool ReadNext() { return reader.ReadNext(); }
+        /// <summary>The features of several readers, one reader after the other (the rows of an insert).</summary>
+        internal MgFeatureReader(IEnumerable<IFeatureReader> readers) : this(null, null, null)
+        {
+            foreach (IFeatureReader r in readers)
+                following.Enqueue(r);
+        }
+
+        public virtual bool ReadNext()
+        {
+            while (reader == null || !reader.ReadNext())
+            {
+                if (following.Count == 0) return false;
+                if (reader != null) reader.Close();
+                reader = following.Dequeue();
+            }
+            return true;
+        }
         public virtual MgClassDefinition GetClassDefinition() { return classDefinition; }
         public virtual bool IsNull(string propertyName) { return reader.IsNull(propertyName); }
         public virtual string GetString(string propertyName) { return reader.GetString(propertyName); }
@@ -266,6 +283,7 @@ namespace OSGeo.MapGuide
         public virtual void Close()
         {
             if (reader != null) reader.Close();
+            while (following.Count > 0) following.Dequeue().Close();
             if (connection != null) connection.Close();
         }
     }
@@ -310,7 +328,7 @@ namespace OSGeo.MapGuide
 
     /// <summary>The feature service. Its members open the feature source's provider connection
     /// through the feature data library stand-in.</summary>
-    public class MgFeatureService : MgService
+    public partial class MgFeatureService : MgService
     {
         protected MgFeatureService(IntPtr cPtr, bool cMemoryOwn) : base(cPtr, cMemoryOwn) { }
         protected internal MgFeatureService() { }
@@ -363,6 +381,9 @@ namespace OSGeo.MapGuide
                     foreach (Fdo.ClassDefinition cls in schema.Classes)
                         if (classNames == null || classNames.Count == 0 || classNames.Contains(cls.Name))
                             mgSchema.GetClasses().Add(SchemaConversion.ToMg(cls));
+                    foreach (Fdo.ClassDefinition cls in ExtensionClasses(resource, schema))
+                        if (classNames == null || classNames.Count == 0 || classNames.Contains(cls.Name))
+                            mgSchema.GetClasses().Add(SchemaConversion.ToMg(cls));
                     result.Add(mgSchema);
                 }
             return result;
@@ -377,17 +398,17 @@ namespace OSGeo.MapGuide
             return names;
         }
 
-        /// <summary>The qualified names (schema:class) of the classes of one schema, or of all.</summary>
+        /// <summary>The names of the classes of one schema, or of all, as the callers read them: within their schema.</summary>
         public virtual MgStringCollection GetClasses(MgResourceIdentifier resource, string schemaName)
         {
             var names = new MgStringCollection();
             foreach (MgFeatureSchema schema in DescribeSchema(resource, schemaName))
                 foreach (MgClassDefinition cls in schema.GetClasses())
-                    names.Add(schema.Name + ":" + cls.Name);
+                    names.Add(cls.Name);
             return names;
         }
 
-        /// <summary>The class of that name; also by the qualified name GetClasses answers.</summary>
+        /// <summary>The class of that name; also by its qualified name (schema:class).</summary>
         public virtual MgClassDefinition GetClassDefinition(MgResourceIdentifier resource, string schemaName, string className)
         {
             foreach (MgFeatureSchema schema in DescribeSchema(resource, schemaName))
@@ -409,6 +430,9 @@ namespace OSGeo.MapGuide
 
         public virtual MgFeatureReader SelectFeatures(MgResourceIdentifier resource, string className, MgFeatureQueryOptions options)
         {
+            MgFeatureReader extension = SelectExtension(resource, className, options);
+            if (extension != null)
+                return extension;
             IConnection connection = Connect(resource);
             var select = (ISelect)connection.CreateCommand(CommandType.CommandType_Select);
             select.SetFeatureClassName(className);
@@ -493,7 +517,7 @@ namespace OSGeo.MapGuide
         }
 
         /// <summary>Runs a batch's inserts, updates and deletes on the feature source; the result holds, named by
-        /// the command's index, the reader of an insert's (last) inserted feature, else the count of features changed.</summary>
+        /// the command's index, the reader of an insert's inserted features, else the count of features changed.</summary>
         public virtual MgPropertyCollection UpdateFeatures(MgResourceIdentifier resource, MgFeatureCommandCollection commands, bool useTransaction)
         {
             var result = new MgPropertyCollection();
@@ -507,18 +531,16 @@ namespace OSGeo.MapGuide
                     string name = i.ToString(System.Globalization.CultureInfo.InvariantCulture);
                     if (insert != null)
                     {
-                        IFeatureReader inserted = null;
+                        var inserted = new List<IFeatureReader>();
                         foreach (MgPropertyCollection row in insert.PropertyValues)
                             using (var command = (IInsert)connection.CreateCommand(CommandType.CommandType_Insert))
                             {
                                 command.SetFeatureClassName(insert.FeatureClassName);
                                 foreach (MgProperty property in row)
                                     command.PropertyValues.Add(new PropertyValue(property.GetName(), MgFeatureSourceConnection.Value(property)));
-                                if (inserted != null)
-                                    inserted.Close();
-                                inserted = command.Execute();
+                                inserted.Add(command.Execute());
                             }
-                        result.Add(new MgFeatureProperty(name, new MgFeatureReader(null, inserted, null)));
+                        result.Add(new MgFeatureProperty(name, new MgFeatureReader(inserted)));
                         continue;
                     }
                     else if (update != null)

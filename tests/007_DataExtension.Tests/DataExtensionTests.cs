@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -11,8 +12,9 @@ using CadHost;
 using OSGeo.MapGuide;
 using Xunit;
 
-// Library://Ext<run>/Parcels.FeatureSource (class Parcels: ID, Name, Area, a polygon geometry) and
-// .../Owners.FeatureSource (table Owners: OwnerID, Parcel, Name), SDF files of the feature data stand-in.
+// Library://Ext<run>/Parcels.FeatureSource (class Parcels: ID, Name, Area, a polygon geometry; parcels 1 North
+// and 2 South) and .../Owners.FeatureSource (table Owners: OwnerID, Parcel, Name; Ann owns parcel 1), SDF files
+// of the feature data stand-in.
 public class DataExtensionTests
 {
     static readonly string Plugin = typeof(AcMapDataExtensionApp).Assembly.Location;
@@ -22,6 +24,26 @@ public class DataExtensionTests
     {
         MakeFeatureSource("Parcels", "Parcels", true, "ID", ("Name", MgPropertyType.String), ("Area", MgPropertyType.Double));
         MakeFeatureSource("Owners", "Owners", false, "OwnerID", ("Parcel", MgPropertyType.Int32), ("Name", MgPropertyType.String));
+        Insert("Parcels", "Default:Parcels", Row(new MgStringProperty("Name", "North")), Row(new MgStringProperty("Name", "South")));
+        Insert("Owners", "Default:Owners", Row(new MgInt32Property("Parcel", 1), new MgStringProperty("Name", "Ann")));
+    }
+
+    static MgPropertyCollection Row(params MgProperty[] values)
+    {
+        var row = new MgPropertyCollection();
+        foreach (MgProperty value in values)
+            row.Add(value);
+        return row;
+    }
+
+    static void Insert(string source, string className, params MgPropertyCollection[] rows)
+    {
+        var batch = new MgBatchPropertyCollection();
+        foreach (MgPropertyCollection row in rows)
+            batch.Add(row);
+        var commands = new MgFeatureCommandCollection();
+        commands.Add(new MgInsertFeatures(className, batch));
+        ((MgFeatureService)new MgSiteConnection().CreateService(MgServiceType.FeatureService)).UpdateFeatures(new MgResourceIdentifier(Folder + source + ".FeatureSource"), commands, false);
     }
 
     static void MakeFeatureSource(string name, string className, bool geometry, string key, params (string, int)[] properties)
@@ -58,24 +80,32 @@ public class DataExtensionTests
         return output.ToString();
     }
 
-    /// <summary>Runs the script in a drawing whose current map has a layer showing ParcelsExtension.</summary>
-    static string RunWithExtensionLayer(string script)
+    /// <summary>Runs the script in a drawing whose current map has a layer showing ParcelsExtension; when the script
+    /// has ended, the layer's features are read (each feature's values of the properties named).</summary>
+    static string RunWithExtensionLayer(string script, List<string> features, params string[] properties)
     {
         var output = new StringWriter();
-        bool added = false;
+        AcMapLayer layer = null;
         var lines = new StringReader(script);
         Host.Run(new[] { Plugin }, new Script(() =>
         {
-            if (!added)
+            if (layer == null)
             {
-                added = true;
                 var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
                 var id = new MgResourceIdentifier(Folder + "ParcelsExtension.LayerDefinition");
                 resources.SetResource(id, new MgByteReader("<LayerDefinition><VectorLayerDefinition><ResourceId>" + Folder + "Parcels.FeatureSource</ResourceId>"
                     + "<FeatureName>Default:ParcelsExtension</FeatureName></VectorLayerDefinition></LayerDefinition>", MgMimeType.Xml), null);
-                AcMapMap.GetCurrentMap().GetLayers().Add(AcMapLayer.Create(id, resources));
+                layer = AcMapLayer.Create(id, resources);
+                AcMapMap.GetCurrentMap().GetLayers().Add(layer);
             }
-            return lines.ReadLine();
+            string line = lines.ReadLine();
+            if (line == null && features != null)
+            {
+                MgFeatureReader reader = layer.SelectFeatures(new MgFeatureQueryOptions());
+                while (reader.ReadNext())
+                    features.Add(string.Join(" ", properties.Select(p => reader.IsNull(p) ? "-" : reader.GetString(p))));
+            }
+            return line;
         }), output);
         return output.ToString();
     }
@@ -157,8 +187,11 @@ public class DataExtensionTests
             JoinOwnersOnParcel(dialog);
             Field<Button>(dialog, "btnOK").PerformClick();
         });
-        output = RunWithExtensionLayer("MapAppendJoin\nParcels\nParcelsExtension\n");
+        var features = new List<string>();
+        output = RunWithExtensionLayer("MapAppendJoin\nParcels\nParcelsExtension\n", features, "ID", "Name", "OwnersName", "Owners2Name");
         Assert.Equal(new[] { "Owners", "Owners2" }, Parcels().Extensions.Single(x => x.Name == "ParcelsExtension").AttributeRelates.Select(r => r.Name).ToArray());
+        // The layer over the extension reads the parcels (left outer join) with their owners of both joins.
+        Assert.Equal(new[] { "1 North Ann Ann", "2 South - -" }, features);
 
         bool shown = false;
         AnswerJoinDialog(dialog =>
@@ -170,7 +203,7 @@ public class DataExtensionTests
             shown = true;
             Field<Button>(dialog, "btnCancel").PerformClick();
         });
-        output = RunWithExtensionLayer("MapEditJoin\nParcels\nParcelsExtension\nOwners\n");
+        output = RunWithExtensionLayer("MapEditJoin\nParcels\nParcelsExtension\nOwners\n", null);
         Assert.True(shown, output);
     }
 

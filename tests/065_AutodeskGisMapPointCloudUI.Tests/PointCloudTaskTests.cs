@@ -72,6 +72,7 @@ public class PointCloudTaskTests : IDisposable
 
         var added = new List<string>();
         string[] layers = null, definitions = null;
+        var files = new List<string>();
         CadHost.Host.Run(new string[0], new Script(() =>
         {
             var map = Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap();
@@ -79,11 +80,17 @@ public class PointCloudTaskTests : IDisposable
             helper("AddToMap", new[] { helper("ConnectToRasterFolder", new object[] { Path.Combine(dir, "two") }), true });
             layers = map.GetLayers().Select(l => l.GetName()).ToArray();
             definitions = map.GetLayers().Select(l => Autodesk.Gis.Map.Platform.Utils.Util.ResourceService.GetResourceContent(l.GetLayerDefinition()).ToString()).ToArray();
+            // The grid layer reads its class's features: one per grid file.
+            var reader = map.GetLayers().First().SelectFeatures(new OSGeo.MapGuide.MgFeatureQueryOptions());
+            while (reader.ReadNext())
+                files.Add(Path.GetFileName(reader.GetString("FeatId")));
         }), new StringWriter());
-        Assert.Equal(new[] { "default:default" }, layers);
+        Assert.Equal(new[] { "default" }, layers);
         Assert.Equal(layers, added);
         Assert.Contains("GridLayerDefinition", definitions[0]);
         Assert.Contains("<ResourceId>Library://two.FeatureSource</ResourceId>", definitions[0]);
+        Assert.Contains("<FeatureName>default:default</FeatureName>", definitions[0]);
+        Assert.Equal(new[] { "a.asc", "b.asc" }, files.OrderBy(f => f));
     }
 
     sealed class Script : TextReader

@@ -1,3 +1,4 @@
+using System.Linq;
 using System.IO;
 using Autodesk.Gis.Map.Platform.Utils;
 using OSGeo.FDO.ClientServices;
@@ -51,30 +52,50 @@ public class UtilTests
         Assert.Equal(MgFeatureGeometricType.Surface, ((MgGeometricPropertyDefinition)cls.GetProperties()["geometry"]).GeometryTypes);
     }
 
-    // A feature class added to the current map (in a drawing): a layer definition of the class in the
-    // feature source's folder (styled by the enhanced-mode converter), the layer at the top of the map,
-    // named after the class, in its group.
+    // All classes of a feature source added to the current map (in a drawing): its class and its extension (a
+    // calculated property, as 007 stores it) each a layer definition in the feature source's folder (styled by the
+    // enhanced-mode converter), at the top of the map, named after the class, in the source's group; each layer
+    // reads its features, the extension's with the calculated values.
     [Fact]
-    public void AClassIsAddedToTheCurrentMapAsALayerInItsGroup()
+    public void AllClassesOfASourceAreAddedToTheCurrentMapAsReadableLayers()
     {
         string file = Path.Combine(Path.GetTempPath(), "util135-map.sdf");
         Util.CreateSdfFile(file, Util.CreateResultsFdoSchema("Results", "Buffers", MgFeatureGeometricType.Surface, "Name", DataType.DataType_String), LL84);
+        IConnection connection = FeatureAccessManager.GetConnectionManager().CreateConnection(Util.SDFProviderName);
+        connection.ConnectionString = "File=" + file;
+        connection.Open();
+        var insert = (IInsert)connection.CreateCommand(CommandType.CommandType_Insert);
+        insert.SetFeatureClassName("Results:Buffers");
+        insert.PropertyValues.Add(new PropertyValue("Name", new StringValue("Lake")));
+        insert.Execute().Close();
+        connection.Close();
         var id = new MgResourceIdentifier("Library://Util135Map/Results.FeatureSource");
-        Util.ResourceService.SetResource(id, new MgByteReader(Util.CreateSdfFeatureSourceDefinition(file, true), MgMimeType.Xml), null);
+        Util.ResourceService.SetResource(id, new MgByteReader(Util.CreateSdfFeatureSourceDefinition(file, true).Replace("</FeatureSource>",
+            "<Extension><CalculatedProperty><Name>Label</Name><Expression>UPPER(Name)</Expression></CalculatedProperty>"
+            + "<Name>BuffersExtension</Name><FeatureClass>Results:Buffers</FeatureClass></Extension></FeatureSource>"), MgMimeType.Xml), null);
 
-        string[] layers = null;
-        string group = null, definition = null;
+        string[] layers = null, groups = null, definitions = null, read = null;
         CadHost.Host.Run(new string[0], new Script(() =>
         {
-            MgLayerBase layer = Util.AddToMap(id, "Results", "Buffers", null, "Analysis");
-            layers = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(Autodesk.Gis.Map.Platform.AcMapMap.GetCurrentMap().GetLayers(), l => l.GetName()));
-            group = layer.GetGroup().GetName();
-            definition = Util.ResourceService.GetResourceContent(layer.GetLayerDefinition()).ToString();
+            var added = Util.AddAllToMap(id);
+            layers = added.Select(l => l.GetName()).ToArray();
+            groups = added.Select(l => l.GetGroup().GetName()).ToArray();
+            definitions = added.Select(l => Util.ResourceService.GetResourceContent(l.GetLayerDefinition()).ToString()).ToArray();
+            read = added.Select(l =>
+            {
+                MgFeatureReader reader = l.SelectFeatures(new MgFeatureQueryOptions());
+                string values = "";
+                while (reader.ReadNext())
+                    values += reader.GetString("Name") + (l.GetName() == "BuffersExtension" ? "=" + reader.GetString("Label") : "");
+                return values;
+            }).ToArray();
         }), new StringWriter());
-        Assert.Equal(new[] { "Buffers" }, layers);
-        Assert.Equal("Analysis", group);
-        Assert.Contains("<FeatureName>Results:Buffers</FeatureName>", definition);
-        Assert.Contains("CompositeTypeStyle", definition);
+        Assert.Equal(new[] { "Buffers", "BuffersExtension" }, layers);
+        Assert.Equal(new[] { "Results", "Results" }, groups);
+        Assert.Contains("<FeatureName>Results:Buffers</FeatureName>", definitions[0]);
+        Assert.Contains("<FeatureName>Results:BuffersExtension</FeatureName>", definitions[1]);
+        Assert.Contains("CompositeTypeStyle", definitions[0]);
+        Assert.Equal(new[] { "Lake", "Lake=LAKE" }, read);
     }
 
     // A raster feature source with its configuration (an image of the class "ortho" in LL84) added to the
