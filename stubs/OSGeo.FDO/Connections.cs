@@ -47,7 +47,7 @@ namespace OSGeo.FDO.ClientServices
 
         /// <summary>
         /// The providers this stand-in answers to; the first three keep their data in one file (or, for
-        /// SHP, in a folder) through the in-memory provider, the raster provider reads raster files.
+        /// SHP, in a folder) through the in-memory provider, the raster provider reads raster files, the Renritor provider a document's database.
         /// </summary>
         private partial class Registry : IConnectionManager, IProviderRegistry
         {
@@ -57,6 +57,7 @@ namespace OSGeo.FDO.ClientServices
                 new Provider("OSGeo.SHP.3.6", "OSGeo FDO Provider for SHP", "Read/write access to spatial and attribute data in an ESRI SHP file."),
                 new Provider("OSGeo.SQLite.3.6", "OSGeo FDO Provider for SQLite (Spatial)", "FDO Access to SQLite Data Sources"),
                 new Provider("Autodesk.Raster.3.6", "Autodesk FDO Provider for Raster", "Read-only access to raster and grid files (Raster.cs)."),
+                new Provider("Autodesk.Renritor.3.6", "Autodesk FDO Provider for Renritor", "Read-only access to a document's feature classes in its database (Renritor.cs)."),
             };
 
             public ProviderCollection GetProviders() { var c = new ProviderCollection(); c.AddRange(providers); return c; }

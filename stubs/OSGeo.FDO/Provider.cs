@@ -34,7 +34,7 @@ namespace OSGeo.FDO.Connections
         internal IConnectionImp(Provider provider)
         {
             this.provider = provider;
-            properties = IsShp ? new PropertyDictionary("DefaultFileLocation") : IsRaster ? new PropertyDictionary("DefaultRasterFileLocation") : new PropertyDictionary("File", "ReadOnly");
+            properties = IsShp ? new PropertyDictionary("DefaultFileLocation") : IsRenritor ? new PropertyDictionary("Service", "DataStore") : IsRaster ? new PropertyDictionary("DefaultRasterFileLocation") : new PropertyDictionary("File", "ReadOnly");
         }
 
         /// <summary>
@@ -59,7 +59,7 @@ namespace OSGeo.FDO.Connections
         public string ProviderDisplayName { get { return provider.DisplayName; } }
         public IConnectionPropertyDictionary ConnectionProperties { get { return properties; } }
 
-        internal bool ReadOnly { get { return string.Equals(properties.GetProperty("ReadOnly"), "TRUE", StringComparison.OrdinalIgnoreCase); } }
+        internal bool ReadOnly { get { return IsRenritor || string.Equals(properties.GetProperty("ReadOnly"), "TRUE", StringComparison.OrdinalIgnoreCase); } }
 
         /// <summary>The file the data live in: File=..., or DefaultFileLocation=folder for SHP.</summary>
         internal static string StorePath(IConnectionPropertyDictionary props)
@@ -76,6 +76,11 @@ namespace OSGeo.FDO.Connections
             if (IsRaster)
             {
                 Store = Store.OfRasters(properties.GetProperty("DefaultRasterFileLocation"), Configuration);
+                return state = ConnectionState.ConnectionState_Open;
+            }
+            if (IsRenritor)
+            {
+                Store = Store.OfDocument(properties.GetProperty("Service"), properties.GetProperty("DataStore"));
                 return state = ConnectionState.ConnectionState_Open;
             }
             string path = StorePath(properties);

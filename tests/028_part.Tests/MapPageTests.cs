@@ -81,12 +81,6 @@ namespace Renritor.Web.Site.Tests
             Browser browser = new Browser(site.BaseUrl);
             Assert.Contains("SetWebStatusMsg('ExecuteNotLogIn');", browser.Get("dimensioninginner.aspx"));
             string session = OpenMap(browser);
-            // The map's own layers turned off, as in the viewer's legend: the map server stand-in does not read their provider
-            // (Autodesk.Renritor), so snapping finds no feature to snap to.
-            MgMap map = Map(session);
-            map.GetLayers().GetItem("Manholes").SetVisible(false);
-            map.GetLayers().GetItem("Pipes").SetVisible(false);
-            map.Save();
             string page = browser.Get("dimensioninginner.aspx");
             // Snapping on, as the page has it.
             Dictionary<string, string> fields = new Dictionary<string, string>
@@ -98,10 +92,11 @@ namespace Renritor.Web.Site.Tests
             Assert.Contains("<option selected=\"selected\" value=\"Sewer\">Sewer</option>", page);
             fields.Remove("btnNew");
             fields["listDrawlayers"] = "Sewer";
-            // The viewer's digitized line: kind, point count and the points' coordinates.
-            fields["dimensionInfo"] = "LineString,2,1000,2000,1050,2000";
+            // The viewer's digitized line: kind, point count and the points' coordinates, each end within the snap radius
+            // (5 m) of a manhole of the map's Manholes layer (MH-001 at 1000,2000, MH-002 at 1050,2000).
+            fields["dimensionInfo"] = "LineString,2,1002,2001,1048,1999";
             Assert.Contains("SetWebStatusMsg('');", browser.Post("dimensioninginner.aspx", page, fields));
-            // The line, its arrows and label on session layers of the map.
+            // The line, snapped onto the manholes, its arrows and label on session layers of the map.
             string layer = "Dimensioning_" + session + "_DimensionLine_Sewer";
             Assert.Equal(new[] { "LINESTRING (1000 2000, 1050 2000)" }, Features(session, layer));
             string[] arrows = Features(session, layer + "_ArrowLayer");

@@ -11,12 +11,12 @@ using System.Threading;
 namespace Renritor.Web.Site.Tests
 {
     /// <summary>
-    /// The built site (out/web) served as /appext on a free loopback port for the test class, with the sample
-    /// system database under the service name "sitetest" (out/sitetest.db).
+    /// The built site (out/web) served as /appext on a free loopback port for the test class, with a new copy of the
+    /// sample system database under the service name "renritor" (out/renritor.db), which the map's feature source names.
     /// </summary>
     public sealed class Site : IDisposable
     {
-        public const string Service = "sitetest";
+        public const string Service = "renritor";
         private Process host;
 
         public Site()

@@ -1,0 +1,89 @@
+// Stand-in for the second product's own feature data provider (Autodesk.Renritor) over its document
+// database, read-only: on open, the document's feature classes (TB_FEATURECLASS: name, type, table) are
+// loaded into the in-memory provider's store as the schema named by DataStore (the document), each
+// feature with its row's columns as properties and, where the table has X and Y, a point as its geometry
+// (the property "Geometry", as the map's layer definitions name it). The database is the one the site
+// signs in to: the Oracle service Service stands in as <OracleServiceDirectory>/<Service>.db, the folder
+// taken from the program's configuration file as the product's core takes it.
+using System;
+using System.Collections.Generic;
+using System.Configuration;
+using System.Data;
+using System.IO;
+using Mono.Data.Sqlite;
+using OSGeo.FDO.Geometry;
+using OSGeo.FDO.Schema;
+
+namespace OSGeo.FDO.Connections
+{
+    public partial class IConnectionImp
+    {
+        private bool IsRenritor { get { return provider.Name.StartsWith("Autodesk.Renritor", StringComparison.OrdinalIgnoreCase); } }
+    }
+
+    internal partial class Store
+    {
+        /// <summary>The document's feature classes and features, read from the service's database.</summary>
+        public static Store OfDocument(string service, string document)
+        {
+            string directory = ConfigurationManager.AppSettings["OracleServiceDirectory"];
+            if (string.IsNullOrEmpty(directory) || string.IsNullOrEmpty(service))
+                throw new Exception("The provider finds a service's database through the setting OracleServiceDirectory and the connection property Service.");
+            directory = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile)), directory);
+            var store = new Store(null);
+            var schema = new FeatureSchema(document, "");
+            store.Schemas.Add(schema);
+            var factory = new FgfGeometryFactory();
+            using (var connection = new SqliteConnection("Data Source=" + System.IO.Path.Combine(directory, service + ".db") + ";FailIfMissing=True"))
+            {
+                connection.Open();
+                var classes = new List<string[]>();
+                using (IDbCommand command = connection.CreateCommand())
+                {
+                    command.CommandText = "SELECT NAME, TYPE, TABLE_NAME FROM TB_FEATURECLASS ORDER BY ID";
+                    using (IDataReader reader = command.ExecuteReader())
+                        while (reader.Read())
+                            classes.Add(new[] { reader.GetString(0), reader.GetString(1), reader.GetString(2) });
+                }
+                foreach (string[] c in classes)
+                {
+                    int kind = Array.IndexOf(new[] { "point", "line", "polygon" }, c[1].Trim().ToLowerInvariant());
+                    ClassDefinition cls = kind < 0 ? (ClassDefinition)new Class(c[0], "") : new FeatureClass(c[0], "");
+                    schema.Classes.Add(cls);
+                    using (IDbCommand command = connection.CreateCommand())
+                    {
+                        command.CommandText = "SELECT * FROM \"" + c[2].Replace("\"", "\"\"") + "\"";
+                        using (IDataReader reader = command.ExecuteReader())
+                        {
+                            var types = new DataType[reader.FieldCount];
+                            for (int i = 0; i < reader.FieldCount; i++)
+                            {
+                                Type t = reader.GetFieldType(i);
+                                types[i] = t == typeof(long) || t == typeof(int) ? DataType.DataType_Int64 : t == typeof(double) ? DataType.DataType_Double : DataType.DataType_String;
+                                var property = new DataPropertyDefinition(reader.GetName(i), "") { DataType = types[i] };
+                                cls.Properties.Add(property);
+                                if (string.Equals(property.Name, "ID", StringComparison.OrdinalIgnoreCase))
+                                    cls.IdentityProperties.Add(property);
+                            }
+                            if (cls is FeatureClass feature)
+                            {
+                                feature.GeometryProperty = new GeometricPropertyDefinition("Geometry", "") { GeometryTypes = 1 << kind };
+                                cls.Properties.Add(feature.GeometryProperty);
+                            }
+                            while (reader.Read())
+                            {
+                                var row = new Dictionary<string, object>();
+                                for (int i = 0; i < reader.FieldCount; i++)
+                                    row[reader.GetName(i)] = reader.IsDBNull(i) ? null : ToType(types[i], reader.GetValue(i));
+                                if (cls is FeatureClass && row.TryGetValue("X", out object x) && row.TryGetValue("Y", out object y) && x != null && y != null)
+                                    row["Geometry"] = factory.GetFgf(factory.CreatePoint(factory.CreatePositionXY(Convert.ToDouble(x), Convert.ToDouble(y))));
+                                store.RowsOf(cls).Add(row);
+                            }
+                        }
+                    }
+                }
+            }
+            return store;
+        }
+    }
+}
