@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -104,73 +105,162 @@ public class BulkCopyTests
         return folder + "/" + name;
     }
 
-    static T Field<T>(object owner, string name)
+    static readonly MethodInfo WndProc = typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance);
+
+    static void Send(Control c, int msg, int wParam, Point at)
     {
-        return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+        WndProc.Invoke(c, new object[] { Message.Create(c.Handle, msg, (IntPtr)wParam, (IntPtr)((at.Y << 16) | (at.X & 0xFFFF))) });
     }
 
-    // The program's start: the source picker lists the current map's layer and the library's feature
-    // sources, the target picker the library's; the library's Parcels picked, its class checked, the
-    // target picked and Copy clicked (the start warning confirmed): the class is copied into the target.
-    [Fact]
-    public void TheProgramListsTheMapsLayersAndTheLibrarysSourcesAndCopiesAClass()
+    /// <summary>Clicks the window where a user sees the point (screen), on the control the pointer reaches there.</summary>
+    static void Click(Control window, Point screen)
     {
-        IConnection source = Source(), target = NewStore("target");
-        string parcels = InLibrary(source, "Parcels"), lots = InLibrary(target, "Lots");
+        Assert.True(window.ClientRectangle.Contains(window.PointToClient(screen)), "outside the window: " + screen);
+        Control c = window;
+        for (Control k; (k = c.GetChildAtPoint(c.PointToClient(screen), GetChildAtPointSkip.Invisible)) != null; c = k) { }
+        Send(c, 0x201, 1, c.PointToClient(screen));
+        Send(c, 0x202, 0, c.PointToClient(screen));
+    }
+
+    static void Click(Control window, Control control)
+    {
+        Click(window, control.PointToScreen(new Point(control.Width / 2, control.Height / 2)));
+    }
+
+    /// <summary>Clicks a node's plus box, check box or text in its tree.</summary>
+    static void Click(Control window, TreeView tree, TreeNode node, TreeViewHitTestLocations where)
+    {
+        int y = node.Bounds.Y + node.Bounds.Height / 2;
+        int x = Enumerable.Range(0, tree.ClientSize.Width).First(i => tree.HitTest(i, y).Location == where && tree.HitTest(i, y).Node == node);
+        Click(window, tree.PointToScreen(new Point(x + 2, y)));
+    }
+
+    static T Find<T>(Control owner, string name) where T : Control
+    {
+        return owner.Controls.Find(name, true).OfType<T>().Single();
+    }
+
+    /// <summary>Picks a source in the source picker: its drop button, its group's plus box, the source.</summary>
+    static void PickSource(Form form, string group, string name)
+    {
+        var picker = Find<Autodesk.Gis.Map.UI.ComboBoxTree>(form, "sourceConnectionName");
+        Click(form, picker.Controls.OfType<Button>().Single());
+        var tree = (TreeView)typeof(Autodesk.Gis.Map.UI.ComboBoxTree).GetField("m_tree", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(picker);
+        TreeNode groupNode = tree.Nodes.Cast<TreeNode>().Single(n => n.Text == group);
+        Click(tree.Parent, tree, groupNode, TreeViewHitTestLocations.PlusMinus);
+        Click(tree.Parent, tree, groupNode.Nodes.Cast<TreeNode>().Single(n => n.Text == name), TreeViewHitTestLocations.Label);
+    }
+
+    /// <summary>Checks the source node, picks the target with the keyboard (arrow keys) and starts the copy.</summary>
+    static void CheckPickTargetAndCopy(Form form, TreeNode check, string target)
+    {
+        var tree = Find<CheckBoxTreeView>(form, "sourceTreeView");
+        Click(form, tree, check, TreeViewHitTestLocations.StateImage);
+        var combo = Find<ComboBox>(form, "targetConnectionName");
+        Click(form, combo);
+        Keys key = combo.Items.IndexOf(target) < combo.SelectedIndex ? Keys.Up : Keys.Down;
+        for (int i = 0; i < combo.Items.Count && (string)combo.SelectedItem != target; i++)
+            Send(combo, 0x100, (int)key, Point.Empty);
+        Send(combo, 0x100, (int)Keys.Enter, Point.Empty);
+        Assert.Equal(target, combo.SelectedItem);
+        form.BeginInvoke((Action)(() => Click(form, Find<Button>(form, "startCopyButton"))));
+    }
+
+    static string[] Names(IConnection store, string className)
+    {
+        var select = (ISelect)store.CreateCommand(CommandType.CommandType_Select);
+        select.SetFeatureClassName(className);
+        IFeatureReader rows = select.Execute();
+        var names = new List<string>();
+        while (rows.ReadNext())
+            names.Add(rows.GetString("Name"));
+        return names.ToArray();
+    }
+
+    // The program's start, used as a user reaches its controls: the source picker lists the current map's
+    // layer and the library's feature sources, the target picker the library's. The library's Parcels is
+    // picked, its class checked, the target picked and Copy clicked (the start warning confirmed); then the
+    // map's layer over Parcels is picked (the old trees cleared under the layer), checked and copied into an
+    // empty store, under the default schema name. Each copy's features are read back from its target.
+    [Fact]
+    public void TheProgramCopiesAClassOfTheLibrarysSourceAndTheMapsLayerByTheUsersClicks()
+    {
+        IConnection source = Source(), target = NewStore("target"), empty = NewStore("empty");
+        string parcels = InLibrary(source, "Parcels"), lots = InLibrary(target, "Lots"), fresh = InLibrary(empty, "Empty");
         var layerDefinition = new MgResourceIdentifier("Library://" + parcels + "Layer.LayerDefinition");
         Library.SetResource(layerDefinition, new MgByteReader("<LayerDefinition><VectorLayerDefinition><ResourceId>Library://" + parcels
             + ".FeatureSource</ResourceId><FeatureName>Land:Parcels</FeatureName></VectorLayerDefinition></LayerDefinition>", MgMimeType.Xml), null);
 
         string[] sources = null, targets = null;
-        string copied = null;
+        var copied = new List<string>();
+        Func<Form[], string, Form> open = (forms, type) => forms.FirstOrDefault(f => f.GetType().Name == type);
+        Func<Form[], bool> confirm = forms =>
+        {
+            Form warning = open(forms, "BulkCopyStartWarningDialog");
+            if (warning != null)
+                Click(warning, Find<Button>(warning, "okButton"));
+            return warning != null;
+        };
+        Func<Form[], bool> result = forms =>
+        {
+            Form dialog = open(forms, "BulkCopyResultInfoDialog");
+            if (dialog != null)
+            {
+                copied.Add(Find<Label>(dialog, "message").Text);
+                Click(dialog, Find<Button>(dialog, "okButton"));
+            }
+            return dialog != null;
+        };
         var steps = new Queue<Func<Form[], bool>>();
         steps.Enqueue(forms =>
         {
-            Form form = forms.FirstOrDefault(f => f.GetType().Name == "BulkCopyForm");
+            Form form = open(forms, "BulkCopyForm");
             if (form == null) return false;
-            var picker = Field<Autodesk.Gis.Map.UI.ComboBoxTree>(form, "sourceConnectionName");
-            var view = (TreeView)typeof(Autodesk.Gis.Map.UI.ComboBoxTree).GetField("m_tree", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(picker);
-            sources = view.Nodes.Cast<TreeNode>().SelectMany(g => g.Nodes.Cast<TreeNode>().Select(n => g.Text + "/" + n.Text)).ToArray();
-            var targetPicker = Field<ComboBox>(form, "targetConnectionName");
-            targets = targetPicker.Items.Cast<object>().Select(i => i.ToString()).ToArray();
-            picker.Controls.OfType<Button>().Single().PerformClick();
-            view.SelectedNode = view.Nodes.Cast<TreeNode>().SelectMany(g => g.Nodes.Cast<TreeNode>()).First(n => n.Text == parcels);
-            var tree = Field<CheckBoxTreeView>(form, "sourceTreeView");
-            tree.SetState((CheckBoxTreeNode)tree.Nodes[0].Nodes[0], CheckBoxTreeNode.CheckState.Checked);
-            targetPicker.SelectedItem = lots;
-            form.BeginInvoke((Action)(() => Field<Button>(form, "startCopyButton").PerformClick()));
+            sources = Find<Autodesk.Gis.Map.UI.ComboBoxTree>(form, "sourceConnectionName").Nodes.Cast<TreeNode>()
+                .SelectMany(g => g.Nodes.Cast<TreeNode>().Select(n => g.Text + "/" + n.Text)).ToArray();
+            targets = Find<ComboBox>(form, "targetConnectionName").Items.Cast<object>().Select(i => i.ToString()).ToArray();
+            PickSource(form, "BulkCopyForm.FeatureSources", parcels);
+            CheckPickTargetAndCopy(form, Find<CheckBoxTreeView>(form, "sourceTreeView").Nodes[0].Nodes[0], lots);
             return true;
         });
+        steps.Enqueue(confirm);
+        steps.Enqueue(result);
         steps.Enqueue(forms =>
         {
-            Form warning = forms.FirstOrDefault(f => f.GetType().Name == "BulkCopyStartWarningDialog");
-            if (warning == null) return false;
-            warning.Controls.Find("okButton", true).OfType<Button>().Single().PerformClick();
+            if (forms.Length > 1) return false;
+            Form form = open(forms, "BulkCopyForm");
+            PickSource(form, "BulkCopyForm.Layers", "ParcelsLayer");
+            CheckPickTargetAndCopy(form, Find<CheckBoxTreeView>(form, "sourceTreeView").Nodes[0], fresh);
             return true;
         });
-        steps.Enqueue(forms =>
-        {
-            Form result = forms.FirstOrDefault(f => f.GetType().Name == "BulkCopyResultInfoDialog");
-            if (result == null) return false;
-            copied = string.Join(" ", result.Controls.Cast<Control>().Select(c => c.Text));
-            result.Close();
-            return true;
-        });
+        steps.Enqueue(confirm);
+        steps.Enqueue(result);
         // Closed once the copy's end (after the result dialog's own loop) is through.
         var closeAfter = new System.Diagnostics.Stopwatch();
         steps.Enqueue(forms =>
         {
             closeAfter.Start();
             if (closeAfter.ElapsedMilliseconds < 500) return false;
-            forms.Single(f => f.GetType().Name == "BulkCopyForm").Close();
+            Form form = open(forms, "BulkCopyForm");
+            Click(form, Find<Button>(form, "closeButton"));
             return true;
         });
+        // A step not reached within a minute (an error shown instead) closes the windows, the last first.
+        var clock = System.Diagnostics.Stopwatch.StartNew();
+        string stuck = null;
         EventHandler drive = (s, e) =>
         {
             Form[] forms = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToArray();
-            if (steps.Count > 0 && steps.Peek()(forms)) steps.Dequeue();
+            if (clock.Elapsed.TotalMinutes > 1 && forms.Length > 0)
+            {
+                stuck = stuck ?? string.Join(" | ", forms.Select(f => f.GetType().Name + " " + f.Text));
+                forms.Last().Close();
+            }
+            if (stuck == null && steps.Count > 0 && steps.Peek()(forms)) steps.Dequeue();
         };
-        Application.Idle += drive;
+        var timer = new Timer { Interval = 100 };
+        timer.Tick += drive;
+        timer.Start();
         try
         {
             // Started alone, as the program is (after the copy, it starts a survey engine on the target in the
@@ -181,18 +271,15 @@ public class BulkCopyTests
         }
         finally
         {
-            Application.Idle -= drive;
+            timer.Dispose();
         }
-        Assert.Empty(steps);
+        Assert.True(steps.Count == 0, stuck);
         Assert.Contains("BulkCopyForm.Layers/ParcelsLayer", sources);
         Assert.Contains("BulkCopyForm.FeatureSources/" + parcels, sources);
         Assert.Contains(lots, targets);
-        var select = (ISelect)target.CreateCommand(CommandType.CommandType_Select);
-        select.SetFeatureClassName("Land:Parcels");
-        IFeatureReader rows = select.Execute();
-        Assert.True(rows.ReadNext(), copied);
-        Assert.True(rows.ReadNext());
-        Assert.False(rows.ReadNext());
+        Assert.Equal(new[] { "North", "South" }, Names(target, "Land:Parcels"));
+        Assert.Equal(new[] { "North", "South" }, Names(empty, "Default:Parcels"));
+        Assert.Equal(2, copied.Count);
     }
 
     [Fact]

@@ -111,6 +111,13 @@ namespace OSGeo.Map.BulkCopyManager
                 return;
             SetState(node, node.State == CheckBoxTreeNode.CheckState.Checked ? CheckBoxTreeNode.CheckState.Unchecked : CheckBoxTreeNode.CheckState.Checked);
         }
+
+        /// <summary>The form draws no text of this tree (owner drawn, it shows no names): each node's text is drawn as usual.</summary>
+        protected override void OnDrawNode(DrawTreeNodeEventArgs e)
+        {
+            e.DrawDefault = true;
+            base.OnDrawNode(e);
+        }
     }
 
     public class SyncTreeView : TreeView

@@ -493,6 +493,9 @@ namespace OSGeo.Map.BulkCopyManager
                 }
 
                 SuspendTreesLayout();
+                // The old trees are cleared under the new source type (Mono raises AfterCollapse
+                // as it clears), so sync's events stay off until the new trees are expanded.
+                sync.DisableEvents = true;
                 QualifiedDataName dataName = cbTree.SelectedDataName;
 
                 // For survey points
@@ -565,6 +568,7 @@ namespace OSGeo.Map.BulkCopyManager
                         // Layout is resumed before the early return so suspend and resume stay
                         // paired. selectedText keeps its old value, so choosing the same source
                         // again retries.
+                        sync.DisableEvents = false;
                         ResumeTreesLayout();
                         return;
                     }
@@ -590,7 +594,6 @@ namespace OSGeo.Map.BulkCopyManager
 
                 // Both trees are expanded independently, so sync's events stay off for the
                 // duration.
-                sync.DisableEvents = true;
                 sourceTreeView.ExpandAll();
                 targetTreeView.ExpandAll();
                 sync.DisableEvents = false;
