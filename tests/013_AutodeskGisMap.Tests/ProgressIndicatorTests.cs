@@ -27,15 +27,20 @@ public class ProgressIndicatorTests
         return true;
     }
 
+    // The caller's window (the import dialog, the CAD window) is its thread's: the dialog's thread leaves
+    // it enabled, as on Windows (Mono's ShowDialog walks every thread's open forms to disable them).
     [Fact]
     public void RunsTheDialogOnItsThreadTakesStepsAndClosesOnEnd()
     {
+        using (var caller = new Form())
         using (var progress = new ProgressIndicator())
         {
+            caller.Show();
             progress.Start("Import", "Reading points", 0, new Point(400, 300));
             Assert.True(WaitFor(() => Dialog() != null));
             var dialog = Dialog();
             Assert.Equal("Import", dialog.Text);
+            Assert.True(caller.Enabled);
 
             progress.Title = "Import 2 of 3";
             progress.Message = "Writing points";

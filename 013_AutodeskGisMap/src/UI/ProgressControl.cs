@@ -6,7 +6,7 @@ using System.Windows.Forms;
 namespace Autodesk.Gis.Map.UI
 {
     /// <summary>
-    /// Modal progress window. A worker thread shows it after an optional delay, and any thread can
+    /// Progress window. A worker thread shows it after an optional delay, and any thread can
     /// end it through End. End only sets Ended; the next paint of the picture box sees that flag
     /// and closes the form.
     /// </summary>
@@ -75,8 +75,8 @@ namespace Autodesk.Gis.Map.UI
         }
         /// <summary>
         /// Polls once per Module1.Sleep(1), so an End during the delay skips showing the dialog
-        /// entirely. ShowDialog blocks until the form closes. Dispose runs whether or not the
-        /// dialog was shown, so an instance is shown at most once.
+        /// entirely. The window's loop on this thread blocks until the form closes. Dispose runs
+        /// whether or not the dialog was shown, so an instance is shown at most once.
         /// </summary>
         private void ProgressThreadInternal()
         {
@@ -100,9 +100,12 @@ namespace Autodesk.Gis.Map.UI
             if (!Ended)
             {
                 // Keeps the progress window above the host application's windows while it is
-                // modal.
+                // up. Its loop is this thread's own: ShowDialog is modal only to its own thread's
+                // windows on Windows, but under Mono it walks the open forms every thread shares,
+                // disabling and enabling the other thread's, while that thread opens and closes
+                // forms ("Collection was modified").
                 TopMost = true;
-                ShowDialog();
+                Application.Run(this);
             }
             Dispose();
         }
