@@ -62,6 +62,7 @@ namespace CadHost
 
             foreach (string path in pluginPaths)
                 Report(() => Load(Assembly.LoadFrom(Path.GetFullPath(path))));
+            hostThread = System.Threading.Thread.CurrentThread;
             if (HasDisplay)
                 System.Windows.Forms.Application.Idle += EnableForms;
             try
@@ -211,11 +212,16 @@ namespace CadHost
         /// take input: Mono leaves the other forms disabled when a modal dialog ends by hiding itself.</summary>
         private static void EnableForms(object sender, EventArgs e)
         {
+            // Mono raises Idle on every thread's message loop: only the host's thread looks at its forms.
+            if (System.Threading.Thread.CurrentThread != hostThread)
+                return;
             List<System.Windows.Forms.Form> open = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Visible).ToList();
             int top = open.FindLastIndex(f => f.Modal);
             foreach (System.Windows.Forms.Form form in open.Skip(Math.Max(0, top)).Where(f => !f.Enabled))
                 form.Enabled = true;
         }
+
+        private static System.Threading.Thread hostThread;
 
         private static void WaitForOpenForms()
         {
