@@ -34,7 +34,7 @@ namespace OSGeo.FDO.Connections
         internal IConnectionImp(Provider provider)
         {
             this.provider = provider;
-            properties = IsShp ? new PropertyDictionary("DefaultFileLocation") : IsRenritor ? new PropertyDictionary("Service", "DataStore") : IsRaster ? new PropertyDictionary("DefaultRasterFileLocation") : new PropertyDictionary("File", "ReadOnly");
+            properties = IsShp ? new PropertyDictionary("DefaultFileLocation") : IsRenritor ? new PropertyDictionary("Service", "DataStore", "File") : IsRaster ? new PropertyDictionary("DefaultRasterFileLocation") : new PropertyDictionary("File", "ReadOnly");
         }
 
         /// <summary>
@@ -80,7 +80,7 @@ namespace OSGeo.FDO.Connections
             }
             if (IsRenritor)
             {
-                Store = Store.OfDocument(properties.GetProperty("Service"), properties.GetProperty("DataStore"));
+                Store = Store.OfDocument(properties.GetProperty("Service"), properties.GetProperty("DataStore"), properties.GetProperty("File"));
                 return state = ConnectionState.ConnectionState_Open;
             }
             string path = StorePath(properties);
@@ -168,7 +168,7 @@ namespace OSGeo.FDO.Connections
             foreach (var s in Schemas)
             {
                 if (schema != null && s.Name != schema) continue;
-                var c = s.Classes[cls];
+                var c = s.Classes[cls] ?? (Tables.TryGetValue(s.Name + ":" + cls, out var t) ? t : null);
                 if (c != null) return c;
             }
             return null;

@@ -2,9 +2,10 @@
 // database, read-only: on open, the document's feature classes (TB_FEATURECLASS: name, type, table) are
 // loaded into the in-memory provider's store as the schema named by DataStore (the document), each
 // feature with its row's columns as properties and, where the table has X and Y, a point as its geometry
-// (the property "Geometry", as the map's layer definitions name it). The database is the one the site
-// signs in to: the Oracle service Service stands in as <OracleServiceDirectory>/<Service>.db, the folder
-// taken from the program's configuration file as the product's core takes it.
+// (the property "Geometry", as the map's layer definitions name it); a class is also found by its table.
+// The database is the file File names (a SQLite connection's document), else the one the site signs in
+// to: the Oracle service Service stands in as <OracleServiceDirectory>/<Service>.db, the folder taken
+// from the program's configuration file as the product's core takes it.
 using System;
 using System.Collections.Generic;
 using System.Configuration;
@@ -23,18 +24,22 @@ namespace OSGeo.FDO.Connections
 
     internal partial class Store
     {
-        /// <summary>The document's feature classes and features, read from the service's database.</summary>
-        public static Store OfDocument(string service, string document)
+        /// <summary>The document's classes by their tables (schema:table, any case), as the product's core also finds them.</summary>
+        internal readonly Dictionary<string, ClassDefinition> Tables = new Dictionary<string, ClassDefinition>(StringComparer.OrdinalIgnoreCase);
+
+        /// <summary>The document's feature classes and features, read from the database file, else the service's database.</summary>
+        public static Store OfDocument(string service, string document, string file)
         {
             string directory = ConfigurationManager.AppSettings["OracleServiceDirectory"];
-            if (string.IsNullOrEmpty(directory) || string.IsNullOrEmpty(service))
-                throw new Exception("The provider finds a service's database through the setting OracleServiceDirectory and the connection property Service.");
-            directory = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile)), directory);
+            if (string.IsNullOrEmpty(file) && (string.IsNullOrEmpty(directory) || string.IsNullOrEmpty(service)))
+                throw new Exception("The provider finds a service's database through the setting OracleServiceDirectory and the connection property Service, or a database file through File.");
+            if (string.IsNullOrEmpty(file))
+                file = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.IO.Path.GetFullPath(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile)), directory, service + ".db");
             var store = new Store(null);
             var schema = new FeatureSchema(document, "");
             store.Schemas.Add(schema);
             var factory = new FgfGeometryFactory();
-            using (var connection = new SqliteConnection("Data Source=" + System.IO.Path.Combine(directory, service + ".db") + ";FailIfMissing=True"))
+            using (var connection = new SqliteConnection("Data Source=" + file + ";FailIfMissing=True"))
             {
                 connection.Open();
                 var classes = new List<string[]>();
@@ -50,6 +55,7 @@ namespace OSGeo.FDO.Connections
                     int kind = Array.IndexOf(new[] { "point", "line", "polygon" }, c[1].Trim().ToLowerInvariant());
                     ClassDefinition cls = kind < 0 ? (ClassDefinition)new Class(c[0], "") : new FeatureClass(c[0], "");
                     schema.Classes.Add(cls);
+                    store.Tables[document + ":" + c[2]] = cls;
                     using (IDbCommand command = connection.CreateCommand())
                     {
                         command.CommandText = "SELECT * FROM \"" + c[2].Replace("\"", "\"\"") + "\"";

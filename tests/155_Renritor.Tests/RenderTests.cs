@@ -27,7 +27,10 @@ namespace Renritor.Plot.Api.Tests
             "INSERT INTO PLT_PLOT VALUES (7, 'Town', 0.5, 1000, NULL, NULL, 'Default Windows System Printer.pc3', 'A4', 1);" +
             "INSERT INTO PLT_PLOT VALUES (8, NULL, 0, 500, NULL, NULL, NULL, NULL, 0);" +
             "INSERT INTO PLT_PLOT VALUES (9, 'Town', 0, 1000, 'Library://Plots/Town.DisplayModel', 'Town', 'Default Windows System Printer.pc3', 'A4', 0);" +
-            "INSERT INTO PLT_PLOT_MAP VALUES (90, 9, 0, 500, 1.5707963267948966, 1000, 2000, 10, 10, 410, 287, NULL, NULL);";
+            "INSERT INTO PLT_PLOT_MAP VALUES (90, 9, 0, 500, 1.5707963267948966, 1000, 2000, 10, 10, 410, 287, NULL, NULL);" +
+            "CREATE TABLE TB_FEATURECLASS (ID INTEGER PRIMARY KEY, NAME TEXT, TYPE TEXT, TABLE_NAME TEXT);" +
+            "INSERT INTO TB_FEATURECLASS VALUES (1, 'Pipe', 'Line', 'WW_PIPE');" +
+            "CREATE TABLE WW_PIPE (ID INTEGER PRIMARY KEY, X REAL, Y REAL); INSERT INTO WW_PIPE VALUES (1, 1050, 2100); INSERT INTO WW_PIPE VALUES (2, 1150, 2120);";
 
         /// <summary>Runs the job in the host's drawing with plot 7 or 8 of a plot database made for it; gives the host's output.</summary>
         private static string WithPlot(long fid, Action<IPlotBase> job)
@@ -118,7 +121,7 @@ namespace Renritor.Plot.Api.Tests
 
         // A plot with a display model (of a folder repository) and a place holder (400 x 277 mm at 1:500, the world
         // turned a quarter) is rendered: its map drawn by the graphics generator into a map of the plot drawing named
-        // after the display model map, with a layer per display model layer, the plot's paper space layout made with
+        // after the display model map, with a layer per display model layer reading the plot connection's features, the plot's paper space layout made with
         // the place holder's viewport showing its world capture, and the rendered event raised.
         [Fact]
         public void RenderDrawsThePlotsDisplayModelMap()
@@ -127,7 +130,7 @@ namespace Renritor.Plot.Api.Tests
             Directory.CreateDirectory(folder);
             File.WriteAllText(Path.Combine(folder, "Town.xml"), TownModel);
             string[] maps = null, layers = null, window = null, sheet = null;
-            string viewport = null, frame = null, source = null;
+            string viewport = null, frame = null, source = null, pipes = null, changed = null;
             double viewHeight = 0;
             bool rendered = false;
             WithPlot(9, plot =>
@@ -146,6 +149,21 @@ namespace Renritor.Plot.Api.Tests
                 Assert.True(System.Linq.Enumerable.All(town, l => l.GetFeatureSourceId() == source));
                 var resources = (OSGeo.MapGuide.MgResourceService)Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.ResourceService);
                 frame = resources.GetResourceContent(town.GetItem("PLT_V_FRAME").GetLayerDefinition()).ToString();
+                var features = (OSGeo.MapGuide.MgFeatureService)Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.FeatureService);
+                Func<string> read = () =>
+                {
+                    var layer = town.GetItem("Pipes");
+                    var reader = features.SelectFeatures(new OSGeo.MapGuide.MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), null);
+                    string points = "";
+                    while (reader.ReadNext())
+                        points += new OSGeo.MapGuide.MgAgfReaderWriter().Read(reader.GetGeometry("Geometry")).Envelope().LowerLeft.X + " ";
+                    reader.Close();
+                    return points;
+                };
+                pipes = read();
+                using (var command = plot.Connection.Connection.TBSysConnection.CreateCommand("UPDATE WW_PIPE SET X = 1250 WHERE ID = 2"))
+                    command.ExecuteNonQuery();
+                changed = read();
                 PltPlotLayout layout = renderer.PlotDwg.GetPlotLayout(false, null);
                 PltPlotViewport placeHolder = System.Linq.Enumerable.Last(layout.Viewports);
                 window = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(placeHolder.ModelSpaceViewExtents, p => Math.Round(p.X, 3) + "," + Math.Round(p.Y, 3)));
@@ -161,6 +179,9 @@ namespace Renritor.Plot.Api.Tests
             // The map holds the display model's layers over the plot connection's classes, with their names, visibility and filters.
             Assert.Equal(new[] { "PLT_PLOT_COVER PLT_PLOT_COVER True", "PLT_V_FRAME PLT_V_FRAME True", "Pipes WW_PIPE False" }, layers);
             Assert.Contains("<Filter>FID_PARENT_PLOT = 9</Filter>", frame);
+            // The layers read the user's features from the plot connection's document: a changed row is read as it is.
+            Assert.Equal("1050 1150 ", pipes);
+            Assert.Equal("1050 1250 ", changed);
             // The place holder's viewport shows its world capture: 200 m x 138.5 m from (1000, 2000), turned a quarter.
             Assert.Equal(138.5, viewHeight, 9);
             Assert.Equal(new[] { "1000,2000", "1000,2200", "861.5,2200", "861.5,2000", "1000,2000" }, window);

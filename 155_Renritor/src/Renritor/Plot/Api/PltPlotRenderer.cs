@@ -990,6 +990,9 @@ namespace Renritor.Plot.Api
                     PltApiUtils.ApplyPlotFilter(mpPlotBase, lvpPltDmMap, null);
 
                     lvpDmMapLayers = ((DisplayModelMapType)lvpPltDmMap.Definition).DisplayModelMapLayer;
+                    // The document's feature source, over the connection's database, is defined in the library.
+                    ((MgResourceService)AcMapServiceFactory.GetService(MgServiceType.ResourceService)).SetResource(new MgResourceIdentifier(this.mpPlotBase.Connection.Connection.DocumentName),
+                        new MgByteReader(this.mpPlotBase.Connection.Connection.DocumentFeatureSource, MgMimeType.Xml), null);
                     for (int i = 0; i < lvpDmMapLayers.Length; i++)
                     {
                         DisplayModelMapLayerType lvLayer = lvpDmMapLayers[i];
