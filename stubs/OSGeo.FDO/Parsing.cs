@@ -319,23 +319,59 @@ namespace OSGeo.FDO.Parsing
                         var b = Value(s.Geometry, row) as byte[];
                         if (a == null || b == null) return false;
                         var gf = new FgfGeometryFactory();
-                        var ea = (EnvelopeImpl)gf.CreateGeometryFromFgf(a).Envelope;
-                        var eb = gf.CreateGeometryFromFgf(b).Envelope;
-                        // Envelopes only: the stand-in answers every spatial test by bounding boxes.
+                        IGeometry ga = gf.CreateGeometryFromFgf(a), gb = gf.CreateGeometryFromFgf(b);
+                        var ea = (EnvelopeImpl)ga.Envelope;
+                        // Inside, within, covered by and contains test the geometries; the others compare bounding boxes.
                         switch (s.Operation)
                         {
-                            case SpatialOperations.SpatialOperations_Disjoint: return !ea.Intersects(eb);
+                            case SpatialOperations.SpatialOperations_Disjoint: return !ea.Intersects(gb.Envelope);
                             case SpatialOperations.SpatialOperations_Inside:
                             case SpatialOperations.SpatialOperations_Within:
                             case SpatialOperations.SpatialOperations_CoveredBy:
-                                return ea.MinX >= eb.MinX && ea.MaxX <= eb.MaxX && ea.MinY >= eb.MinY && ea.MaxY <= eb.MaxY;
-                            case SpatialOperations.SpatialOperations_Contains:
-                                return eb.MinX >= ea.MinX && eb.MaxX <= ea.MaxX && eb.MinY >= ea.MinY && eb.MaxY <= ea.MaxY;
-                            default: return ea.Intersects(eb);
+                                return Within(ga, gb);
+                            case SpatialOperations.SpatialOperations_Contains: return Within(gb, ga);
+                            default: return ea.Intersects(gb.Envelope);
                         }
                     }
             }
             throw new Exception("Unsupported filter " + filter.GetType().Name + ".");
+        }
+
+        /// <summary>Whether a lies in b. In an area (a polygon or multipolygon): every vertex of a inside it (an odd
+        /// number of its rings' edges cross the ray to the vertex's right) and no edge of a crosses one of the area's;
+        /// in a point or line: within its bounding box.</summary>
+        static bool Within(IGeometry a, IGeometry b)
+        {
+            if (b.DerivedType != Common.GeometryType.GeometryType_Polygon && b.DerivedType != Common.GeometryType.GeometryType_MultiPolygon)
+            {
+                IEnvelope ea = a.Envelope, eb = b.Envelope;
+                return ea.MinX >= eb.MinX && ea.MaxX <= eb.MaxX && ea.MinY >= eb.MinY && ea.MaxY <= eb.MaxY;
+            }
+            var edges = Parts(b).SelectMany(Edges).ToList();
+            return Parts(a).All(part => part.All(p => edges.Count(e => (e.Item1.Y > p.Y) != (e.Item2.Y > p.Y)
+                    && p.X < e.Item1.X + (p.Y - e.Item1.Y) * (e.Item2.X - e.Item1.X) / (e.Item2.Y - e.Item1.Y)) % 2 == 1)
+                && Edges(part).All(e => !edges.Any(f => Side(e.Item1, e.Item2, f.Item1) * Side(e.Item1, e.Item2, f.Item2) < 0
+                    && Side(f.Item1, f.Item2, e.Item1) * Side(f.Item1, f.Item2, e.Item2) < 0)));
+        }
+
+        /// <summary>A geometry's point lists: a polygon's rings (closed), an aggregate's members' lists, else its points.</summary>
+        static IEnumerable<IList<IDirectPosition>> Parts(IGeometry g)
+        {
+            if (g is PolygonImpl) return ((PolygonImpl)g).Rings.Select(r => (IList<IDirectPosition>)r.Positions.Concat(r.Positions.Take(1)).ToList());
+            if (g is AggregateImpl) return ((AggregateImpl)g).Items.SelectMany(Parts);
+            return new[] { ((GeometryBase)g).AllPositions().ToList() };
+        }
+
+        /// <summary>The edges between a point list's consecutive points.</summary>
+        static IEnumerable<Tuple<IDirectPosition, IDirectPosition>> Edges(IList<IDirectPosition> part)
+        {
+            return Enumerable.Range(1, Math.Max(0, part.Count - 1)).Select(i => Tuple.Create(part[i - 1], part[i]));
+        }
+
+        /// <summary>Which side of the line o-p the point q is on (positive left, negative right, zero on it).</summary>
+        static double Side(IDirectPosition o, IDirectPosition p, IDirectPosition q)
+        {
+            return (p.X - o.X) * (q.Y - o.Y) - (p.Y - o.Y) * (q.X - o.X);
         }
 
         /// <summary>Hands every property name of the filter, in each of its conditions, to the check.</summary>

@@ -66,10 +66,13 @@ namespace Renritor.Web.Site.Tests
             Assert.Contains("var scale=188.97", answer);
             Assert.Contains("MapWindow.TB_ZoomToView(1060,2060,scale,refresh);", answer);
             Assert.Equal(new[] { "POINT (1050 2050)", "POINT (1060 2060)" }, MapPageTests.Features(session, "symbolMarker"));
-            // Unmarking removes the symbols within the tolerance (10 m) of the points.
-            answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1048,2051&MARKING=OFF&ZOOMTO=false");
+            // Unmarking removes the symbols within the tolerance (10 m) of the points: from 1048,2051, 1050,2050 is 2.24 m
+            // away and 1055,2056 8.60 m; 1056,2058 (10.63 m) and 1040,2043 (11.31 m) lie outside the circle, though inside
+            // its bounding square, and 1060,2060 (15 m) outside both.
+            browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1055,2056,1056,2058,1040,2043&ZOOMTO=false");
+            answer = browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1048,2051&MARKING=OFF&TOLERANCE=10&ZOOMTO=false");
             Assert.DoesNotContain("alert('", answer);
-            Assert.Equal(new[] { "POINT (1060 2060)" }, MapPageTests.Features(session, "symbolMarker"));
+            Assert.Equal(new[] { "POINT (1060 2060)", "POINT (1056 2058)", "POINT (1040 2043)" }, MapPageTests.Features(session, "symbolMarker"));
             Assert.Contains("Exception_ShouldHaveParameters POINTS", browser.Get("urlaction.aspx?ACTION=MARK"));
             Assert.Contains("Exception_ShouldHaveOneOfParameters BBOX", browser.Get("urlaction.aspx?ACTION=ZOOM"));
         }
