@@ -56,7 +56,7 @@ namespace OSGeo.MapGuide
                     cls.Properties.Add(new Fdo.DataPropertyDefinition(prefix + p.Name, p.Description) { DataType = p.DataType, Length = p.Length, Precision = p.Precision, Scale = p.Scale, ReadOnly = true });
                 if (rows == null)
                     continue;
-                bool inner = Child(relate, "RelateType") == "Inner", one = Child(relate, "ForceOneToOne") == "true";
+                bool inner = Child(relate, "RelateType") == "Inner", one = Child(relate, "ForceOneToOne") != "false";
                 var result = new List<Dictionary<string, object>>();
                 foreach (Dictionary<string, object> row in rows)
                 {

@@ -13,7 +13,7 @@ using OSGeo.MapGuide;
 using Xunit;
 
 // Library://Ext<run>/Parcels.FeatureSource (class Parcels: ID, Name, Area, a polygon geometry; parcels 1 North
-// and 2 South) and .../Owners.FeatureSource (table Owners: OwnerID, Parcel, Name; Ann owns parcel 1), SDF files
+// and 2 South) and .../Owners.FeatureSource (table Owners: OwnerID, Parcel, Name; Ann and Bob own parcel 1), SDF files
 // of the feature data stand-in.
 public class DataExtensionTests
 {
@@ -25,7 +25,8 @@ public class DataExtensionTests
         MakeFeatureSource("Parcels", "Parcels", true, "ID", ("Name", MgPropertyType.String), ("Area", MgPropertyType.Double));
         MakeFeatureSource("Owners", "Owners", false, "OwnerID", ("Parcel", MgPropertyType.Int32), ("Name", MgPropertyType.String));
         Insert("Parcels", "Default:Parcels", Row(new MgStringProperty("Name", "North")), Row(new MgStringProperty("Name", "South")));
-        Insert("Owners", "Default:Owners", Row(new MgInt32Property("Parcel", 1), new MgStringProperty("Name", "Ann")));
+        Insert("Owners", "Default:Owners", Row(new MgInt32Property("Parcel", 1), new MgStringProperty("Name", "Ann")),
+            Row(new MgInt32Property("Parcel", 1), new MgStringProperty("Name", "Bob")));
     }
 
     static MgPropertyCollection Row(params MgProperty[] values)
@@ -180,18 +181,20 @@ public class DataExtensionTests
         Assert.Equal(RelateTypeEnum.LeftOuter, join.RelateType);
         Assert.Equal(("ID", "Parcel"), (join.RelatePropertys.Single().FeatureClassProperty, join.RelatePropertys.Single().AttributeClassProperty));
 
-        // MapAppendJoin and MapEditJoin on the extension a map layer shows: a second join to Owners is
+        // MapAppendJoin and MapEditJoin on the extension a map layer shows: a second join to Owners, one-to-many, is
         // appended; the edit dialog shows the first as stored.
         AnswerJoinDialog(dialog =>
         {
             JoinOwnersOnParcel(dialog);
+            Field<RadioButton>(dialog, "OneToManyRadioButton").Checked = true;
             Field<Button>(dialog, "btnOK").PerformClick();
         });
         var features = new List<string>();
         output = RunWithExtensionLayer("MapAppendJoin\nParcels\nParcelsExtension\n", features, "ID", "Name", "OwnersName", "Owners2Name");
         Assert.Equal(new[] { "Owners", "Owners2" }, Parcels().Extensions.Single(x => x.Name == "ParcelsExtension").AttributeRelates.Select(r => r.Name).ToArray());
-        // The layer over the extension reads the parcels (left outer join) with their owners of both joins.
-        Assert.Equal(new[] { "1 North Ann Ann", "2 South - -" }, features);
+        // The layer over the extension reads the parcels (left outer join) with their owners of both joins: the first
+        // join one-to-one (the dialog's default), its first owner; the second one-to-many, a row per owner.
+        Assert.Equal(new[] { "1 North Ann Ann", "1 North Ann Bob", "2 South - -" }, features);
 
         bool shown = false;
         AnswerJoinDialog(dialog =>
