@@ -1,7 +1,7 @@
 // Stand-in for the map add-on's native engine: the feature entity service's layer entities. A layer's
 // features are drawn in its drawing as one entity (its bulk entity, made when the layer is added to a
-// map of the drawing): a point at the centre of the features' extents in model space. The layer of an
-// entity is the drawing's map layer it draws, none for any other entity.
+// map of the drawing): a point at the centre of the extents of the features its filter selects, in model
+// space. The layer of an entity is the drawing's map layer it draws, none for any other entity.
 using System;
 using System.Linq;
 using Autodesk.AutoCAD.ApplicationServices;

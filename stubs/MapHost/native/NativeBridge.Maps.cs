@@ -284,7 +284,7 @@ namespace MapHost
             return NativeEntries.String(code.Length == 0 ? string.Empty : new MgCoordinateSystemFactory().ConvertCoordinateSystemCodeToWkt(code));
         }
 
-        /// <summary>Metres per drawing unit: from the drawing's coordinate system (a degree on the equator for
+        /// <summary>Metres per drawing unit: from the drawing's coordinate system (its unit; a degree on the equator for
         /// longitude/latitude), else from its insertion units.</summary>
         [NativeEntry("CSharp_AcMapMap_GetMetersPerWorldUnitInternal")]
         private static double MetersPerWorldUnit(long database)
@@ -294,8 +294,9 @@ namespace MapHost
 
         private static double MetersPerUnit(ProjectModel project)
         {
-            if (project.Projection.Length > 0)
-                return new MgCoordinateSystemFactory().CreateFromCode(project.Projection).GetProjectionCode() == MgCoordinateSystemProjectionCode.LL ? Math.PI * 6378137.0 / 180 : 1;
+            MgCoordinateSystem system = project.Projection.Length > 0 ? new MgCoordinateSystemFactory().CreateFromCode(project.Projection) : null;
+            if (system != null)
+                return system.GetProjectionCode() == MgCoordinateSystemProjectionCode.LL ? Math.PI * 6378137.0 / 180 : system.ConvertCoordinateSystemUnitsToMeters(1);
             return project.Database == null || project.Database.Insunits == UnitsValue.Undefined ? 1 : UnitsConverter.GetConversionFactor(project.Database.Insunits, UnitsValue.Meters);
         }
 
@@ -396,7 +397,7 @@ namespace MapHost
             return Handle(service.UpdateFeatures(new MgResourceIdentifier(Layer(handle).GetFeatureSourceId()), Target<MgFeatureCommandCollection>(commands), false));
         }
 
-        /// <summary>The envelope of the layer's features' geometries.</summary>
+        /// <summary>The envelope of the geometries of the layer's features (those its definition's filter selects).</summary>
         [NativeEntry("CSharp_AcMapLayer_GetExtents")]
         private static IntPtr LayerGetExtents(IntPtr handle)
         {
@@ -405,7 +406,11 @@ namespace MapHost
 
         internal static MgEnvelope Extents(MgLayerBase layer)
         {
-            MgFeatureReader reader = FeatureService.SelectFeatures(new MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), null);
+            var options = new MgFeatureQueryOptions();
+            if (layer.GetLayerDefinition() != null)
+                options.SetFilter((string)XDocument.Parse(ResourceService.GetResourceContent(layer.GetLayerDefinition()).ToString()).Root.Elements().First()
+                    .Elements().FirstOrDefault(e => e.Name.LocalName == "Filter"));
+            MgFeatureReader reader = FeatureService.SelectFeatures(new MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), options);
             string geometry = reader.GetClassDefinition().GetDefaultGeometryPropertyName();
             double minX = double.MaxValue, minY = double.MaxValue, maxX = double.MinValue, maxY = double.MinValue;
             var agf = new MgAgfReaderWriter();
