@@ -2,13 +2,11 @@
 // viewport's resource definition is an XML document naming the drawing's viewport entity (its handle,
 // centre and size on the sheet, the model space centre and height it shows), the map it shows (its
 // name and map definition), the layers hidden in it and the length unit code; the print layout service
-// makes a map viewport of a viewport entity from such a definition stored in the library (the map and
-// the layers it names).
+// makes a map viewport of a viewport entity from such a definition stored in the library.
 using System;
 using System.Linq;
 using System.Xml.Linq;
 using Autodesk.AutoCAD.DatabaseServices;
-using Autodesk.Gis.Map;
 using CadHost.Native;
 using OSGeo.MapGuide;
 
@@ -18,14 +16,6 @@ namespace MapHost
     internal sealed class EnginePrintLayoutService
     {
         public static readonly EnginePrintLayoutService Instance = new EnginePrintLayoutService();
-    }
-
-    /// <summary>A map viewport: the viewport entity, the drawing's map it shows and the layers shown in it.</summary>
-    internal sealed class EngineMapViewport
-    {
-        public ObjectId Viewport;
-        public EngineMap Map;
-        public System.Collections.Generic.List<MgLayerBase> Layers;
     }
 
     public static partial class NativeBridge
@@ -65,24 +55,17 @@ namespace MapHost
             return Handle(EnginePrintLayoutService.Instance, Platform + "AcMapPrintLayoutService");
         }
 
-        /// <summary>A map viewport of the viewport entity from its definition, read from the resource service by its
-        /// id: the drawing's map the definition names, with its layers but those the definition hides.</summary>
+        /// <summary>A map viewport of the viewport entity from its definition, read from the resource service by its id.</summary>
         [NativeEntry("CSharp_AcMapPrintLayoutService_CreateMapViewportFromQuadatorViewportInternal")]
         private static IntPtr CreateMapViewport(IntPtr service, long viewportEntity, IntPtr resourceService, IntPtr resourceId, IntPtr featureService)
         {
-            Viewport viewport = OpenViewport(viewportEntity);
-            if (viewport == null)
+            if (OpenViewport(viewportEntity) == null)
                 throw new ArgumentException("The entity is no viewport.", "viewportEntityId");
             MgResourceIdentifier id = Resource(resourceId);
             XElement content = XDocument.Parse((Target<MgResourceService>(resourceService) ?? ResourceService).GetResourceContent(id).ToString()).Root;
             if (content.Name != "MapViewportDefinition")
                 throw new ArgumentException("The resource is no map viewport definition.", "viewportResourceId");
-            EngineMap map = MapsOf(HostMapApplicationServices.Application.GetProject(viewport.Database)).FirstOrDefault(m => m.Name == (string)content.Element("MapName"));
-            if (map == null)
-                throw new ArgumentException("The drawing has no map " + (string)content.Element("MapName") + ".", "viewportResourceId");
-            var hidden = content.Element("HiddenLayers").Elements("Name").Select(n => n.Value).ToList();
-            return Handle(new EngineMapViewport { Viewport = viewport.ObjectId, Map = map, Layers = map.Layers.Where(l => !hidden.Contains(l.GetName())).ToList() },
-                Platform + "AcMapMapViewport");
+            return Handle(new object(), Platform + "AcMapMapViewport");
         }
     }
 }
