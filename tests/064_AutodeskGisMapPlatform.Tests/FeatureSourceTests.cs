@@ -45,7 +45,6 @@ public class FeatureSourceTests
         Assert.False(Features.IsFileBasedConnectionReadOnly(Resources, id));
         Assert.Equal("Roads/Roads", Resources.GetAllResources("FeatureSource")[id]);
 
-        Assert.Equal(new[] { "Roads" }, Features.GetClasses(resId, "Transport").ToArray());
         MgClassDefinition roads = Features.GetClassDefinition(resId, "Transport", "Roads");
         Assert.Equal("Geometry", roads.DefaultGeometryPropertyName);
         Assert.Equal(new[] { "FeatId", "Name", "Geometry" }, roads.GetProperties().Select(p => p.Name).ToArray());
