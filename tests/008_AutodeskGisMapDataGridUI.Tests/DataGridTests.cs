@@ -16,7 +16,7 @@ using Xunit;
 
 // Library://Grid<run>/Parcels.FeatureSource (class Default:Parcels: ID, Name, Area, a polygon geometry; three
 // parcels) and Library://Grid<run>/site.FeatureSource (a survey data store made by 054: project North, its
-// point group Trees with point P1; P2 in North and no group; P3 in no project),
+// point group Trees with point P1; P2 in North's unnamed group, its unclassified points; P3 in no project),
 // SDF files of the feature data stand-in.
 public class DataGridTests
 {
@@ -52,6 +52,9 @@ public class DataGridTests
         Insert(SiteFile, "Survey:SurveyPoint", ("Name", new StringValue("P2")), ("Code", new StringValue("POLE")), ("ProjectId", new Int32Value(1)));
         Insert(SiteFile, "Survey:SurveyPoint", ("Name", new StringValue("P3")), ("Code", new StringValue("CURB")));
         Insert(SiteFile, "Survey:PointGroupList", ("PointId", new Int64Value(1)), ("GroupId", new Int64Value(1)));
+        // North's unnamed point group holds its unclassified point, as an import into the project leaves it.
+        Insert(SiteFile, "Survey:PointGroup", ("ProjectId", new Int32Value(1)));
+        Insert(SiteFile, "Survey:PointGroupList", ("PointId", new Int64Value(2)), ("GroupId", new Int64Value(2)));
         var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
         resources.SetResource(new MgResourceIdentifier(Folder + "site.FeatureSource"), new MgByteReader(
             "<FeatureSource><Provider>OSGeo.SDF</Provider><Parameter><Name>File</Name><Value>" + SiteFile + "</Value></Parameter></FeatureSource>", MgMimeType.Xml), null);

@@ -12,8 +12,8 @@ namespace Autodesk.Gis.Map.DataGrid.UI
         /// <summary>
         /// The survey points of the view's scope, read from the survey data store's tables: those of the
         /// project named, of its survey named, of the point group named (its point list); with no group and
-        /// unclassified points asked for, those of the scope in no point group. A name the store does not
-        /// hold leaves no point.
+        /// unclassified points asked for, those of the scope's unnamed point group (with no project, those
+        /// in no point group). A name the store does not hold leaves no point.
         /// </summary>
         protected override void Query()
         {
@@ -37,6 +37,13 @@ namespace Autodesk.Gis.Map.DataGrid.UI
             }
             if (project == null && survey == null && group == null && !unclassified)
                 return;
+            // A project's or survey's unclassified points are those of its unnamed point group.
+            if (unclassified && (project != null || survey != null))
+            {
+                group = IdOf(SurveyEngine.SURVEY_POINTGROUPCLASS_NAME, r => (Is(r, SurveyEngine.OBJECT_NAME_COL_NAME, null) || Is(r, SurveyEngine.OBJECT_NAME_COL_NAME, ""))
+                    && Is(r, SurveyEngine.PROJECT_ID_COL_NAME, project) && Is(r, SurveyEngine.SURVEY_ID_COL_NAME, survey)) ?? -1;
+                unclassified = false;
+            }
             List<Dictionary<string, object>> links = group != null || unclassified ? ReadClass(SurveyEngine.SURVEY_SCHEMA_NAME + ":" + SurveyEngine.SURVEY_POINTGROUPLISTCLASS_NAME) : null;
             HashSet<long> grouped = links == null ? null : new HashSet<long>(links.Where(l => group == null || Is(l, SurveyEngine.GROUP_ID_COL_NAME, group))
                 .Select(l => Convert.ToInt64(l[SurveyEngine.POINT_ID_COL_NAME])));

@@ -771,6 +771,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             // 192 control placed at (4,4).
             Size = new Size(rect.Size.Width - 8, rect.Size.Height - 8);
             Location = new Point(4, 4);
+            // The tool strip was laid out at its designed width, where the last buttons may not fit
+            // (Mono's wider font); Mono does not lay it out again when docking widens it.
+            tsbOptions.PerformLayout();
         }
 
         #endregion

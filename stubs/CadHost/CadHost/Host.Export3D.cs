@@ -1,7 +1,12 @@
-// Stand-in for the CAD program's command line: the command running now, and text sent to the
-// command line by a running command (it runs after that command, before the next typed line).
+// Stand-in for the CAD program's command line: the command running now, text sent to the command line
+// by a running command or a window (it runs in turn, before the next typed line), and the typed lines.
+using System;
+using System.Collections.Concurrent;
+using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Text.RegularExpressions;
+using System.Threading;
 
 namespace CadHost
 {
@@ -10,6 +15,8 @@ namespace CadHost
         /// <summary>The name of the command running now; empty between commands.</summary>
         internal static string CommandInProgress { get; private set; } = "";
 
+        private static CommandLine commandLine;
+
         /// <summary>Lines that the command line takes before the next input line; in a line, a space ends a
         /// word as Enter does (a quoted word keeps its spaces).</summary>
         internal static void SendToCommandLine(string text)
@@ -17,10 +24,45 @@ namespace CadHost
             var words = text.Split('\n').Select(line => line.Length == 0 ? line
                 : string.Join("\n", Regex.Matches(line, "\"[^\"]*\"|[^ \r]+").Cast<Match>().Select(m => m.Value.Trim('"'))));
             // Text sent while earlier text is queued goes after it, as the command line runs them in turn.
-            var queued = input as MacroReader;
-            if (queued == null)
-                input = queued = new MacroReader(new string[0], input);
-            queued.Add(string.Join("\n", words));
+            var lines = new StringReader(string.Join("\n", words));
+            for (string line; (line = lines.ReadLine()) != null;)
+                commandLine.Sent.Enqueue(line);
+        }
+
+        /// <summary>The command line: the text sent to it, then the typed lines. The console's lines are read
+        /// on a thread of their own, so that while the command line waits for one the windows keep their
+        /// messages (they are painted and take clicks) and what they send runs in turn.</summary>
+        private sealed class CommandLine : TextReader
+        {
+            public readonly Queue<string> Sent = new Queue<string>();
+            private readonly TextReader typed;
+            private readonly BlockingCollection<string> lines;
+
+            public CommandLine(TextReader typed)
+            {
+                this.typed = typed;
+                if (typed != Console.In)
+                    return;
+                lines = new BlockingCollection<string>();
+                new Thread(() => { for (string line; (line = typed.ReadLine()) != null;) lines.Add(line); lines.CompleteAdding(); }) { IsBackground = true }.Start();
+            }
+
+            public override string ReadLine()
+            {
+                string line = null;
+                while (Sent.Count == 0 && lines != null && !lines.TryTake(out line, 20) && !lines.IsCompleted)
+                    PumpMessages();
+                return Sent.Count > 0 ? Sent.Dequeue() : lines == null ? typed.ReadLine() : line;
+            }
+        }
+
+        /// <summary>The windows' messages waiting now, then the program's idle time.</summary>
+        private static void PumpMessages()
+        {
+            if (!HasDisplay)
+                return;
+            System.Windows.Forms.Application.DoEvents();
+            System.Windows.Forms.Application.RaiseIdle(EventArgs.Empty);
         }
     }
 }

@@ -36,14 +36,6 @@ namespace CadHost
                 this.rest = rest;
             }
 
-            /// <summary>Queues the lines of the text after the words still queued.</summary>
-            public void Add(string text)
-            {
-                var lines = new StringReader(text);
-                for (string line; (line = lines.ReadLine()) != null;)
-                    words.Enqueue(line);
-            }
-
             public override string ReadLine() { return words.Count > 0 ? words.Dequeue() : rest.ReadLine(); }
         }
     }

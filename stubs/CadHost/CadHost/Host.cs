@@ -42,7 +42,7 @@ namespace CadHost
         /// plug-ins' extension applications.</summary>
         public static void Run(string[] pluginPaths, TextReader input, TextWriter output)
         {
-            Host.input = input;
+            Host.input = commandLine = new CommandLine(input);
             Host.output = output;
             commands.Clear();
             lispFunctions.Clear();
@@ -68,13 +68,12 @@ namespace CadHost
             try
             {
                 string line;
-                while ((line = Host.input.ReadLine()) != null)
+                while ((line = Host.input.ReadLine() ?? WaitForOpenForms()) != null)
                 {
                     line = line.Trim();
                     if (line.Length > 0)
                         Execute(line);
                 }
-                WaitForOpenForms();
             }
             finally
             {
@@ -223,32 +222,29 @@ namespace CadHost
 
         private static System.Threading.Thread hostThread;
 
-        private static void WaitForOpenForms()
+        /// <summary>After the end of input: the next line a window sends to the command line, or null once no
+        /// window is open.</summary>
+        private static string WaitForOpenForms()
         {
-            if (!HasDisplay)
-                return;
-            System.Windows.Forms.Form[] open = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Visible).ToArray();
-            if (open.Length == 0)
-                return;
-            System.Windows.Forms.ApplicationContext context = new System.Windows.Forms.ApplicationContext();
-            EventHandler closed = (sender, e) =>
+            Func<bool> open = () => System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Any(f => f.Visible);
+            if (HasDisplay && commandLine.Sent.Count == 0 && open())
             {
-                if (!System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Any(f => f.Visible))
-                    context.ExitThread();
-            };
-            foreach (System.Windows.Forms.Form form in open)
-            {
-                form.FormClosed += (sender, e) => closed(sender, e);
-                form.VisibleChanged += closed;
+                System.Windows.Forms.ApplicationContext context = new System.Windows.Forms.ApplicationContext();
+                // Forms of every thread count (a progress window on a thread of its own). A modal dialog's loop,
+                // which ExitThread would end as well, is left to finish before a sent line runs.
+                EventHandler check = (sender, e) =>
+                {
+                    if (!open() || commandLine.Sent.Count > 0 && !System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Any(f => f.Visible && f.Modal))
+                        context.ExitThread();
+                };
+                using (System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 })
+                {
+                    timer.Tick += check;
+                    timer.Start();
+                    System.Windows.Forms.Application.Run(context);
+                }
             }
-            // A form of another thread (a progress window on its own thread) raises these on its
-            // thread, where ExitThread does not end this thread's loop: this thread checks as well.
-            using (System.Windows.Forms.Timer check = new System.Windows.Forms.Timer { Interval = 100 })
-            {
-                check.Tick += closed;
-                check.Start();
-                System.Windows.Forms.Application.Run(context);
-            }
+            return commandLine.Sent.Count > 0 ? commandLine.Sent.Dequeue() : null;
         }
 
         /// <summary>What the program shows when a plug-in throws: the error on the command line.</summary>
