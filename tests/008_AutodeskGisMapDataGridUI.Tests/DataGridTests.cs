@@ -16,7 +16,7 @@ using Xunit;
 
 // Library://Grid<run>/Parcels.FeatureSource (class Default:Parcels: ID, Name, Area, a polygon geometry; three
 // parcels) and Library://Grid<run>/site.FeatureSource (a survey data store made by 054: project North, its
-// point group Trees with point P1; P2 in North's unnamed group, its unclassified points; P3 in no project),
+// point group Trees with point P1; P2 in North and no group; P3 in no project),
 // SDF files of the feature data stand-in.
 public class DataGridTests
 {
@@ -52,9 +52,6 @@ public class DataGridTests
         Insert(SiteFile, "Survey:SurveyPoint", ("Name", new StringValue("P2")), ("Code", new StringValue("POLE")), ("ProjectId", new Int32Value(1)));
         Insert(SiteFile, "Survey:SurveyPoint", ("Name", new StringValue("P3")), ("Code", new StringValue("CURB")));
         Insert(SiteFile, "Survey:PointGroupList", ("PointId", new Int64Value(1)), ("GroupId", new Int64Value(1)));
-        // North's unnamed point group holds its unclassified point, as an import into the project leaves it.
-        Insert(SiteFile, "Survey:PointGroup", ("ProjectId", new Int32Value(1)));
-        Insert(SiteFile, "Survey:PointGroupList", ("PointId", new Int64Value(2)), ("GroupId", new Int64Value(2)));
         var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
         resources.SetResource(new MgResourceIdentifier(Folder + "site.FeatureSource"), new MgByteReader(
             "<FeatureSource><Provider>OSGeo.SDF</Provider><Parameter><Name>File</Name><Value>" + SiteFile + "</Value></Parameter></FeatureSource>", MgMimeType.Xml), null);
@@ -235,8 +232,19 @@ public class DataGridTests
         string[] codes = null;
         Run("+MapSurveyPointsTable\nsite\nNorth\n\nTrees\n0\n", form => codes = Column(form, "Code"));
         Assert.Equal(new[] { "TREE" }, codes);
-        Run("+MapSurveyPointsTable\nsite\nNorth\n\n\n1\n", form => codes = Column(form, "Code"));
-        Assert.Equal(new[] { "POLE" }, codes);
+        // A project's unclassified points: those a LandXML file imported into the store gave it (054's import, as
+        // 102's panel runs it; the engine's own command lines run first), not the point of its group Posts.
+        string file = Path.Combine(Path.GetTempPath(), "east" + Guid.NewGuid().ToString("N") + ".sdf"), xml = Path.ChangeExtension(file, "xml");
+        File.WriteAllText(xml, "<LandXML xmlns=\"http://www.landxml.org/schema/LandXML-1.2\" version=\"1.2\"><Units><Metric linearUnit=\"meter\" areaUnit=\"squareMeter\" "
+            + "volumeUnit=\"cubicMeter\" angularUnit=\"decimal degrees\" /></Units><Project name=\"East\" /><CgPoints><CgPoint name=\"E1\" code=\"GATE\">10 20 1</CgPoint>"
+            + "<CgPoint name=\"E2\" code=\"WELL\">30 40 2</CgPoint></CgPoints><CgPoints name=\"Posts\"><CgPoint name=\"E3\" code=\"POST\">50 60 3</CgPoint></CgPoints></LandXML>");
+        Autodesk.Gis.Map.Survey.SurveyEngine.CreateDataStore(file, "LL84", "", "");
+        Run("\n+MapSurveyPointsTable\n" + Path.GetFileNameWithoutExtension(file) + "\nEast\n\n\n1\n", form => codes = Column(form, "Code"), () =>
+        {
+            var io = new Autodesk.Gis.Map.Survey.ImportExport.SvImportExportEngine(string.Empty);
+            io.Import(new Autodesk.Gis.Map.Survey.ImportExport.SvObjectWriter(new Autodesk.Gis.Map.Survey.SurveyEngine(file), null), xml, io.ImportFormatsByKey("LandXML").Single());
+        });
+        Assert.Equal(new[] { "GATE", "WELL" }, codes);
         Run("+MapSurveyPointsTable\nsite\nSouth\n\n\n0\n", form => codes = Column(form, "Code"));
         Assert.Empty(codes);
     }

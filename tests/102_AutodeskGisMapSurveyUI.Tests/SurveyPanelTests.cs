@@ -10,7 +10,8 @@ using CadHost;
 using Xunit;
 
 // The map add-on's task pane command (MAPSURVEYPANEL) creates the panel through its bridge; the test
-// works the panel as a user would: its New Data Store dialog makes an SDF survey data store in a
+// works the panel as a user would: its New Data Store dialog refuses a path in a folder that does not
+// exist (the error names the folder; no store is made), then makes an SDF survey data store in a
 // coordinate system of the catalog and opens it, New Project adds a project to it and New Point Group a
 // point group to the project (the tree shows them), the project is renamed in the tree and the data menu's
 // Import ASCII reads a point file into the store; the data menu's Import LandXML reads a file into a
@@ -57,7 +58,7 @@ public class SurveyPanelTests
     {
         string dir = Path.Combine(Path.GetTempPath(), "panel" + Guid.NewGuid().ToString("N"));
         Directory.CreateDirectory(dir);
-        string file = Path.Combine(dir, "site.sdf"), xml = Path.Combine(dir, "in.xml"), csv = Path.Combine(dir, "in.csv"), store = Path.Combine(dir, "store.csv"), ascii = csv, export = Path.Combine(dir, "out.xml");
+        string file = Path.Combine(dir, "site.sdf"), missing = Path.Combine(dir, "missing"), xml = Path.Combine(dir, "in.xml"), csv = Path.Combine(dir, "in.csv"), store = Path.Combine(dir, "store.csv"), ascii = csv, export = Path.Combine(dir, "out.xml");
         File.WriteAllText(xml, "<?xml version=\"1.0\"?><LandXML xmlns=\"http://www.landxml.org/schema/LandXML-1.2\" version=\"1.2\" date=\"2026-12-15\" time=\"08:00:00\">"
             + "<Units><Metric linearUnit=\"meter\" areaUnit=\"squareMeter\" volumeUnit=\"cubicMeter\" angularUnit=\"decimal degrees\" /></Units>"
             + "<CoordinateSystem name=\"UTM84-32N\" epsgCode=\"32632\" /><Project name=\"Site\" />"
@@ -75,6 +76,9 @@ public class SurveyPanelTests
                 {
                     case "NewDataStoreUI":
                         Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
+                        // First a path in a folder that does not exist: the error is shown, the dialog stays open.
+                        Field<TextBox>(dialog, "txtFileLocation").Text = Path.Combine(missing, "site.sdf");
+                        Field<Button>(dialog, "btnOk").PerformClick();
                         Field<TextBox>(dialog, "txtFileLocation").Text = file;
                         Field<Button>(dialog, "btnOk").PerformClick();
                         break;
@@ -149,11 +153,13 @@ public class SurveyPanelTests
         var output = new StringWriter();
         try
         {
-            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location, typeof(Autodesk.Gis.Map.DataGrid.UI.GridApp).Assembly.Location }, new Script(new[] { steps, table, disconnect, reopen }, "MAPSURVEYPANEL", "STEP", "STEP", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
+            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location, typeof(Autodesk.Gis.Map.DataGrid.UI.GridApp).Assembly.Location }, new Script(new[] { steps, table, disconnect, reopen }, "MAPSURVEYPANEL", "STEP", "", "STEP", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
                 "MAPSURVEYZOOMTOPROJECT", Store(file), "1", "N", "STEP", "STEP", "CLOSEPANE"), output); }
             finally { Application.Idle -= drive; }
             Assert.DoesNotContain("Failed to", output.ToString());
             Assert.DoesNotContain("; error", output.ToString());
+            Assert.Contains("SurveyErrorMessage=The folder '" + missing + "' does not exist.", output.ToString());
+            Assert.False(Directory.Exists(missing));
             // The project's points: the file's (a code) and the two ASCII points (a description).
             Assert.Equal(new[] { "1 CP", "1 TREE", "2 CP" }, points);
             Assert.True(SurveyEngine.IsValidSurveyDataStore(file));
