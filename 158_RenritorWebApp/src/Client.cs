@@ -232,7 +232,8 @@ namespace Renritor.Web.App
             domainSetup.ApplicationBase = Client.BinDirectory;
             domainSetup.ConfigurationFile = currentDomainSetup.ConfigurationFile;
             domainSetup.PrivateBinPath = currentDomainSetup.PrivateBinPath;
-            domainSetup.PrivateBinPathProbe = currentDomainSetup.PrivateBinPathProbe;
+            // The base (the bin folder) is searched too: Mono drops the host's private path, the bin folder
+            // without its separator, where the site's path holds a '.'.
             domainSetup.ShadowCopyFiles = bool.TrueString;
             domainSetup.CachePath = currentDomainSetup.CachePath;
 
@@ -323,12 +324,13 @@ namespace Renritor.Web.App
                 // Application Setting
                 //
                 domainSetup.ApplicationName = "TBClient" + Sid;
-                // The session domain copies the host's config and probing paths and uses shadow
+                // The session domain copies the host's config and private path and uses shadow
                 // copies, so the DLLs it loads are not locked.
                 domainSetup.ApplicationBase = baseDir;
                 domainSetup.ConfigurationFile = currentDomainSetup.ConfigurationFile;
                 domainSetup.PrivateBinPath = currentDomainSetup.PrivateBinPath;
-                domainSetup.PrivateBinPathProbe = currentDomainSetup.PrivateBinPathProbe;
+                // The base (the bin folder) is searched too: Mono drops the host's private path, the bin
+                // folder without its separator, where the site's path holds a '.'.
                 domainSetup.ShadowCopyFiles = bool.TrueString;
                 domainSetup.CachePath = currentDomainSetup.CachePath;
 

@@ -41,8 +41,13 @@ namespace Renritor.Web.Site.Tests
             Assert.Contains("<frame src='LoadTBWebJS.aspx?AppName=LoadTBWebJS'", main);
             Assert.Contains("id=\"IsAJAXViewer\" type=\"hidden\" value=\"true\"", browser.Get("LoadTBWebJS.aspx?AppName=LoadTBWebJS"));
 
+            string clients = System.Text.RegularExpressions.Regex.Match(browser.Get("info.aspx"), @"\d+InfoTBClientsInMemory").Value;
             browser.Get("Logout.aspx");
             Assert.Contains("MainSessionHasAbandoned", browser.Get("Main.aspx?Project=Wastewater"));
+            // The client is let go at log-out: after a new sign-in as many clients are in memory as before.
+            Browser next = new Browser(site.BaseUrl);
+            SignIn(next, "renritor");
+            Assert.Equal(clients, System.Text.RegularExpressions.Regex.Match(next.Get("info.aspx"), @"\d+InfoTBClientsInMemory").Value);
         }
 
         [Fact]
