@@ -778,10 +778,9 @@ namespace Autodesk.AutoCAD.Customization
                                     if ( fullPath != null )
                                         pfFile = fullPath;
                                 }
-                                // Paths are stored lower-cased, so later lookups and duplicate
-                                // checks on this collection are case-insensitive only when they
-                                // also lower-case. Duplicates are not filtered here.
-                                rtnModel.PartialMenuCollection.Add( pfFile.ToLower() );
+                                // The path is kept as written (the collection looks names up
+                                // without case). Duplicates are not filtered here.
+                                rtnModel.PartialMenuCollection.Add( pfFile );
                             }
                             else
                             {

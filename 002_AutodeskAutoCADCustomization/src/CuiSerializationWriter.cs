@@ -363,8 +363,7 @@ namespace Autodesk.AutoCAD.Customization
                     {
                         fullpath = shortFileName;
                     }
-                    //Save the paths in lower case !!
-                    WriteElementString("PartialMenuFile", null, fullpath.ToLower());
+                    WriteElementString("PartialMenuFile", null, fullpath);
                 }
             }
             WriteEndElement(o);

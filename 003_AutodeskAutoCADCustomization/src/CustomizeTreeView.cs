@@ -752,7 +752,7 @@ namespace Autodesk.AutoCAD.Customization
 
 			foreach (string filename in mainDoc.CUIFile.PartialCuiFiles)
 			{
-				arMRU.Add(filename.ToLower());
+				arMRU.Add(filename);
 			}
 						
 			return arMRU;

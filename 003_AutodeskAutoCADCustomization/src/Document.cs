@@ -23,10 +23,10 @@ namespace Autodesk.AutoCAD.Customization
 
         #region Document Management
         /// <summary>
-        /// Keyed by storedFilename (lower case, .cui extension), so two paths that differ only in
+        /// Keyed by storedFilename (.cui extension) without case, so two paths that differ only in
         /// case or in baseline extension share one Document.
         /// </summary>
-        private static Hashtable mDocuments = new Hashtable();
+        private static Hashtable mDocuments = new Hashtable(StringComparer.OrdinalIgnoreCase);
         /// <summary>
         /// Keyed by menu group name; lookups here upper-case the name first.
         /// </summary>
@@ -234,7 +234,7 @@ namespace Autodesk.AutoCAD.Customization
         {
             // The main file is refused as a partial, since it would then be listed under itself.
             string storedName = storedFilename(filename);
-            if (mMainCUIDoc != null && storedName == mMainCUIDoc.Filename)
+            if (mMainCUIDoc != null && Util.IsEqualNoCase(storedName, mMainCUIDoc.Filename))
             {
                 string msg = LocalResources.GetString("MSG_MainAsPartial");
                 ShowAlert(msg);
@@ -284,8 +284,8 @@ namespace Autodesk.AutoCAD.Customization
         {
             string storedName = storedFilename(filename);
             // check if the filename passed in is already open by one of the xfer tabs
-            if ((left && mRightXferCUIDoc != null && mRightXferCUIDoc.Filename == storedName) ||
-                !left && mLeftXferCUIIDoc != null && mLeftXferCUIIDoc.Filename == storedName)
+            if ((left && mRightXferCUIDoc != null && Util.IsEqualNoCase(mRightXferCUIDoc.Filename, storedName)) ||
+                !left && mLeftXferCUIIDoc != null && Util.IsEqualNoCase(mLeftXferCUIIDoc.Filename, storedName))
             {
                 
                 string msg = LocalResources.GetString("MSG_FileMultipleOpenError");
@@ -309,7 +309,7 @@ namespace Autodesk.AutoCAD.Customization
             string mainName = storedFilename(MainForm.MainCUIPath);
 
             // link it together
-            if (mainName == storedName && Document.mMainCUIDoc == null)
+            if (Util.IsEqualNoCase(mainName, storedName) && Document.mMainCUIDoc == null)
             {
                 mMainCUIDoc = newDoc;
             }
@@ -329,7 +329,7 @@ namespace Autodesk.AutoCAD.Customization
 
             try
             {
-                // For example, "C:\Menus\Quadator.CUIX" is stored as "c:\menus\quadator.cui".
+                // For example, "C:\Menus\Quadator.CUIX" is stored as "C:\Menus\Quadator.cuix".
                 string storedName = storedFilename(filename);
 
                 // see if this filename already matches the filename for another document
@@ -396,7 +396,7 @@ namespace Autodesk.AutoCAD.Customization
             string storedName = storedFilename(filename);
             // Saving under the document's own name is allowed; saving over another open document
             // is refused.
-            if (storedName != Filename && mDocuments.Contains(storedName))
+            if (!Util.IsEqualNoCase(storedName, Filename) && mDocuments.Contains(storedName))
             {
                 MessageBox.Show(Form.ActiveForm,
                                 LocalResources.GetString("MSG_Save_Conflict"),
@@ -551,8 +551,7 @@ namespace Autodesk.AutoCAD.Customization
             if (filename == null)
                 return String.Empty;
 
-            // Lower-casing makes keys case-insensitive, in line with Windows file names.
-            string tmp = filename.ToLower();
+            string tmp = filename;
             // change the extension to .cui if it's a baseline cui file
             tmp = Path.ChangeExtension(tmp, CustomizationSection.EXTENSION_OPC);
             return tmp;
@@ -661,7 +660,7 @@ namespace Autodesk.AutoCAD.Customization
                 bool bfound = false;
                 foreach (Document doc in Document.PartialDocuments)
                 {
-                    if (doc.Filename == sname)
+                    if (Util.IsEqualNoCase(doc.Filename, sname))
                     {
                         bfound = true;
                         break;

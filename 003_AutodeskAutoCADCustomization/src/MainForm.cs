@@ -450,8 +450,10 @@ namespace Autodesk.AutoCAD.Customization
         {
             if (doc == null || string.IsNullOrEmpty(doc.Filename))
                 return;
-            string name = doc.Filename.ToLower();
-            mru.Remove(name);
+            string name = doc.Filename;
+            foreach (string file in mru.ToArray())
+                if (string.Compare(file, name, true) == 0)
+                    mru.Remove(file);
             mru.Insert(0, name);
             while (max > 0 && mru.Count > max)
                 mru.RemoveAt(mru.Count - 1);

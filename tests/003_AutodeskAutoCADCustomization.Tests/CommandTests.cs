@@ -15,7 +15,8 @@ using Xunit;
 public class CommandTests : IDisposable
 {
     static readonly string Bin = Path.GetDirectoryName(typeof(CommandTests).Assembly.Location);
-    readonly string dir = Path.Combine(Path.GetTempPath(), "cuicmd-" + Guid.NewGuid().ToString("N"));
+    // A user's folder, with a dot and capitals: the files are opened by the names they have.
+    readonly string dir = Path.Combine(Path.GetTempPath(), "Cui.Cmd-" + Guid.NewGuid().ToString("N"));
 
     public CommandTests()
     {
@@ -235,6 +236,96 @@ public class CommandTests : IDisposable
         Assert.True(done);
         Toolbar copy = new CustomizationSection(MainFile).MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.Name == "Dimension");
         Assert.Equal(new[] { "^C^C_dimlinear", "^C^C_dimaligned" }, copy.ToolbarItems.Cast<ToolbarButton>().Select(b => b.MenuMacroReference.macro.Command));
+    }
+
+    [Fact]
+    public void CuiLoadsThePartialFilesOfTheMainFile()
+    {
+        string partial = Path.Combine(dir, "Ann", "DimTools.cuix");
+        Directory.CreateDirectory(Path.GetDirectoryName(partial));
+        File.Copy(Path.Combine(Bin, "..", "samples", "dimtools.cuix"), partial);
+        CustomizationSection main = new CustomizationSection(MainFile);
+        Assert.True(main.AddPartialMenu(partial));
+        Assert.True(main.Save());
+        TreeNode dimension = null;
+        Run("cui\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || dimension != null)
+                return;
+            // The partial file's toolbar shows in the tree under the main file.
+            dimension = Find(form.TreeViewControl.TreeView.Nodes, n => n.Tag is Toolbar && ((Toolbar)n.Tag).Name == "Dimension");
+            form.BeginInvoke((Action)form.Close);
+        });
+        Assert.NotNull(dimension);
+    }
+
+    [Fact]
+    public void CuiRestoresTheMainFileFromItsBackup()
+    {
+        // A save with a backup keeps the file as it was beside it.
+        CustomizationSection main = new CustomizationSection(MainFile);
+        main.MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.ElementID == "ID_TbDraw").Name = "Drawing";
+        Assert.True(main.Save(true));
+        bool? offered = null;
+        // The restore's task dialog is answered Yes (1001) on the command line.
+        Run("cui\n1001\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || offered != null)
+                return;
+            // The main file's context menu offers Restore while its backup is there.
+            TreeNode file = form.TreeViewControl.TreeView.Nodes[0];
+            ContextMenu menu = new ContextMenu();
+            file.GetType().GetMethod("addContextMenuItems", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(file, new object[] { menu });
+            MenuItem restore = menu.MenuItems.Cast<MenuItem>().Single(m => m.Text.StartsWith("CM_RestoreBakCUIFile"));
+            offered = restore.Enabled;
+            if (restore.Enabled)
+                restore.PerformClick();
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.True(offered);
+        Assert.Equal("Draw", new CustomizationSection(MainFile).MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.ElementID == "ID_TbDraw").Name);
+    }
+
+    [Fact]
+    public void ImageManagerImportsAnImageIntoTheMainFile()
+    {
+        string image = Path.Combine(dir, "Ann.bmp");
+        using (var bitmap = new System.Drawing.Bitmap(16, 16))
+            bitmap.Save(image, System.Drawing.Imaging.ImageFormat.Bmp);
+        bool done = false, imported = false;
+        Run("cui\n", f =>
+        {
+            if (f.Text == "IM_DLG_ImortImage_Title")
+            {
+                All(f).OfType<ComboBox>().First(c => !c.Text.Contains("(*.")).Text = image;
+                Click(f, "Open");
+                return;
+            }
+            if (f.GetType().Name == "ImageManager" && !imported)
+            {
+                // Import (its file dialog takes the picture), then OK.
+                imported = true;
+                Click(f, "IM_Import");
+                Click(f, "IM_OK");
+                return;
+            }
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            // The main file chosen in the tree's drop-down, then the toolbar's Image Manager button.
+            MainForm.SelectMRU(form.TheCustomizeTreeView.TheFileNavList, MainFile);
+            typeof(CustomizeTreeView).GetMethod("OnManageImages", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form.TheCustomizeTreeView, null);
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.True(imported);
+        using (MenuPackage package = new MenuPackage())
+        {
+            package.OpenPackageForRead(MainFile);
+            Assert.True(package.HasPart("Ann.bmp"));
+        }
     }
 
     [Fact]
