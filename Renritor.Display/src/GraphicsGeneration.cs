@@ -116,9 +116,16 @@ namespace Renritor.Display.GraphicsGeneration
             if (string.IsNullOrEmpty(name) || map.GetLayers().Contains(name))
                 return;
             MgResourceService resources = (MgResourceService)AcMapServiceFactory.GetService(MgServiceType.ResourceService);
-            MgResourceIdentifier id = new MgResourceIdentifier("Library://Renritor/Maps/" + map.GetName() + "/" + name + ".LayerDefinition");
+            // A definition of its own: a same-named map of another drawing keeps its layers' definitions.
+            string path = "Library://Renritor/Maps/" + map.GetName() + "/" + name;
+            MgResourceIdentifier id = new MgResourceIdentifier(path + ".LayerDefinition");
+            for (int i = 1; resources.ResourceExists(id); i++)
+                id = new MgResourceIdentifier(path + i + ".LayerDefinition");
+            // The class within its source's schema (schema:class), as the map's callers read it.
+            string featureName = string.IsNullOrEmpty(layer.FeatureSourceResourceId) ? layer.FeatureClass
+                : ((MgFeatureService)AcMapServiceFactory.GetService(MgServiceType.FeatureService)).GetSchemas(new MgResourceIdentifier(layer.FeatureSourceResourceId)).GetItem(0) + ":" + layer.FeatureClass;
             XElement definition = new XElement("LayerDefinition", new XElement(layer.Raster ? "GridLayerDefinition" : "VectorLayerDefinition",
-                new XElement("ResourceId", layer.FeatureSourceResourceId), new XElement("FeatureName", layer.FeatureClass), new XElement("Filter", layer.Filter)));
+                new XElement("ResourceId", layer.FeatureSourceResourceId), new XElement("FeatureName", featureName), new XElement("Filter", layer.Filter)));
             resources.SetResource(id, new MgByteReader(definition.ToString(), MgMimeType.Xml), null);
             AcMapLayer mapLayer = AcMapLayer.Create(id, resources);
             mapLayer.SetName(name);

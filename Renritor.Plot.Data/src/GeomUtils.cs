@@ -33,7 +33,7 @@ namespace Renritor.Tools
             double height = (paper.MaxY - paper.MinY) * factor;
             Point origin = plotMap.WorldCapture;
             Polygon ring = BuildPolygon(new Point(origin.X, origin.Y), width, height, 0.0, 0.0);
-            return Rotate(origin, ring, plotMap.Orientation);
+            return Rotate(origin, ring, Conversion.FromUnitToUnit(plotMap.Orientation, plotMap.Connection.Connection.GetUnit(MeasuringUnitType.Azimuth), MeasuringUnit.Radian));
         }
 
         /// <summary>A rectangle from a corner: width along x, height along y (the ring closed).</summary>

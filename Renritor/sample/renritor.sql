@@ -65,10 +65,15 @@ INSERT INTO TB_POSITIONFINDER_STEP VALUES (2, 2, 'Depth', 'DEPTH', 2, NULL, NULL
 -- The manholes' positions as geometry (well-known text), which the flat search names.
 ALTER TABLE WW_MANHOLE ADD COLUMN GEOM POINT;
 UPDATE WW_MANHOLE SET GEOM = 'POINT (' || X || ' ' || Y || ')';
+-- The pipes' courses, from manhole to manhole.
+ALTER TABLE WW_PIPE ADD COLUMN GEOM LINESTRING;
+UPDATE WW_PIPE SET GEOM = (SELECT 'LINESTRING (' || a.X || ' ' || a.Y || ', ' || b.X || ' ' || b.Y || ')' FROM WW_MANHOLE a, WW_MANHOLE b
+  WHERE a.ID = WW_PIPE.FROM_ID AND b.ID = WW_PIPE.TO_ID);
 
 -- The plot library of the web site's plot fly-in: groups of templates and of plots (PLT_PLOT_GROUP, FID_PARENT_GROUP
 -- none at the root), plots and templates (PLT_PLOT: IS_TEMPLATE; a plot names its template in FID_TEMPLATE; paper in
--- millimetres; DISPLAYMODEL/DISPLAYMODEL_MAP the ids of TB_DISPLAYMODEL/TB_DISPLAYMODEL_MAP), their map place holders
+-- millimetres, the plotter's portrait A4 sheet turned for a landscape plot; DISPLAYMODEL/DISPLAYMODEL_MAP the ids of
+-- TB_DISPLAYMODEL/TB_DISPLAYMODEL_MAP), their map place holders
 -- (PLT_PLOT_MAP: place on the paper, world point, orientation, scale 1:n) and the scales to choose from (PLT_SCALE_DEF).
 CREATE TABLE PLT_PLOT_GROUP (ID INTEGER PRIMARY KEY, NAME VARCHAR(80) NOT NULL, FID_PARENT_GROUP INTEGER, IS_TEMPLATE_GROUP INTEGER);
 INSERT INTO PLT_PLOT_GROUP VALUES (100, 'Templates', NULL, 1);
@@ -76,8 +81,8 @@ INSERT INTO PLT_PLOT_GROUP VALUES (101, 'Network plans', NULL, 0);
 CREATE TABLE PLT_PLOT (ID INTEGER PRIMARY KEY, PLOT_NAME VARCHAR(40), ROTATION REAL, SCALE REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT,
   PLOTTER TEXT, PAPER TEXT, LANDSCAPE INTEGER, PAPER_WIDTH REAL, PAPER_HEIGHT REAL, MARGIN_X REAL, MARGIN_Y REAL, INSERT_X REAL, INSERT_Y REAL,
   FID_PARENT_GROUP INTEGER, IS_TEMPLATE INTEGER, FID_TEMPLATE INTEGER);
-INSERT INTO PLT_PLOT VALUES (200, 'A4 landscape', 0, 500, '1', '1', 'DWG To PDF.pc3', 'A4', 1, 297, 210, NULL, NULL, 0, 0, 100, 1, NULL);
-INSERT INTO PLT_PLOT VALUES (201, 'Manholes', 0, 500, '1', '1', 'DWG To PDF.pc3', 'A4', 1, 297, 210, NULL, NULL, 0, 0, 101, 0, 200);
+INSERT INTO PLT_PLOT VALUES (200, 'A4 landscape', 0, 500, '1', '1', 'DWG To PDF.pc3', 'ISO_full_bleed_A4_(210.00_x_297.00_MM)', 1, 297, 210, NULL, NULL, 0, 0, 100, 1, NULL);
+INSERT INTO PLT_PLOT VALUES (201, 'Manholes', 0, 500, '1', '1', 'DWG To PDF.pc3', 'ISO_full_bleed_A4_(210.00_x_297.00_MM)', 1, 297, 210, NULL, NULL, 0, 0, 101, 0, 200);
 CREATE TABLE PLT_PLOT_MAP (ID INTEGER PRIMARY KEY, FID_PARENT_PLOT INTEGER REFERENCES PLT_PLOT (ID), DRAW_INDEX INTEGER, SCALE REAL, ORIENTATION REAL,
   WORLD_X REAL, WORLD_Y REAL, PAPER_XMIN REAL, PAPER_YMIN REAL, PAPER_XMAX REAL, PAPER_YMAX REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT,
   BACKGROUND_COLOR TEXT, BACKGROUND_OPAQUE INTEGER);
@@ -90,3 +95,17 @@ INSERT INTO PLT_SCALE_DEF VALUES (3, '1:1000', 1, 1000);
 INSERT INTO TB_FEATURECLASS VALUES (3, 'Plot', 'Polygon', 'PLT_PLOT');
 INSERT INTO TB_FEATURECLASS VALUES (4, 'Plot map', 'Polygon', 'PLT_PLOT_MAP');
 INSERT INTO TB_FEATURECLASS VALUES (5, 'Plot group', 'Unknown', 'PLT_PLOT_GROUP');
+-- The plot's own classes (DMConst's names) as the plot API reads them, by their plot (FID_PARENT_PLOT), geometry as
+-- well-known text in GEOM: the sheet's cover (PLT_PLOT_COVER; plot 201's A4 sheet at 1:500, its main map's corner
+-- 10,10 mm at the world point 990,1990, so the sheet spans 985,1985 - 1133.5,2090, its map's frame left open) and the
+-- place holders' frames on the plot's sheet (the view PLT_V_FRAME, placed by the plot's main map at the plot's scale).
+CREATE TABLE PLT_PLOT_COVER (ID INTEGER PRIMARY KEY, FID_PARENT_PLOT INTEGER REFERENCES PLT_PLOT (ID), GEOM POLYGON);
+INSERT INTO PLT_PLOT_COVER VALUES (400, 201,
+  'POLYGON ((985 1985, 1133.5 1985, 1133.5 2090, 985 2090, 985 1985), (990 1990, 1128.5 1990, 1128.5 2085, 990 2085, 990 1990))');
+CREATE VIEW PLT_V_FRAME AS SELECT ID, FID_PARENT_PLOT,
+  'POLYGON ((' || X0 || ' ' || Y0 || ', ' || X1 || ' ' || Y0 || ', ' || X1 || ' ' || Y1 || ', ' || X0 || ' ' || Y1 || ', ' || X0 || ' ' || Y0 || '))' AS GEOM
+  FROM (SELECT m.ID, m.FID_PARENT_PLOT, o.WORLD_X + (m.PAPER_XMIN - o.PAPER_XMIN) * p.SCALE / 1000 AS X0, o.WORLD_Y + (m.PAPER_YMIN - o.PAPER_YMIN) * p.SCALE / 1000 AS Y0,
+    o.WORLD_X + (m.PAPER_XMAX - o.PAPER_XMIN) * p.SCALE / 1000 AS X1, o.WORLD_Y + (m.PAPER_YMAX - o.PAPER_YMIN) * p.SCALE / 1000 AS Y1
+    FROM PLT_PLOT_MAP m JOIN PLT_PLOT p ON p.ID = m.FID_PARENT_PLOT JOIN PLT_PLOT_MAP o ON o.FID_PARENT_PLOT = p.ID AND o.DRAW_INDEX = 0);
+INSERT INTO TB_FEATURECLASS VALUES (6, 'Plot cover', 'Polygon', 'PLT_PLOT_COVER');
+INSERT INTO TB_FEATURECLASS VALUES (7, 'Plot frame', 'Polygon', 'PLT_V_FRAME');

@@ -21,7 +21,7 @@ namespace Renritor.Plot.Api.Tests
             " WORLD_X REAL, WORLD_Y REAL, PAPER_XMIN REAL, PAPER_YMIN REAL, PAPER_XMAX REAL, PAPER_YMAX REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT);" +
             "CREATE TABLE PLT_PLOT_COVER (ID INTEGER PRIMARY KEY, FID_PARENT_MAP INTEGER REFERENCES PLT_PLOT_MAP (ID));" +
             "INSERT INTO PLT_PLOT VALUES (7, 'Town', 0, 1000, NULL, NULL);" +
-            "INSERT INTO PLT_PLOT_MAP VALUES (70, 7, 0, 1000, 0, 1000, 2000, 0, 0, 200, 100, 'Library://Plots/Town.DisplayModel', 'Town');" +
+            "INSERT INTO PLT_PLOT_MAP VALUES (70, 7, 0, 1000, 100, 1000, 2000, 0, 0, 200, 100, 'Library://Plots/Town.DisplayModel', 'Town');" +
             "INSERT INTO PLT_PLOT_MAP VALUES (71, 7, 1, NULL, 0, NULL, NULL, 0, 0, 50, 50, NULL, NULL);";
 
         private const string TownModel =
@@ -42,7 +42,9 @@ namespace Renritor.Plot.Api.Tests
                 {
                     using (var command = system.CreateCommand(PlotTables))
                         command.ExecuteNonQuery();
-                    IPlotConnection plots = PlotConnectionFactory.Instance.CreateConnection(new TBConnection(system));
+                    TBConnection connection = new TBConnection(system);
+                    connection.SetUnit(Renritor.Data.UnitSupport.MeasuringUnitType.Azimuth, Renritor.Data.UnitSupport.MeasuringUnit.Grad);
+                    IPlotConnection plots = PlotConnectionFactory.Instance.CreateConnection(connection);
                     Assert.NotNull(plots);
                     IPlotBase plot = ((PlotConnection)plots).GetPlot(7);
                     Assert.Equal(2, plot.Maps.Count);
@@ -55,8 +57,9 @@ namespace Renritor.Plot.Api.Tests
                         dmMap = PltApiUtils.LoadDisplayModelMap(map, new[] { DisplayModelsRepositoryFactory.Create(folder) });
                         Polygon capture = null;
                         Assert.True(PltApiUtils.ApplySpatialFilterToPlotMap(map, dmMap, ref capture));
-                        Assert.Equal(1200.0, capture[2].X, 6);
-                        Assert.Equal(2100.0, capture[2].Y, 6);
+                        // 200 x 100 m from 1000,2000, turned 100 gon (a quarter) counter-clockwise.
+                        Assert.Equal(900.0, capture[2].X, 6);
+                        Assert.Equal(2200.0, capture[2].Y, 6);
                         foreach (IPlotMap other in plot.Maps)
                             if (other != map)
                                 Assert.Throws<ArgumentException>(() => PltApiUtils.ApplySpatialFilterToPlotMap(other, dmMap));

@@ -3,6 +3,7 @@ using System.IO;
 using Autodesk.AutoCAD.ApplicationServices;
 using Autodesk.AutoCAD.DatabaseServices;
 using Renritor.Display.DisplayModelManagement;
+using Renritor.Display.GraphicsGeneration;
 using Renritor.Data;
 using Renritor.Data.Provider;
 using Renritor.Data.Sys;
@@ -25,12 +26,7 @@ namespace Renritor.Plot.Api.Tests
             "CREATE TABLE PLT_PLOT_MAP (ID INTEGER PRIMARY KEY, FID_PARENT_PLOT INTEGER REFERENCES PLT_PLOT (ID), DRAW_INDEX INTEGER, SCALE REAL, ORIENTATION REAL," +
             " WORLD_X REAL, WORLD_Y REAL, PAPER_XMIN REAL, PAPER_YMIN REAL, PAPER_XMAX REAL, PAPER_YMAX REAL, DISPLAYMODEL TEXT, DISPLAYMODEL_MAP TEXT);" +
             "INSERT INTO PLT_PLOT VALUES (7, 'Town', 0.5, 1000, NULL, NULL, 'Default Windows System Printer.pc3', 'A4', 1);" +
-            "INSERT INTO PLT_PLOT VALUES (8, NULL, 0, 500, NULL, NULL, NULL, NULL, 0);" +
-            "INSERT INTO PLT_PLOT VALUES (9, 'Town', 0, 1000, 'Library://Plots/Town.DisplayModel', 'Town', 'Default Windows System Printer.pc3', 'A4', 0);" +
-            "INSERT INTO PLT_PLOT_MAP VALUES (90, 9, 0, 500, 1.5707963267948966, 1000, 2000, 10, 10, 410, 287, NULL, NULL);" +
-            "CREATE TABLE TB_FEATURECLASS (ID INTEGER PRIMARY KEY, NAME TEXT, TYPE TEXT, TABLE_NAME TEXT);" +
-            "INSERT INTO TB_FEATURECLASS VALUES (1, 'Pipe', 'Line', 'WW_PIPE');" +
-            "CREATE TABLE WW_PIPE (ID INTEGER PRIMARY KEY, X REAL, Y REAL); INSERT INTO WW_PIPE VALUES (1, 1050, 2100); INSERT INTO WW_PIPE VALUES (2, 1150, 2120);";
+            "INSERT INTO PLT_PLOT VALUES (8, NULL, 0, 500, NULL, NULL, NULL, NULL, 0);";
 
         /// <summary>Runs the job in the host's drawing with plot 7 or 8 of a plot database made for it; gives the host's output.</summary>
         private static string WithPlot(long fid, Action<IPlotBase> job)
@@ -119,78 +115,110 @@ namespace Renritor.Plot.Api.Tests
             });
         }
 
-        // A plot with a display model (of a folder repository) and a place holder (400 x 277 mm at 1:500, the world
-        // turned a quarter) is rendered: its map drawn by the graphics generator into a map of the plot drawing named
-        // after the display model map, with a layer per display model layer reading the plot connection's features, the plot's paper space layout made with
-        // the place holder's viewport showing its world capture, and the rendered event raised.
+        // The sample's plot 201 (Renritor/sample/renritor.sql: A4 landscape on the plotter's portrait sheet, its map
+        // 277 x 190 mm at 1:500 from the world point 990,1990) with a second place holder 120 x 80 mm at 1:1000 from
+        // 1000,2000, turned 30 degrees (the connection's azimuth unit), whose display model of its own is in another
+        // coordinate system, so it is drawn into a drawing of its own. The display models are the program's own
+        // (DisplayModels beside it), as the renderer reads a place holder's.
+        private const string NetworkModel =
+            "<DisplayModel><Map Name='Network' CoordinateSystem='UTM84-32N'><Layer FeatureClass='PLT_PLOT_COVER' /><Layer FeatureClass='PLT_V_FRAME' />" +
+            "<Layer FeatureClass='WW_PIPE'><MapLayer Name='Pipes' Visible='false' /></Layer></Map></DisplayModel>";
+
         [Fact]
-        public void RenderDrawsThePlotsDisplayModelMap()
+        public void RenderDrawsTheSamplePlotsMapsAndViewports()
         {
-            string folder = Path.Combine(Path.GetTempPath(), "plt155-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(folder);
-            File.WriteAllText(Path.Combine(folder, "Town.xml"), TownModel);
-            string[] maps = null, layers = null, window = null, sheet = null;
-            string viewport = null, frame = null, source = null, pipes = null, changed = null;
-            double viewHeight = 0;
-            bool rendered = false;
-            WithPlot(9, plot =>
+            string file = Path.Combine(Path.GetTempPath(), "plt155-" + Guid.NewGuid().ToString("N") + ".db");
+            File.WriteAllBytes(file, new byte[0]);
+            string models = GraphicsGeneratorFactory.Instance.DisplayModelRepository.RepositoryDirectory;
+            Directory.CreateDirectory(models);
+            string[] layers = null, windows = null;
+            string frame = null, cover = null, frames = null, pipes = null, changed = null, definitions = "";
+            try
             {
-                PltAutoCadConnector.GetCurrent(plot.Connection).PlottingRendered += (sender, e) => rendered = true;
-                PltPlotRenderer renderer = new PltPlotRenderer(plot, Application.DocumentManager.MdiActiveDocument);
-                renderer.ShowProgressBar = false;
-                renderer.DisplayModelLookupRepositories.Add(DisplayModelsRepositoryFactory.Create(folder));
-                plot.Connection.Connection.SetUnit(Renritor.Data.UnitSupport.MeasuringUnitType.Length, Renritor.Data.UnitSupport.MeasuringUnit.Meter);
-                Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null);
-                var service = Autodesk.Gis.Map.Platform.AcMapMapManagementService.GetInstance(renderer.PlotDwg.QuadatorDocument.Database);
-                maps = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(service.GetMaps(), m => m.GetName()));
-                var town = service.GetMaps().GetItem("Town").GetLayers();
-                layers = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(town, l => l.GetName() + " " + l.GetFeatureClassName() + " " + l.IsVisible()));
-                source = plot.Connection.Connection.DocumentName;
-                Assert.True(System.Linq.Enumerable.All(town, l => l.GetFeatureSourceId() == source));
-                var resources = (OSGeo.MapGuide.MgResourceService)Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.ResourceService);
-                frame = resources.GetResourceContent(town.GetItem("PLT_V_FRAME").GetLayerDefinition()).ToString();
-                var features = (OSGeo.MapGuide.MgFeatureService)Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.FeatureService);
-                Func<string> read = () =>
+                File.WriteAllText(Path.Combine(models, "1.xml"), NetworkModel);
+                using (SysConnection system = new SysConnection(new ConnectionIdentifier.SQLite(file)))
                 {
-                    var layer = town.GetItem("Pipes");
-                    var reader = features.SelectFeatures(new OSGeo.MapGuide.MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), null);
-                    string points = "";
-                    while (reader.ReadNext())
-                        points += new OSGeo.MapGuide.MgAgfReaderWriter().Read(reader.GetGeometry("Geometry")).Envelope().LowerLeft.X + " ";
-                    reader.Close();
-                    return points;
-                };
-                pipes = read();
-                using (var command = plot.Connection.Connection.TBSysConnection.CreateCommand("UPDATE WW_PIPE SET X = 1250 WHERE ID = 2"))
-                    command.ExecuteNonQuery();
-                changed = read();
-                PltPlotLayout layout = renderer.PlotDwg.GetPlotLayout(false, null);
-                PltPlotViewport placeHolder = System.Linq.Enumerable.Last(layout.Viewports);
-                window = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(placeHolder.ModelSpaceViewExtents, p => Math.Round(p.X, 3) + "," + Math.Round(p.Y, 3)));
-                using (Transaction transaction = renderer.PlotDwg.QuadatorDocument.TransactionManager.StartTransaction())
-                    viewHeight = ((Viewport)transaction.GetObject(placeHolder.ViewportObjectId, OpenMode.ForRead)).ViewHeight;
-                viewport = resources.GetResourceContent(new OSGeo.MapGuide.MgResourceIdentifier("Library://MapViewport.PrintLayoutElementDefinition")).ToString()
-                    + resources.GetResourceContent(new OSGeo.MapGuide.MgResourceIdentifier("Library://MapViewport1.PrintLayoutElementDefinition")).ToString();
-                sheet = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(System.Linq.Enumerable.First(layout.Viewports).ModelSpaceViewExtents, p => Math.Round(p.X, 3) + "," + Math.Round(p.Y, 3)));
-            });
-            Directory.Delete(folder, true);
-            Assert.Contains("Town", maps);
-            Assert.True(rendered);
-            // The map holds the display model's layers over the plot connection's classes, with their names, visibility and filters.
-            Assert.Equal(new[] { "PLT_PLOT_COVER PLT_PLOT_COVER True", "PLT_V_FRAME PLT_V_FRAME True", "Pipes WW_PIPE False" }, layers);
-            Assert.Contains("<Filter>FID_PARENT_PLOT = 9</Filter>", frame);
-            // The layers read the user's features from the plot connection's document: a changed row is read as it is.
-            Assert.Equal("1050 1150 ", pipes);
-            Assert.Equal("1050 1250 ", changed);
-            // The place holder's viewport shows its world capture: 200 m x 138.5 m from (1000, 2000), turned a quarter.
-            Assert.Equal(138.5, viewHeight, 9);
-            Assert.Equal(new[] { "1000,2000", "1000,2200", "861.5,2200", "861.5,2000", "1000,2000" }, window);
-            // The main viewport shows the A4 sheet at the plot's 1:1000, the place holder's corner at its world point.
-            Assert.Equal(new[] { "990,1990", "1200,1990", "1200,2287", "990,2287", "990,1990" }, sheet);
-            // The place holder's map viewport is defined over a map of its own, the plot's over the plot map, in metres.
-            Assert.Contains("<MapName>Map 1</MapName>", viewport);
-            Assert.Contains("<MapName>Town</MapName>", viewport);
-            Assert.Contains("<LengthUnitCode>1</LengthUnitCode>", viewport);
+                    foreach (string statement in File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "renritor.sql")).Split(new[] { ";\n" }, StringSplitOptions.None))
+                        if (System.Linq.Enumerable.Any(statement.Split('\n'), line => line.Trim().Length > 0 && !line.TrimStart().StartsWith("--")))
+                            using (var command = system.CreateCommand(statement))
+                                command.ExecuteNonQuery();
+                    TBConnection connection = new TBConnection(system);
+                    File.WriteAllText(Path.Combine(models, "Other.xml"), "<DisplayModel><Map Name='Network' CoordinateSystem='LL84'><Layer FeatureClass='PLT_V_FRAME' /><Layer FeatureClass='WW_PIPE' FeatureSourceResourceId='"
+                        + connection.DocumentName + "'><MapLayer Name='Pipes' /></Layer></Map></DisplayModel>");
+                    using (var command = system.CreateCommand("INSERT INTO PLT_PLOT_MAP VALUES (302, 201, 1, 1000, 30, 1000, 2000, 160, 20, 280, 100, 'Other', 'Other', NULL, NULL)"))
+                        command.ExecuteNonQuery();
+                    connection.SetUnit(Renritor.Data.UnitSupport.MeasuringUnitType.Length, Renritor.Data.UnitSupport.MeasuringUnit.Meter);
+                    connection.SetUnit(Renritor.Data.UnitSupport.MeasuringUnitType.Azimuth, Renritor.Data.UnitSupport.MeasuringUnit.Degree);
+                    IPlotBase plot = ((PlotConnection)PlotConnectionFactory.Instance.CreateConnection(connection)).GetPlot(201);
+                    InHost(() =>
+                    {
+                        PltPlotRenderer renderer = new PltPlotRenderer(plot, Application.DocumentManager.MdiActiveDocument);
+                        renderer.ShowProgressBar = false;
+                        Application.DocumentManager.ExecuteInApplicationContext(data => renderer.Render(), null);
+                        var service = Autodesk.Gis.Map.Platform.AcMapMapManagementService.GetInstance(renderer.PlotDwg.QuadatorDocument.Database);
+                        var network = service.GetMaps().GetItem("Network").GetLayers();
+                        layers = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(network, l => l.GetName() + " " + l.GetFeatureClassName() + " " + l.IsVisible()));
+                        Assert.True(System.Linq.Enumerable.All(network, l => l.GetFeatureSourceId() == connection.DocumentName));
+                        var resources = (OSGeo.MapGuide.MgResourceService)Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.ResourceService);
+                        frame = resources.GetResourceContent(network.GetItem("PLT_V_FRAME").GetLayerDefinition()).ToString();
+                        var features = (OSGeo.MapGuide.MgFeatureService)Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.FeatureService);
+                        Func<string, string, string> read = (name, filter) =>
+                        {
+                            var layer = network.GetItem(name);
+                            var options = new OSGeo.MapGuide.MgFeatureQueryOptions();
+                            options.SetFilter(filter);
+                            var reader = features.SelectFeatures(new OSGeo.MapGuide.MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), options);
+                            string read_ = "";
+                            while (reader.ReadNext())
+                                read_ += new OSGeo.MapGuide.MgWktReaderWriter().Write(new OSGeo.MapGuide.MgAgfReaderWriter().Read(reader.GetGeometry("Geometry"))) + "; ";
+                            reader.Close();
+                            return read_;
+                        };
+                        cover = read("PLT_PLOT_COVER", "FID_PARENT_PLOT = 201");
+                        frames = read("PLT_V_FRAME", "FID_PARENT_PLOT = 201");
+                        pipes = read("Pipes", null);
+                        using (var command = system.CreateCommand("UPDATE WW_PIPE SET GEOM = 'LINESTRING (1050 2000, 1100 2050)' WHERE ID = 2"))
+                            command.ExecuteNonQuery();
+                        changed = read("Pipes", null);
+                        using (Transaction transaction = renderer.PlotDwg.QuadatorDocument.TransactionManager.StartTransaction())
+                            windows = System.Linq.Enumerable.ToArray(System.Linq.Enumerable.Select(renderer.PlotDwg.GetPlotLayout(false, null).Viewports, v =>
+                            {
+                                Viewport viewport = (Viewport)transaction.GetObject(v.ViewportObjectId, OpenMode.ForRead);
+                                return viewport.Width + " x " + viewport.Height + ", " + Math.Round(viewport.ViewHeight, 3) + " high, twist " + Math.Round(viewport.TwistAngle, 6) + ":"
+                                    + string.Concat(System.Linq.Enumerable.Select(v.ModelSpaceViewExtents, p => " " + Math.Round(p.X, 3) + "," + Math.Round(p.Y, 3)));
+                            }));
+                        for (int i = 0; i < windows.Length; i++)
+                            definitions += resources.GetResourceContent(new OSGeo.MapGuide.MgResourceIdentifier("Library://MapViewport" + (i == 0 ? "" : i.ToString()) + ".PrintLayoutElementDefinition")).ToString();
+                    });
+                }
+            }
+            finally
+            {
+                File.Delete(file);
+                File.Delete(Path.Combine(models, "1.xml"));
+                File.Delete(Path.Combine(models, "Other.xml"));
+            }
+            // The plot's map holds the display model's layers, each over its class within the document's schema.
+            string schema = Path.GetFileNameWithoutExtension(file);
+            Assert.Equal(new[] { "PLT_PLOT_COVER " + schema + ":PLT_PLOT_COVER True", "PLT_V_FRAME " + schema + ":PLT_V_FRAME True", "Pipes " + schema + ":WW_PIPE False" }, layers);
+            // The other drawing's same-named map left the plot's definitions as they were.
+            Assert.Contains("<Filter>FID_PARENT_PLOT = 201</Filter>", frame);
+            // The plot's cover (the sheet, 985,1985 - 1133.5,2090, its map's frame left open) and the place holders' frames on it.
+            Assert.Equal("POLYGON ((985 1985, 1133.5 1985, 1133.5 2090, 985 2090, 985 1985), (990 1990, 1128.5 1990, 1128.5 2085, 990 2085, 990 1990)); ", cover);
+            Assert.Equal("POLYGON ((990 1990, 1128.5 1990, 1128.5 2085, 990 2085, 990 1990)); POLYGON ((1065 1995, 1125 1995, 1125 2035, 1065 2035, 1065 1995)); ", frames);
+            // The layers read the user's rows, a changed row as it is now.
+            Assert.Equal("LINESTRING (1000 2000, 1050 2000); LINESTRING (1050 2000, 1100 2030); ", pipes);
+            Assert.Equal("LINESTRING (1000 2000, 1050 2000); LINESTRING (1050 2000, 1100 2050); ", changed);
+            // The main viewport spans the turned sheet at 1:500; the place holders show their world windows: 138.5 x 95 m,
+            // and 120 x 80 m turned 30 degrees (120 cos 30 = 103.923, 80 cos 30 = 69.282).
+            Assert.Equal(new[]
+            {
+                "297 x 210, 105 high, twist 0: 985,1985 1133.5,1985 1133.5,2090 985,2090 985,1985",
+                "277 x 190, 95 high, twist 0: 990,1990 1128.5,1990 1128.5,2085 990,2085 990,1990",
+                "120 x 80, 80 high, twist -0.523599: 1000,2000 1103.923,2060 1063.923,2129.282 960,2069.282 1000,2000",
+            }, windows);
+            // The two viewports over the plot's map hide its visible cover (the other map has none).
+            Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(definitions, "<HiddenLayers>\\s*<Name>PLT_PLOT_COVER</Name>").Count);
         }
 
         [Fact]
@@ -221,9 +249,9 @@ namespace Renritor.Plot.Api.Tests
                         {
                             BlockReference reference = (BlockReference)transaction.GetObject(placed.BlockRefId, OpenMode.ForRead);
                             BlockTableRecord block = (BlockTableRecord)transaction.GetObject(reference.BlockTableRecord, OpenMode.ForRead);
-                            Assert.Equal("string_exportBlockName 70", block.Name);
+                            Assert.Equal("Plot Map 70", block.Name);
                             Assert.Equal("70", new PltXDataReader(block).GetParameter("ADSK_RENRITOR_PLOT_BLOCK_MAP_FID"));
-                            Assert.Equal("string_exportBlockRefLayerName string_exportBlockName 70", reference.Layer);
+                            Assert.Equal("Plot Map 70 Reference", reference.Layer);
                             transaction.Commit();
                         }
                     });

@@ -89,7 +89,10 @@ namespace Renritor.Plot.Api
                 using (Transaction transaction = transactionManager.StartTransaction())
                 {
                     Layout layout = (Layout)transactionManager.GetObject(m_LayoutId, OpenMode.ForRead);
+                    // The sheet as turned by the plot's rotation.
                     Point2d paper = layout.PlotPaperSize;
+                    if (PlotRotation.Degrees090 == layout.PlotRotation || PlotRotation.Degrees270 == layout.PlotRotation)
+                        paper = new Point2d(paper.Y, paper.X);
                     Viewport created = _ViewportCreate(layout, viewportLayer, -1, paper.X, paper.Y, new Point3d(paper.X / 2, paper.Y / 2, 0));
                     // The plot's world turns clockwise by its rotation (in the connection's azimuth unit).
                     IPlotMap mainMap = m_Plot.MainMap;
@@ -124,7 +127,8 @@ namespace Renritor.Plot.Api
                     Viewport created = _ViewportCreate(layout, viewportLayer, plotMap.Feature.FID,
                         bounds.MaxX - bounds.MinX, bounds.MaxY - bounds.MinY,
                         new Point3d((bounds.MinX + bounds.MaxX) / 2, (bounds.MinY + bounds.MaxY) / 2, 0));
-                    _ViewportSetView(created, plotMap.WorldCapture, bounds, plotMap.Orientation, plotMap.PlotMapScale);
+                    _ViewportSetView(created, plotMap.WorldCapture, bounds,
+                        Conversion.FromUnitToUnit(plotMap.Orientation, m_Plot.Connection.Connection.GetUnit(MeasuringUnitType.Azimuth), MeasuringUnit.Radian), plotMap.PlotMapScale);
                     viewport = new PltPlotViewport(plotMap, m_Document, layout, created.ObjectId);
                     transaction.Commit();
                 }

@@ -991,8 +991,8 @@ namespace Renritor.Plot.Api
 
                     lvpDmMapLayers = ((DisplayModelMapType)lvpPltDmMap.Definition).DisplayModelMapLayer;
                     // The document's feature source, over the connection's database, is defined in the library.
-                    ((MgResourceService)AcMapServiceFactory.GetService(MgServiceType.ResourceService)).SetResource(new MgResourceIdentifier(this.mpPlotBase.Connection.Connection.DocumentName),
-                        new MgByteReader(this.mpPlotBase.Connection.Connection.DocumentFeatureSource, MgMimeType.Xml), null);
+                    PltApiUtils.SetResource(new MgResourceIdentifier(this.mpPlotBase.Connection.Connection.DocumentName),
+                                            this.mpPlotBase.Connection.Connection.DocumentFeatureSource);
                     for (int i = 0; i < lvpDmMapLayers.Length; i++)
                     {
                         DisplayModelMapLayerType lvLayer = lvpDmMapLayers[i];
