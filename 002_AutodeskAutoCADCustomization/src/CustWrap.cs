@@ -3171,8 +3171,7 @@ namespace Autodesk.AutoCAD.Customization
 				return mac;
 			}
 
-			// An untagged line's tag is empty: the macro (as a menu, below) keeps the UID the model gives it.
-			MenuMacro sm = new MenuMacro( grp, name, command, Util.IsEmpty( tag ) ? null : tag, helpStr, mType, smlImage, lgImage, labelID );//new instance
+			MenuMacro sm = new MenuMacro( grp, name, command, tag, helpStr, mType, smlImage, lgImage, labelID );//new instance
 			AddToMigrateMap( sm.ElementID, tag );
 
 			if ( sm.macro.Command != null )
@@ -3671,7 +3670,7 @@ namespace Autodesk.AutoCAD.Customization
 
 							if ( bNewSection )
 							{
-								currPopMenu = new PopMenu( mcurrent.pLabel_string, aliasList, Util.IsEmpty( mcurrent.pTag_string ) ? null : mcurrent.pTag_string,
+								currPopMenu = new PopMenu( mcurrent.pLabel_string, aliasList, mcurrent.pTag_string,
 										customizationSection.MenuGroup );
 								EnumDescConverter.GetEnumValue( typeof( MacroType ),
 										mcurrent.pLabel_string, MacroType.Any );
@@ -3690,7 +3689,7 @@ namespace Autodesk.AutoCAD.Customization
 								if ( mcurrent.bChecked )
 									mcurrent.pLabel_string = mcurrent.pLabel_string.Insert( 0, "! " );
 
-								currPopMenu = new PopMenu( mcurrent.pLabel_string, null, Util.IsEmpty( mcurrent.pTag_string ) ? null : mcurrent.pTag_string, customizationSection.MenuGroup );
+								currPopMenu = new PopMenu( mcurrent.pLabel_string, null, mcurrent.pTag_string, customizationSection.MenuGroup );
 							}
 							else
 							{

@@ -167,6 +167,9 @@ namespace Autodesk.AutoCAD.MNUParser
             }
             item.pExec_string = exec;
             item.bUseTag = item.pTag_string.Length > 0;
+            // The builder takes a line's tag as its element's UID: an untagged line's is its own, from its line.
+            if (!item.bUseTag)
+                item.pTag_string = "ID_" + item.nFileLine;
             switch (section)
             {
                 case TOOLBARS:

@@ -112,7 +112,10 @@ public class CustomizationFileTests : IDisposable
         // [CONTROL+"N"] gives the keys a CTRL+N shortcut has.
         MenuAccelerator newKeys = cs.MenuGroup.Accelerators[0];
         Assert.Equal(new MenuAccelerator((MenuMacro)null, "CTRL+N", cs.MenuGroup).AcceleratorShortcutKey, newKeys.AcceleratorShortcutKey);
-        // Untagged items keep a command each, also in the file saved and read again.
+        // Untagged items keep a command each, untagged toolbars and flyouts a UID each, also in the
+        // file saved and read again: a workspace made to show toolbar More shows More.
+        Toolbar more = cs.MenuGroup.Toolbars[2];
+        new WorkspaceToolbar(new Workspace(cs, "Review"), more);
         AssertUntaggedItems(cs);
         Assert.True(cs.Save());
         AssertUntaggedItems(new CustomizationSection(cs.CUIFileName));
@@ -125,6 +128,10 @@ public class CustomizationFileTests : IDisposable
             draw.OfType<PopMenuItem>().Select(i => i.MenuMacroReference.macro.Command));
         Assert.Equal("&Arc", cs.getPopMenu(((PopMenuRef)draw[3]).MenuReference).Name);
         Assert.Equal("^C^C_snap", cs.MenuGroup.Accelerators[1].MenuMacroReference.macro.Command);
+        Workspace review = cs.Workspaces[cs.Workspaces.IndexOfWorkspaceName("Review")];
+        Assert.Equal("More", cs.getToolbar(review.WorkspaceToolbars[0].ToolbarId).Name);
+        Toolbar[] untagged = { cs.MenuGroup.Toolbars[1], cs.MenuGroup.Toolbars[2] };
+        Assert.All(untagged.Select(t => t.ToolbarItems[0]), f => Assert.Same(f, cs.LookupElement(f.ElementID)));
     }
 
     /// <summary>A shortcut key is checked against the keyboard's key names (scan codes and names of
