@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.IO;
@@ -6,45 +7,28 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Autodesk.AutoCAD.Customization;
-using CadHost;
 using Xunit;
 
-// The editor as a user works it: the Transfer tab's buttons clicked where they show, and a shortcut
-// key's command and keys in the property grid, with the plug-in's strings read as the program reads them.
+// The editor as a user works it, on a copy of the main file: the Transfer tab's buttons clicked where they
+// show, and a shortcut key's command and keys in the property grid, with the plug-in's strings read.
 public class TransferTests : IDisposable
 {
     static readonly string Bin = Path.GetDirectoryName(typeof(TransferTests).Assembly.Location);
-    readonly string dir = Path.Combine(Path.GetTempPath(), "cuixfer-" + Guid.NewGuid().ToString("N"));
     static readonly MethodInfo WndProc = typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance);
+    readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "cuixfer-" + Guid.NewGuid().ToString("N"))).FullName;
+    string MainFile { get { return Path.Combine(dir, "quadator.cuix"); } }
 
-    public TransferTests()
-    {
-        Directory.CreateDirectory(dir);
-        File.Copy(Path.Combine(Bin, "support", "quadator.cuix"), MainFile);
-    }
+    public TransferTests() { File.Copy(Path.Combine(Bin, "support", "quadator.cuix"), MainFile); }
 
     public void Dispose() { Directory.Delete(dir, true); }
 
-    string MainFile { get { return Path.Combine(dir, "quadator.cuix"); } }
-
-    /// <summary>Runs the command on the copy of the main file; each form on screen goes to the handler.</summary>
+    /// <summary>Runs the command through CadHost; each form on screen goes to the handler while it runs.</summary>
     void Run(string command, Action<Form> onForm)
     {
-        EventHandler idle = (s, e) =>
-        {
-            foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList())
-                onForm(f);
-        };
+        EventHandler idle = (s, e) => Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList().ForEach(onForm);
         Application.Idle += idle;
-        try
-        {
-            string script = "SETVAR\nMENUNAME\n" + Path.Combine(dir, "quadator") + "\n" + command + "\n";
-            Host.Run(new[] { Path.Combine(Bin, "AcCui.dll"), Path.Combine(Bin, "AcCustomize.dll") }, new StringReader(script), new StringWriter());
-        }
-        finally
-        {
-            Application.Idle -= idle;
-        }
+        try { CadHost.Host.Run(new[] { Path.Combine(Bin, "AcCui.dll"), Path.Combine(Bin, "AcCustomize.dll") }, new StringReader("SETVAR\nMENUNAME\n" + Path.Combine(dir, "quadator") + "\n" + command + "\n"), new StringWriter()); }
+        finally { Application.Idle -= idle; }
     }
 
     /// <summary>The control a user reaches at a point of the window (screen coordinates).</summary>
@@ -63,17 +47,10 @@ public class TransferTests : IDisposable
             WndProc.Invoke(c, new object[] { Message.Create(c.Handle, msg, (IntPtr)(msg == 0x201 ? 1 : 0), (IntPtr)((p.Y << 16) | (p.X & 0xFFFF))) });
     }
 
-    static TreeNode Find(TreeNodeCollection nodes, Func<TreeNode, bool> match)
-    {
-        foreach (TreeNode node in nodes)
-        {
-            node.Expand();
-            TreeNode found = match(node) ? node : Find(node.Nodes, match);
-            if (found != null)
-                return found;
-        }
-        return null;
-    }
+    static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(k => new[] { k }.Concat(All(k))); }
+
+    /// <summary>A tree's nodes, each expanded as it is reached (a collection fills its children then).</summary>
+    static IEnumerable<TreeNode> Nodes(TreeNodeCollection nodes) { return nodes.Cast<TreeNode>().SelectMany(n => { n.Expand(); return new[] { n }.Concat(Nodes(n.Nodes)); }); }
 
     [Fact]
     public void TheTransferTabsOpenButtonOpensAFileWhoseTreeShows()
@@ -88,8 +65,8 @@ public class TransferTests : IDisposable
             if (form == null)
             {
                 // The Open button's file dialog takes the file's name.
-                ComboBox fileName = Find(f).OfType<ComboBox>().FirstOrDefault(c => c.GetType() == typeof(ComboBox) && !c.Text.Contains("(*."));
-                Button open = Find(f).OfType<Button>().FirstOrDefault(b => b.Text == "Open");
+                ComboBox fileName = All(f).OfType<ComboBox>().FirstOrDefault(c => c.GetType() == typeof(ComboBox) && !c.Text.Contains("(*."));
+                Button open = All(f).OfType<Button>().FirstOrDefault(b => b.Text == "Open");
                 if (fileName != null && open != null)
                 {
                     fileName.Text = source;
@@ -106,7 +83,7 @@ public class TransferTests : IDisposable
             Application.DoEvents();
             // The opened file's toolbar shows in the right-hand tree, where nothing covers it.
             TreeView tree = right.TreeViewControl.TreeView;
-            TreeNode dimension = Find(tree.Nodes, n => n.Tag is Toolbar && ((Toolbar)n.Tag).Name == "Dimension");
+            TreeNode dimension = Nodes(tree.Nodes).FirstOrDefault(n => n.Tag is Toolbar && ((Toolbar)n.Tag).Name == "Dimension");
             if (dimension != null)
             {
                 tree.TopNode = dimension;
@@ -116,16 +93,6 @@ public class TransferTests : IDisposable
         });
         Assert.Equal(Path.GetFullPath(source), Path.GetFullPath(right.Document.Filename ?? ""));
         Assert.Same(right.TreeViewControl.TreeView, reached);
-    }
-
-    static System.Collections.Generic.IEnumerable<Control> Find(Control c)
-    {
-        foreach (Control child in c.Controls)
-        {
-            yield return child;
-            foreach (Control d in Find(child))
-                yield return d;
-        }
     }
 
     /// <summary>A shortcut key's properties, as selecting it in the tree shows them, hold its command and its keys
@@ -152,7 +119,7 @@ public class TransferTests : IDisposable
                 if (form == null || done)
                     return;
                 done = true;
-                TreeNode node = Find(form.TreeViewControl.TreeView.Nodes, n => n.Tag is MenuAccelerator);
+                TreeNode node = Nodes(form.TreeViewControl.TreeView.Nodes).First(n => n.Tag is MenuAccelerator);
                 form.CustPagePropertyControl.SetProperties((MenuAccelerator)node.Tag, (CUITreeNode)node);
                 object selected = form.CustPagePropertyControl.PropertyGrid.SelectedObject;
                 PropertyDescriptorCollection properties = TypeDescriptor.GetProperties(selected);
