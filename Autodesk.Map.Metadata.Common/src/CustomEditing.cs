@@ -55,7 +55,7 @@ namespace Autodesk.Map.Metadata.Common.UI
             set { _value = value; Text = value == null ? string.Empty : value.DisplayValue; Invalidate(); }
         }
 
-        /// <summary>Opens the handler on the value (button ndx); a changed result becomes the value and is sent to the grid.</summary>
+        /// <summary>Opens the handler on the value (button ndx, the default button's index for the text); a changed result becomes the value and is sent to the grid.</summary>
         public void PerformEdit(int ndx)
         {
             if (Handler == null) return;
@@ -65,7 +65,7 @@ namespace Autodesk.Map.Metadata.Common.UI
                 NotifyChanged();
                 return;
             }
-            Handler.StartEdit(this, _value ?? new DataGridViewCustomEditingValue(string.Empty, null), ndx);
+            Handler.StartEdit(this, _value ?? new DataGridViewCustomEditingValue(string.Empty, null), ndx < 0 ? DefaultButton : ndx);
             if (Handler.ValueChanged)
             {
                 Value = Handler.ReturnValue;
@@ -84,7 +84,7 @@ namespace Autodesk.Map.Metadata.Common.UI
             base.OnMouseClick(e);
             for (int i = 0; i < CustomButtons.Count; i++)
                 if (CustomButtons[i].Bounds.Contains(e.Location)) { PerformEdit(i); return; }
-            PerformEdit(-1); // the value's text opens the handler's editor
+            PerformEdit(-1); // the value's text: the handler's edit at the default button's index
         }
 
         protected override void OnPaint(PaintEventArgs e)

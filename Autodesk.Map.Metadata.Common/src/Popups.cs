@@ -44,7 +44,8 @@ namespace Autodesk.Map.Metadata.Common.UI
             _delete.Click += (s, e) => { if (DeletingItem != null) DeletingItem(this, EventArgs.Empty); };
             _navigator.BindingSource = _source;
             _navigator.Dock = DockStyle.Fill;
-            _source.PositionChanged += (s, e) => { if (PositionChange != null) PositionChange(this, EventArgs.Empty); };
+            // Mono raises PositionChanged with Position -1 while the data source is set: no record is current then.
+            _source.PositionChanged += (s, e) => { if (PositionChange != null && _source.Position >= 0) PositionChange(this, EventArgs.Empty); };
             Controls.Add(_navigator);
             ClientSize = new Size(_navigator.PreferredSize.Width, _navigator.PreferredSize.Height);
         }

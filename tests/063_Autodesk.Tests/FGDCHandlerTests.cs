@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using System.Xml;
 using Autodesk.Map.Metadata;
@@ -100,6 +101,34 @@ public class FGDCHandlerTests
             Assert.Equal("FGDCSpatialDataOrganizationInfoEditor", EditInDialog(Show(editor, 2), "spdoinfo", "FGDCSpatialDataOrganizationInfoEditor",
                 form => MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxIndirectSpatialReference").Text = "County parcel index"));
             Assert.Equal("County parcel index", Text(metadata, "spdoinfo/indspref"));
+        }
+    }
+
+    /// <summary>The contact row's text opens the contact editor (a citation row's the same way); the address page's
+    /// arrow, as the mouse moves over it, shows the address navigator; the saved contact reaches the document.</summary>
+    [Fact]
+    public void ContactEditorOpensFromItsRowsTextAndItsAddressArrowShowsTheAddresses()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            SimplePopupWindow navigator = null;
+            Assert.Equal("FGDCContactinfoEditor", EditInDialog(Show(editor, 0), "cntinfo", "FGDCContactinfoEditor", form =>
+            {
+                Button header = MetadataTestSupport.All(form).OfType<ExpandablePage>().Select(p => p.Controls.OfType<Button>().Single())
+                    .Single(b => b.Text == Autodesk.Map.Metadata.FGDC.ResourceMgr.Instance.GetString("ContactInfo_Title_ContactAddress"));
+                typeof(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(header, new object[] { new MouseEventArgs(MouseButtons.None, 0, header.Width - 12, header.Height / 2, 0) });
+                navigator = Application.OpenForms.OfType<SimplePopupWindow>().FirstOrDefault(f => f.Visible);
+                MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxPerson").Text = "Ann Smith";
+                MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxCity").Text = "Springfield";
+            }));
+            Assert.NotNull(navigator);
+            navigator.Dispose();
+            Assert.Equal("Ann Smith", Text(metadata, "idinfo/ptcontac/cntinfo/cntperp/cntper"));
+            Assert.Equal("Springfield", Text(metadata, "idinfo/ptcontac/cntinfo/cntaddr/city"));
         }
     }
 
