@@ -1,9 +1,9 @@
 // Stand-in for the second product's own feature data provider (Autodesk.Renritor) over its document
 // database, read-only: on open, the document's feature classes (TB_FEATURECLASS: name, type, table) are
 // loaded into the in-memory provider's store as the schema named by DataStore (the document), each
-// feature with its row's columns as properties and as its geometry (the property "Geometry", as the map's
-// layer definitions name it) the table's geometry column GEOM (well-known text), else a point from X and Y;
-// a class is also found by its table.
+// feature with its row's columns as properties and as its geometry (the property GEOM, as the plot's capture
+// filters name it) the table's geometry column GEOM (well-known text), else a point from X and Y; a class is
+// also found by its table.
 // The database is the file File names (a SQLite connection's document), else the one the site signs in
 // to: the Oracle service Service stands in as <OracleServiceDirectory>/<Service>.db, the folder taken
 // from the program's configuration file as the product's core takes it.
@@ -68,28 +68,32 @@ namespace OSGeo.FDO.Connections
                             {
                                 Type t = reader.GetFieldType(i);
                                 types[i] = t == typeof(long) || t == typeof(int) ? DataType.DataType_Int64 : t == typeof(double) ? DataType.DataType_Double : DataType.DataType_String;
+                                if (cls is FeatureClass && string.Equals(reader.GetName(i), "GEOM", StringComparison.OrdinalIgnoreCase))
+                                {
+                                    geom = i;
+                                    continue;
+                                }
                                 var property = new DataPropertyDefinition(reader.GetName(i), "") { DataType = types[i] };
                                 cls.Properties.Add(property);
                                 if (string.Equals(property.Name, "ID", StringComparison.OrdinalIgnoreCase))
                                     cls.IdentityProperties.Add(property);
-                                if (string.Equals(property.Name, "GEOM", StringComparison.OrdinalIgnoreCase))
-                                    geom = i;
                             }
                             if (cls is FeatureClass feature)
                             {
-                                feature.GeometryProperty = new GeometricPropertyDefinition("Geometry", "") { GeometryTypes = 1 << kind };
+                                feature.GeometryProperty = new GeometricPropertyDefinition("GEOM", "") { GeometryTypes = 1 << kind };
                                 cls.Properties.Add(feature.GeometryProperty);
                             }
                             while (reader.Read())
                             {
                                 var row = new Dictionary<string, object>();
                                 for (int i = 0; i < reader.FieldCount; i++)
-                                    row[reader.GetName(i)] = reader.IsDBNull(i) ? null : ToType(types[i], reader.GetValue(i));
+                                    if (i != geom)
+                                        row[reader.GetName(i)] = reader.IsDBNull(i) ? null : ToType(types[i], reader.GetValue(i));
                                 // The text as stored, whatever the column's declared type (POINT reads as an integer).
                                 if (cls is FeatureClass && geom >= 0 && !reader.IsDBNull(geom))
-                                    row["Geometry"] = factory.GetFgf(factory.CreateGeometry(reader.GetString(geom)));
+                                    row["GEOM"] = factory.GetFgf(factory.CreateGeometry(reader.GetString(geom)));
                                 else if (cls is FeatureClass && row.TryGetValue("X", out object x) && row.TryGetValue("Y", out object y) && x != null && y != null)
-                                    row["Geometry"] = factory.GetFgf(factory.CreatePoint(factory.CreatePositionXY(Convert.ToDouble(x), Convert.ToDouble(y))));
+                                    row["GEOM"] = factory.GetFgf(factory.CreatePoint(factory.CreatePositionXY(Convert.ToDouble(x), Convert.ToDouble(y))));
                                 store.RowsOf(cls).Add(row);
                             }
                         }

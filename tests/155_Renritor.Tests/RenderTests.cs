@@ -170,7 +170,7 @@ namespace Renritor.Plot.Api.Tests
                             var reader = features.SelectFeatures(new OSGeo.MapGuide.MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), options);
                             string read_ = "";
                             while (reader.ReadNext())
-                                read_ += new OSGeo.MapGuide.MgWktReaderWriter().Write(new OSGeo.MapGuide.MgAgfReaderWriter().Read(reader.GetGeometry("Geometry"))) + "; ";
+                                read_ += new OSGeo.MapGuide.MgWktReaderWriter().Write(new OSGeo.MapGuide.MgAgfReaderWriter().Read(reader.GetGeometry("GEOM"))) + "; ";
                             reader.Close();
                             return read_;
                         };
