@@ -7,6 +7,7 @@ namespace Autodesk.AutoCAD.Customization
         {
             this.m_separators = new System.Collections.ArrayList();
             this.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed;
+            this.DrawItem += this.JeremyDrawItem;
             this.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
         }
     }
