@@ -452,7 +452,7 @@ namespace Autodesk.AutoCAD.Customization
                 return;
             string name = doc.Filename;
             foreach (string file in mru.ToArray())
-                if (string.Compare(file, name, true) == 0)
+                if (Util.IsEqualNoCase(file, name))
                     mru.Remove(file);
             mru.Insert(0, name);
             while (max > 0 && mru.Count > max)
