@@ -31,18 +31,23 @@ namespace Renritor.Web.Site.Tests
         public void FeatureEditingUpdateWritesAManholesPointBackToItsRow()
         {
             Browser browser = new Browser(site.BaseUrl);
-            string session = MapPageTests.OpenMap(browser);
-            Assert.Equal(string.Empty, browser.Get(string.Format(Query, session)));
             using (SqliteConnection connection = new SqliteConnection("Data Source=" + Path.Combine(site.OutFolder, Site.Service + ".db")))
-            using (SqliteCommand command = new SqliteCommand("SELECT X || ' ' || Y FROM WW_MANHOLE WHERE ID = 1", connection))
             {
                 connection.Open();
-                Assert.Equal("1010.0 2005.0", command.ExecuteScalar());
+                // MH-105, a manhole no pipe ends at, moved from 1260.5,2155.25 to 1266.25,2149.5.
+                new SqliteCommand("INSERT INTO WW_MANHOLE (ID, NAME, X, Y, GEOM) VALUES (105, 'MH-105', 1260.5, 2155.25, 'POINT (1260.5 2155.25)')", connection).ExecuteNonQuery();
+                string session = MapPageTests.OpenMap(browser);
+                Assert.Equal(string.Empty, browser.Get("featureeditingupdate.aspx?mapname=Wastewater&session=" + session + "&id=105&geometry=POINT(1266.25%202149.5)&layername=Manholes"));
+                Assert.Equal("1266.25|2149.5|POINT (1266.25 2149.5)", new SqliteCommand("SELECT X || '|' || Y || '|' || GEOM FROM WW_MANHOLE WHERE ID = 105", connection).ExecuteScalar());
+                // The map finds it at its new place: a dimension line's end near it snaps to it, one near its old place stays
+                // where it was drawn.
+                string layer = MapPageTests.DrawDimensionLine(browser, session, "1262,2156,1265,2150");
+                Assert.Equal(new[] { "LINESTRING (1262 2156, 1266.25 2149.5)" }, MapPageTests.Features(session, layer));
+                // A layer of another provider (the session's marker layer, an SDF feature source) is written through the feature service.
+                browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1050,2050&ZOOMTO=false");
+                Assert.Equal(string.Empty, browser.Get("featureeditingupdate.aspx?mapname=Wastewater&session=" + session + "&id=1&geometry=POINT(1051%202051)&layername=symbolMarker"));
+                Assert.Equal(new[] { "POINT (1051 2051)" }, MapPageTests.Features(session, "symbolMarker"));
             }
-            // A layer of another provider (the session's marker layer, an SDF feature source) is written through the feature service.
-            browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1050,2050&ZOOMTO=false");
-            Assert.Equal(string.Empty, browser.Get("featureeditingupdate.aspx?mapname=Wastewater&session=" + session + "&id=1&geometry=POINT(1051%202051)&layername=symbolMarker"));
-            Assert.Equal(new[] { "POINT (1051 2051)" }, MapPageTests.Features(session, "symbolMarker"));
         }
     }
 }

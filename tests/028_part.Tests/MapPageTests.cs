@@ -81,8 +81,25 @@ namespace Renritor.Web.Site.Tests
             Browser browser = new Browser(site.BaseUrl);
             Assert.Contains("SetWebStatusMsg('ExecuteNotLogIn');", browser.Get("dimensioninginner.aspx"));
             string session = OpenMap(browser);
+            // The viewer's digitized line, each end within the snap radius (5 m) of a manhole of the map's Manholes layer
+            // (MH-001 at 1000,2000, MH-002 at 1050,2000).
+            string layer = DrawDimensionLine(browser, session, "1002,2001,1048,1999");
+            // The line, snapped onto the manholes, its arrows and label on session layers of the map.
+            Assert.Equal(new[] { "LINESTRING (1000 2000, 1050 2000)" }, Features(session, layer));
+            string[] arrows = Features(session, layer + "_ArrowLayer");
+            Assert.Equal(2, arrows.Length);
+            Assert.Contains(", 1050 2000, ", arrows[0]);
+            Assert.Contains(", 1000 2000, ", arrows[1]);
+            Assert.Equal(new[] { "POINT (1025 2000.5)" }, Features(session, layer + "_LabelLayer"));
+        }
+
+        /// <summary>
+        /// A dimension line digitized in the viewer (dimensionInfo: kind, point count and the points' coordinates) drawn by
+        /// dimensioninginner.aspx on a new layer Sewer, snapping on (5 m) as the page has it: the line's layer.
+        /// </summary>
+        internal static string DrawDimensionLine(Browser browser, string session, string points)
+        {
             string page = browser.Get("dimensioninginner.aspx");
-            // Snapping on, as the page has it.
             Dictionary<string, string> fields = new Dictionary<string, string>
             {
                 { "rblLineMarking", "DimensionLine" }, { "ckbSnap", "on" }, { "tbSnapRatio", "5" }, { "listPattern", "Solid" },
@@ -92,18 +109,9 @@ namespace Renritor.Web.Site.Tests
             Assert.Contains("<option selected=\"selected\" value=\"Sewer\">Sewer</option>", page);
             fields.Remove("btnNew");
             fields["listDrawlayers"] = "Sewer";
-            // The viewer's digitized line: kind, point count and the points' coordinates, each end within the snap radius
-            // (5 m) of a manhole of the map's Manholes layer (MH-001 at 1000,2000, MH-002 at 1050,2000).
-            fields["dimensionInfo"] = "LineString,2,1002,2001,1048,1999";
+            fields["dimensionInfo"] = "LineString,2," + points;
             Assert.Contains("SetWebStatusMsg('');", browser.Post("dimensioninginner.aspx", page, fields));
-            // The line, snapped onto the manholes, its arrows and label on session layers of the map.
-            string layer = "Dimensioning_" + session + "_DimensionLine_Sewer";
-            Assert.Equal(new[] { "LINESTRING (1000 2000, 1050 2000)" }, Features(session, layer));
-            string[] arrows = Features(session, layer + "_ArrowLayer");
-            Assert.Equal(2, arrows.Length);
-            Assert.Contains(", 1050 2000, ", arrows[0]);
-            Assert.Contains(", 1000 2000, ", arrows[1]);
-            Assert.Equal(new[] { "POINT (1025 2000.5)" }, Features(session, layer + "_LabelLayer"));
+            return "Dimensioning_" + session + "_DimensionLine_Sewer";
         }
 
         [Fact]
