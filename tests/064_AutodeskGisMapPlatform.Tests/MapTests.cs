@@ -64,9 +64,10 @@ public class MapTests
 
     // Manholes (depth 1.2 at 1000,2000; 1.8 at 1020,2000; 2.1 at 1000,2040; 1.4 at 1060,2080) shown by a layer whose
     // definition filters DEPTH > 1.5: the layer's entity stands at the centre of the two it shows, 1010,2020 (that of
-    // all four is 1030,2040).
+    // all four is 1030,2040). Its labels, the depths 4 m high on the ground, in a drawing in US survey feet: none at
+    // the screen point of the hidden 1.2, the 1.8 13.123 ft high (4 / 0.3048006) at its own.
     [Fact]
-    public void AFilteredLayersEntityStandsAtTheCentreOfTheFeaturesItShows()
+    public void AFilteredLayersEntityAndLabelsAreThoseOfTheFeaturesItShows()
     {
         string folder = "Library://Sewer" + Guid.NewGuid().ToString("N") + "/";
         var source = new MgResourceIdentifier(folder + "Manholes.FeatureSource");
@@ -93,17 +94,28 @@ public class MapTests
         Features.UpdateFeatures(source, commands, false);
         var definition = new MgResourceIdentifier(folder + "DeepManholes.LayerDefinition");
         Resources.SetResource(definition, new MgByteReader("<LayerDefinition><VectorLayerDefinition><ResourceId>" + folder + "Manholes.FeatureSource</ResourceId>"
-            + "<FeatureName>Sewer:Manholes</FeatureName><Filter>DEPTH &gt; 1.5</Filter></VectorLayerDefinition></LayerDefinition>", MgMimeType.Xml), null);
+            + "<FeatureName>Sewer:Manholes</FeatureName><Filter>DEPTH &gt; 1.5</Filter><VectorScaleRange><PointTypeStyle><PointRule><Label>"
+            + "<Unit>Meters</Unit><SizeContext>MappingUnits</SizeContext><SizeY>4</SizeY><Text>DEPTH</Text></Label></PointRule></PointTypeStyle>"
+            + "</VectorScaleRange></VectorLayerDefinition></LayerDefinition>", MgMimeType.Xml), null);
 
         Point3d position = Point3d.Origin;
+        AcMapLabelInfoCollection hidden = null, shown = null;
         InDrawing(() =>
         {
+            Autodesk.Gis.Map.HostMapApplicationServices.Application.ActiveProject.Projection = "XY-FT";
+            Application.DocumentManager.MdiActiveDocument.Editor.SetCurrentView(new ViewTableRecord { CenterPoint = new Point2d(1010, 2000), Width = 1024, Height = 768 });
             AcMapLayer layer = AcMapLayer.Create(definition, Resources);
             AcMapMap.GetCurrentMap().GetLayers().Add(layer);
             Database database = Application.DocumentManager.MdiActiveDocument.Database;
             using (Transaction transaction = database.TransactionManager.StartTransaction())
                 position = ((DBPoint)transaction.GetObject(AcMapFeatureEntityService.GetBulkEntity(layer), OpenMode.ForRead)).Position;
+            hidden = MapExtensions.GetTextInfoFromLocation(502, 384);
+            shown = MapExtensions.GetTextInfoFromLocation(522, 384);
         });
         Assert.Equal(new Point3d(1010, 2020, 0), position);
+        Assert.Equal(0, hidden.GetCount());
+        Assert.Equal(1, shown.GetCount());
+        Assert.Equal("1.8", shown.GetItem(0).GetText());
+        Assert.Equal(13.123, shown.GetItem(0).GetTextHeight(), 3);
     }
 }

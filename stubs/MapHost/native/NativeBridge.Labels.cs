@@ -1,7 +1,7 @@
 // Stand-in for the map add-on's native engine: the labels of the current map at a point of the screen.
 // The stand-in draws each label of a visible layer (its layer definition's Label: the Text expression, a
-// property name or a quoted literal, the height SizeY in its Unit and SizeContext) at the centre of its
-// feature's geometry, level, on the drawing's view (CadHost's display of a fixed size).
+// property name or a quoted literal, the height SizeY in its Unit and SizeContext) at the centre of the
+// geometry of each feature its filter selects, level, on the drawing's view (CadHost's display of a fixed size).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -41,24 +41,23 @@ namespace MapHost
                 XElement label = XDocument.Parse(ResourceService.GetResourceContent(engineLayer.GetLayerDefinition()).ToString())
                     .Descendants().FirstOrDefault(e => e.Name.LocalName == "Label" && e.Elements().Any(t => t.Name.LocalName == "Text"));
                 if (label != null)
-                    labels.AddRange(LabelsAt(engineLayer, label, x, y, perPixel));
+                    labels.AddRange(LabelsAt(engineLayer, label, x, y, perPixel, MetersPerUnit(CurrentMap.Project)));
             }
             return Handle(labels, Platform + "Internal.AcMapLabelInfoCollection");
         }
 
-        private static IEnumerable<EngineLabel> LabelsAt(MgLayerBase layer, XElement label, double x, double y, double perPixel)
+        private static IEnumerable<EngineLabel> LabelsAt(MgLayerBase layer, XElement label, double x, double y, double perPixel, double metresPerUnit)
         {
             Func<string, string> value = name => (string)label.Elements().FirstOrDefault(e => e.Name.LocalName == name);
             string expression = value("Text").Trim();
-            // The height in its unit, on the screen (device units) or on the ground (mapping units, the
-            // drawing's unit taken as metres).
+            // The height in its unit, on the screen (device units) or on the ground (mapping units, in
+            // the drawing's units).
             double height = double.Parse(value("SizeY") ?? "0.3", CultureInfo.InvariantCulture);
             double[] metres = { 0.0254 / 72, 0.0254, 0.001, 0.01, 1, 0.3048, 1000 };
             int unit = Array.IndexOf(new[] { "Points", "Inches", "Millimeters", "Centimeters", "Meters", "Feet", "Kilometers" }, value("Unit") ?? "Points");
             height *= metres[Math.Max(0, unit)];
-            if (value("SizeContext") != "MappingUnits")
-                height *= 96 / 0.0254 * perPixel;
-            MgFeatureReader reader = FeatureService.SelectFeatures(new MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), null);
+            height *= value("SizeContext") != "MappingUnits" ? 96 / 0.0254 * perPixel : 1 / metresPerUnit;
+            MgFeatureReader reader = SelectShown(layer);
             string geometry = reader.GetClassDefinition().GetDefaultGeometryPropertyName();
             var agf = new MgAgfReaderWriter();
             var found = new List<EngineLabel>();

@@ -406,11 +406,7 @@ namespace MapHost
 
         internal static MgEnvelope Extents(MgLayerBase layer)
         {
-            var options = new MgFeatureQueryOptions();
-            if (layer.GetLayerDefinition() != null)
-                options.SetFilter((string)XDocument.Parse(ResourceService.GetResourceContent(layer.GetLayerDefinition()).ToString()).Root.Elements().First()
-                    .Elements().FirstOrDefault(e => e.Name.LocalName == "Filter"));
-            MgFeatureReader reader = FeatureService.SelectFeatures(new MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), options);
+            MgFeatureReader reader = SelectShown(layer);
             string geometry = reader.GetClassDefinition().GetDefaultGeometryPropertyName();
             double minX = double.MaxValue, minY = double.MaxValue, maxX = double.MinValue, maxY = double.MinValue;
             var agf = new MgAgfReaderWriter();
@@ -429,6 +425,16 @@ namespace MapHost
                 reader.Close();
             }
             return minX > maxX ? new MgEnvelope() : new MgEnvelope(minX, minY, maxX, maxY);
+        }
+
+        /// <summary>The layer's features that its definition's filter selects.</summary>
+        internal static MgFeatureReader SelectShown(MgLayerBase layer)
+        {
+            var options = new MgFeatureQueryOptions();
+            if (layer.GetLayerDefinition() != null)
+                options.SetFilter((string)XDocument.Parse(ResourceService.GetResourceContent(layer.GetLayerDefinition()).ToString()).Root.Elements().First()
+                    .Elements().FirstOrDefault(e => e.Name.LocalName == "Filter"));
+            return FeatureService.SelectFeatures(new MgResourceIdentifier(layer.GetFeatureSourceId()), layer.GetFeatureClassName(), options);
         }
 
         [NativeEntry("CSharp_AcMapLayer_ZoomToLayer")]
