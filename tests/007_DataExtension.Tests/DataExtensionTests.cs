@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -157,20 +158,49 @@ public class DataExtensionTests
         Pick(grid.GetRow(0).ComboBoxSecondary, "Parcel");
     }
 
+    /// <summary>Opens a drop-down list with a click and clicks its item in the list that drops down.</summary>
+    static void ClickItem(JoinsForm dialog, ComboBox box, string text)
+    {
+        Pointer.Click(dialog, box);
+        var list = (Control)typeof(ComboBox).GetField("listbox_ctrl", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(box);
+        Assert.True(list.Visible, box.Name + " did not drop down");
+        int index = box.Items.Cast<object>().Select(i => i.ToString()).ToList().IndexOf(text);
+        Pointer.Click(list, list.PointToScreen(new Point(list.ClientSize.Width / 2, index * box.ItemHeight + box.ItemHeight / 2 + 1)));
+    }
+
+    /// <summary>The secondary table picked in the tree that drops down, then the key pair in the grid, with the pointer.</summary>
+    static void ClickOwnersOnParcel(JoinsForm dialog)
+    {
+        var tree = Field<DataNameComboBoxTree>(dialog, "SecondaryDataTableComboBoxTree");
+        Pointer.Click(dialog, tree.Controls.OfType<Button>().Single());
+        var view = (TreeView)typeof(Autodesk.Gis.Map.UI.ComboBoxTree).GetField("m_tree", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(tree);
+        TreeNode node = view.Nodes.Cast<TreeNode>().Single(n => n.Text == "Owners");
+        Pointer.Click(view.Parent, view, node, TreeViewHitTestLocations.PlusMinus);
+        node = node.Nodes.Cast<TreeNode>().Single(n => n.Text == "Default");
+        Pointer.Click(view.Parent, view, node, TreeViewHitTestLocations.PlusMinus);
+        Pointer.Click(view.Parent, view, node.Nodes.Cast<TreeNode>().Single(n => n.Text == "Owners"), TreeViewHitTestLocations.Label);
+        var grid = Field<JoinSecondaryKeyComboBoxGrid>(dialog, "JoinSecondaryKeyComboBoxGrid");
+        ClickItem(dialog, grid.GetRow(0).ComboBoxPrimary, "ID");
+        ClickItem(dialog, grid.GetRow(0).ComboBoxSecondary, "Parcel");
+    }
+
+    // MapDefineJoin's dialog, laid out, used with the pointer alone: the secondary table picked in the tree that drops
+    // down, the key pair in the grid's lists, one-to-many clicked (left outer is the default), OK clicked.
     [Fact]
     public void DefineJoinStoresTheJoinInTheClassExtension()
     {
-        bool okEnabled = false;
+        bool oneToMany = false;
         AnswerJoinDialog(dialog =>
         {
-            JoinOwnersOnParcel(dialog);
-            Field<RadioButton>(dialog, "LeftOuterJoinRadioButton").Checked = true;
-            var ok = Field<Button>(dialog, "btnOK");
-            okEnabled = ok.Enabled;
-            ok.PerformClick();
+            Pointer.AssertLaidOut(dialog);
+            ClickOwnersOnParcel(dialog);
+            Pointer.Click(dialog, Field<RadioButton>(dialog, "OneToManyRadioButton"));
+            oneToMany = Field<RadioButton>(dialog, "OneToManyRadioButton").Checked;
+            Pointer.AssertLaidOut(dialog);
+            Pointer.Click(dialog, Field<Button>(dialog, "btnOK"));
         });
         string output = Run(File.ReadAllText(Path.Combine(Path.GetDirectoryName(Plugin), "samples", "MapDefineJoin.txt")));
-        Assert.True(okEnabled, output);
+        Assert.True(oneToMany, output);
 
         Extension extension = Parcels().Extensions.Single(x => x.Name == "ParcelsExtension");
         Assert.Equal("Default:Parcels", extension.FeatureClass);
@@ -179,28 +209,29 @@ public class DataExtensionTests
         Assert.Equal(Folder + "Owners.FeatureSource", join.ResourceId);
         Assert.Equal("Default:Owners", join.AttributeClass);
         Assert.Equal(RelateTypeEnum.LeftOuter, join.RelateType);
+        Assert.False(join.ForceOneToOne);
         Assert.Equal(("ID", "Parcel"), (join.RelatePropertys.Single().FeatureClassProperty, join.RelatePropertys.Single().AttributeClassProperty));
 
-        // MapAppendJoin and MapEditJoin on the extension a map layer shows: a second join to Owners, one-to-many, is
+        // MapAppendJoin and MapEditJoin on the extension a map layer shows: a second join to Owners, one-to-one, is
         // appended; the edit dialog shows the first as stored.
         AnswerJoinDialog(dialog =>
         {
             JoinOwnersOnParcel(dialog);
-            Field<RadioButton>(dialog, "OneToManyRadioButton").Checked = true;
             Field<Button>(dialog, "btnOK").PerformClick();
         });
         var features = new List<string>();
         output = RunWithExtensionLayer("MapAppendJoin\nParcels\nParcelsExtension\n", features, "ID", "Name", "OwnersName", "Owners2Name");
         Assert.Equal(new[] { "Owners", "Owners2" }, Parcels().Extensions.Single(x => x.Name == "ParcelsExtension").AttributeRelates.Select(r => r.Name).ToArray());
         // The layer over the extension reads the parcels (left outer join) with their owners of both joins: the first
-        // join one-to-one (the dialog's default), its first owner; the second one-to-many, a row per owner.
-        Assert.Equal(new[] { "1 North Ann Ann", "1 North Ann Bob", "2 South - -" }, features);
+        // join one-to-many, a row per owner; the second one-to-one (the dialog's default), its first owner.
+        Assert.Equal(new[] { "1 North Ann Ann", "1 North Bob Ann", "2 South - -" }, features);
 
         bool shown = false;
         AnswerJoinDialog(dialog =>
         {
             Assert.Equal("Owners", ((Autodesk.Gis.Map.DataTableDataName)Field<DataNameComboBoxTree>(dialog, "SecondaryDataTableComboBoxTree").SelectedDataName).DataTable);
             Assert.True(Field<RadioButton>(dialog, "LeftOuterJoinRadioButton").Checked);
+            Assert.True(Field<RadioButton>(dialog, "OneToManyRadioButton").Checked);
             var pair = (string[])Field<JoinSecondaryKeyComboBoxGrid>(dialog, "JoinSecondaryKeyComboBoxGrid").SelectedAttributesPairs[0];
             Assert.Equal(new[] { "ID", "Parcel" }, pair);
             shown = true;

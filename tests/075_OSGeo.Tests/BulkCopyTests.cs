@@ -105,36 +105,6 @@ public class BulkCopyTests
         return folder + "/" + name;
     }
 
-    static readonly MethodInfo WndProc = typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance);
-
-    static void Send(Control c, int msg, int wParam, Point at)
-    {
-        WndProc.Invoke(c, new object[] { Message.Create(c.Handle, msg, (IntPtr)wParam, (IntPtr)((at.Y << 16) | (at.X & 0xFFFF))) });
-    }
-
-    /// <summary>Clicks the window where a user sees the point (screen), on the control the pointer reaches there.</summary>
-    static void Click(Control window, Point screen)
-    {
-        Assert.True(window.ClientRectangle.Contains(window.PointToClient(screen)), "outside the window: " + screen);
-        Control c = window;
-        for (Control k; (k = c.GetChildAtPoint(c.PointToClient(screen), GetChildAtPointSkip.Invisible)) != null; c = k) { }
-        Send(c, 0x201, 1, c.PointToClient(screen));
-        Send(c, 0x202, 0, c.PointToClient(screen));
-    }
-
-    static void Click(Control window, Control control)
-    {
-        Click(window, control.PointToScreen(new Point(control.Width / 2, control.Height / 2)));
-    }
-
-    /// <summary>Clicks a node's plus box, check box or text in its tree.</summary>
-    static void Click(Control window, TreeView tree, TreeNode node, TreeViewHitTestLocations where)
-    {
-        int y = node.Bounds.Y + node.Bounds.Height / 2;
-        int x = Enumerable.Range(0, tree.ClientSize.Width).First(i => tree.HitTest(i, y).Location == where && tree.HitTest(i, y).Node == node);
-        Click(window, tree.PointToScreen(new Point(x + 2, y)));
-    }
-
     static T Find<T>(Control owner, string name) where T : Control
     {
         return owner.Controls.Find(name, true).OfType<T>().Single();
@@ -144,26 +114,26 @@ public class BulkCopyTests
     static void PickSource(Form form, string group, string name)
     {
         var picker = Find<Autodesk.Gis.Map.UI.ComboBoxTree>(form, "sourceConnectionName");
-        Click(form, picker.Controls.OfType<Button>().Single());
+        Pointer.Click(form, picker.Controls.OfType<Button>().Single());
         var tree = (TreeView)typeof(Autodesk.Gis.Map.UI.ComboBoxTree).GetField("m_tree", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(picker);
         TreeNode groupNode = tree.Nodes.Cast<TreeNode>().Single(n => n.Text == group);
-        Click(tree.Parent, tree, groupNode, TreeViewHitTestLocations.PlusMinus);
-        Click(tree.Parent, tree, groupNode.Nodes.Cast<TreeNode>().Single(n => n.Text == name), TreeViewHitTestLocations.Label);
+        Pointer.Click(tree.Parent, tree, groupNode, TreeViewHitTestLocations.PlusMinus);
+        Pointer.Click(tree.Parent, tree, groupNode.Nodes.Cast<TreeNode>().Single(n => n.Text == name), TreeViewHitTestLocations.Label);
     }
 
     /// <summary>Checks the source node, picks the target with the keyboard (arrow keys) and starts the copy.</summary>
     static void CheckPickTargetAndCopy(Form form, TreeNode check, string target)
     {
         var tree = Find<CheckBoxTreeView>(form, "sourceTreeView");
-        Click(form, tree, check, TreeViewHitTestLocations.StateImage);
+        Pointer.Click(form, tree, check, TreeViewHitTestLocations.StateImage);
         var combo = Find<ComboBox>(form, "targetConnectionName");
-        Click(form, combo);
+        Pointer.Click(form, combo);
         Keys key = combo.Items.IndexOf(target) < combo.SelectedIndex ? Keys.Up : Keys.Down;
         for (int i = 0; i < combo.Items.Count && (string)combo.SelectedItem != target; i++)
-            Send(combo, 0x100, (int)key, Point.Empty);
-        Send(combo, 0x100, (int)Keys.Enter, Point.Empty);
+            Pointer.Send(combo, 0x100, (int)key, Point.Empty);
+        Pointer.Send(combo, 0x100, (int)Keys.Enter, Point.Empty);
         Assert.Equal(target, combo.SelectedItem);
-        form.BeginInvoke((Action)(() => Click(form, Find<Button>(form, "startCopyButton"))));
+        form.BeginInvoke((Action)(() => Pointer.Click(form, Find<Button>(form, "startCopyButton"))));
     }
 
     static string[] Names(IConnection store, string className)
@@ -198,7 +168,7 @@ public class BulkCopyTests
         {
             Form warning = open(forms, "BulkCopyStartWarningDialog");
             if (warning != null)
-                Click(warning, Find<Button>(warning, "okButton"));
+                Pointer.Click(warning, Find<Button>(warning, "okButton"));
             return warning != null;
         };
         Func<Form[], bool> result = forms =>
@@ -207,7 +177,7 @@ public class BulkCopyTests
             if (dialog != null)
             {
                 copied.Add(Find<Label>(dialog, "message").Text);
-                Click(dialog, Find<Button>(dialog, "okButton"));
+                Pointer.Click(dialog, Find<Button>(dialog, "okButton"));
             }
             return dialog != null;
         };
@@ -242,7 +212,7 @@ public class BulkCopyTests
             closeAfter.Start();
             if (closeAfter.ElapsedMilliseconds < 500) return false;
             Form form = open(forms, "BulkCopyForm");
-            Click(form, Find<Button>(form, "closeButton"));
+            Pointer.Click(form, Find<Button>(form, "closeButton"));
             return true;
         });
         // A step not reached within a minute (an error shown instead) closes the windows, the last first.
