@@ -143,11 +143,20 @@ public class DataGridTests
         return output.ToString();
     }
 
+    // The palette laid out: the grid between the tool strips (its header row and first row shown), the row count bar
+    // at the bottom.
     [Fact]
     public void PlusMapDataGridShowsTheFeaturesOfTheClass()
     {
         string[] names = null;
-        string output = Run(File.ReadAllText(Path.Combine(Samples, "MapDataGridPlus.txt")), form => names = Column(form, "Name"));
+        string output = Run(File.ReadAllText(Path.Combine(Samples, "MapDataGridPlus.txt")), form =>
+        {
+            names = Column(form, "Name");
+            Pointer.AssertLaidOut(form.FindForm());
+            var bottom = (ToolStrip)typeof(GridForm).GetField("toolStripBottom", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+            Assert.Equal(form.ClientSize.Height, bottom.Bottom);
+            Assert.Equal("Row", bottom.Items[0].Text);
+        });
         Assert.Equal(new[] { "Oak Lane", "Mill Road", "Oakwood" }, names);
         Assert.Contains("StringMapDataGridCmdPromptFeatureSource", output);
     }

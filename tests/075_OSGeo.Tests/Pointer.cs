@@ -40,7 +40,7 @@ static class Pointer
     }
 
     /// <summary>Every visible control lies inside its container's client area, covers no visible sibling, and a button
-    /// or label has text.</summary>
+    /// or label has text (a tool strip places its own items, what does not fit in its overflow drop-down).</summary>
     public static void AssertLaidOut(Control container)
     {
         Control[] shown = container.Controls.Cast<Control>().Where(c => c.Visible).ToArray();
@@ -50,7 +50,8 @@ static class Pointer
             Control covered = shown.FirstOrDefault(d => d != c && d.Bounds.IntersectsWith(c.Bounds));
             Assert.True(covered == null, c.Name + " covers " + covered?.Name);
             Assert.True(!(c is ButtonBase || c is Label) || c.Text.Trim().Length > 0, c.Name + " has no text");
-            AssertLaidOut(c);
+            if (!(c is ToolStrip))
+                AssertLaidOut(c);
         }
     }
 }

@@ -21,6 +21,10 @@ namespace Autodesk.Gis.Map.DataGrid.UI
             // The designer holds a plain combo box where the data tree stands.
             toolStripComboBoxData = new DataViewComboBoxTreeStrip();
             toolStripComboBoxData.Name = toolStripComboBox.Name;
+            // It takes the designer's width (a tool strip under Mono sizes a hosted control by its preferred size, which
+            // its minimum size holds).
+            toolStripComboBoxData.Size = toolStripComboBox.Size;
+            toolStripComboBoxData.Control.MinimumSize = new System.Drawing.Size(toolStripComboBox.Width, 0);
             int index = toolStripTop.Items.IndexOf(toolStripComboBox);
             toolStripTop.Items.Remove(toolStripComboBox);
             toolStripTop.Items.Insert(index, toolStripComboBoxData);
