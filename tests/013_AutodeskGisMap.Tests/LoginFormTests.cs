@@ -17,6 +17,7 @@ public class LoginFormTests
         return form.ShowDialog();
     }
 
+    // The form laid out, its captions shown (labels 17 high), filled in and confirmed.
     [Fact]
     public void ConnectionLoginFormReturnsTheEnteredCredentials()
     {
@@ -25,6 +26,7 @@ public class LoginFormTests
             bool okBeforeTyping = true;
             var result = ShowAndDo(form, () =>
             {
+                Pointer.AssertLaidOut(form);
                 okBeforeTyping = Get<Button>(form, "buttonOK").Enabled;
                 Get<TextBox>(form, "textBoxUserName").Text = "  alice ";
                 Get<TextBox>(form, "textBoxPassword").Text = "s3cret";

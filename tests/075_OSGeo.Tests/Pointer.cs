@@ -40,7 +40,8 @@ static class Pointer
     }
 
     /// <summary>Every visible control lies inside its container's client area, covers no visible sibling, and a button
-    /// or label has text (a tool strip places its own items, what does not fit in its overflow drop-down).</summary>
+    /// or label has text, a label tall enough for Mono to draw it (17); a tool strip places its own items, what does not
+    /// fit in its overflow drop-down.</summary>
     public static void AssertLaidOut(Control container)
     {
         Control[] shown = container.Controls.Cast<Control>().Where(c => c.Visible).ToArray();
@@ -50,6 +51,7 @@ static class Pointer
             Control covered = shown.FirstOrDefault(d => d != c && d.Bounds.IntersectsWith(c.Bounds));
             Assert.True(covered == null, c.Name + " covers " + covered?.Name);
             Assert.True(!(c is ButtonBase || c is Label) || c.Text.Trim().Length > 0, c.Name + " has no text");
+            Assert.True(!(c is Label) || c.Height >= 17, c.Name + " is " + c.Height + " high");
             if (!(c is ToolStrip))
                 AssertLaidOut(c);
         }
