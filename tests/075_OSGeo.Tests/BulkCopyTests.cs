@@ -252,6 +252,36 @@ public class BulkCopyTests
         Assert.Equal(2, copied.Count);
     }
 
+    // The progress dialog as the window shows it at a copy (its load makes its client area 258 x 92): laid out while
+    // the schema is applied and while the data is copied; Cancel clicked, its warning answered Yes, the copy is told.
+    [Fact]
+    public void TheProgressDialogHoldsCancelAndACancelConfirmedReachesTheCopy()
+    {
+        var dialog = new OSGeo.Map.BulkCopyManager.Dialog.BulkCopyProgressDialog();
+        bool cancelled = false;
+        dialog.CopyCancelled += (s, e) => cancelled = true;
+        var timer = new Timer { Interval = 100 };
+        timer.Tick += (s, e) =>
+        {
+            Form warning = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "BulkCopyCancelWarningDialog");
+            if (warning != null)
+                Pointer.Click(warning, Find<Button>(warning, "yesButton"));
+        };
+        dialog.Shown += (s, e) =>
+        {
+            Assert.Equal(new Size(258, 92), dialog.ClientSize);
+            Pointer.AssertLaidOut(dialog);
+            dialog.StartCopyData();
+            Pointer.AssertLaidOut(dialog);
+            timer.Start();
+            Pointer.Click(dialog, Find<Button>(dialog, "btnCancel"));
+        };
+        DialogResult result = dialog.ShowDialog();
+        timer.Dispose();
+        Assert.Equal(DialogResult.Yes, result);
+        Assert.True(cancelled);
+    }
+
     [Fact]
     public void ExecuteMakesTheMappedClassInTheTargetAndCopiesTheFeaturesAndTheSavedMappingReadsBack()
     {
