@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Collections.Specialized;
 using System.IO;
 using System.Linq;
@@ -57,10 +58,10 @@ public class SchemaEditorTests
 
     /// <summary>Opens the editor on the data store's schemas as the add-on does (its Apply applies the
     /// edited schemas to the data store), runs the steps while it shows, and closes it with OK.</summary>
-    static void Edit(IConnection conn, Action<SchemaEditorForm> steps)
+    static void Edit(IConnection conn, Action<SchemaEditorForm> steps, string provider = "OSGeo.SDF.3.6")
     {
         FeatureSchemaCollection schemas = ((IDescribeSchema)conn.CreateCommand(CommandType.CommandType_DescribeSchema)).Execute();
-        SchemaEditorForm form = SchemaEditorForm.EditSchemaInstance("OSGeo.SDF.3.6", schemas.UnmanagedObject, IntPtr.Zero,
+        SchemaEditorForm form = SchemaEditorForm.EditSchemaInstance(provider, schemas.UnmanagedObject, IntPtr.Zero,
             IntPtr.Zero, IntPtr.Zero, IntPtr.Zero, new NameValueCollection(), null, "site");
         EventHandler apply = (s, e) =>
         {
@@ -133,6 +134,76 @@ public class SchemaEditorTests
     static FeatureSchema Described(IConnection conn)
     {
         return ((IDescribeSchema)conn.CreateCommand(CommandType.CommandType_DescribeSchema)).Execute()["Land"];
+    }
+
+    /// <summary>Every visible control lies inside its container's client area, no two visible
+    /// siblings overlap, and buttons and labels show a caption Mono can draw.</summary>
+    static void AssertLaidOut(Control container)
+    {
+        List<Control> shown = container.Controls.Cast<Control>().Where(c => c.Visible).ToList();
+        foreach (Control c in shown)
+        {
+            Assert.True(container.ClientRectangle.Contains(c.Bounds), c.Name + " " + c.Bounds + " outside " + container.Name + " " + container.ClientRectangle);
+            if (c is ButtonBase || c is Label)
+                Assert.True(c.Text.Trim().Length > 0 && c.Height >= 17, c.Name + " '" + c.Text + "' " + c.Height);
+            Control other = shown.FirstOrDefault(o => o != c && o.Bounds.IntersectsWith(c.Bounds));
+            Assert.True(other == null, c.Name + " " + c.Bounds + " overlaps " + other?.Name + " " + other?.Bounds);
+            if (c is Panel || c is TabControl || c is SplitContainer || c is UserControl)
+                AssertLaidOut(c);
+        }
+    }
+
+    /// <summary>The editor and the panels its actions open (welcome, schema, class, a new data store under a
+    /// service as the new action makes it, the save-as panel as its action makes it from the host's data stores,
+    /// connect), an RDBMS class's physical page, and the value list editor of the property grid.</summary>
+    [Fact]
+    public void TheEditorAndThePanelsItsActionsOpenAreLaidOut()
+    {
+        IConnection conn = MakeStore(Path.Combine(Path.GetTempPath(), "gm-" + Guid.NewGuid().ToString("N") + ".sdf"));
+        Edit(conn, form =>
+        {
+            AssertLaidOut(form);
+            Select(form, Node(form, "Land"));
+            AssertLaidOut(form);
+            Select(form, Node(form, "Land", "Parcels"));
+            AssertLaidOut(form);
+            var store = (ItemTreeNode)Field<TreeView>(form, "treeViewSchemas").Nodes[0];
+            var service = new Service(store.Item, "Service", "Service", "");
+            var rollback = (Autodesk.GeoSpatialManager.GMSchemaEditor.Action.RollbackHandler)(() => { });
+            var commit = (Autodesk.GeoSpatialManager.GMSchemaEditor.Action.CommitHandler)(a => true);
+            var serviceNode = (ServiceNode)service.CreateTreeNode();
+            store.Nodes.Add(serviceNode);
+            new NewActionVisitor(form).VisitService(serviceNode, ActionMode.EXECUTE, rollback, commit);
+            AssertLaidOut(form);
+            form.RemoveUserControl(Panel(form), true);
+            BaseControl save = new SchemaSaveAsDataStore(form, (Schema)Node(form, "Land").Item, rollback, commit, new List<DataStore> { (DataStore)store.Item });
+            form.DisplayDialog(ref save);
+            AssertLaidOut(form);
+            form.RemoveUserControl(Panel(form), true);
+            new ConnectAction(form, store.Item, store).MainExecute();
+            AssertLaidOut(form);
+            Click(Panel(form).CancelButton);
+            form.Close();
+        });
+        // An RDBMS provider's class panel has a second page, its physical mapping.
+        Edit(conn, form =>
+        {
+            Select(form, Node(form, "Land", "Parcels"));
+            TabControl tabs = Field<TabControl>(Panel(form), "tabControl1");
+            tabs.SelectedIndex = 1;
+            AssertLaidOut(form);
+            form.Close();
+        }, "Autodesk.Oracle.3.6");
+        using (var list = new StringListEditorForm(DataType.DataType_String, 40, true))
+        {
+            System.Exception failure = null;
+            list.Shown += (s, e) => list.BeginInvoke((MethodInvoker)(() =>
+            {
+                try { AssertLaidOut(list); } catch (System.Exception ex) { failure = ex; } finally { list.Close(); }
+            }));
+            list.ShowDialog();
+            if (failure != null) throw failure;
+        }
     }
 
     [Fact]
