@@ -43,6 +43,8 @@ namespace Autodesk.Map.Metadata.Common.UI
             _navigator.DeleteItem = null; // the owner decides what a delete does
             _delete.Click += (s, e) => { if (DeletingItem != null) DeletingItem(this, EventArgs.Empty); };
             _navigator.BindingSource = _source;
+            // The record added is the current one (Mono's AddNew over a List<T> leaves Position where it was).
+            _navigator.AddNewItem.Click += (s, e) => { if (_source.Count > 0) _source.Position = _source.Count - 1; };
             _navigator.Dock = DockStyle.Fill;
             // Mono raises PositionChanged with Position -1 while the data source is set: no record is current then.
             _source.PositionChanged += (s, e) => { if (PositionChange != null && _source.Position >= 0) PositionChange(this, EventArgs.Empty); };

@@ -105,7 +105,8 @@ public class FGDCHandlerTests
     }
 
     /// <summary>The contact row's text opens the contact editor (a citation row's the same way); the address page's
-    /// arrow, as the mouse moves over it, shows the address navigator; the saved contact reaches the document.</summary>
+    /// arrow, as the mouse moves over it, shows the address navigator, whose Add new makes the new address the current
+    /// one; the saved contact, both addresses kept, reaches the document and the schema takes it.</summary>
     [Fact]
     public void ContactEditorOpensFromItsRowsTextAndItsAddressArrowShowsTheAddresses()
     {
@@ -122,13 +123,23 @@ public class FGDCHandlerTests
                 typeof(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic | BindingFlags.Instance)
                     .Invoke(header, new object[] { new MouseEventArgs(MouseButtons.None, 0, header.Width - 12, header.Height / 2, 0) });
                 navigator = Application.OpenForms.OfType<SimplePopupWindow>().FirstOrDefault(f => f.Visible);
-                MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxPerson").Text = "Ann Smith";
-                MetadataTestSupport.All(form).OfType<TextBox>().Single(t => t.Name == "textBoxCity").Text = "Springfield";
+                Action<string, string> type = (name, text) => MetadataTestSupport.All(form).Single(t => t.Name == name).Text = text;
+                type("textBoxPerson", "Ann Smith");
+                foreach (string city in new[] { "Springfield", "Shelbyville" })
+                {
+                    if (city != "Springfield") navigator.Navigator.AddNewItem.PerformClick();
+                    type("comboBoxAddressType", "mailing");
+                    type("textBoxCity", city);
+                    type("textBoxStateProvince", "IL");
+                    type("textBoxPostal", "62701");
+                }
             }));
             Assert.NotNull(navigator);
+            Assert.Equal("2 of 2", navigator.Navigator.PositionItem.Text + " " + navigator.Navigator.CountItem.Text.Replace("{", "").Replace("}", ""));
             navigator.Dispose();
             Assert.Equal("Ann Smith", Text(metadata, "idinfo/ptcontac/cntinfo/cntperp/cntper"));
-            Assert.Equal("Springfield", Text(metadata, "idinfo/ptcontac/cntinfo/cntaddr/city"));
+            Assert.Equal(new[] { "Springfield", "Shelbyville" }, metadata.Content.SelectNodes("idinfo/ptcontac/cntinfo/cntaddr/city").Cast<XmlNode>().Select(n => n.InnerText));
+            Assert.True(service.ValidateMetadata(metadata));
         }
     }
 
