@@ -96,6 +96,7 @@ namespace Autodesk.Map.Catalog
             // tableLayoutPanel1
             // 
             resources.ApplyResources(this.tableLayoutPanel1, "tableLayoutPanel1");
+            this.tableLayoutPanel1.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100F));
             this.tableLayoutPanel1.Controls.Add(this._btnOk, 1, 5);
             this.tableLayoutPanel1.Controls.Add(this._rbDirectOpen, 0, 0);
             this.tableLayoutPanel1.Controls.Add(this._rbAppendMetadata, 0, 1);

@@ -644,18 +644,24 @@ namespace Autodesk.Map.Catalog
             // tableLayoutPanel4
             // 
             resources.ApplyResources(this.tableLayoutPanel4, "tableLayoutPanel4");
+            this.tableLayoutPanel4.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.tableLayoutPanel4.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this.tableLayoutPanel4.Controls.Add(this._scCurrentDrawing, 0, 0);
             this.tableLayoutPanel4.Name = "tableLayoutPanel4";
             // 
             // tableLayoutPanel5
             // 
             resources.ApplyResources(this.tableLayoutPanel5, "tableLayoutPanel5");
+            this.tableLayoutPanel5.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.tableLayoutPanel5.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this.tableLayoutPanel5.Controls.Add(this._scFolderShotcut, 0, 0);
             this.tableLayoutPanel5.Name = "tableLayoutPanel5";
             // 
             // tableLayoutPanel2
             // 
             resources.ApplyResources(this.tableLayoutPanel2, "tableLayoutPanel2");
+            this.tableLayoutPanel2.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.tableLayoutPanel2.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this.tableLayoutPanel2.Controls.Add(this._tcRightSide, 0, 0);
             this.tableLayoutPanel2.Name = "tableLayoutPanel2";
             // 
@@ -685,6 +691,9 @@ namespace Autodesk.Map.Catalog
             // _tlpMetadata
             // 
             resources.ApplyResources(this._tlpMetadata, "_tlpMetadata");
+            this._tlpMetadata.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this._tlpMetadata.RowStyles.Add(new System.Windows.Forms.RowStyle());
+            this._tlpMetadata.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this._tlpMetadata.Controls.Add(this._tsMetadataPage, 0, 0);
             this._tlpMetadata.Controls.Add(this._metadataBrowser, 0, 1);
             this._tlpMetadata.Name = "_tlpMetadata";
@@ -729,6 +738,10 @@ namespace Autodesk.Map.Catalog
             // _tlpSummary
             // 
             resources.ApplyResources(this._tlpSummary, "_tlpSummary");
+            this._tlpSummary.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle());
+            this._tlpSummary.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this._tlpSummary.RowStyles.Add(new System.Windows.Forms.RowStyle());
+            this._tlpSummary.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this._tlpSummary.Controls.Add(this._panelSummary, 1, 1);
             this._tlpSummary.Name = "_tlpSummary";
             // 
@@ -913,6 +926,10 @@ namespace Autodesk.Map.Catalog
             // _tlpMain
             // 
             resources.ApplyResources(this._tlpMain, "_tlpMain");
+            this._tlpMain.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle());
+            this._tlpMain.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this._tlpMain.RowStyles.Add(new System.Windows.Forms.RowStyle());
+            this._tlpMain.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this._tlpMain.Controls.Add(this._toolStripMain, 1, 0);
             this._tlpMain.Controls.Add(this._scMainContainer, 1, 1);
             this._tlpMain.Name = "_tlpMain";

@@ -42,12 +42,17 @@ namespace Autodesk.Map.Metadata
             // _tlpOuter
             // 
             resources.ApplyResources(this._tlpOuter, "_tlpOuter");
+            this._tlpOuter.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this._tlpOuter.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this._tlpOuter.Controls.Add(this._tlpInner, 0, 0);
             this._tlpOuter.Name = "_tlpOuter";
             // 
             // _tlpInner
             // 
             resources.ApplyResources(this._tlpInner, "_tlpInner");
+            this._tlpInner.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this._tlpInner.RowStyles.Add(new System.Windows.Forms.RowStyle());
+            this._tlpInner.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this._tlpInner.Controls.Add(this._labCaption, 0, 0);
             this._tlpInner.Controls.Add(this._tbContent, 0, 1);
             this._tlpInner.Name = "_tlpInner";

@@ -1205,6 +1205,8 @@ namespace Autodesk.Map.Metadata
       // _tlpMain
       //
       resources.ApplyResources(this._tlpMain, "_tlpMain");
+      this._tlpMain.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100F));
+      this._tlpMain.RowStyles.Add(new RowStyle(SizeType.Percent, 100F));
       this._tlpMain.Controls.Add(this._btnOk, 1, 2);
       this._tlpMain.Controls.Add(this._mainPanel, 0, 0);
       this._tlpMain.Controls.Add(this._btnHelp, 4, 2);

@@ -75,6 +75,9 @@ namespace Autodesk.Map.Metadata.Common.UI
     public class TabStripPage : Panel
     {
         public TabStripPageState State { get; set; }
+
+        // A page named after it was added (as the designer code does) names its tab.
+        protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); if (Parent is TabPage) Parent.Text = Text; }
     }
 
     public class TabStripPageCollection : Collection<TabStripPage>

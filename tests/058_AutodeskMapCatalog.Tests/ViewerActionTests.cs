@@ -108,13 +108,15 @@ public class ViewerActionTests
         Assert.Equal("roads.sdf", roads.Content.SelectSingleNode("idinfo/citation/citeinfo/title").InnerText);
     }
 
-    // Edit opens the metadata editor on the selected file's metadata; a value changed in its property tree is kept
-    // beside the file on OK.
+    // Edit opens the metadata editor on the selected file's metadata, every control placed and named and the property
+    // tree taking most of its height; a value changed in its property tree is kept beside the file on OK.
     [Fact]
     public void EditedMetadataIsKeptOnOk()
     {
         Start();
         string folder = Folder();
+        string misplaced = null;
+        int treeHeight = 0, editorHeight = 0;
         WhenViewerShown(viewer =>
         {
             TreeNode root = Connect(viewer, folder);
@@ -124,12 +126,17 @@ public class ViewerActionTests
                 var editor = (MetadataEditor)f;
                 All(editor).OfType<TabStrip>().Single().SelectedIndex = Array.IndexOf(MetadataService.Instance.Handler.GetMetadtaTabs(editor.RootNode), "idinfo");
                 MetadataPropertyTreeView view = All(editor).OfType<MetadataPropertyTreeView>().Single();
+                misplaced = MetadataTestSupport.Misplaced(editor);
+                treeHeight = view.Height;
+                editorHeight = editor.ClientSize.Height;
                 Assert.True(view.CommitValue(FindNode(view.RootNode, "abstract"), "Roads and streets"));
                 All(editor).OfType<Button>().Single(b => b.Name == "_btnOk").PerformClick();
             });
             Click(viewer, "_tsbEditMetadata");
         });
         string output = Run("MAPMETADATAVIEWER\n");
+        Assert.True(misplaced == "", misplaced);
+        Assert.True(treeHeight > editorHeight / 2, treeHeight + " of " + editorHeight);
         Assert.Equal("Roads and streets", Saved(Path.Combine(folder, "roads.sdf")).Content.SelectSingleNode("idinfo/descript/abstract").InnerText);
     }
 

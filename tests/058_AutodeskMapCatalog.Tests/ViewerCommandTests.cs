@@ -20,15 +20,16 @@ public class ViewerCommandTests
 
     // MAPMETADATAVIEWER shows the palette on the current drawing's map session; +MAPMETADATAVIEWER asks for a feature
     // source, schema, class and layer and selects that class in the drawing's tree, whose metadata is made from the
-    // data store (its entity and attributes).
+    // data store (its entity and attributes). The palette shows every control placed and named.
     [Fact]
     public void ViewerShowsTheDrawingAndSelectsTheFeatureClassAsked()
     {
         Start();
-        string tree = null, selected = null;
+        string tree = null, selected = null, misplaced = null;
         Metadata metadata = null;
         WhenViewerShown(viewer =>
         {
+            misplaced = MetadataTestSupport.Misplaced(viewer.FindForm());
             TreeView project = Field<TreeView>(viewer, "_tvCurrentProject");
             tree = Tree(project.Nodes);
             selected = project.SelectedNode == null ? null : project.SelectedNode.FullPath;
@@ -38,6 +39,7 @@ public class ViewerCommandTests
         string output = Run(Drawing("viewer") + Sample("MAPMETADATAVIEWER.txt"), Starter, Plugin);
         Assert.True(tree != null, output);
         Assert.True(selected != null, tree + output);
+        Assert.True(misplaced == "", misplaced);
         Assert.Contains("Feature Resources", tree);
         Assert.EndsWith("Default", selected);
         Assert.NotNull(metadata);
@@ -86,7 +88,7 @@ public class ViewerCommandTests
     }
 
     // Import takes a metadata file onto the resource selected in the drawing's tree (opened directly: the file's
-    // metadata replaces the resource's), then lists what it took.
+    // metadata replaces the resource's), then lists what it took; both dialogs show every control placed and named.
     [Fact]
     public void ImportPutsTheFilesMetadataOnTheSelectedResource()
     {
@@ -97,7 +99,7 @@ public class ViewerCommandTests
         storage.SetMetadata(parcels);
         storage.Save(file);
         Metadata imported = null;
-        string listed = null;
+        string listed = null, misplaced = null;
         WhenViewerShown(viewer =>
         {
             TreeView project = Field<TreeView>(viewer, "_tvCurrentProject");
@@ -107,8 +109,16 @@ public class ViewerCommandTests
             // The file dialog: the file typed as its name, then Open.
             WhenShown(f => f.Modal && !(f is ImportResourceDialog) && !(f is ImportMetadataInfoDialog), f =>
             {
-                WhenShown(g => g is ImportResourceDialog, g => g.DialogResult = DialogResult.OK);
-                WhenShown(g => g is ImportMetadataInfoDialog, g => listed = string.Join(",", All(g).OfType<ListBox>().Single().Items.Cast<object>()));
+                WhenShown(g => g is ImportResourceDialog, g =>
+                {
+                    misplaced = MetadataTestSupport.Misplaced(g);
+                    All(g).OfType<Button>().Single(b => b.Text == "OK").PerformClick();
+                });
+                WhenShown(g => g is ImportMetadataInfoDialog, g =>
+                {
+                    misplaced += MetadataTestSupport.Misplaced(g);
+                    listed = string.Join(",", All(g).OfType<ListBox>().Single().Items.Cast<object>());
+                });
                 All(f).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
                 All(f).OfType<Button>().First(b => b.Text.Replace("&", "") == "Open").PerformClick();
             });
@@ -119,5 +129,6 @@ public class ViewerCommandTests
         Assert.True(imported != null, output);
         Assert.Equal("Parcels", imported.Content.SelectSingleNode("idinfo/citation/citeinfo/title").InnerText);
         Assert.Equal("Feature Resources (FGDC)", listed);
+        Assert.True(misplaced == "", misplaced);
     }
 }

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
@@ -35,6 +36,29 @@ static class MetadataTestSupport
     }
 
     internal static IEnumerable<Control> All(Control c) { return new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(All)); }
+
+    /// <summary>
+    /// What a user of the shown window cannot see or reach: a visible control outside its container's client area (a
+    /// scrolling one's scrolled area), two visible sibling controls overlapping, a button, check box or label without text
+    /// (a label one or two pixels high is a rule). Empty when every control is placed, readable and reachable.
+    /// </summary>
+    internal static string Misplaced(Control window)
+    {
+        Application.DoEvents();
+        var faults = new List<string>();
+        foreach (Control c in All(window).Where(c => c.Visible && c != window))
+        {
+            var scrolling = c.Parent as ScrollableControl;
+            Rectangle area = scrolling != null && scrolling.AutoScroll ? scrolling.DisplayRectangle : c.Parent.ClientRectangle;
+            if (!area.Contains(c.Bounds))
+                faults.Add(c.Name + " " + c.Bounds + " outside " + c.Parent.Name + " " + area);
+            if ((c is ButtonBase || c is Label && c.Height > 2) && c.Text.Trim().Length == 0)
+                faults.Add(c.Name + " " + c.GetType().Name + " without text");
+            faults.AddRange(c.Parent.Controls.Cast<Control>().Where(o => o.Visible && c.Parent.Controls.IndexOf(o) > c.Parent.Controls.IndexOf(c) && o.Bounds.IntersectsWith(c.Bounds))
+                .Select(o => c.Name + " " + c.Bounds + " overlaps " + o.Name + " " + o.Bounds));
+        }
+        return string.Join("\n", faults);
+    }
 
     internal static PropertyTreeNode Find(PropertyTreeNode node, string name)
     {

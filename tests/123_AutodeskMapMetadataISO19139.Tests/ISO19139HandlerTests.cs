@@ -1,10 +1,14 @@
+using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using System.Xml;
 using Autodesk.Map.Metadata;
 using Autodesk.Map.Metadata.Common.UI;
+using Autodesk.Map.Metadata.ISO19139.Custom.Dialog;
 using Xunit;
 
 /// <summary>The ISO 19139 handler (123) as the metadata service loads it from the configuration's ISO19139 profile.</summary>
@@ -26,7 +30,7 @@ public class ISO19139HandlerTests
         Assert.Equal(new[] { "general", "identificationInfo", "dataQualityInfo", "referenceSystemInfo", "distributionInfo" }, service.Handler.GetMetadtaTabs(null));
 
         Metadata metadata;
-        using (Stream file = File.OpenRead(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "samples", "parcels.xml")))
+        using (Stream file = File.OpenRead(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "samples", "parcels.xml")))
             metadata = service.DeserializerMetadata(file);
         // Read: the class and value wrappers are gone, a code list's value moves onto its property.
         Assert.Equal("Parcels", metadata.Content.SelectSingleNode("*[local-name()='identificationInfo']/*[local-name()='citation']/*/*[local-name()='title']").InnerXml);
@@ -70,5 +74,58 @@ public class ISO19139HandlerTests
         // Another standard's document is refused.
         Metadata fgdc = service.GetHandler("FGDC").CreateEmptyMetadata();
         Assert.False(service.ValidateMetadata(fgdc));
+    }
+
+    /// <summary>Answers the modal window of the type once it shows (what is misplaced in it), closing it with Cancel.</summary>
+    static Func<string> WhenShown(string type)
+    {
+        string misplaced = null;
+        var timer = new Timer { Interval = 200 };
+        timer.Tick += (s, e) =>
+        {
+            foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == type && f.Visible).ToList())
+            {
+                timer.Stop();
+                misplaced = MetadataTestSupport.Misplaced(form);
+                MetadataTestSupport.All(form).OfType<Button>().Single(b => b.Name == "_btnCancel").PerformClick();
+            }
+        };
+        timer.Start();
+        return () => misplaced;
+    }
+
+    // The tree's Edit attribute on a code list row and a complex value's editor show every control placed, readable
+    // and reachable.
+    [Fact]
+    public void AttributeEditorAndComplexValueEditorAreLaidOut()
+    {
+        MetadataService service = MetadataTestSupport.Start("ISO19139");
+        using (Stream file = File.OpenRead(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "samples", "parcels.xml")))
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = service.DeserializerMetadata(file);
+            editor.InitializeUI();
+            editor.Show();
+            Application.DoEvents();
+            MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
+
+            Func<string> attributes = WhenShown("MetadataAttributeEditor");
+            // The tree's menu opened over the code list's row, its Edit attribute clicked.
+            PropertyTreeNode role = MetadataTestSupport.Find(view.RootNode, "role");
+            view.DataGridView.CurrentCell = view.DataGridView[0, role.RowIndex];
+            Rectangle cell = view.DataGridView.GetCellDisplayRectangle(0, role.RowIndex, false);
+            Cursor.Position = view.DataGridView.PointToScreen(new Point(cell.X + 5, cell.Y + cell.Height / 2));
+            view.ContextMenu.Show(Cursor.Position);
+            typeof(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic | BindingFlags.Instance)
+                .Invoke(view.ContextMenu, new object[] { new ToolStripItemClickedEventArgs(view.ContextMenu.Items["EditAttribute"]) });
+            view.ContextMenu.Close();
+            Assert.True(attributes() == "", attributes() ?? "no attribute editor");
+
+            // A citation's editor as its complex-value popup opens it (its second button: the editor itself).
+            Func<string> values = WhenShown("BaseEditor");
+            XmlElement citation = (XmlElement)editor.Metadata.Content.SelectSingleNode("//*[local-name()='CI_Citation']");
+            new ComplexListLabelEditor(service.XmlService.FindSchemaElement(citation)).StartEdit(null, new DataGridViewCustomEditingValue("Parcels", citation), 1);
+            Assert.True(values() == "", values() ?? "no value editor");
+        }
     }
 }

@@ -51,6 +51,7 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
             // tableLayoutPanel1
             // 
             resources.ApplyResources(this.tableLayoutPanel1, "tableLayoutPanel1");
+            this.tableLayoutPanel1.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this.tableLayoutPanel1.Controls.Add(this._btnHelp, 5, 0);
             this.tableLayoutPanel1.Controls.Add(this._btnCancel, 3, 0);
             this.tableLayoutPanel1.Controls.Add(this._btnSave, 1, 0);
@@ -82,6 +83,9 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
             // tableLayoutPanel3
             // 
             resources.ApplyResources(this.tableLayoutPanel3, "tableLayoutPanel3");
+            this.tableLayoutPanel3.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle());
+            this.tableLayoutPanel3.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this.tableLayoutPanel3.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this.tableLayoutPanel3.Controls.Add(this._spEditor, 1, 0);
             this.tableLayoutPanel3.Name = "tableLayoutPanel3";
             this.tableLayoutPanel3.TabStop = true;
@@ -134,6 +138,8 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
             // _tlpEditorLayout
             // 
             resources.ApplyResources(this._tlpEditorLayout, "_tlpEditorLayout");
+            this._tlpEditorLayout.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this._tlpEditorLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this._tlpEditorLayout.Controls.Add(this.tableLayoutPanel1, 0, 1);
             this._tlpEditorLayout.Controls.Add(this.tableLayoutPanel3, 0, 0);
             this._tlpEditorLayout.Name = "_tlpEditorLayout";
@@ -141,6 +147,8 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
             // _tlpEditor
             // 
             resources.ApplyResources(this._tlpEditor, "_tlpEditor");
+            this._tlpEditor.ColumnStyles.Add(new System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this._tlpEditor.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
             this._tlpEditor.Controls.Add(this._editorContainer, 0, 0);
             this._tlpEditor.Name = "_tlpEditor";
             // 
