@@ -2,6 +2,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using System.Xml;
 using Autodesk.Map.Metadata;
 using Autodesk.Map.Metadata.Common.UI;
 using Xunit;
@@ -41,6 +42,39 @@ public class MetadataEditorTests
                 stream.Position = 0;
                 Metadata saved = service.DeserializerMetadata(stream);
                 Assert.Equal("Parcels 2024", saved.Content.SelectSingleNode("idinfo/citation/citeinfo/title").InnerText);
+            }
+        }
+    }
+
+    // A citation and a contact holding, in the standard's order, every element the FGDC dialogs write (edition, series,
+    // publication, larger work; addresses, fax, hours, instructions) are right entries: saved into their rows, the rows
+    // are not flagged.
+    [Fact]
+    public void CitationAndContactWithEveryElementTheDialogsWriteAreNotFlagged()
+    {
+        MetadataService service = MetadataTestSupport.Start("FGDC");
+        var saved = new XmlDocument();
+        saved.LoadXml("<saved><citeinfo><origin>County GIS</origin><pubdate>2024</pubdate><pubtime>1200</pubtime><title>Parcels</title>"
+            + "<edition>2</edition><geoform>map</geoform><serinfo><sername>County maps</sername><issue>4</issue></serinfo>"
+            + "<pubinfo><pubplace>Springfield</pubplace><publish>County</publish></pubinfo><othercit>Survey of 1990</othercit>"
+            + "<onlink>http://example.org/parcels</onlink><lworkcit><citeinfo><title>County atlas</title></citeinfo></lworkcit></citeinfo>"
+            + "<cntinfo><cntperp><cntper>Ann Smith</cntper></cntperp><cntpos>Clerk</cntpos>"
+            + "<cntaddr><addrtype>mailing</addrtype><address>1 Main St</address><city>Springfield</city><state>IL</state><postal>62701</postal><country>USA</country></cntaddr>"
+            + "<cntaddr><addrtype>physical</addrtype><city>Shelbyville</city><state>IL</state><postal>62565</postal></cntaddr>"
+            + "<cntvoice>555-0100</cntvoice><cnttdd>555-0101</cnttdd><cntfax>555-0102</cntfax><cntemail>ann@example.org</cntemail>"
+            + "<hours>9-5</hours><cntinst>Call first</cntinst></cntinfo></saved>");
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+            editor.InitializeUI();
+            editor.Show();
+            Application.DoEvents();
+            MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
+            foreach (XmlElement value in saved.DocumentElement.ChildNodes)
+            {
+                var node = (MetadataPropertyTreeNode)MetadataTestSupport.Find(view.RootNode, value.Name);
+                node.Data = value;
+                Assert.True(node.Valid, value.Name + ": " + node.ErrorMessage);
             }
         }
     }

@@ -106,7 +106,7 @@ public class FGDCHandlerTests
 
     /// <summary>The contact row's text opens the contact editor (a citation row's the same way); the address page's
     /// arrow, as the mouse moves over it, shows the address navigator, whose Add new makes the new address the current
-    /// one; the saved contact, both addresses kept, reaches the document and the schema takes it.</summary>
+    /// one; the saved contact, both addresses kept, reaches the document and its row is not flagged.</summary>
     [Fact]
     public void ContactEditorOpensFromItsRowsTextAndItsAddressArrowShowsTheAddresses()
     {
@@ -116,7 +116,8 @@ public class FGDCHandlerTests
         {
             editor.Metadata = metadata;
             SimplePopupWindow navigator = null;
-            Assert.Equal("FGDCContactinfoEditor", EditInDialog(Show(editor, 0), "cntinfo", "FGDCContactinfoEditor", form =>
+            MetadataPropertyTreeView view = Show(editor, 0);
+            Assert.Equal("FGDCContactinfoEditor", EditInDialog(view, "cntinfo", "FGDCContactinfoEditor", form =>
             {
                 Button header = MetadataTestSupport.All(form).OfType<ExpandablePage>().Select(p => p.Controls.OfType<Button>().Single())
                     .Single(b => b.Text == Autodesk.Map.Metadata.FGDC.ResourceMgr.Instance.GetString("ContactInfo_Title_ContactAddress"));
@@ -139,7 +140,8 @@ public class FGDCHandlerTests
             navigator.Dispose();
             Assert.Equal("Ann Smith", Text(metadata, "idinfo/ptcontac/cntinfo/cntperp/cntper"));
             Assert.Equal(new[] { "Springfield", "Shelbyville" }, metadata.Content.SelectNodes("idinfo/ptcontac/cntinfo/cntaddr/city").Cast<XmlNode>().Select(n => n.InnerText));
-            Assert.True(service.ValidateMetadata(metadata));
+            var row = (MetadataPropertyTreeNode)MetadataTestSupport.Find(view.RootNode, "cntinfo");
+            Assert.True(row.Valid, row.ErrorMessage);
         }
     }
 
