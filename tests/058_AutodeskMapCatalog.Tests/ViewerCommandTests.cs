@@ -20,16 +20,18 @@ public class ViewerCommandTests
 
     // MAPMETADATAVIEWER shows the palette on the current drawing's map session; +MAPMETADATAVIEWER asks for a feature
     // source, schema, class and layer and selects that class in the drawing's tree, whose metadata is made from the
-    // data store (its entity and attributes). The palette shows every control placed and named.
+    // data store (its entity and attributes). The palette shows every control placed and named, the metadata page filling its tab.
     [Fact]
     public void ViewerShowsTheDrawingAndSelectsTheFeatureClassAsked()
     {
         Start();
         string tree = null, selected = null, misplaced = null;
+        bool browser = false;
         Metadata metadata = null;
         WhenViewerShown(viewer =>
         {
             misplaced = MetadataTestSupport.Misplaced(viewer.FindForm());
+            browser = Field<Control>(viewer, "_metadataBrowser").Width * 2 > viewer.Width;
             TreeView project = Field<TreeView>(viewer, "_tvCurrentProject");
             tree = Tree(project.Nodes);
             selected = project.SelectedNode == null ? null : project.SelectedNode.FullPath;
@@ -40,6 +42,7 @@ public class ViewerCommandTests
         Assert.True(tree != null, output);
         Assert.True(selected != null, tree + output);
         Assert.True(misplaced == "", misplaced);
+        Assert.True(browser, "the metadata page does not fill its tab");
         Assert.Contains("Feature Resources", tree);
         Assert.EndsWith("Default", selected);
         Assert.NotNull(metadata);
