@@ -746,6 +746,8 @@ namespace Autodesk.Map.Catalog
             _showUnavailableResource = true;
 
             _internalSplitterMove = false;
+            // The designer's split is the normal one until the user moves it (Mono raises no SplitterMoved for it).
+            _normalSplitterDistance = _scLeftSide.SplitterDistance;
             _isExpandedDWG = true;
             _isExpandedFolder = true;
             _isShowImportMetadataInfo = true;

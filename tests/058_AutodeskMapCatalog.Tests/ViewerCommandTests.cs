@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using Autodesk.Map.Catalog;
 using Autodesk.Map.Metadata;
@@ -20,19 +21,25 @@ public class ViewerCommandTests
 
     // MAPMETADATAVIEWER shows the palette on the current drawing's map session; +MAPMETADATAVIEWER asks for a feature
     // source, schema, class and layer and selects that class in the drawing's tree, whose metadata is made from the
-    // data store (its entity and attributes). The palette shows every control placed and named, the metadata page filling its tab.
+    // data store (its entity and attributes). The palette shows every control placed and named, the metadata page filling its tab;
+    // the drawing's title bar folds and unfolds its tree.
     [Fact]
     public void ViewerShowsTheDrawingAndSelectsTheFeatureClassAsked()
     {
         Start();
         string tree = null, selected = null, misplaced = null;
-        bool browser = false;
+        bool browser = false, unfolded = false;
         Metadata metadata = null;
         WhenViewerShown(viewer =>
         {
             misplaced = MetadataTestSupport.Misplaced(viewer.FindForm());
             browser = Field<Control>(viewer, "_metadataBrowser").Width * 2 > viewer.Width;
             TreeView project = Field<TreeView>(viewer, "_tvCurrentProject");
+            // The drawing's title bar clicked twice folds its tree and unfolds it to where it was.
+            int height = project.Height;
+            for (int i = 0; i < 2; i++)
+                typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Field<Label>(viewer, "_labCurrentDrawing"), new object[] { EventArgs.Empty });
+            unfolded = project.Height == height;
             tree = Tree(project.Nodes);
             selected = project.SelectedNode == null ? null : project.SelectedNode.FullPath;
             var node = project.SelectedNode as ResourceTreeNode;
@@ -43,6 +50,7 @@ public class ViewerCommandTests
         Assert.True(selected != null, tree + output);
         Assert.True(misplaced == "", misplaced);
         Assert.True(browser, "the metadata page does not fill its tab");
+        Assert.True(unfolded, "the drawing's tree is not unfolded again");
         Assert.Contains("Feature Resources", tree);
         Assert.EndsWith("Default", selected);
         Assert.NotNull(metadata);
