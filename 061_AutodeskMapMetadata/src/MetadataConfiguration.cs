@@ -60,6 +60,9 @@ namespace Autodesk.Map.Metadata
     {
         [XmlAttribute] public string Name;
         [XmlAttribute] public string Path;
+
+        /// <summary>The name, as the viewer's stylesheet list shows it.</summary>
+        public override string ToString() { return Name; }
     }
 
     public class MetadataTemplateSet

@@ -21,19 +21,20 @@ public class ViewerCommandTests
 
     // MAPMETADATAVIEWER shows the palette on the current drawing's map session; +MAPMETADATAVIEWER asks for a feature
     // source, schema, class and layer and selects that class in the drawing's tree, whose metadata is made from the
-    // data store (its entity and attributes). The palette shows every control placed and named, the metadata page filling its tab;
-    // the drawing's title bar folds and unfolds its tree.
+    // data store (its entity and attributes). The palette shows every control placed and named, the metadata page
+    // filling its tab, its stylesheets listed by name; the drawing's title bar folds and unfolds its tree.
     [Fact]
     public void ViewerShowsTheDrawingAndSelectsTheFeatureClassAsked()
     {
         Start();
-        string tree = null, selected = null, misplaced = null;
+        string tree = null, selected = null, misplaced = null, stylesheets = null;
         bool browser = false, unfolded = false;
         Metadata metadata = null;
         WhenViewerShown(viewer =>
         {
             misplaced = MetadataTestSupport.Misplaced(viewer.FindForm());
             browser = Field<Control>(viewer, "_metadataBrowser").Width * 2 > viewer.Width;
+            stylesheets = Field<ToolStripComboBox>(viewer, "_tscbbStylesheet").Items.Cast<object>().First().ToString();
             TreeView project = Field<TreeView>(viewer, "_tvCurrentProject");
             // The drawing's title bar clicked twice folds its tree and unfolds it to where it was.
             int height = project.Height;
@@ -50,6 +51,7 @@ public class ViewerCommandTests
         Assert.True(selected != null, tree + output);
         Assert.True(misplaced == "", misplaced);
         Assert.True(browser, "the metadata page does not fill its tab");
+        Assert.Equal("FGDC", stylesheets);
         Assert.True(unfolded, "the drawing's tree is not unfolded again");
         Assert.Contains("Feature Resources", tree);
         Assert.EndsWith("Default", selected);
