@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using Autodesk.Map.Catalog;
 using Autodesk.Map.Metadata;
@@ -20,16 +21,26 @@ public class ViewerCommandTests
 
     // MAPMETADATAVIEWER shows the palette on the current drawing's map session; +MAPMETADATAVIEWER asks for a feature
     // source, schema, class and layer and selects that class in the drawing's tree, whose metadata is made from the
-    // data store (its entity and attributes).
+    // data store (its entity and attributes). The palette shows every control placed and named, the metadata page
+    // filling its tab, its stylesheets listed by name; the drawing's title bar folds and unfolds its tree.
     [Fact]
     public void ViewerShowsTheDrawingAndSelectsTheFeatureClassAsked()
     {
         Start();
-        string tree = null, selected = null;
+        string tree = null, selected = null, misplaced = null, stylesheets = null;
+        bool browser = false, unfolded = false;
         Metadata metadata = null;
         WhenViewerShown(viewer =>
         {
+            misplaced = MetadataTestSupport.Misplaced(viewer.FindForm());
+            browser = Field<Control>(viewer, "_metadataBrowser").Width * 2 > viewer.Width;
+            stylesheets = Field<ToolStripComboBox>(viewer, "_tscbbStylesheet").Items.Cast<object>().First().ToString();
             TreeView project = Field<TreeView>(viewer, "_tvCurrentProject");
+            // The drawing's title bar clicked twice folds its tree and unfolds it to where it was.
+            int height = project.Height;
+            for (int i = 0; i < 2; i++)
+                typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Field<Label>(viewer, "_labCurrentDrawing"), new object[] { EventArgs.Empty });
+            unfolded = project.Height == height;
             tree = Tree(project.Nodes);
             selected = project.SelectedNode == null ? null : project.SelectedNode.FullPath;
             var node = project.SelectedNode as ResourceTreeNode;
@@ -38,6 +49,10 @@ public class ViewerCommandTests
         string output = Run(Drawing("viewer") + Sample("MAPMETADATAVIEWER.txt"), Starter, Plugin);
         Assert.True(tree != null, output);
         Assert.True(selected != null, tree + output);
+        Assert.True(misplaced == "", misplaced);
+        Assert.True(browser, "the metadata page does not fill its tab");
+        Assert.Equal("FGDC", stylesheets);
+        Assert.True(unfolded, "the drawing's tree is not unfolded again");
         Assert.Contains("Feature Resources", tree);
         Assert.EndsWith("Default", selected);
         Assert.NotNull(metadata);
@@ -86,7 +101,7 @@ public class ViewerCommandTests
     }
 
     // Import takes a metadata file onto the resource selected in the drawing's tree (opened directly: the file's
-    // metadata replaces the resource's), then lists what it took.
+    // metadata replaces the resource's), then lists what it took; both dialogs show every control placed and named.
     [Fact]
     public void ImportPutsTheFilesMetadataOnTheSelectedResource()
     {
@@ -97,7 +112,7 @@ public class ViewerCommandTests
         storage.SetMetadata(parcels);
         storage.Save(file);
         Metadata imported = null;
-        string listed = null;
+        string listed = null, misplaced = null;
         WhenViewerShown(viewer =>
         {
             TreeView project = Field<TreeView>(viewer, "_tvCurrentProject");
@@ -107,8 +122,16 @@ public class ViewerCommandTests
             // The file dialog: the file typed as its name, then Open.
             WhenShown(f => f.Modal && !(f is ImportResourceDialog) && !(f is ImportMetadataInfoDialog), f =>
             {
-                WhenShown(g => g is ImportResourceDialog, g => g.DialogResult = DialogResult.OK);
-                WhenShown(g => g is ImportMetadataInfoDialog, g => listed = string.Join(",", All(g).OfType<ListBox>().Single().Items.Cast<object>()));
+                WhenShown(g => g is ImportResourceDialog, g =>
+                {
+                    misplaced = MetadataTestSupport.Misplaced(g);
+                    All(g).OfType<Button>().Single(b => b.Text == "OK").PerformClick();
+                });
+                WhenShown(g => g is ImportMetadataInfoDialog, g =>
+                {
+                    misplaced += MetadataTestSupport.Misplaced(g);
+                    listed = string.Join(",", All(g).OfType<ListBox>().Single().Items.Cast<object>());
+                });
                 All(f).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
                 All(f).OfType<Button>().First(b => b.Text.Replace("&", "") == "Open").PerformClick();
             });
@@ -119,5 +142,6 @@ public class ViewerCommandTests
         Assert.True(imported != null, output);
         Assert.Equal("Parcels", imported.Content.SelectSingleNode("idinfo/citation/citeinfo/title").InnerText);
         Assert.Equal("Feature Resources (FGDC)", listed);
+        Assert.True(misplaced == "", misplaced);
     }
 }
