@@ -140,6 +140,8 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             resources.ApplyResources(this._tlpEditorLayout, "_tlpEditorLayout");
             this._tlpEditorLayout.Controls.Add(this.tableLayoutPanel1, 0, 1);
             this._tlpEditorLayout.Controls.Add(this.tableLayoutPanel3, 0, 0);
+            this._tlpEditorLayout.RowStyles.Add(new System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100F));
+            this._tlpEditorLayout.RowStyles.Add(new System.Windows.Forms.RowStyle());
             this._tlpEditorLayout.Name = "_tlpEditorLayout";
             // 
             // FGDCBaseEditor

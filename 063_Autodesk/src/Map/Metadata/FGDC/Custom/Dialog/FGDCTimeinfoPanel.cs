@@ -13,9 +13,9 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
     {
         public event MetadataElementSelectedHanlder MetadataElementSelected;
 
-        readonly RadioButton _single = new RadioButton { Text = "Single date", Checked = true };
-        readonly RadioButton _multiple = new RadioButton { Text = "Multiple dates" };
-        readonly RadioButton _range = new RadioButton { Text = "Range of dates" };
+        readonly RadioButton _single = new RadioButton { Text = "Single date", Checked = true, AutoSize = true };
+        readonly RadioButton _multiple = new RadioButton { Text = "Multiple dates", AutoSize = true };
+        readonly RadioButton _range = new RadioButton { Text = "Range of dates", AutoSize = true };
         readonly TextBox _date = new TextBox { Name = "caldate" };
         readonly TextBox _time = new TextBox { Name = "time" };
         readonly TextBox _dates = new TextBox { Name = "mdattim", Multiline = true, Height = 60 };
