@@ -24,8 +24,8 @@ public class FGDCEditorLayoutTests
             Control k = shown[i];
             string at = path + "/" + (k.Name == "" ? k.GetType().Name : k.Name);
             if (!area.Contains(k.Bounds)) faults.Add(at + " " + k.Bounds + " outside " + area);
-            if ((k is ButtonBase || k is Label) && k.Height > 2 && (k.Text.Trim() == "" || k.Height < 17 || k.PreferredSize.Width > k.Width + 2))
-                faults.Add(at + " caption '" + k.Text + "' " + k.Size + " needs " + k.PreferredSize);
+            if ((k is ButtonBase || k is Label) && k.Height > 2 && (k.Text.Trim() == "" || k.Height < 17 || Wide(k) > k.Width))
+                faults.Add(at + " caption '" + k.Text + "' " + k.Size + " needs " + Wide(k));
             foreach (Control other in shown.Skip(i + 1).Where(o => o.Bounds.IntersectsWith(k.Bounds) && !(o.Dock == DockStyle.Fill && k.Dock == DockStyle.Fill)))
                 faults.Add(at + " " + k.Bounds + " overlaps " + other.Name + " " + other.Bounds);
             if (!(k is ElementDescriptorViewer)) Check(k, at, faults);
@@ -68,6 +68,9 @@ public class FGDCEditorLayoutTests
         start();
         Assert.True(shown != null, dialogType);
     }
+
+    // The width the caption needs: its text, and the check mark of a choice.
+    static int Wide(Control k) { return TextRenderer.MeasureText(k.Text, k.Font, Size.Empty, TextFormatFlags.NoPadding).Width + (k is RadioButton || k is CheckBox ? 26 : 0); }
 
     static int Depth(Control c) { return c.Parent == null ? 0 : 1 + Depth(c.Parent); }
 
