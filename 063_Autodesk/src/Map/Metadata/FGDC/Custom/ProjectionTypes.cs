@@ -5,6 +5,8 @@ namespace Autodesk.Map.Metadata.FGDC.Custom
     using System.Collections.Generic;
     using System.Text;
     using Autodesk.Map.Metadata;
+    // The part's own strings: Autodesk.Map.Metadata, imported here, has a ResourceMgr of its own without them.
+    using ResourceMgr = Autodesk.Map.Metadata.FGDC.ResourceMgr;
     /// <summary>
     /// Encapusulates all supported projections.
     /// </summary>
