@@ -61,6 +61,7 @@ public class FGDCEditorLayoutTests
             timer.Stop();
             List<string> found = new List<string>();
             Explore(shown, "", found, new HashSet<Control>());
+            if (shown.Text == "") found.Add(dialogType + " has no title");
             faults.AddRange(found.Distinct());
             MetadataTestSupport.All(shown).OfType<Button>().Single(b => b.Name == "_btnSave").PerformClick();
         };

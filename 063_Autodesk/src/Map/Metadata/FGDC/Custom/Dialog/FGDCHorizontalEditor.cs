@@ -26,6 +26,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             _horizontalPanel.MetadataElementSelected += new MetadataElementSelectedHanlder(_horizontalPanel_MetadataElementSelected);
             this.Controls.Add(_horizontalPanel);
             Size = new Size(525, 520);
+            Text = "Horizontal coordinate system";
             if (_spEditor.Height > 108)
             {
                 _spEditor.SplitterDistance = _spEditor.Height - 108;
