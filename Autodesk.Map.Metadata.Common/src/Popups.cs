@@ -124,7 +124,8 @@ namespace Autodesk.Map.Metadata.Common.UI
         public ExpandablePage()
         {
             _header.Dock = DockStyle.Top;
-            _header.Height = 20;
+            _header.Height = 24;
+            _header.BackColor = SystemColors.Control; // its own, not the page container's
             _header.TextAlign = ContentAlignment.MiddleLeft;
             _header.FlatStyle = FlatStyle.Flat;
             _header.Click += (s, e) => Expanded = !Expanded;
