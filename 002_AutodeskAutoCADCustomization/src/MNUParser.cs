@@ -88,6 +88,8 @@ namespace Autodesk.AutoCAD.MNUParser
             if (MenuBuilder.Callback == null || !File.Exists(fileName))
                 return false;
             int section = 0;
+            // The menu group names the file among those open at once (its file name until the ***MENUGROUP line).
+            string group = Path.GetFileNameWithoutExtension(fileName);
             string[] lines = File.ReadAllLines(fileName);
             for (int i = 0; i < lines.Length && errors < nMaxErrs; i++)
             {
@@ -106,6 +108,8 @@ namespace Autodesk.AutoCAD.MNUParser
                     string name = m.Groups[1].Value.ToUpperInvariant();
                     item.nNewToken = section = SectionToken(name);
                     item.pLabel_string = name == "MENUGROUP" ? m.Groups[4].Value.Trim() : text.Substring(3).Trim();
+                    if (name == "MENUGROUP")
+                        group = item.pLabel_string;
                     if (section == 0)
                         continue;
                 }
@@ -128,7 +132,7 @@ namespace Autodesk.AutoCAD.MNUParser
                 else
                 {
                     item.nNewToken = ITEM_STRING;
-                    ParseItem(section, text, item);
+                    ParseItem(section, text, item, group);
                 }
                 errors += MenuBuilder.Callback(item);
             }
@@ -154,7 +158,7 @@ namespace Autodesk.AutoCAD.MNUParser
         }
 
         /// <summary>Splits "[TAG ][label]command" and reads the label's own syntax for the section.</summary>
-        private static void ParseItem(int section, string text, ManItemData item)
+        private static void ParseItem(int section, string text, ManItemData item, string group)
         {
             Match m = Regex.Match(text, @"^(?<tag>[^\s\[]+)?\s*(\[(?<label>.*?)\])?(?<exec>.*)$");
             item.pTag_string = m.Groups["tag"].Value;
@@ -167,9 +171,10 @@ namespace Autodesk.AutoCAD.MNUParser
             }
             item.pExec_string = exec;
             item.bUseTag = item.pTag_string.Length > 0;
-            // The builder takes a line's tag as its element's UID: an untagged line's is its own, from its line.
+            // The builder takes a line's tag as its element's UID: an untagged line's is its own, from its
+            // menu group and line, so it is unique among the files the editor holds at once.
             if (!item.bUseTag)
-                item.pTag_string = "ID_" + item.nFileLine;
+                item.pTag_string = "ID_" + group + "_" + item.nFileLine;
             switch (section)
             {
                 case TOOLBARS:

@@ -121,6 +121,23 @@ public class CustomizationFileTests : IDisposable
         AssertUntaggedItems(new CustomizationSection(cs.CUIFileName));
     }
 
+    /// <summary>Two legacy menus held at once (the editor's main file and a file to transfer from), their untagged
+    /// items on the same lines: each untagged toolbar and command has a UID of its own, so a transfer does not
+    /// take the target's element of that UID for the source's.</summary>
+    [Fact]
+    public void UntaggedItemsOfTwoLegacyMenusHaveUidsOfTheirOwn()
+    {
+        string other = Path.Combine(dir, "other.mnu");
+        File.WriteAllText(other, File.ReadAllText(Path.Combine(Samples, "sample.mnu")).Replace("***MENUGROUP=LEGACY", "***MENUGROUP=OTHER"));
+        CustomizationSection[] files = { new CustomizationSection(Copy("sample.mnu")), new CustomizationSection(other) };
+        string[][] toolbars = files.Select(cs => cs.MenuGroup.Toolbars.Cast<Toolbar>().Skip(1).Select(t => t.ElementID).ToArray()).ToArray();
+        string[][] commands = files.Select(cs => cs.MenuGroup.PopMenus[1].PopMenuItems.OfType<PopMenuItem>().Select(i => i.MenuMacroReference.ElementID).ToArray()).ToArray();
+        Assert.Equal(2, toolbars[0].Length);
+        Assert.Empty(toolbars[0].Intersect(toolbars[1]));
+        Assert.Equal(3, commands[0].Length);
+        Assert.Empty(commands[0].Intersect(commands[1]));
+    }
+
     static void AssertUntaggedItems(CustomizationSection cs)
     {
         PopMenuItemCollection draw = cs.MenuGroup.PopMenus[1].PopMenuItems;
