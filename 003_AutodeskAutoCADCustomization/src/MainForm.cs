@@ -4,6 +4,7 @@ using System.Collections.ObjectModel;
 using System.Data;
 using System.Drawing;
 using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 using AcApp = Autodesk.AutoCAD.ApplicationServices.Application;
 
@@ -41,7 +42,7 @@ namespace Autodesk.AutoCAD.Customization
         private readonly CustomizeTreeView customizeTreeView = new CustomizeTreeView { Dock = DockStyle.Fill };
         private readonly CommandListControl commandList = new CommandListControl { Dock = DockStyle.Fill };
         private readonly PropertyControl propertyControl = new PropertyControl { Dock = DockStyle.Fill };
-        private readonly ShortcutsGroup shortcutsGroup = new ShortcutsGroup { Dock = DockStyle.Bottom, Height = 150, Visible = false };
+        private readonly ShortcutsGroup shortcutsGroup = new ShortcutsGroup { Dock = DockStyle.Bottom, Height = 220, Visible = false };
         private readonly ButtonControl buttonControl = new ButtonControl { Dock = DockStyle.Top, Visible = false };
         private readonly DshbdPanelPreview panelPreview = new DshbdPanelPreview { Dock = DockStyle.Top, Visible = false };
         private readonly ToolbarPreview toolbarPreview = new ToolbarPreview { Dock = DockStyle.Top, Visible = false };
@@ -93,6 +94,8 @@ namespace Autodesk.AutoCAD.Customization
             CancelButton = cancelButton;
 
             customizeTreeView.TreeViewControl.ItemSelected += TreeItemSelected;
+            commandList.EventHandler += CommandListEvent;
+            buttonControl.OnEvent += ButtonControlEvent;
             // OK saves as the dialog closes (before its files are closed); Apply saves and stays.
             FormClosing += (s, e) => { if (DialogResult == DialogResult.OK) SaveAll(); };
             applyButton.Click += (s, e) => SaveAll();
@@ -101,9 +104,15 @@ namespace Autodesk.AutoCAD.Customization
             mainTab = this;
             tabs.SelectedIndex = (int)startTab;
             customizeTreeView.OnOpenAllCustomizationFiles();
-            PopulateCustomizeTabCommandList(Document.MainCuiDoc);
             if (startTab == TabPageIndex.TransferTab)
                 OnTabChanged();
+        }
+
+        /// <summary>The command list is filled once the dialog is laid out, so its columns share the list's width.</summary>
+        protected override void OnLoad(EventArgs e)
+        {
+            base.OnLoad(e);
+            PopulateCustomizeTabCommandList(Document.MainCuiDoc);
         }
 
         protected override void OnFormClosed(FormClosedEventArgs e)
@@ -154,6 +163,9 @@ namespace Autodesk.AutoCAD.Customization
         {
             if (SelectedTab != TabPageIndex.TransferTab)
                 return;
+            // The recent files of earlier sessions are read before the halves open theirs.
+            if (TransferTreeView.MRUFiles.Count == 0)
+                TransferTreeView.LoadMRUFromRegistry();
             if (leftTransfer.Document == null)
                 leftTransfer.OnOpenMainCUI();
             if (rightTransfer.Document == null)
@@ -171,6 +183,10 @@ namespace Autodesk.AutoCAD.Customization
             CUITreeNode node = e.TreeNodes[0] as CUITreeNode;
             if (node == null)
                 return;
+            buttonControl.Visible = false;
+            shortcutsGroup.Visible = node.NodeType == NodeTypes.KeyboardShortCuts;
+            if (shortcutsGroup.Visible)
+                ShowShortcuts();
             CustomizationElement element = node.Tag as CustomizationElement;
             if (element != null)
                 propertyControl.SetProperties(element, node);
@@ -181,6 +197,86 @@ namespace Autodesk.AutoCAD.Customization
             Toolbar toolbar = node.Tag as Toolbar;
             if (toolbar != null)
                 updateToolbarPreview(toolbar);
+        }
+
+        /// <summary>The shortcut keys and temporary overrides of the open files in the shortcuts pane.</summary>
+        private void ShowShortcuts()
+        {
+            ShortcutsList entries = new ShortcutsList();
+            foreach (CustomizationSection cs in GetCustomizationSections())
+            {
+                foreach (MenuAccelerator accelerator in cs.MenuGroup.Accelerators)
+                    entries.Add(new ShortcutsEntry(cs, accelerator, accelerator.ElementID, accelerator.Name, accelerator.AcceleratorShortcutKey, new ShortcutsFilter(ShortcutsGroup.Type.Accelerator, ShortcutsGroup.Status.Active)));
+                foreach (TemporaryOverride ovr in cs.MenuGroup.TemporaryOverrides)
+                    entries.Add(new ShortcutsEntry(cs, ovr, ovr.ElementID, ovr.Name, ovr.OverrideShortcutKey, new ShortcutsFilter(ShortcutsGroup.Type.TemporaryOverride, ShortcutsGroup.Status.Active)));
+            }
+            shortcutsGroup.SetEntries(entries, ShortcutsGroup.Type.All);
+        }
+
+        /// <summary>
+        /// The command list's actions: a chosen command shows its properties and button image; New
+        /// adds a command to the main file, Delete takes the chosen ones out of their files, Rename
+        /// gives the command the name typed in the list; Find and Replace search the tree and commands.
+        /// </summary>
+        private void CommandListEvent(object from, CommandListEventArgs args)
+        {
+            UidPair uid = args.Selected == null || args.Selected.Count == 0 ? null : args.SelectedSingle;
+            MenuMacro macro = uid == null || uid.Cui == null ? null : uid.Cui.getMenuMacro(uid.Uid);
+            switch (args.Action)
+            {
+                case EventAction.Selected:
+                case EventAction.DoubleClick:
+                case EventAction.Edit:
+                    shortcutsGroup.Visible = false;
+                    if (macro == null)
+                        break;
+                    propertyControl.SetProperties(macro, null);
+                    buttonControl.Visible = true;
+                    buttonControl.SetCurrent(uid.Cui, macro, macro.macro.SmallImage, macro.macro.LargeImage);
+                    break;
+                case EventAction.New:
+                    if (Document.MainCuiFile != null)
+                        CommandListInterface.AddNew(commandList, Document.MainCuiFile);
+                    break;
+                case EventAction.Delete:
+                    if (args.Selected == null || !ConfirmDelete(args.Selected.Count > 1))
+                        break;
+                    foreach (UidPair pair in args.Selected)
+                    {
+                        MenuMacro deleted = pair.Cui.getMenuMacro(pair.Uid);
+                        if (deleted != null)
+                        {
+                            deleted.Parent.MenuMacros.Remove(deleted);
+                            deleted.Parent.SetIsModified();
+                        }
+                    }
+                    commandList.Remove(args.Selected);
+                    propertyControl.Clear();
+                    buttonControl.Visible = false;
+                    break;
+                case EventAction.Rename:
+                    CommandListEntry renamed = commandList.Entries.Cast<CommandListEntry>().FirstOrDefault(entry => entry.UidPair == uid);
+                    if (macro != null && renamed != null)
+                        macro.macro.Name = renamed.CommandName;
+                    break;
+                case EventAction.Find:
+                case EventAction.Replace:
+                    doFindReplace2(TreeViewControl.TreeView, args.Action == EventAction.Replace);
+                    break;
+            }
+        }
+
+        /// <summary>An image chosen in the button image pane becomes the command's small and/or large image.</summary>
+        private void ButtonControlEvent(object sender, ButtonControlEventArgs e)
+        {
+            MenuMacro macro = e.Macro as MenuMacro;
+            if (e.Action != ButtonControlAction.IconSelected || macro == null)
+                return;
+            if (e.SmallSelected)
+                macro.macro.SmallImage = e.ResourceId;
+            if (e.LargeSelected)
+                macro.macro.LargeImage = e.ResourceId;
+            propertyControl.SetProperties(macro, null);
         }
 
         public void DisplayGeneralProperties() { propertyControl.Clear(); }
@@ -489,8 +585,9 @@ namespace Autodesk.AutoCAD.Customization
             foreach (DataRowView row in list.Items)
             {
                 string file = row.Row.ItemArray[1] as string;
-                if ((fileName == null && file == null && row.Row.ItemArray[0] as string == LocalResources.GetString("DLG_NewFile"))
-                    || (fileName != null && string.Compare(file, fileName, true) == 0))
+                // A new file's name is empty (Document.Filename): its row is the unsaved new file's.
+                if ((string.IsNullOrEmpty(fileName) && file == null && row.Row.ItemArray[0] as string == LocalResources.GetString("DLG_NewFile"))
+                    || (!string.IsNullOrEmpty(fileName) && string.Compare(file, fileName, true) == 0))
                 {
                     list.SelectedItem = row;
                     return;

@@ -136,6 +136,7 @@ public class CommandTests : IDisposable
                 typeof(KeyTextBox).GetMethod("OnPreviewKeyDown", BindingFlags.NonPublic | BindingFlags.Instance)
                     .Invoke(box, new object[] { new PreviewKeyDownEventArgs(Keys.Next | Keys.Control) });
                 Assert.Equal("JT_Key_Ctrl+PAGE DOWN", box.Text);
+                TransferTests.AssertLaidOut(keys);
                 ((Button)keys.AcceptButton).PerformClick();
                 return;
             }

@@ -31,6 +31,29 @@ public class TransferTests : IDisposable
         finally { Application.Idle -= idle; }
     }
 
+    /// <summary>The model reads the plug-in's strings from the satellite beside AcCustomize.dll, which it finds in the
+    /// program's folder by a path the runner's base folder (no trailing separator) does not give: they are
+    /// handed to it as that lookup does while the action runs.</summary>
+    static void WithPluginStrings(Action action)
+    {
+        Assembly model = typeof(CustomizationSection).Assembly;
+        FieldInfo strings = model.GetType("Autodesk.AutoCAD.Customization.LocalAPIResources").GetField("rm_", BindingFlags.NonPublic | BindingFlags.Static);
+        strings.SetValue(null, Activator.CreateInstance(model.GetType("Autodesk.AutoCAD.Customization.MyResourceManager"), "Autodesk.AutoCAD.Customization.LocalResources", typeof(MainForm).Assembly));
+        try { action(); }
+        finally { strings.SetValue(null, null); }
+    }
+
+    /// <summary>The main file's first command given a shortcut key.</summary>
+    CustomizationSection AddShortcut(string keys)
+    {
+        CustomizationSection main = new CustomizationSection(MainFile);
+        new MenuAccelerator(main.MenuGroup.MacroGroups[0].MenuMacros[0], keys, main.MenuGroup);
+        Assert.True(main.Save());
+        return main;
+    }
+
+    static int MacroCount(CustomizationSection cs) { return cs.MenuGroup.MacroGroups.Cast<MacroGroup>().Sum(g => g.MenuMacros.Count); }
+
     /// <summary>The control a user reaches at a point of the window (screen coordinates).</summary>
     static Control At(Control window, Point screen)
     {
@@ -48,6 +71,27 @@ public class TransferTests : IDisposable
     }
 
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(k => new[] { k }.Concat(All(k))); }
+
+    static Point Center(Control c, Rectangle r) { return c.PointToScreen(new Point(r.X + r.Width / 2, r.Y + r.Height / 2)); }
+
+    /// <summary>A pane or dialog as the user sees it: each visible control inside its container's client area,
+    /// no two visible siblings over each other, buttons and labels with text, labels tall enough for it
+    /// (a group box's controls as well) but those whose text the code sets, named after the container.</summary>
+    internal static void AssertLaidOut(Control container, params string[] textBySetCode)
+    {
+        List<Control> shown = container.Controls.Cast<Control>().Where(c => c.Visible).ToList();
+        foreach (Control c in shown)
+        {
+            Assert.True(container.ClientRectangle.Contains(c.Bounds), c.Name + " " + c.Bounds + " is outside " + container.ClientRectangle);
+            foreach (Control other in shown.Where(o => o != c))
+                Assert.False(c.Bounds.IntersectsWith(other.Bounds), c.Name + " lies on " + other.Name);
+            if ((c is ButtonBase || c is Label) && !textBySetCode.Contains(c.Name))
+                Assert.False(string.IsNullOrEmpty(c.Text), c.Name + " has no text");
+            Assert.True(!(c is Label) || c.Height >= 17, c.Name + " is too low for its text");
+            if (c is GroupBox)
+                AssertLaidOut(c);
+        }
+    }
 
     /// <summary>A tree's nodes, each expanded as it is reached (a collection fills its children then).</summary>
     static IEnumerable<TreeNode> Nodes(TreeNodeCollection nodes) { return nodes.Cast<TreeNode>().SelectMany(n => { n.Expand(); return new[] { n }.Concat(Nodes(n.Nodes)); }); }
@@ -100,20 +144,10 @@ public class TransferTests : IDisposable
     [Fact]
     public void AShortcutKeysCommandIsChangedInThePropertyGrid()
     {
-        CustomizationSection main = new CustomizationSection(MainFile);
-        new MenuAccelerator(main.MenuGroup.MacroGroups[0].MenuMacros[0], "CTRL+ALT+T", main.MenuGroup);
-        Assert.True(main.Save());
+        CustomizationSection main = AddShortcut("CTRL+ALT+T");
         string keys = null;
-        // The model reads the plug-in's strings from the satellite beside AcCustomize.dll, which it finds in the
-        // program's folder by a path the runner's base folder (no trailing separator) does not give: they are
-        // handed to it as that lookup does.
-        Assembly model = typeof(CustomizationSection).Assembly;
-        FieldInfo strings = model.GetType("Autodesk.AutoCAD.Customization.LocalAPIResources").GetField("rm_", BindingFlags.NonPublic | BindingFlags.Static);
-        strings.SetValue(null, Activator.CreateInstance(model.GetType("Autodesk.AutoCAD.Customization.MyResourceManager"), "Autodesk.AutoCAD.Customization.LocalResources", typeof(MainForm).Assembly));
         bool done = false;
-        try
-        {
-            Run("cui", f =>
+        WithPluginStrings(() => Run("cui", f =>
             {
                 MainForm form = f as MainForm;
                 if (form == null || done)
@@ -126,13 +160,168 @@ public class TransferTests : IDisposable
                 keys = (string)properties["PROP_Name_Shortcut_keys"].GetValue(selected);
                 properties["PROP_Name_Macro"].SetValue(selected, "^C^C_textedit");
                 ((Button)form.AcceptButton).PerformClick();
-            });
-        }
-        finally
-        {
-            strings.SetValue(null, null);
-        }
+            }));
         Assert.Equal("JT_Key_Ctrl_Alt+T", keys);
         Assert.Equal("^C^C_textedit", new CustomizationSection(MainFile).MenuGroup.Accelerators[0].MenuMacroReference.macro.Command);
+    }
+
+    /// <summary>The Customize tab's panes laid out, and the command list worked as a user works it: the file's
+    /// node reached in the tree, the Keyboard Shortcuts node showing the shortcut keys, a command chosen in
+    /// the list showing its properties and button image, its macro changed in the grid, New and Delete in
+    /// the list; OK saves the file.</summary>
+    [Fact]
+    public void TheCustomizeTabsPanesAreLaidOutAndTheCommandListChangesTheFile()
+    {
+        CustomizationSection main = AddShortcut("CTRL+ALT+T");
+        bool done = false;
+        string[] shortcuts = null;
+        string chosen = null, deleted = null;
+        int macros = MacroCount(main);
+        WithPluginStrings(() => Run("cui", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null)
+            {
+                // The delete confirmation.
+                All(f).OfType<Button>().Where(b => b.Text == "Yes").ToList().ForEach(b => b.PerformClick());
+                return;
+            }
+            if (done)
+                return;
+            done = true;
+            // The tree fills its pane below the file list and its tools; the file's node is reached.
+            AssertLaidOut(form.TheCustomizeTreeView);
+            TreeView tree = form.TreeViewControl.TreeView;
+            Assert.Equal(form.TheCustomizeTreeView.ClientSize.Height, form.TreeViewControl.Bottom);
+            Assert.Same(tree, At(form, Center(tree, tree.Nodes[0].Bounds)));
+            CommandListControl commands = form.CommandListControl;
+            AssertLaidOut(commands);
+            Assert.Equal(commands.ClientSize.Height, commands.ListView.Bottom);
+            Assert.All(commands.ListView.Columns.Cast<ColumnHeader>(), c => Assert.True(c.Width >= 18, c.Text));
+            // The Keyboard Shortcuts node shows the shortcuts pane with the file's keys.
+            TreeNode keys = Nodes(tree.Nodes).First(n => ((CUITreeNode)n).NodeType == NodeTypes.KeyboardShortCuts);
+            form.TreeViewControl.TreeView.SelectNodes(new System.Collections.ArrayList { keys });
+            AssertLaidOut(form.ShortcutsGroup);
+            shortcuts = All(form.ShortcutsGroup).OfType<ListView>().Single().Items.Cast<ListViewItem>().Select(i => i.SubItems[2].Text).ToArray();
+            // A command chosen in the list: its properties and its button image pane (the image's name, none here, blank).
+            List<CommandListEntry> entries = commands.Entries.Cast<CommandListEntry>().ToList();
+            CommandListEntry entry = entries[0];
+            chosen = entry.Uid;
+            commands.ListView.ScrollToSingleUid(entry.UidPair);
+            Assert.False(form.ShortcutsGroup.Visible);
+            AssertLaidOut(form.ButtonControl, "nameLabel");
+            object selected = form.CustPagePropertyControl.PropertyGrid.SelectedObject;
+            TypeDescriptor.GetProperties(selected)["PROP_Name_Macro"].SetValue(selected, "^C^C_textedit");
+            // New adds a command to the main file; Delete takes another one out.
+            commands.CommandNew();
+            Assert.Equal(entries.Count + 1, commands.Entries.Count);
+            UidPair other = entries.First(e => e != entry).UidPair;
+            deleted = other.Uid;
+            SelectedUidList delete = new SelectedUidList();
+            delete.Add(other);
+            commands.CommandDelete(delete);
+            ((Button)form.AcceptButton).PerformClick();
+        }));
+        Assert.True(done);
+        Assert.Contains("JT_Key_Ctrl_Alt+T", shortcuts);
+        CustomizationSection saved = new CustomizationSection(MainFile);
+        Assert.Equal("^C^C_textedit", saved.getMenuMacro(chosen).macro.Command);
+        Assert.Null(saved.getMenuMacro(deleted));
+        Assert.Equal(macros, MacroCount(saved));
+    }
+
+    /// <summary>Customize workspace from the workspace's menu: the tree's check boxes show the workspace's
+    /// toolbars (Draw ticked, Mine not), the user ticks Mine and leaves the mode; OK saves the workspace
+    /// showing both.</summary>
+    [Fact]
+    public void CustomizeWorkspaceTicksAToolbarTheWorkspaceThenShows()
+    {
+        CustomizationSection main = new CustomizationSection(MainFile);
+        new Toolbar("Mine", main.MenuGroup);
+        Assert.True(main.Save());
+        bool done = false;
+        bool[] shown = null;
+        Run("cui", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            MultiSelectTreeview tree = form.TreeViewControl.TreeView;
+            Func<TreeNode, Type, TreeNode[]> under = (n, tag) => { n.Expand(); return n.Nodes.Cast<TreeNode>().Where(k => tag.IsInstanceOfType(k.Tag)).ToArray(); };
+            TreeNode workspace = under(under(tree.Nodes[0], typeof(WorkspaceCollection))[0], typeof(Workspace))[0];
+            ContextMenu menu = new ContextMenu();
+            typeof(CUITreeNode).GetMethod("addContextMenuItems", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(workspace, new object[] { menu });
+            menu.MenuItems.Cast<MenuItem>().Single(i => i.Text == "CM_PopulateWorkspace").PerformClick();
+            TreeNode[] toolbars = under(under(tree.Nodes[0], typeof(ToolbarCollection))[0], typeof(Toolbar));
+            TreeNode draw = toolbars.Single(n => ((Toolbar)n.Tag).Name == "Draw"), mine = toolbars.Single(n => ((Toolbar)n.Tag).Name == "Mine");
+            shown = new[] { draw.Checked, mine.Checked };
+            // The user's click on Mine's check box.
+            mine.Checked = true;
+            Assert.Equal(2, tree.GetCheckState(mine));
+            form.PopuplateWorkspaceModeDone();
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.Equal(new[] { true, false }, shown);
+        CustomizationSection saved = new CustomizationSection(MainFile);
+        Assert.Equal(new[] { "Draw", "Mine" }, saved.Workspaces[0].WorkspaceToolbars.Cast<WorkspaceToolbar>()
+            .Where(t => t.Display == 1).Select(t => saved.getToolbar(t.ToolbarId).Name).OrderBy(n => n));
+    }
+
+    /// <summary>The Transfer tab's file lists hold the files of earlier sessions (kept in the user's settings) with
+    /// the main file; the new file's half shows the new file as its own; the list is written back with them.</summary>
+    [Fact]
+    public void TheTransferTabKeepsTheRecentFilesOfEarlierSessions()
+    {
+        string earlier = Path.Combine(dir, "dimtools.cuix");
+        File.Copy(Path.Combine(Bin, "..", "samples", "dimtools.cuix"), earlier);
+        // The list an earlier session wrote; this session starts without one in memory.
+        TransferTreeView.MRUFiles.Clear();
+        TransferTreeView.MRUFiles.Add(earlier);
+        TransferTreeView.StoreMRUToRegistry();
+        TransferTreeView.MRUFiles.Clear();
+        string[] files = null;
+        string newFile = null;
+        Run("cuiimport", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || files != null)
+                return;
+            ComboBox left = form.getLeftTransferTreeView.Controls.OfType<ComboBox>().Single();
+            files = left.Items.Cast<System.Data.DataRowView>().Select(r => r[1] as string).ToArray();
+            newFile = form.getRightTransferTreeView.Controls.OfType<ComboBox>().Single().Text;
+            form.BeginInvoke((Action)form.Close);
+        });
+        Assert.Contains(earlier, files);
+        Assert.Contains(MainFile, files);
+        Assert.Equal("DLG_NewFile", newFile);
+        TransferTreeView.LoadMRUFromRegistry();
+        Assert.Contains(earlier, TransferTreeView.MRUFiles.Cast<string>());
+    }
+
+    /// <summary>The Transfer tab's question on a dropped container whose name the target holds: every answer shows
+    /// and is reached by the pointer.</summary>
+    [Fact]
+    public void TheTransferTabsConflictQuestionIsLaidOut()
+    {
+        MsgBox.DialogResults answer = MsgBox.DialogResults.Cancel;
+        bool asked = false;
+        Run("cuiimport", f =>
+        {
+            if (f is MsgBox)
+            {
+                AssertLaidOut(f);
+                Button renameAll = All(f).OfType<Button>().Single(b => b.Text == "Rename all");
+                Click(f, Center(renameAll, renameAll.ClientRectangle));
+                return;
+            }
+            MainForm form = f as MainForm;
+            if (form == null || asked)
+                return;
+            asked = true;
+            answer = MsgBox.ShowContainerConflictDialog("Dimension", "{0}");
+            form.BeginInvoke((Action)form.Close);
+        });
+        Assert.Equal(MsgBox.DialogResults.RenameAll, answer);
     }
 }

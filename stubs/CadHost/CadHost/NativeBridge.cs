@@ -1,7 +1,8 @@
-// Stand-in for the Windows keyboard functions of user32 (MapVirtualKey, GetKeyState, GetKeyNameText),
-// managed side of native/HostUser32.c (libHostUser32.so, which 002's AcCui.dll.config maps user32.dll
-// to): the CAD host's keyboard, a US layout: a virtual key's scan code, a scan code's key name, and
-// the lock keys' state as the host's windowing system has it.
+// Stand-in for the Windows keyboard functions of user32 (MapVirtualKey, GetKeyState, GetKeyNameText)
+// and its SendMessage to a tree view, managed side of native/HostUser32.c (libHostUser32.so, which
+// 002's AcCui.dll.config and 003's AcCustomize.dll.config map user32.dll to): the CAD host's keyboard,
+// a US layout: a virtual key's scan code, a scan code's key name, and the lock keys' state as the host's
+// windowing system has it; a tree item's state image (its check box) as the native tree keeps it.
 using System;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
@@ -84,6 +85,53 @@ namespace CadHost
             Marshal.Copy(text, 0, buffer, text.Length);
             Marshal.WriteByte(buffer, text.Length, 0);
             return text.Length;
+        }
+
+        private const uint TVM_GETITEMA = 0x1100 + 12, TVM_SETITEMA = 0x1100 + 13, TVIF_STATE = 8, TVIS_STATEIMAGEMASK = 0xF000;
+
+        /// <summary>The head of the native TVITEM: what an item message names and sets.</summary>
+        [StructLayout(LayoutKind.Sequential)]
+        private struct TVITEM
+        {
+            public uint mask;
+            public IntPtr hItem;
+            public uint state;
+            public uint stateMask;
+        }
+
+        private static readonly System.Reflection.FieldInfo nodeChecked = typeof(TreeNode).GetField("check", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+
+        /// <summary>A tree view's TVM_SETITEMA / TVM_GETITEMA of an item's state image (bits 12-15 of its
+        /// state: 0 none, 1 unchecked, 2 checked, 3 partly): kept as the node's StateImageIndex and shown as
+        /// its check box (ticked for 2); an item of a tree with check boxes starts unchecked, as the native
+        /// tree gives it. Nonzero when the item was found; other messages and windows answer 0.</summary>
+        [NativeEntry("SendMessage")]
+        private static IntPtr SendMessage(IntPtr window, uint message, IntPtr wParam, IntPtr lParam)
+        {
+            TreeView tree = Control.FromHandle(window) as TreeView;
+            if (tree == null || lParam == IntPtr.Zero || (message != TVM_GETITEMA && message != TVM_SETITEMA))
+                return IntPtr.Zero;
+            TVITEM item = (TVITEM)Marshal.PtrToStructure(lParam, typeof(TVITEM));
+            TreeNode node = TreeNode.FromHandle(tree, item.hItem);
+            if (node == null)
+                return IntPtr.Zero;
+            if ((item.mask & TVIF_STATE) != 0 && (item.stateMask & TVIS_STATEIMAGEMASK) != 0)
+            {
+                if (message == TVM_SETITEMA)
+                {
+                    node.StateImageIndex = (int)((item.state & TVIS_STATEIMAGEMASK) >> 12);
+                    if (nodeChecked != null)
+                        nodeChecked.SetValue(node, node.StateImageIndex == 2);
+                    tree.Invalidate();
+                }
+                else
+                {
+                    int index = node.StateImageIndex >= 0 ? node.StateImageIndex : tree.CheckBoxes ? 1 : 0;
+                    item.state = (item.state & ~TVIS_STATEIMAGEMASK) | (uint)index << 12;
+                    Marshal.StructureToPtr(item, lParam, false);
+                }
+            }
+            return (IntPtr)1;
         }
     }
 }

@@ -106,6 +106,7 @@ namespace CadHost.Native
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_PPW(IntPtr a0, IntPtr a1, [MarshalAs(UnmanagedType.LPWStr)] string a2);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_PPWP(IntPtr a0, IntPtr a1, [MarshalAs(UnmanagedType.LPWStr)] string a2, IntPtr a3);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_PPWW(IntPtr a0, IntPtr a1, [MarshalAs(UnmanagedType.LPWStr)] string a2, [MarshalAs(UnmanagedType.LPWStr)] string a3);
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_PUPP(IntPtr a0, uint a1, IntPtr a2, IntPtr a3);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_PW(IntPtr a0, [MarshalAs(UnmanagedType.LPWStr)] string a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_W([MarshalAs(UnmanagedType.LPWStr)] string a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate uint Sig_U_UU(uint a0, uint a1);

@@ -8,6 +8,7 @@
 #define ENTRIES(RETURNING, VOID) \
   RETURNING(int, GetKeyNameText, (void* a0, void* a1, int a2), (a0, a1, a2)) \
   RETURNING(short, GetKeyState, (int a0), (a0)) \
-  RETURNING(unsigned int, MapVirtualKey, (unsigned int a0, unsigned int a1), (a0, a1))
+  RETURNING(unsigned int, MapVirtualKey, (unsigned int a0, unsigned int a1), (a0, a1)) \
+  RETURNING(void*, SendMessage, (void* a0, unsigned int a1, void* a2, void* a3), (a0, a1, a2, a3))
 
 FORWARDERS(ENTRIES)
