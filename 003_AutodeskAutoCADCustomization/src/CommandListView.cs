@@ -400,14 +400,19 @@ namespace Autodesk.AutoCAD.Customization
 
 		private	int	m_previousSelectedIndex = -1;
 
+		private bool m_selectionByClick = false;
+
 		private	int	m_currentSelectedIndex	= -1;
 
 		private void CommandListView_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			// With the left button held, selection changes are not reported. For a drag,
-			// OnItemDrag reports the selection itself when the drag ends without a drop.
+			// OnItemDrag reports the selection itself when the drag ends without a drop; a click
+			// reports it as it ends (OnMouseClick).
 			if ( Control.MouseButtons != MouseButtons.Left )
 				this.Parent.CommandSelected();
+			else
+				this.m_selectionByClick = true;
 
 			// The remembered index is -1 unless exactly one item is selected and the list has
 			// focus, which prevents the click that focuses the list from starting a rename.
@@ -416,6 +421,11 @@ namespace Autodesk.AutoCAD.Customization
 
 		protected override void OnMouseClick(MouseEventArgs e)
 		{
+			if ( this.m_selectionByClick )
+			{
+				this.m_selectionByClick = false;
+				this.Parent.CommandSelected();
+			}
 			if ( MouseButtons.Right == e.Button && Keys.None == ModifierKeys )
 			{
 				this.createContextMenu(false);

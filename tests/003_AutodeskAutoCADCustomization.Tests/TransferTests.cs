@@ -210,6 +210,7 @@ public class TransferTests : IDisposable
             commands.ListView.ScrollToSingleUid(entry.UidPair);
             Assert.False(form.ShortcutsGroup.Visible);
             AssertLaidOut(form.ButtonControl, "nameLabel");
+            AssertLaidOut(form.CustPagePropertyControl);
             object selected = form.CustPagePropertyControl.PropertyGrid.SelectedObject;
             TypeDescriptor.GetProperties(selected)["PROP_Name_Macro"].SetValue(selected, "^C^C_textedit");
             // New adds a command to the main file; Delete takes another one out.
