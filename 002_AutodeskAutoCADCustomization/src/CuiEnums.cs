@@ -28,7 +28,7 @@ namespace Autodesk.AutoCAD.Customization
 		// simple check to determine if clone will be necc.
 		Check,
 		// The editor's names for these actions, and the ones it adds: clone or reference a
-		// container, duplicate or copy one, rename every clone without asking again.
+		// container, duplicate or copy one.
 		REPLACE = Replace,
 		replaceContainers = Replace,
 		RENAME = Rename,
@@ -37,7 +37,8 @@ namespace Autodesk.AutoCAD.Customization
 		Reference,
 		duplicateContainers,
 		copyContainers,
-		Rename_RenameAll,
+		// A transfer between files asks on a name clash (Rename, Rename all, Replace, ...), as Check.
+		Rename_RenameAll = Check,
 	}
 
 	[XmlType()]

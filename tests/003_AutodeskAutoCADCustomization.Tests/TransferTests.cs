@@ -300,29 +300,54 @@ public class TransferTests : IDisposable
         Assert.Contains(earlier, TransferTreeView.MRUFiles.Cast<string>());
     }
 
-    /// <summary>The Transfer tab's question on a dropped container whose name the target holds: every answer shows
-    /// and is reached by the pointer.</summary>
+    /// <summary>A toolbar dropped on the Transfer tab's main file that has a toolbar of its name (under another
+    /// alias): the question shows every answer, reached by the pointer; Rename all keeps both, the copy renamed.</summary>
     [Fact]
-    public void TheTransferTabsConflictQuestionIsLaidOut()
+    public void TheTransferTabAsksWhatToDoWithAToolbarOfTheSameName()
     {
-        MsgBox.DialogResults answer = MsgBox.DialogResults.Cancel;
-        bool asked = false;
+        CustomizationSection main = new CustomizationSection(MainFile);
+        new Toolbar("Dimension", main.MenuGroup).Aliases[0] = "Mine";
+        Assert.True(main.Save());
+        string source = Path.Combine(dir, "dimtools.cuix");
+        File.Copy(Path.Combine(Bin, "..", "samples", "dimtools.cuix"), source);
+        bool done = false, asked = false;
         Run("cuiimport", f =>
         {
             if (f is MsgBox)
             {
                 AssertLaidOut(f);
+                asked = true;
                 Button renameAll = All(f).OfType<Button>().Single(b => b.Text == "Rename all");
                 Click(f, Center(renameAll, renameAll.ClientRectangle));
                 return;
             }
             MainForm form = f as MainForm;
-            if (form == null || asked)
+            if (form == null)
+            {
+                // The right-hand tree's Open takes the file to import from.
+                ComboBox fileName = All(f).OfType<ComboBox>().FirstOrDefault(c => c.GetType() == typeof(ComboBox) && !c.Text.Contains("(*."));
+                if (fileName != null)
+                {
+                    fileName.Text = source;
+                    All(f).OfType<Button>().First(b => b.Text == "Open").PerformClick();
+                }
                 return;
-            asked = true;
-            answer = MsgBox.ShowContainerConflictDialog("Dimension", "{0}");
-            form.BeginInvoke((Action)form.Close);
+            }
+            if (done)
+                return;
+            done = true;
+            TransferTreeView left = form.getLeftTransferTreeView, right = form.getRightTransferTreeView;
+            typeof(TransferTreeView).GetMethod("OnOpen", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(right, null);
+            // The toolbar dropped on the main file's toolbars (the drop's paste).
+            TreeNode dimension = Nodes(right.TreeViewControl.TreeView.Nodes).First(n => n.Tag is Toolbar);
+            TreeNode toolbars = left.TreeViewControl.TreeView.Nodes.Cast<TreeNode>().First(n => n.Tag is ToolbarCollection);
+            typeof(MultiSelectTreeview).GetMethod("pasteTreeNode", BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { typeof(System.Collections.ArrayList), typeof(CUITreeNode) }, null)
+                .Invoke(left.TreeViewControl.TreeView, new object[] { new System.Collections.ArrayList { dimension }, toolbars });
+            ((Button)form.AcceptButton).PerformClick();
         });
-        Assert.Equal(MsgBox.DialogResults.RenameAll, answer);
+        Assert.True(asked);
+        Toolbar[] saved = new CustomizationSection(MainFile).MenuGroup.Toolbars.Cast<Toolbar>().Where(t => t.Name.EndsWith("Dimension")).ToArray();
+        Assert.Equal(2, saved.Length);
+        Assert.Equal(new[] { "^C^C_dimlinear", "^C^C_dimaligned" }, saved.Single(t => t.Name != "Dimension").ToolbarItems.Cast<ToolbarButton>().Select(b => b.MenuMacroReference.macro.Command));
     }
 }
