@@ -269,10 +269,17 @@ namespace Autodesk.AutoCAD.Customization
             c.BringToFront();
             c.Focus();
             c.Leave += EditorLeave;
+            c.PreviewKeyDown += EditorPreviewKeyDown;
             c.KeyPress += EditorKeyPress;
         }
 
         private void EditorLeave(object sender, EventArgs e) { EndEditing(true); }
+
+        /// <summary>Enter and Escape end the edit (EditorKeyPress), not the dialog (its OK and Cancel buttons).</summary>
+        private void EditorPreviewKeyDown(object sender, PreviewKeyDownEventArgs e)
+        {
+            e.IsInputKey |= e.KeyCode == Keys.Return || e.KeyCode == Keys.Escape;
+        }
 
         private void EditorKeyPress(object sender, KeyPressEventArgs e)
         {
@@ -291,6 +298,7 @@ namespace Autodesk.AutoCAD.Customization
             Control c = editor;
             editor = null;
             c.Leave -= EditorLeave;
+            c.PreviewKeyDown -= EditorPreviewKeyDown;
             c.KeyPress -= EditorKeyPress;
             SubItemEndEditingEventArgs e = new SubItemEndEditingEventArgs(editItem, editSubItem, acceptChanges ? c.Text : editItem.SubItems[editSubItem].Text, !acceptChanges);
             if (SubItemEndEditing != null)

@@ -213,6 +213,11 @@ public class TransferTests : IDisposable
             AssertLaidOut(form.CustPagePropertyControl);
             object selected = form.CustPagePropertyControl.PropertyGrid.SelectedObject;
             TypeDescriptor.GetProperties(selected)["PROP_Name_Macro"].SetValue(selected, "^C^C_textedit");
+            // Renamed in the list: the name typed, Enter ends the edit.
+            commands.CommandRename(entry.UidPair);
+            TextBox name = commands.ListView.Controls.OfType<TextBox>().Single(t => t.Visible);
+            name.Text = "Zoom";
+            WndProc.Invoke(name, new object[] { Message.Create(name.Handle, 0x102, (IntPtr)'\r', IntPtr.Zero) });
             // New adds a command to the main file; Delete takes another one out.
             commands.CommandNew();
             Assert.Equal(entries.Count + 1, commands.Entries.Count);
@@ -227,6 +232,7 @@ public class TransferTests : IDisposable
         Assert.Contains("JT_Key_Ctrl_Alt+T", shortcuts);
         CustomizationSection saved = new CustomizationSection(MainFile);
         Assert.Equal("^C^C_textedit", saved.getMenuMacro(chosen).macro.Command);
+        Assert.Equal("Zoom", saved.getMenuMacro(chosen).macro.Name);
         Assert.Null(saved.getMenuMacro(deleted));
         Assert.Equal(macros, MacroCount(saved));
     }
