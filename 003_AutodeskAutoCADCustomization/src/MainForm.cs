@@ -216,7 +216,7 @@ namespace Autodesk.AutoCAD.Customization
         /// <summary>
         /// The command list's actions: a chosen command shows its properties and button image; New
         /// adds a command to the main file, Delete takes the chosen ones out of their files, Rename
-        /// gives the command the name typed in the list; Find and Replace search the tree and commands.
+        /// gives the command the name typed in the list.
         /// </summary>
         private void CommandListEvent(object from, CommandListEventArgs args)
         {
@@ -258,10 +258,6 @@ namespace Autodesk.AutoCAD.Customization
                     CommandListEntry renamed = commandList.Entries.Cast<CommandListEntry>().FirstOrDefault(entry => entry.UidPair == uid);
                     if (macro != null && renamed != null)
                         macro.macro.Name = renamed.CommandName;
-                    break;
-                case EventAction.Find:
-                case EventAction.Replace:
-                    doFindReplace2(TreeViewControl.TreeView, args.Action == EventAction.Replace);
                     break;
             }
         }
