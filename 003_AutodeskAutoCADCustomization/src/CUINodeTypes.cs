@@ -259,10 +259,11 @@ namespace Autodesk.AutoCAD.Customization
 				}
 			}
 			// Removal happens after the loop because removing from Nodes while enumerating it
-			// would invalidate the enumerator.
+			// would invalidate the enumerator. Each node leaves its own parent (the ribbon's
+			// children leave the ribbon node), as ExitPopulateWorkspaceMode puts each back there.
 			foreach (CUITreeNode n in mHiddenNodes)
 			{
-				Nodes.Remove(n);
+				n.Remove();
 			}
 		}
 		public void ExitPopulateWorkspaceMode()

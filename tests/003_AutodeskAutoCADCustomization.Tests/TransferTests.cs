@@ -238,8 +238,8 @@ public class TransferTests : IDisposable
     }
 
     /// <summary>Customize workspace from the workspace's menu: the tree's check boxes show the workspace's
-    /// toolbars (Draw ticked, Mine not), the user ticks Mine and leaves the mode; OK saves the workspace
-    /// showing both.</summary>
+    /// toolbars (Draw ticked, Mine not) and of the ribbon its tabs only, the user ticks Mine and leaves the
+    /// mode (the ribbon's other nodes back once); OK saves the workspace showing both.</summary>
     [Fact]
     public void CustomizeWorkspaceTicksAToolbarTheWorkspaceThenShows()
     {
@@ -248,6 +248,7 @@ public class TransferTests : IDisposable
         Assert.True(main.Save());
         bool done = false;
         bool[] shown = null;
+        string[] ribbonShown = null, ribbonAfter = null;
         Run("cui", f =>
         {
             MainForm form = f as MainForm;
@@ -263,13 +264,19 @@ public class TransferTests : IDisposable
             TreeNode[] toolbars = under(under(tree.Nodes[0], typeof(ToolbarCollection))[0], typeof(Toolbar));
             TreeNode draw = toolbars.Single(n => ((Toolbar)n.Tag).Name == "Draw"), mine = toolbars.Single(n => ((Toolbar)n.Tag).Name == "Mine");
             shown = new[] { draw.Checked, mine.Checked };
+            // Of the ribbon only its tabs are offered; the rest comes back once when the mode ends.
+            TreeNode ribbon = tree.Nodes[0].Nodes.Cast<TreeNode>().Single(n => n.GetType().Name == "CUIRootRibbonNode");
+            ribbonShown = ribbon.Nodes.Cast<TreeNode>().Select(n => n.GetType().Name).ToArray();
             // The user's click on Mine's check box.
             mine.Checked = true;
             Assert.Equal(2, tree.GetCheckState(mine));
             form.PopuplateWorkspaceModeDone();
+            ribbonAfter = ribbon.Nodes.Cast<TreeNode>().Select(n => n.GetType().Name).ToArray();
             ((Button)form.AcceptButton).PerformClick();
         });
         Assert.Equal(new[] { true, false }, shown);
+        Assert.Equal(new[] { "CUIRootRibbonTabsNode" }, ribbonShown);
+        Assert.Equal(ribbonAfter.Distinct(), ribbonAfter);
         CustomizationSection saved = new CustomizationSection(MainFile);
         Assert.Equal(new[] { "Draw", "Mine" }, saved.Workspaces[0].WorkspaceToolbars.Cast<WorkspaceToolbar>()
             .Where(t => t.Display == 1).Select(t => saved.getToolbar(t.ToolbarId).Name).OrderBy(n => n));
