@@ -49,8 +49,9 @@ public class BulkCopyTests
         return ((IGetSpatialContexts)conn.CreateCommand(CommandType.CommandType_GetSpatialContexts)).Execute();
     }
 
-    // Source: Land:Parcels (ID, Name, Area, Geometry in context "Site", UTM84-32N) with two parcels.
-    static IConnection Source()
+    // Source: Land:Parcels (ID, Name, Area, Geometry in context "Site", UTM84-32N) with two parcels (and as many more
+    // as asked for).
+    static IConnection Source(int more = 0)
     {
         IConnection conn = NewStore("source");
         Context(conn, "Site", "UTM84-32N");
@@ -69,7 +70,8 @@ public class BulkCopyTests
         apply.FeatureSchema = schema;
         apply.Execute();
         var factory = new FgfGeometryFactory();
-        foreach (var (name, area, wkt) in new[] { ("North", 12.5, "POINT (1 2)"), ("South", 7.0, "POINT (3 4)") })
+        foreach (var (name, area, wkt) in new[] { ("North", 12.5, "POINT (1 2)"), ("South", 7.0, "POINT (3 4)") }
+            .Concat(Enumerable.Range(0, more).Select(i => ("P" + i, 1.0, "POINT (5 6)"))))
         {
             var insert = (IInsert)conn.CreateCommand(CommandType.CommandType_Insert);
             insert.SetFeatureClassName("Land:Parcels");
@@ -280,6 +282,84 @@ public class BulkCopyTests
         timer.Dispose();
         Assert.Equal(DialogResult.Yes, result);
         Assert.True(cancelled);
+    }
+
+    // A running copy cancelled from its window: a source of many parcels copied, the progress dialog's Cancel clicked
+    // while the copy runs, the warning answered Yes; the copy stops, its result names what it copied.
+    [Fact]
+    public void ARunningCopyIsCancelledFromItsProgressDialog()
+    {
+        IConnection source = Source(500), target = NewStore("target");
+        string parcels = InLibrary(source, "Parcels"), lots = InLibrary(target, "Lots");
+        string copied = null;
+        var steps = new Queue<Func<Form[], bool>>();
+        Func<Form[], string, Form> open = (forms, type) => forms.FirstOrDefault(f => f.GetType().Name == type);
+        steps.Enqueue(forms =>
+        {
+            Form form = open(forms, "BulkCopyForm");
+            if (form == null) return false;
+            PickSource(form, "BulkCopyForm.FeatureSources", parcels);
+            CheckPickTargetAndCopy(form, Find<CheckBoxTreeView>(form, "sourceTreeView").Nodes[0].Nodes[0], lots);
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form warning = open(forms, "BulkCopyStartWarningDialog");
+            if (warning != null)
+                Pointer.Click(warning, Find<Button>(warning, "okButton"));
+            return warning != null;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form progress = open(forms, "BulkCopyProgressDialog");
+            if (progress == null || !Find<Panel>(progress, "panelCopyProgress").Visible) return false;
+            Pointer.AssertLaidOut(progress);
+            progress.BeginInvoke((Action)(() => Pointer.Click(progress, Find<Button>(progress, "btnCancel"))));
+            return true;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form warning = open(forms, "BulkCopyCancelWarningDialog");
+            if (warning != null)
+                Pointer.Click(warning, Find<Button>(warning, "yesButton"));
+            return warning != null;
+        });
+        steps.Enqueue(forms =>
+        {
+            Form dialog = open(forms, "BulkCopyResultInfoDialog");
+            if (dialog == null) return false;
+            copied = Find<Label>(dialog, "message").Text;
+            Pointer.Click(dialog, Find<Button>(dialog, "okButton"));
+            return true;
+        });
+        var clock = System.Diagnostics.Stopwatch.StartNew();
+        steps.Enqueue(forms =>
+        {
+            if (forms.Length > 1) return false;
+            Pointer.Click(forms[0], Find<Button>(forms[0], "closeButton"));
+            return true;
+        });
+        var timer = new Timer { Interval = 50 };
+        timer.Tick += (s, e) =>
+        {
+            Form[] forms = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToArray();
+            if (clock.Elapsed.TotalMinutes > 1 && forms.Length > 0)
+                forms.Last().Close();
+            else if (steps.Count > 0 && steps.Peek()(forms)) steps.Dequeue();
+        };
+        timer.Start();
+        try
+        {
+            typeof(BulkCopy).Assembly.GetType("OSGeo.Map.BulkCopyManager.Program").GetMethod("Main", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+        }
+        finally
+        {
+            timer.Dispose();
+        }
+        Assert.Empty(steps);
+        int rows = Names(target, "Land:Parcels").Length;
+        Assert.InRange(rows, 1, 501);
+        Assert.Contains(rows.ToString(), copied);
     }
 
     [Fact]

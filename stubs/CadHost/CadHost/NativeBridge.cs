@@ -63,6 +63,14 @@ namespace CadHost
             return mapType == 0 && scanCodes.TryGetValue(code, out scanCode) ? scanCode : 0;
         }
 
+        /// <summary>The window messages waiting are handled here (Mono's Windows Forms keeps its own queue); none is left.</summary>
+        [NativeEntry("PeekMessage")]
+        private static int PeekMessage(IntPtr message, IntPtr window, uint first, uint last, uint remove)
+        {
+            Application.DoEvents();
+            return 0;
+        }
+
         /// <summary>The low bit is set while a lock key (Caps Lock, Num Lock, Scroll Lock) is on.</summary>
         [NativeEntry("GetKeyState")]
         private static short GetKeyState(int key)

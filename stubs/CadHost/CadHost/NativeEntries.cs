@@ -91,6 +91,7 @@ namespace CadHost.Native
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate int Sig_I_P(IntPtr a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate int Sig_I_PP(IntPtr a0, IntPtr a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate int Sig_I_PPI(IntPtr a0, IntPtr a1, int a2);
+    [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate int Sig_I_PPUUU(IntPtr a0, IntPtr a1, uint a2, uint a3, uint a4);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate long Sig_L_P(IntPtr a0);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate long Sig_L_PP(IntPtr a0, IntPtr a1);
     [UnmanagedFunctionPointer(CallingConvention.Cdecl)] public delegate IntPtr Sig_P_();
