@@ -216,7 +216,8 @@ namespace Autodesk.AutoCAD.Customization
         /// <summary>
         /// The command list's actions: a chosen command shows its properties and button image; New
         /// adds a command to the main file, Delete takes the chosen ones out of their files, Rename
-        /// gives the command the name typed in the list.
+        /// gives the command the name typed in the list, Reset takes the command back to the shipped
+        /// file's macro; Find and Replace open the search among the commands.
         /// </summary>
         private void CommandListEvent(object from, CommandListEventArgs args)
         {
@@ -258,6 +259,17 @@ namespace Autodesk.AutoCAD.Customization
                     CommandListEntry renamed = commandList.Entries.Cast<CommandListEntry>().FirstOrDefault(entry => entry.UidPair == uid);
                     if (macro != null && renamed != null)
                         macro.macro.Name = renamed.CommandName;
+                    break;
+                case EventAction.Reset:
+                    if (macro == null)
+                        break;
+                    macro.ResetToDefault();
+                    commandList.updateEntry(macro.macro);
+                    propertyControl.SetProperties(macro, null);
+                    break;
+                case EventAction.Find:
+                case EventAction.Replace:
+                    new FindReplaceInterface(commandList, TreeViewControl.TreeView, propertyControl, uid, args.Action == EventAction.Replace, false, true);
                     break;
             }
         }

@@ -237,6 +237,46 @@ public class TransferTests : IDisposable
         Assert.Equal(macros, MacroCount(saved));
     }
 
+    /// <summary>Replace from the command list's menu: the search dialog laid out on both its tabs, the chosen
+    /// command's name in its search box; a text of the command's macro found, replaced and closed; OK saves it.</summary>
+    [Fact]
+    public void ReplaceFromTheCommandListReplacesTextInAMacro()
+    {
+        string line = null, searched = null;
+        bool replaced = false;
+        WithPluginStrings(() => Run("cui", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form != null && line == null)
+            {
+                CommandListEntry entry = form.CommandListControl.Entries.Cast<CommandListEntry>().First(e => e.CommandName == "Line");
+                line = entry.Uid;
+                form.CommandListControl.ListView.ScrollToSingleUid(entry.UidPair);
+                typeof(CommandListView).GetMethod("contextMenuReplace", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form.CommandListControl.ListView, new object[] { null, EventArgs.Empty });
+            }
+            else if (f is FindReplace && !replaced)
+            {
+                replaced = true;
+                TabControl tabs = All(f).OfType<TabControl>().Single();
+                foreach (TabPage page in tabs.TabPages)
+                {
+                    tabs.SelectedTab = page;
+                    AssertLaidOut(page, "labelResult", "labelResultR");
+                }
+                ComboBox[] boxes = All(tabs.SelectedTab).OfType<ComboBox>().OrderBy(c => c.Top).ToArray();
+                searched = boxes[0].Text;
+                boxes[0].Text = "_line";
+                boxes[1].Text = "_pline";
+                foreach (string button in new[] { "Find", "Replace", "Close" })
+                    All(tabs.SelectedTab).OfType<Button>().Single(b => b.Text == button).PerformClick();
+            }
+            else if (form != null && replaced && FindReplace.Instance == null)
+                ((Button)form.AcceptButton).PerformClick();
+        }));
+        Assert.Equal("Line", searched);
+        Assert.Equal("^C^C_pline", new CustomizationSection(MainFile).getMenuMacro(line).macro.Command);
+    }
+
     /// <summary>Customize workspace from the workspace's menu: the tree's check boxes show the workspace's
     /// toolbars (Draw ticked, Mine not) and of the ribbon its tabs only, the user ticks Mine and leaves the
     /// mode (the ribbon's other nodes back once); OK saves the workspace showing both.</summary>

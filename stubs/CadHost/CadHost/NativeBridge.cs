@@ -2,7 +2,8 @@
 // and its SendMessage to a tree view, managed side of native/HostUser32.c (libHostUser32.so, which
 // 002's AcCui.dll.config and 003's AcCustomize.dll.config map user32.dll to): the CAD host's keyboard,
 // a US layout: a virtual key's scan code, a scan code's key name, and the lock keys' state as the host's
-// windowing system has it; a tree item's state image (its check box) as the native tree keeps it.
+// windowing system has it; a tree item's state image (its check box) as the native tree keeps it; a
+// window's text (SetWindowText) as the native control takes it.
 using System;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
@@ -140,6 +141,25 @@ namespace CadHost
                 }
             }
             return (IntPtr)1;
+        }
+
+        private static readonly System.Reflection.MethodInfo comboEditText = typeof(ComboBox).GetMethod("SetControlText", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance, null, new[] { typeof(string), typeof(bool) }, null);
+
+        /// <summary>A window's text (8-bit, as the caller's string is passed) set as the native control
+        /// takes it: a combo box puts it in its edit box without looking it up in its list (not through
+        /// its Text, which a derived box may send here again); false for a window not known.</summary>
+        [NativeEntry("SetWindowText")]
+        private static bool SetWindowText(IntPtr window, IntPtr text)
+        {
+            Control control = Control.FromHandle(window);
+            if (control == null)
+                return false;
+            string value = Marshal.PtrToStringAnsi(text) ?? "";
+            if (control is ComboBox)
+                comboEditText.Invoke(control, new object[] { value, false });
+            else
+                control.Text = value;
+            return true;
         }
     }
 }
