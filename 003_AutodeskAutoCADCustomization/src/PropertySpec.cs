@@ -260,6 +260,16 @@ namespace Autodesk.AutoCAD.Customization
 			set { readOnly = value; }
 		}
 
+		/// <summary>The named converter, made as the property grid makes it: given the property's type
+		/// where it takes one (the enum converters).</summary>
+		private TypeConverter Converter()
+		{
+			System.Type converterType = System.Type.GetType(typeConverter);
+			return (TypeConverter)(converterType.GetConstructor(new[] { typeof(System.Type) }) != null
+				? System.Activator.CreateInstance(converterType, System.Type.GetType(type))
+				: System.Activator.CreateInstance(converterType));
+		}
+
 		/// <summary>
 		/// A string argument is returned as it is. Any other value goes through a new converter
 		/// instance on every call. Null comes back when there is no converter name. Type.GetType
@@ -271,8 +281,7 @@ namespace Autodesk.AutoCAD.Customization
 
 			if (str == null && typeConverter != null && typeConverter != "")
 			{
-				TypeConverter converter = (TypeConverter)System.Activator.CreateInstance(System.Type.GetType(typeConverter));
-				str = converter.ConvertToString(o);
+				str = Converter().ConvertToString(o);
 			}
 
 			return str;
@@ -288,8 +297,7 @@ namespace Autodesk.AutoCAD.Customization
 
 			if (valueString != null && typeConverter != null && typeConverter != "")
 			{
-				TypeConverter converter = (TypeConverter)System.Activator.CreateInstance(System.Type.GetType(typeConverter));
-				result = converter.ConvertFromString(valueString);
+				result = Converter().ConvertFromString(valueString);
 			}
 
 			return result;

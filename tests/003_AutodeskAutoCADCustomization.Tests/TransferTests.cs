@@ -238,12 +238,13 @@ public class TransferTests : IDisposable
     }
 
     /// <summary>Replace from the command list's menu: the search dialog laid out on both its tabs, the chosen
-    /// command's name in its search box; a text of the command's macro found, replaced and closed; OK saves it.</summary>
+    /// command's name in its search box; a text of the command's macro found, replaced and closed. Then the
+    /// tree's Find finds a command's node by its name (its properties' enums read); OK saves the macro.</summary>
     [Fact]
-    public void ReplaceFromTheCommandListReplacesTextInAMacro()
+    public void ReplaceFromTheCommandListReplacesTextInAMacroAndTheTreesFindFindsANode()
     {
-        string line = null, searched = null;
-        bool replaced = false;
+        string line = null, searched = null, treeFound = null;
+        int searches = 0;
         WithPluginStrings(() => Run("cui", f =>
         {
             MainForm form = f as MainForm;
@@ -254,26 +255,35 @@ public class TransferTests : IDisposable
                 form.CommandListControl.ListView.ScrollToSingleUid(entry.UidPair);
                 typeof(CommandListView).GetMethod("contextMenuReplace", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form.CommandListControl.ListView, new object[] { null, EventArgs.Empty });
             }
-            else if (f is FindReplace && !replaced)
+            else if (f is FindReplace && searches % 2 == 0)
             {
-                replaced = true;
                 TabControl tabs = All(f).OfType<TabControl>().Single();
-                foreach (TabPage page in tabs.TabPages)
-                {
-                    tabs.SelectedTab = page;
-                    AssertLaidOut(page, "labelResult", "labelResultR");
-                }
+                if (searches++ == 0)
+                    foreach (TabPage page in tabs.TabPages)
+                    {
+                        tabs.SelectedTab = page;
+                        AssertLaidOut(page, "labelResult", "labelResultR");
+                    }
                 ComboBox[] boxes = All(tabs.SelectedTab).OfType<ComboBox>().OrderBy(c => c.Top).ToArray();
-                searched = boxes[0].Text;
-                boxes[0].Text = "_line";
-                boxes[1].Text = "_pline";
-                foreach (string button in new[] { "Find", "Replace", "Close" })
+                searched = searched ?? boxes[0].Text;
+                boxes[0].Text = searches == 1 ? "_line" : "circle";
+                if (searches == 1)
+                    boxes[1].Text = "_pline";
+                foreach (string button in searches == 1 ? new[] { "Find", "Replace" } : new[] { "Find" })
                     All(tabs.SelectedTab).OfType<Button>().Single(b => b.Text == button).PerformClick();
+                treeFound = All(tabs.SelectedTab).OfType<Label>().Single(l => l.Name.StartsWith("labelResult")).Text;
+                All(tabs.SelectedTab).OfType<Button>().Single(b => b.Text == "Close").PerformClick();
             }
-            else if (form != null && replaced && FindReplace.Instance == null)
-                ((Button)form.AcceptButton).PerformClick();
+            else if (form != null && searches % 2 == 1 && FindReplace.Instance == null)
+            {
+                if (searches++ == 1)
+                    form.doFindReplace2(form.TreeViewControl.TreeView, false);
+                else
+                    ((Button)form.AcceptButton).PerformClick();
+            }
         }));
         Assert.Equal("Line", searched);
+        Assert.StartsWith("DLG_Find_Search_string_found DLG_Find_tree_node 'Circle'", treeFound);
         Assert.Equal("^C^C_pline", new CustomizationSection(MainFile).getMenuMacro(line).macro.Command);
     }
 
