@@ -254,37 +254,7 @@ public class BulkCopyTests
         Assert.Equal(2, copied.Count);
     }
 
-    // The progress dialog as the window shows it at a copy (its load makes its client area 258 x 92): laid out while
-    // the schema is applied and while the data is copied; Cancel clicked, its warning answered Yes, the copy is told.
-    [Fact]
-    public void TheProgressDialogHoldsCancelAndACancelConfirmedReachesTheCopy()
-    {
-        var dialog = new OSGeo.Map.BulkCopyManager.Dialog.BulkCopyProgressDialog();
-        bool cancelled = false;
-        dialog.CopyCancelled += (s, e) => cancelled = true;
-        var timer = new Timer { Interval = 100 };
-        timer.Tick += (s, e) =>
-        {
-            Form warning = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "BulkCopyCancelWarningDialog");
-            if (warning != null)
-                Pointer.Click(warning, Find<Button>(warning, "yesButton"));
-        };
-        dialog.Shown += (s, e) =>
-        {
-            Assert.Equal(new Size(258, 92), dialog.ClientSize);
-            Pointer.AssertLaidOut(dialog);
-            dialog.StartCopyData();
-            Pointer.AssertLaidOut(dialog);
-            timer.Start();
-            Pointer.Click(dialog, Find<Button>(dialog, "btnCancel"));
-        };
-        DialogResult result = dialog.ShowDialog();
-        timer.Dispose();
-        Assert.Equal(DialogResult.Yes, result);
-        Assert.True(cancelled);
-    }
-
-    // A running copy cancelled from its window: a source of many parcels copied, the progress dialog's Cancel clicked
+    // A running copy cancelled from its window: a source of many parcels copied, the progress dialog laid out, its Cancel clicked
     // while the copy runs, the warning answered Yes; the copy stops, its result names what it copied.
     [Fact]
     public void ARunningCopyIsCancelledFromItsProgressDialog()
@@ -312,8 +282,11 @@ public class BulkCopyTests
         steps.Enqueue(forms =>
         {
             Form progress = open(forms, "BulkCopyProgressDialog");
-            if (progress == null || !Find<Panel>(progress, "panelCopyProgress").Visible) return false;
+            if (progress == null) return false;
+            // Laid out as it shows (its load makes its client area 258 x 92), while the schema is applied and the data copied.
+            Assert.Equal(new Size(258, 92), progress.ClientSize);
             Pointer.AssertLaidOut(progress);
+            if (!Find<Panel>(progress, "panelCopyProgress").Visible) return false;
             progress.BeginInvoke((Action)(() => Pointer.Click(progress, Find<Button>(progress, "btnCancel"))));
             return true;
         });

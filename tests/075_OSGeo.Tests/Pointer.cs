@@ -5,7 +5,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using Xunit;
 
-/// <summary>A user's pointer on the windows of a test (also linked into 007's and 008's tests): clicks where a control
+/// <summary>A user's pointer on the windows of a test (also linked into 007's, 008's and 013's tests): clicks where a control
 /// shows, and the layout check of a screen.</summary>
 static class Pointer
 {

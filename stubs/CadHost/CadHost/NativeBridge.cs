@@ -3,7 +3,8 @@
 // 002's AcCui.dll.config and 003's AcCustomize.dll.config map user32.dll to): the CAD host's keyboard,
 // a US layout: a virtual key's scan code, a scan code's key name, and the lock keys' state as the host's
 // windowing system has it; a tree item's state image (its check box) as the native tree keeps it; a
-// window's text (SetWindowText) as the native control takes it.
+// window's text (SetWindowText) as the native control takes it; PeekMessage (075's OSGeo.exe.config)
+// over Mono's own message queue.
 using System;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
