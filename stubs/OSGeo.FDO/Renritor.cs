@@ -67,7 +67,7 @@ namespace OSGeo.FDO.Connections
                             for (int i = 0; i < reader.FieldCount; i++)
                             {
                                 Type t = reader.GetFieldType(i);
-                                types[i] = t == typeof(long) || t == typeof(int) ? DataType.DataType_Int64 : t == typeof(double) ? DataType.DataType_Double : DataType.DataType_String;
+                                types[i] = t == typeof(long) || t == typeof(int) ? DataType.DataType_Int64 : t == typeof(double) || t == typeof(float) ? DataType.DataType_Double : DataType.DataType_String;
                                 if (cls is FeatureClass && string.Equals(reader.GetName(i), "GEOM", StringComparison.OrdinalIgnoreCase))
                                 {
                                     geom = i;
@@ -88,7 +88,7 @@ namespace OSGeo.FDO.Connections
                                 var row = new Dictionary<string, object>();
                                 for (int i = 0; i < reader.FieldCount; i++)
                                     if (i != geom)
-                                        row[reader.GetName(i)] = reader.IsDBNull(i) ? null : ToType(types[i], reader.GetValue(i));
+                                        row[reader.GetName(i)] = reader.IsDBNull(i) ? null : ToType(types[i], reader.GetFieldType(i) == typeof(float) ? reader.GetDouble(i) : reader.GetValue(i));
                                 // The text as stored, whatever the column's declared type (POINT reads as an integer).
                                 if (cls is FeatureClass && geom >= 0 && !reader.IsDBNull(geom))
                                     row["GEOM"] = factory.GetFgf(factory.CreateGeometry(reader.GetString(geom)));

@@ -43,6 +43,9 @@ namespace Renritor.Web.Site.Tests
                 // where it was drawn.
                 string layer = MapPageTests.DrawDimensionLine(browser, session, "1262,2156,1265,2150");
                 Assert.Equal(new[] { "LINESTRING (1262 2156, 1266.25 2149.5)" }, MapPageTests.Features(session, layer));
+                // Moved to a national-grid place, it is zoomed to at the place its row holds (SQLite's REAL is an 8-byte float).
+                browser.Get("featureeditingupdate.aspx?mapname=Wastewater&session=" + session + "&id=105&geometry=POINT(3512345.37%205401234.63)&layername=Manholes");
+                Assert.Contains("MapWindow.TB_ZoomToView(3512345.37,5401234.63,", browser.Get("urlaction.aspx?ACTION=ZOOM&FIDS=105&HIGHLIGHT=true"));
                 // A layer of another provider (the session's marker layer, an SDF feature source) is written through the feature service.
                 browser.Get("urlaction.aspx?ACTION=MARK&POINTS=1050,2050&ZOOMTO=false");
                 Assert.Equal(string.Empty, browser.Get("featureeditingupdate.aspx?mapname=Wastewater&session=" + session + "&id=1&geometry=POINT(1051%202051)&layername=symbolMarker"));

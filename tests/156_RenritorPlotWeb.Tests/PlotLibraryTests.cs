@@ -157,6 +157,9 @@ namespace Renritor.Plot.Web.Tests
             info.Capture.WorldOrientation = -Math.PI / 2;
             Assert.Equal(3 * Math.PI / 2, info.NormalizedCapture.WorldOrientation, 9);
             Assert.Equal(new Point(990, 1990).X, info.NormalizedCapture.WorldInsertion.X);
+            // A world point at national-grid coordinates is captured from the place its row holds.
+            captured.ResetCapture(new Point(3512345.37, 5401234.63), 0, new Scale(500));
+            Assert.Equal(5401234.63, new PlotCaptureInfo(((PlotConnection)plots).GetPlot(201).MainMap).NormalizedCapture.WorldInsertion.Y);
             // The template's map has no scale: its capture cannot be placed until one is chosen.
             Assert.False(new PlotCaptureInfo(((PlotConnection)plots).GetPlot(200).MainMap).IsValid);
         }

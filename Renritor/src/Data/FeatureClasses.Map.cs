@@ -93,7 +93,7 @@ namespace Renritor.Data
                     return null;
                 Feature feature = new Feature(this, fid);
                 for (int i = 0; i < reader.FieldCount; i++)
-                    feature.Attributes.Add(new Attribute(reader.GetName(i), reader.GetValue(i)));
+                    feature.Attributes.Add(new Attribute(reader.GetName(i), Attribute.Read(reader, i)));
                 Attribute x = feature.Attributes["X"], y = feature.Attributes["Y"];
                 if (x != null && y != null && !x.IsDBNull && !y.IsDBNull)
                     feature.Geometry = new Renritor.Graphic.Point(x.ValueDouble, y.ValueDouble);
@@ -165,6 +165,12 @@ namespace Renritor.Data
         public bool IsDBNull
         {
             get { return Value == null || Value is DBNull; }
+        }
+
+        /// <summary>The value a row holds in a column: SQLite keeps a REAL as an 8-byte float, which its provider reads as a single-precision one.</summary>
+        internal static object Read(IDataRecord row, int i)
+        {
+            return row.GetFieldType(i) == typeof(float) && !row.IsDBNull(i) ? row.GetDouble(i) : row.GetValue(i);
         }
     }
 

@@ -108,7 +108,7 @@ namespace Renritor.Data
                 {
                     Feature feature = new Feature(featureClass, Convert.ToInt64(reader["ID"]));
                     for (int i = 0; i < reader.FieldCount; i++)
-                        feature.Attributes.Add(new Attribute(reader.GetName(i), reader.GetValue(i)));
+                        feature.Attributes.Add(new Attribute(reader.GetName(i), Attribute.Read(reader, i)));
                     features.Add(feature);
                 }
             }
