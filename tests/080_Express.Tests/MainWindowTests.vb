@@ -8,12 +8,22 @@ Public Class MainWindowTests
         Return w.Panel1
     End Function
 
-    ''' <summary>Runs the page; under Mono the on-screen plot that follows the results stops at a gdi32 call.</summary>
-    Private Shared Function Run(ByVal menu As MainMenu) As List(Of String)
-        Dim boxes As List(Of String) = Nothing
-        Dim stopped = Record.Exception(Sub() boxes = Answering(Sub() menu.RunBut.PerformClick()))
-        If stopped IsNot Nothing Then Assert.IsType(Of EntryPointNotFoundException)(stopped)
-        Return If(boxes, New List(Of String))
+    ''' <summary>Runs the page: the results, then the plot drawn on screen (through gdi32, stubs/gdi32), with no box.</summary>
+    Private Shared Sub Run(ByVal menu As MainMenu)
+        Assert.Empty(Answering(Sub() menu.RunBut.PerformClick()))
+    End Sub
+
+    ''' <summary>The pixels of an OLE colour in the picture's image, which is what a repaint shows.</summary>
+    Private Shared Function Pixels(ByVal menu As MainMenu, ByVal oleColour As Integer) As Integer
+        Dim image As New Bitmap(menu.Pic1.Image)
+        Dim argb As Integer = ColorTranslator.FromOle(oleColour).ToArgb()
+        Dim n As Integer
+        For x As Integer = 0 To image.Width - 1
+            For y As Integer = 0 To image.Height - 1
+                If image.GetPixel(x, y).ToArgb() = argb Then n += 1
+            Next
+        Next
+        Return n
     End Function
 
     <Fact>
@@ -29,7 +39,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub CulvertRunListsEachFlowWithItsHeadwater()
+    Public Sub CulvertRunListsEachFlowWithItsHeadwaterAndPlotsTheSection()
         Using w = OpenMainWindow()
             Dim menu = Page(w, w.Panel1.TaskBut0)
             Enter(menu, 1, "100", 2, "50", 4, "100.5", 5, "24", 11, "106", 12, "20", 13, "40", 14, "10", 15, "20", 16, "5")
@@ -38,6 +48,13 @@ Public Class MainWindowTests
             Assert.Equal({"10.00", "15.00", "20.00"}, {menu.GridCR.TextMatrix(3, 0), menu.GridCR.TextMatrix(4, 0), menu.GridCR.TextMatrix(5, 0)})
             Assert.Equal("102.14", menu.GridCR.TextMatrix(3, 9))
             Assert.Equal("103.15", menu.GridCR.TextMatrix(5, 9))
+            ' The section's concrete, water and embankment are flood-filled up to their outlines.
+            Assert.All({RGB(225, 225, 228), RGB(146, 219, 255), RGB(204, 173, 0)}, Sub(c) Assert.True(Pixels(menu, c) > 1000))
+            ' The hydrograph task, opened after, plots its inflow.
+            Page(w, menu.TaskBut3)
+            Enter(menu, 2, "10", 3, "0.5", 5, "10")
+            Run(menu)
+            Assert.True(Pixels(menu, RGB(0, 102, 204)) > 500)
         End Using
     End Sub
 
@@ -50,6 +67,7 @@ Public Class MainWindowTests
             ' Manning: 50 cfs in a 4 ft rectangle at 1 % and n 0.013 runs 1.29 ft deep.
             Assert.Equal("1.29", menu.GridCR.TextMatrix(2, 0))
             Assert.Equal("50.00", menu.GridCR.TextMatrix(2, 1))
+            Assert.True(Pixels(menu, RGB(146, 219, 255)) > 1000)
         End Using
     End Sub
 
@@ -61,6 +79,9 @@ Public Class MainWindowTests
             Run(menu)
             ' 3 cfs on grade: captured plus bypass is the total, efficiency is captured / total.
             Assert.Equal({"3.00", "2.48", "0.52", "83"}, {menu.GridCR.TextMatrix(3, 0), menu.GridCR.TextMatrix(3, 1), menu.GridCR.TextMatrix(3, 2), menu.GridCR.TextMatrix(3, 4)})
+            ' The gutter is filled with concrete, and the water laid over it not-xor (DrawMode 10).
+            Assert.True(Pixels(menu, RGB(244, 244, 244)) > 1000)
+            Assert.True(Pixels(menu, RGB(146 Xor 11, 219 Xor 11, 255 Xor 11)) > 1000)
         End Using
     End Sub
 
@@ -73,6 +94,7 @@ Public Class MainWindowTests
             ' Q = C L H^1.5: 20 cfs over a 10 ft sharp crest with C 3.33 needs 0.71 ft of head.
             Assert.Equal("0.71", menu.GridCR.TextMatrix(2, 0))
             Assert.Equal("20.00", menu.GridCR.TextMatrix(2, 1))
+            Assert.True(Pixels(menu, RGB(146, 219, 255)) > 1000)
         End Using
     End Sub
 End Class

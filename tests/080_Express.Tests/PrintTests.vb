@@ -24,7 +24,7 @@ Public Class PrintTests
             Dim menu As MainMenu = w.Panel1
             menu.TaskBut4.PerformClick() : Application.DoEvents()
             Enter(menu, 3, "10", 4, "2", 7, "3.33", 8, "ExpressApp_Known_Q", 9, "20")
-            Record.Exception(Sub() Answering(Sub() menu.RunBut.PerformClick()))
+            Assert.Empty(Answering(Sub() menu.RunBut.PerformClick()))
             Dim pages = CapturePrinter()
             Assert.Empty(Answering(Sub()
                                        menu.PrintWeir()
