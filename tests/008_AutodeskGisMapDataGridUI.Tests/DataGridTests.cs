@@ -15,7 +15,7 @@ using OSGeo.MapGuide;
 using Xunit;
 
 // Library://Grid<run>/Parcels.FeatureSource (class Default:Parcels: ID, Name, Area, a polygon geometry; three
-// parcels) and Library://Grid<run>/site.FeatureSource (a survey data store made by 054: project North, its
+// rectangular parcels) and Library://Grid<run>/site.FeatureSource (a survey data store made by 054: project North, its
 // point group Trees with point P1; P2 in North and no group; P3 in no project),
 // SDF files of the feature data stand-in.
 public class DataGridTests
@@ -41,9 +41,9 @@ public class DataGridTests
         var features = (MgFeatureService)new MgSiteConnection().CreateService(MgServiceType.FeatureService);
         features.CreateFeatureSource(new MgResourceIdentifier(Folder + "Parcels.FeatureSource"),
             new MgFileFeatureSourceParams("OSGeo.SDF", "Default", "", schema) { FileName = ParcelsFile });
-        Insert(ParcelsFile, "Default:Parcels", ("Name", new StringValue("Oak Lane")), ("Area", new DoubleValue(120.5)));
-        Insert(ParcelsFile, "Default:Parcels", ("Name", new StringValue("Mill Road")), ("Area", new DoubleValue(80)));
-        Insert(ParcelsFile, "Default:Parcels", ("Name", new StringValue("Oakwood")), ("Area", new DoubleValue(300)));
+        Insert(ParcelsFile, "Default:Parcels", ("Name", new StringValue("Oak Lane")), ("Area", new DoubleValue(120.5)), ("Geometry", Polygon(0, 0, 10, 10)));
+        Insert(ParcelsFile, "Default:Parcels", ("Name", new StringValue("Mill Road")), ("Area", new DoubleValue(80)), ("Geometry", Polygon(20, 0, 30, 5)));
+        Insert(ParcelsFile, "Default:Parcels", ("Name", new StringValue("Oakwood")), ("Area", new DoubleValue(300)), ("Geometry", Polygon(40, 20, 60, 40)));
 
         Autodesk.Gis.Map.Survey.SurveyEngine.CreateDataStore(SiteFile, "LL84", "", "");
         Insert(SiteFile, "Survey:Project", ("Name", new StringValue("North")));
@@ -55,6 +55,13 @@ public class DataGridTests
         var resources = (MgResourceService)new MgSiteConnection().CreateService(MgServiceType.ResourceService);
         resources.SetResource(new MgResourceIdentifier(Folder + "site.FeatureSource"), new MgByteReader(
             "<FeatureSource><Provider>OSGeo.SDF</Provider><Parameter><Name>File</Name><Value>" + SiteFile + "</Value></Parameter></FeatureSource>", MgMimeType.Xml), null);
+    }
+
+    static GeometryValue Polygon(double x0, double y0, double x1, double y1)
+    {
+        var factory = new OSGeo.FDO.Geometry.FgfGeometryFactory();
+        return new GeometryValue(factory.GetFgf(factory.CreateGeometry(string.Format(System.Globalization.CultureInfo.InvariantCulture,
+            "POLYGON (({0} {1}, {2} {1}, {2} {3}, {0} {3}, {0} {1}))", x0, y0, x1, y1))));
     }
 
     static IConnection Open(string file)
@@ -144,7 +151,7 @@ public class DataGridTests
     }
 
     // The palette laid out: the grid between the tool strips (its header row and first row shown), the row count bar
-    // at the bottom.
+    // at the bottom; each strip's items shown apart within it as the palette shows, the go-to-row box wide enough for a number.
     [Fact]
     public void PlusMapDataGridShowsTheFeaturesOfTheClass()
     {
@@ -156,6 +163,17 @@ public class DataGridTests
             var bottom = (ToolStrip)typeof(GridForm).GetField("toolStripBottom", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
             Assert.Equal(form.ClientSize.Height, bottom.Bottom);
             Assert.Equal("Row", bottom.Items[0].Text);
+            foreach (ToolStrip strip in new[] { bottom, (ToolStrip)typeof(GridForm).GetField("toolStripTop", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form) })
+            {
+                ToolStripItem[] shown = strip.Items.Cast<ToolStripItem>().Where(i => i.Placement == ToolStripItemPlacement.Main).ToArray();
+                foreach (ToolStripItem item in shown)
+                {
+                    Assert.True(strip.ClientRectangle.Contains(item.Bounds), item.Name + " " + item.Bounds);
+                    Assert.True(shown.All(other => other == item || !other.Bounds.IntersectsWith(item.Bounds)), item.Name + " " + item.Bounds + " covered");
+                }
+            }
+            var row = (ToolStripTextBox)bottom.Items["toolStripTextBoxRow"];
+            Assert.True(row.Control.Width > TextRenderer.MeasureText("123", row.Font).Width, "row box " + row.Control.Width);
         });
         Assert.Equal(new[] { "Oak Lane", "Mill Road", "Oakwood" }, names);
         Assert.Contains("StringMapDataGridCmdPromptFeatureSource", output);
@@ -209,6 +227,47 @@ public class DataGridTests
             }
         });
         Assert.Equal(new[] { "Oak Lane", "Mill Road", "Oakwood" }, names);
+    }
+
+    /// <summary>The drawing's view: its center, width and height.</summary>
+    static double[] View()
+    {
+        var view = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.GetCurrentView();
+        return new[] { view.CenterPoint.X, view.CenterPoint.Y, view.Width, view.Height };
+    }
+
+    // Zoom to (the top strip's button, clicked with the pointer where it shows: off, then on with Oak Lane and Oakwood
+    // selected) and the row menu's Zoom to (on Mill Road) set the drawing's view on those rows' parcels.
+    [Fact]
+    public void ZoomToShowsTheSelectedRowsFeatures()
+    {
+        var views = new List<double[]>();
+        Run("+MapDataGrid\n\n\n\nLots\n", form =>
+        {
+            var top = (ToolStrip)typeof(GridForm).GetField("toolStripTop", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+            var zoom = (ToolStripButton)top.Items["toolStripButtonZoomTo"];
+            // The pointer moves onto the button (a tool strip presses the item the pointer is over), then clicks.
+            Action ClickZoomTo = () =>
+            {
+                var at = new System.Drawing.Point(zoom.Bounds.X + zoom.Width / 2, zoom.Bounds.Y + zoom.Height / 2);
+                Pointer.Send(top, 0x200, 0, at);
+                Pointer.Click(form.FindForm(), top.PointToScreen(at));
+            };
+            ClickZoomTo();
+            Assert.False(zoom.Checked);
+            DataGridViewEx grid = Grid(form);
+            string[] names = Column(form, "Name");
+            grid.ClearSelection();
+            grid.Rows[Array.IndexOf(names, "Oak Lane")].Selected = true;
+            grid.Rows[Array.IndexOf(names, "Oakwood")].Selected = true;
+            ClickZoomTo();
+            views.Add(View());
+            typeof(GridForm).GetField("m_nContextRow", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(form, Array.IndexOf(names, "Mill Road"));
+            ((ToolStripItem)typeof(GridForm).GetField("zoomtoCellContexMenuItem", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form)).PerformClick();
+            views.Add(View());
+        }, () => AddLots());
+        Assert.Equal(new[] { 30.0, 20, 60, 40 }, views[0]);
+        Assert.Equal(new[] { 25.0, 2.5, 10, 5 }, views[1]);
     }
 
     [Fact]

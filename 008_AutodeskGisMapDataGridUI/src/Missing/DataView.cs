@@ -417,7 +417,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI
         }
 
         /// <summary>The filter that finds one row's feature: its identity values.</summary>
-        private static OSGeo.FDO.Filter.Filter IdentityFilter(RowId row)
+        protected static OSGeo.FDO.Filter.Filter IdentityFilter(RowId row)
         {
             OSGeo.FDO.Filter.Filter filter = null;
             foreach (KeyValuePair<string, object> id in row.Ids)

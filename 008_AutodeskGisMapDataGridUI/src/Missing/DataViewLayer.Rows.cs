@@ -1,12 +1,14 @@
+using System;
 using System.Collections.Generic;
+using Autodesk.Gis.Map.Platform;
 using Autodesk.AutoCAD.EditorInput;
 
 namespace Autodesk.Gis.Map.DataGrid.UI
 {
     /// <summary>
     /// The rows of a layer: the features of its class. Their shapes in the drawing are drawn by the
-    /// map add-on's display (native, not here): highlighting, zooming, the search-to-select and the
-    /// rows of drawing objects end there.
+    /// map add-on's display (native, not here): highlighting, the search-to-select and the rows of
+    /// drawing objects end there; a zoom sets the current map's view on the rows' features.
     /// </summary>
     unsafe internal partial class DataViewLayer
     {
@@ -47,7 +49,26 @@ namespace Autodesk.Gis.Map.DataGrid.UI
         /// <summary>The rows of the selected drawing objects: the map display's link (native), none here.</summary>
         private List<int> GetSelectionSetIndexes(SelectionSet selection) { return new List<int>(); }
 
-        public virtual void ZoomToRowList(List<int> rows) { }
+        /// <summary>The drawing's view shows the rows' features: the envelope of their geometries.</summary>
+        public virtual void ZoomToRowList(List<int> rows)
+        {
+            var geometry = ((OSGeo.FDO.Schema.FeatureClass)Class).GeometryProperty;
+            double minX = double.MaxValue, minY = double.MaxValue, maxX = double.MinValue, maxY = double.MinValue;
+            foreach (int row in rows)
+                using (var select = (OSGeo.FDO.Commands.Feature.ISelect)Session.CreateCommand(OSGeo.FDO.Commands.CommandType.CommandType_Select))
+                {
+                    select.SetFeatureClassName(Class.QualifiedName);
+                    select.Filter = IdentityFilter(RowAt(row));
+                    using (var reader = select.Execute())
+                        while (reader.ReadNext() && !reader.IsNull(geometry.Name))
+                        {
+                            var e = new OSGeo.FDO.Geometry.FgfGeometryFactory().CreateGeometryFromFgf(reader.GetGeometry(geometry.Name)).Envelope;
+                            minX = Math.Min(minX, e.MinX); minY = Math.Min(minY, e.MinY); maxX = Math.Max(maxX, e.MaxX); maxY = Math.Max(maxY, e.MaxY);
+                        }
+                }
+            if (minX <= maxX)
+                AcMapMap.GetCurrentMap().ZoomToExtent(new OSGeo.MapGuide.MgEnvelope(minX, minY, maxX, maxY));
+        }
 
         public virtual bool SelectSearch() { return false; }
 

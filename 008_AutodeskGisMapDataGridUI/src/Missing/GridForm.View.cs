@@ -21,13 +21,16 @@ namespace Autodesk.Gis.Map.DataGrid.UI
             // The designer holds a plain combo box where the data tree stands.
             toolStripComboBoxData = new DataViewComboBoxTreeStrip();
             toolStripComboBoxData.Name = toolStripComboBox.Name;
-            // It takes the designer's width (a tool strip under Mono sizes a hosted control by its preferred size, which
+            // It takes the designer's width, the go-to-row box room for a number (a tool strip under Mono sizes a hosted control by its preferred size, which
             // its minimum size holds).
             toolStripComboBoxData.Size = toolStripComboBox.Size;
             toolStripComboBoxData.Control.MinimumSize = new System.Drawing.Size(toolStripComboBox.Width, 0);
+            toolStripTextBoxRow.Control.MinimumSize = new System.Drawing.Size(50, 0);
             int index = toolStripTop.Items.IndexOf(toolStripComboBox);
             toolStripTop.Items.Remove(toolStripComboBox);
             toolStripTop.Items.Insert(index, toolStripComboBoxData);
+            // Mono keeps the bounds a strip had while its palette was hidden: the strips are laid out again as it shows.
+            VisibleChanged += delegate { toolStripTop.PerformLayout(); toolStripBottom.PerformLayout(); };
             toolStripComboBoxData.DropDown += toolStripComboBoxData_DropDown;
             toolStripComboBoxData.DropDownClosed += toolStripComboBoxData_DropDownClosed;
             rightClickTooltips = new Hashtable();
