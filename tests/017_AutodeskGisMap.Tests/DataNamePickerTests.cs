@@ -108,10 +108,12 @@ public class DataNamePickerTests
         }
     }
 
+    // Picked with the pointer in the tree that drops down (each name drawn in the font its node was measured in, so it
+    // fits its node); the drop button, 21 px high as in 007's join dialog, shows its arrow.
     [Fact]
     public void PickingAClassOrTableOfTheSiteDataSelectsItsQualifiedName()
     {
-        var combo = new DataNameComboBoxTree();
+        var combo = new DataNameComboBoxTree { Height = 21 };
         int changes = 0;
         combo.SelectionChanged += (s, e) => changes++;
         QualifiedDataName picked = null;
@@ -120,6 +122,18 @@ public class DataNamePickerTests
         ShowAndDo(combo, () =>
         {
             combo.InitializeTree();
+            Button button = combo.Controls.OfType<Button>().Single();
+            using (var image = new Bitmap(button.Width, button.Height))
+            {
+                button.DrawToBitmap(image, new Rectangle(Point.Empty, image.Size));
+                Assert.Contains(Enumerable.Range(0, image.Width * image.Height).Select(i => image.GetPixel(i % image.Width, i / image.Width)), c => c.GetBrightness() < 0.1);
+            }
+            button.PerformClick();
+            var tree = (TreeView)typeof(ComboBoxTree).GetField("m_tree", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(combo);
+            tree.ExpandAll();
+            Application.DoEvents();
+            foreach (TreeNode node in tree.Nodes.Cast<TreeNode>().SelectMany(n => n.Nodes.Cast<TreeNode>().SelectMany(d => d.Nodes.Cast<TreeNode>().Concat(new[] { n, d }))))
+                Assert.True(TextRenderer.MeasureText(node.Text, tree.Font, Size.Empty, TextFormatFlags.NoPadding).Width <= node.Bounds.Width, node.Text + " " + node.Bounds);
             Pick(combo, "Parcels", "Default", "Parcels");
             picked = combo.SelectedDataName;
             text = combo.Text;

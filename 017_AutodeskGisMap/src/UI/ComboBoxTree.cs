@@ -33,6 +33,8 @@ namespace Autodesk.Gis.Map.UI
             m_button.Text = "\u25BC";
             m_button.Dock = DockStyle.Right;
             m_button.Width = 18;
+            // Mono draws no "\u25BC" in a button under 22 px high: the button is painted as a combo box's.
+            m_button.Paint += (sender, e) => ControlPaint.DrawComboButton(e.Graphics, m_button.ClientRectangle, ButtonState.Normal);
             m_button.Click += delegate { DroppedDown = !DroppedDown; };
             m_text.Dock = DockStyle.Fill;
             m_text.ReadOnly = true;
@@ -46,6 +48,8 @@ namespace Autodesk.Gis.Map.UI
             host.Margin = Padding.Empty;
             host.Padding = Padding.Empty;
             m_dropDown.Padding = Padding.Empty;
+            // The tree measures its nodes in its own font; the drop-down hands its font to what it hosts.
+            m_dropDown.Font = m_tree.Font;
             m_dropDown.Items.Add(host);
             m_dropDown.Closed += delegate { Expanded = false; };
         }
