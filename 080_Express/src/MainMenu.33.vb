@@ -40,6 +40,9 @@ Partial Public Class MainMenu
                     GetChannelData = True
                     SaveRow = Grid.Row
                     StaElev.ShowDialog()
+                    ' On a dialog's return the page is laid out anew from what it stored, as the page's activation did
+                    ' when it was a window of its own.
+                    MainMenu_Activated(Me, New EventArgs)
                 End If
             Case CStr(4)
                 Select Case eventArgs.Row
@@ -54,16 +57,19 @@ Partial Public Class MainMenu
                                 SaveRow = Grid.Row
                                 GetChannelData = True
                                 FAA.ShowDialog()
+                                MainMenu_Activated(Me, New EventArgs)
                                 Exit Sub
                             Case ExpressEnums.EnumTcMethod.ExpressApp_TR55
                                 GetChannelData = True
                                 SaveRow = Grid.Row
                                 TR55.ShowDialog()
+                                MainMenu_Activated(Me, New EventArgs)
                                 Exit Sub
                             Case ExpressEnums.EnumTcMethod.MainMenu_Kirpich
                                 GetChannelData = True
                                 SaveRow = Grid.Row
                                 LagKirpich.ShowDialog()
+                                MainMenu_Activated(Me, New EventArgs)
                                 Exit Sub
                             Case ExpressEnums.EnumTcMethod.ExpressApp_Lag
                                 ' The Lag method needs a curve number strictly between 0 and 100,
@@ -80,6 +86,7 @@ Partial Public Class MainMenu
                                     GetChannelData = True
                                     SaveRow = Grid.Row
                                     LagKirpich.ShowDialog()
+                                    MainMenu_Activated(Me, New EventArgs)
                                 End If
                         End Select
                 End Select

@@ -7,50 +7,103 @@ Public Class DialogTests
         Sc = 1
     End Sub
 
+    ''' <summary>Opens a dialog as the running program does (modal, from the main window), checks its layout and lets the
+    ''' user act in it, then closes it.</summary>
+    Private Shared Sub InDialog(Of T As Form)(ByVal open As Action, ByVal user As Action(Of T))
+        Dim failure As Exception = Nothing
+        Dim shown As Boolean
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                                   If f Is Nothing Then Return
+                                   timer.Stop()
+                                   shown = True
+                                   Try
+                                       If Form.ActiveForm IsNot f Then f.GetType().GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                       AssertLaidOut(f)
+                                       user(f)
+                                   Catch ex As Exception
+                                       failure = ex
+                                   End Try
+                                   f.Close()
+                               End Sub
+        timer.Start()
+        open()
+        timer.Dispose()
+        Assert.True(shown, GetType(T).Name & " did not open")
+        If failure IsNot Nothing Then Throw New Xunit.Sdk.XunitException(failure.ToString())
+    End Sub
+
+    ''' <summary>The hydrograph page of a new main window, SCS or rational, with the Tc method chosen in its grid.</summary>
+    Private Shared Function HydrographPage(ByVal w As MainWindow, ByVal scs As Boolean, ByVal tcMethod As String) As MainMenu
+        Dim menu As MainMenu = w.Panel1
+        menu.TaskBut3.PerformClick()
+        CType(If(scs, menu.RadioButton13, menu.RadioButton12), RadioButton).PerformClick()
+        Application.DoEvents()
+        Enter(menu, 4, tcMethod)
+        Return menu
+    End Function
+
     <Fact>
     Public Sub TR55AddsSheetShallowAndChannelTravelTimes()
-        Using f = Show(New TR55())
-            f.SHEETN(0).Text = "0.24" : f.SHEETL(0).Text = "100" : f.SHEETP2(0).Text = "3.5" : f.SHEETS(0).Text = "2"
-            f.SHALLOWL(0).Text = "500" : f.SHALLOWS(0).Text = "1" : f.SHALLOWV(0).Text = "TR55_Unpaved"
-            f.CHANNELA(0).Text = "10" : f.CHANNELW(0).Text = "8" : f.CHANNELS(0).Text = "0.5" : f.CHANNELN(0).Text = "0.035" : f.CHANNELL(0).Text = "1000"
-            f.COMPUTEBUT.PerformClick()
-            ' Sheet 0.007 (nL)^0.8 / (P2^0.5 s^0.4) h, shallow L / (16.13 s^0.5), channel L / V (Manning).
-            Assert.Equal({"13.64", "5.16", "4.77"}, {f.SheetFlow(0).Text, f.ShallowConc(0).Text, f.ChannelFlow(0).Text})
-            Assert.Equal(24S, TC(Sc))
-            Assert.Equal(EnumTcMethod.ExpressApp_TR55, TcMethod(Sc))
+        Using w = OpenMainWindow()
+            Dim menu = HydrographPage(w, True, "ExpressApp_TR55")
+            InDialog(Of TR55)(Sub() menu.Grid.StartEditing(5, 2),
+                              Sub(f)
+                                  f.SHEETN(0).Text = "0.24" : f.SHEETL(0).Text = "100" : f.SHEETP2(0).Text = "3.5" : f.SHEETS(0).Text = "2"
+                                  f.SHALLOWL(0).Text = "500" : f.SHALLOWS(0).Text = "1" : f.SHALLOWV(0).Text = "TR55_Unpaved"
+                                  f.CHANNELA(0).Text = "10" : f.CHANNELW(0).Text = "8" : f.CHANNELS(0).Text = "0.5" : f.CHANNELN(0).Text = "0.035" : f.CHANNELL(0).Text = "1000"
+                                  f.COMPUTEBUT.PerformClick()
+                                  ' Sheet 0.007 (nL)^0.8 / (P2^0.5 s^0.4) h, shallow L / (16.13 s^0.5), channel L / V (Manning).
+                                  Assert.Equal({"13.64", "5.16", "4.77"}, {f.SheetFlow(0).Text, f.ShallowConc(0).Text, f.ChannelFlow(0).Text})
+                                  AssertLaidOut(f)
+                              End Sub)
+            Assert.Equal("24", menu.Grid.TextMatrix(5, 2))
         End Using
     End Sub
 
     <Fact>
     Public Sub FAAGivesTcFromLengthSlopeAndRunoffCoefficient()
-        Using f = Show(New FAA())
-            f.FlowLength.Text = "300" : f.Slope.Text = "2" : f.RUNOFFC.Text = "0.5"
-            f.COMPUTEBUT.PerformClick()
-            ' 1.8 (1.1 - C) L^0.5 / S^0.333 = 14.85 min, stored whole.
-            Assert.Equal("15", f.ComputedTc.Text)
+        Using w = OpenMainWindow()
+            Dim menu = HydrographPage(w, False, "MainMenu_FAA")
+            InDialog(Of FAA)(Sub() menu.Grid.StartEditing(5, 2),
+                             Sub(f)
+                                 f.FlowLength.Text = "300" : f.Slope.Text = "2" : f.RUNOFFC.Text = "0.5"
+                                 f.COMPUTEBUT.PerformClick()
+                                 ' 1.8 (1.1 - C) L^0.5 / S^0.333 = 14.85 min, stored whole.
+                                 Assert.Equal("15", f.ComputedTc.Text)
+                             End Sub)
+            Assert.Equal({"0.50", "15"}, {menu.Grid.TextMatrix(3, 2), menu.Grid.TextMatrix(5, 2)})
         End Using
     End Sub
 
     <Fact>
     Public Sub LagKirpichUsesKirpichOrTheLagFormulaByTcMethod()
-        TcMethod(Sc) = EnumTcMethod.MainMenu_Kirpich
-        Using f = Show(New LagKirpich())
-            f.FlowLength.Text = "1000" : f.Slope.Text = "1"
-            f.COMPUTEBUT.PerformClick()
-            Assert.Equal("9", f.ComputedTc.Text)
-            TcMethod(Sc) = EnumTcMethod.ExpressApp_Lag
-            CN(Sc) = 80
-            f.COMPUTEBUT.PerformClick()
-            Assert.Equal("32", f.ComputedTc.Text)
+        Using w = OpenMainWindow()
+            Dim menu = HydrographPage(w, True, "MainMenu_Kirpich")
+            InDialog(Of LagKirpich)(Sub() menu.Grid.StartEditing(5, 2),
+                                    Sub(f)
+                                        f.FlowLength.Text = "2500" : f.Slope.Text = "3"
+                                        f.COMPUTEBUT.PerformClick()
+                                    End Sub)
+            ' Kirpich: 0.0078 L^0.77 (S / 100)^-0.385 = 12.5 min, stored whole.
+            Assert.Equal("12", menu.Grid.TextMatrix(5, 2))
+            Enter(menu, 2, "1", 3, "80", 4, "ExpressApp_Lag")
+            InDialog(Of LagKirpich)(Sub() menu.Grid.StartEditing(5, 2), Sub(f) f.COMPUTEBUT.PerformClick())
+            ' Lag: 1.67 L^0.8 (1000 / CN - 9)^0.7 / (1900 S^0.5) h = 38 min on the same length and slope.
+            Assert.Equal("38", menu.Grid.TextMatrix(5, 2))
         End Using
     End Sub
 
     <Fact>
     Public Sub SCSPrecipKeepsTheEditedDepths()
-        Using f = Show(New SCSPrecip())
-            Type(f.Grid, 1, 1, "3.1")
-            Type(f.Grid, 2, 8, "5.9")
-            f.OKBUT.PerformClick()
+        Using w = OpenMainWindow()
+            InDialog(Of SCSPrecip)(Sub() w.Panel1.MNUSCSPrecip.PerformClick(),
+                                   Sub(f)
+                                       Type(f.Grid, 1, 1, "3.1")
+                                       Type(f.Grid, 2, 8, "5.9")
+                                       f.OKBUT.PerformClick()
+                                   End Sub)
         End Using
         Assert.Equal(3.1!, SCSP(1).Value)
         Assert.Equal(5.9!, SCS6(8).Value)
@@ -58,11 +111,18 @@ Public Class DialogTests
 
     <Fact>
     Public Sub StaElevTakesTheLowestPointAsTheInvert()
-        Using f = Show(New StaElev())
-            Type(f.GridStaElev, 1, 1, "0") : Type(f.GridStaElev, 1, 2, "105")
-            Type(f.GridStaElev, 2, 1, "10") : Type(f.GridStaElev, 2, 2, "100.5")
-            Type(f.GridStaElev, 3, 1, "20") : Type(f.GridStaElev, 3, 2, "104")
-            f.OKButton.PerformClick()
+        Using w = OpenMainWindow()
+            Dim menu As MainMenu = w.Panel1
+            menu.TaskBut1.PerformClick()
+            menu.RadioButton5.PerformClick()
+            Application.DoEvents()
+            InDialog(Of StaElev)(Sub() menu.Grid.StartEditing(4, 2),
+                                 Sub(f)
+                                     Type(f.GridStaElev, 1, 1, "0") : Type(f.GridStaElev, 1, 2, "105")
+                                     Type(f.GridStaElev, 2, 1, "10") : Type(f.GridStaElev, 2, 2, "100.5")
+                                     Type(f.GridStaElev, 50, 1, "20") : Type(f.GridStaElev, 50, 2, "104")
+                                     f.OKButton.PerformClick()
+                                 End Sub)
         End Using
         Assert.Equal(10.0!, StaEl(2, 0, Sc).Value)
         Assert.Equal(100.5!, ChInvEl(Sc).Value)
@@ -71,16 +131,16 @@ Public Class DialogTests
     <Fact>
     Public Sub COMPCWeighsTheCoefficientsByArea()
         Using w = OpenMainWindow()
-            HydType(Sc) = EnumHydType.ExpressApp_Rational
-            Using f = Show(New COMPC())
-                f.Area1.Text = "2" : f.C1.Text = "0.9"
-                f.Area2.Text = "3" : f.C2.Text = "0.3"
-                f.ActiveControl = f.Area3 : Application.DoEvents()
-                f.OKCOMP.PerformClick()
-            End Using
+            Dim menu = HydrographPage(w, False, "MainMenu_User")
+            InDialog(Of COMPC)(Sub() menu.Grid.StartEditing(3, 2),
+                               Sub(f)
+                                   f.Area1.Text = "2" : f.C1.Text = "0.9"
+                                   f.Area2.Text = "3" : f.C2.Text = "0.3"
+                                   f.ActiveControl = f.Area3 : Application.DoEvents()
+                                   f.OKCOMP.PerformClick()
+                               End Sub)
+            Assert.Equal({"5.00", "0.54"}, {menu.Grid.TextMatrix(2, 2), menu.Grid.TextMatrix(3, 2)})
         End Using
-        Assert.Equal(0.54!, CN(Sc))
-        Assert.Equal(5.0!, AR(Sc).Value)
     End Sub
 
     <Fact>
