@@ -32,12 +32,16 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
             return (userY - scaleTop) * pixelHeight / scaleHeight;
         }
 
-        // VB6 Format coerces numeric text to a number before a numeric style is applied.
+        // VB6 Format coerces numeric text to a number before a numeric style is applied; other text
+        // comes back as it was.
         public static string Format(object expression, string style = "",
             FirstDayOfWeek dayOfWeek = FirstDayOfWeek.Sunday, FirstWeekOfYear weekOfYear = FirstWeekOfYear.Jan1)
         {
-            if (expression is string s && s.Length > 0 && Information.IsNumeric(s))
+            if (expression is string s && s.Length > 0)
+            {
+                if (!Information.IsNumeric(s)) return s;
                 expression = Conversions.ToDouble(s);
+            }
             return Strings.Format(expression, style);
         }
 
