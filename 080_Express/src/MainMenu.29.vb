@@ -38,7 +38,7 @@ Partial Public Class MainMenu
         TaskBut(5) = TaskBut5
 
         Drct = SystemInformation.WorkingArea
-        Me.SetBounds(Drct.Left, Drct.Top, Drct.Width, Drct.Height)
+        ParentForm.SetBounds(Drct.Left, Drct.Top, Drct.Width, Drct.Height)
         MainMenu.GetCurrentInstance.Text = String.Format(My.Resources.FileModule_Hydraflow_Express____0_, Title)
         GridCR.SelectionMode = SelModeSettings.flexSelectionByRow
 

@@ -16,6 +16,69 @@ Public Class MainWindowTests
         Return If(boxes, New List(Of String))
     End Function
 
+    Private Shared ReadOnly WndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+
+    ''' <summary>The control a user's pointer reaches at a point of the screen inside the window.</summary>
+    Private Shared Function Reached(ByVal w As Form, ByVal screen As Point) As Control
+        Assert.True(w.ClientRectangle.Contains(w.PointToClient(screen)), "outside the window: " & screen.ToString())
+        Dim c As Control = w
+        Do
+            Dim k = c.GetChildAtPoint(c.PointToClient(screen), GetChildAtPointSkip.Invisible)
+            If k Is Nothing Then Return c
+            c = k
+        Loop
+    End Function
+
+    ''' <summary>Clicks the window at a point of a control (its middle by default), which the pointer must reach there.</summary>
+    Private Shared Sub Click(ByVal w As Form, ByVal target As Control, Optional ByVal at As Point? = Nothing)
+        Dim p = If(at, New Point(target.Width \ 2, target.Height \ 2))
+        Assert.Same(target, Reached(w, target.PointToScreen(p)))
+        For Each msg In {&H200, &H201, &H202}
+            WndProc.Invoke(target, {Message.Create(target.Handle, msg, New IntPtr(If(msg = &H201, 1, 0)), New IntPtr((p.Y << 16) Or p.X))})
+        Next
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Each visible control lies inside its container, covers no visible sibling, is reached by the pointer at its
+    ''' middle and, where it is a button, has text.</summary>
+    Private Shared Sub AssertLaidOut(ByVal w As Form, ByVal container As Control)
+        Dim shown = container.Controls.Cast(Of Control)().Where(Function(c) c.Visible).ToArray()
+        For Each c In shown
+            Assert.True(container.ClientRectangle.Contains(c.Bounds), c.Name & " " & c.Bounds.ToString() & " outside " & container.Name)
+            Dim covered = shown.FirstOrDefault(Function(d) d IsNot c AndAlso d.Bounds.IntersectsWith(c.Bounds))
+            Assert.True(covered Is Nothing, c.Name & " covers " & covered?.Name)
+            Dim r = Reached(w, c.PointToScreen(New Point(c.Width \ 2, c.Height \ 2)))
+            Assert.True(r Is c OrElse c.Contains(r), c.Name & " lies under " & r.Name)
+            Assert.True(Not TypeOf c Is ButtonBase OrElse c.Text.Trim().Length > 0, c.Name & " has no text")
+            If Not TypeOf c Is ToolStrip Then AssertLaidOut(w, c)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MainWindowPlacesEachControlWhereThePointerReachesIt()
+        Using w = OpenMainWindow()
+            Dim menu As MainMenu = w.Panel1
+            ' The menu bar lies above the tool buttons: a click on File opens File.
+            Dim file = menu.MNUFile.Bounds
+            Click(w, menu.MainMenu1, New Point(file.X + file.Width \ 2, file.Y + file.Height \ 2))
+            Assert.True(menu.MNUFile.DropDown.Visible)
+            menu.MNUFile.DropDown.Close()
+            ' The culvert's results grid shows its three heading rows and three result rows.
+            Assert.InRange(Enumerable.Range(0, 6).Sum(Function(r) menu.GridCR.RowHeight(r)), 1, menu.GridCR.ClientSize.Height)
+            AssertLaidOut(w, menu)
+            ' Each page's section types are chosen by a click where they show.
+            For Each task In {(menu.TaskBut1, menu.ChPanelGrid), (menu.TaskBut2, menu.InlPanelGrid), (menu.TaskBut3, menu.HydPanelGrid), (menu.TaskBut4, menu.WeirPanelGrid)}
+                Click(w, task.Item1)
+                Assert.True(task.Item2.Visible, task.Item1.Text)
+                AssertLaidOut(w, menu)
+                For Each section As RadioButton In task.Item2.Controls
+                    Click(w, section)
+                    Assert.True(section.Checked, section.Text)
+                Next
+            Next
+        End Using
+    End Sub
+
     <Fact>
     Public Sub MainWindowShowsTheCulvertPageAndItsMenuOpensTheAboutBox()
         Using w = OpenMainWindow()
@@ -50,6 +113,11 @@ Public Class MainWindowTests
             ' Manning: 50 cfs in a 4 ft rectangle at 1 % and n 0.013 runs 1.29 ft deep.
             Assert.Equal("1.29", menu.GridCR.TextMatrix(2, 0))
             Assert.Equal("50.00", menu.GridCR.TextMatrix(2, 1))
+            ' The method chosen once stays in its cell and holds for the next Run: 60 cfs run 1.47 ft deep.
+            Assert.Equal("ExpressApp_Known_Q", menu.Grid.TextMatrix(8, 2))
+            Enter(menu, 9, "60")
+            Run(menu)
+            Assert.Equal({"1.47", "60.00"}, {menu.GridCR.TextMatrix(2, 0), menu.GridCR.TextMatrix(2, 1)})
         End Using
     End Sub
 
