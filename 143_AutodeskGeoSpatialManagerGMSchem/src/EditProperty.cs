@@ -54,7 +54,12 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             EditName.TextChanged += (s, e) => SetLogicalOrPhysicalChanged(true, IsPhysicalMappingChanged);
             EditDescription.TextChanged += (s, e) => SetLogicalOrPhysicalChanged(true, IsPhysicalMappingChanged);
             ComboType.SelectedIndexChanged += ComboType_SelectedIndexChanged;
-            propertyGridAttributes.PropertyValueChanged += (s, e) => SetLogicalOrPhysicalChanged(true, IsPhysicalMappingChanged);
+            propertyGridAttributes.PropertyValueChanged += (s, e) =>
+            {
+                // The attribute set shows its rows by the values (a List constraint its value list).
+                propertyGridAttributes.Refresh();
+                SetLogicalOrPhysicalChanged(true, IsPhysicalMappingChanged);
+            };
             buttonOK.Click += (s, e) => Commit();
             buttonCancel.Click += (s, e) => Cancel();
             Controls.AddRange(new Control[] { labelName, labelDescription, labelType, EditName, EditDescription, ComboType, propertyGridAttributes, buttonOK, buttonCancel });

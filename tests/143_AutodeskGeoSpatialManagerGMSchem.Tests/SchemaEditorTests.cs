@@ -211,6 +211,7 @@ public class SchemaEditorTests
     {
         IConnection conn = MakeStore(Path.Combine(Path.GetTempPath(), "gm-" + Guid.NewGuid().ToString("N") + ".sdf"));
         string[] browsed = null;
+        PropertyDefinition handed = null;
         Edit(conn, form =>
         {
             browsed = Node(form, "Land", "Parcels").Nodes.Cast<TreeNode>().Select(n => n.Text).ToArray();
@@ -228,13 +229,48 @@ public class SchemaEditorTests
             BaseControl propertyPanel = Panel(form);
             Assert.IsType<EditProperty>(propertyPanel);
             Field<TextBox>(propertyPanel, "EditName").Text = "OwnerName";
+            AssertLaidOut(propertyPanel);
+            // Constraint List picked in the attribute grid brings up its value list, whose editor takes the values.
+            var grid = Field<PropertyGrid>(propertyPanel, "propertyGridAttributes");
+            var view = Field<Control>(grid, "property_grid_view");
+            Func<string, GridItem> row = name => Rows(Field<GridItem>(grid, "root_grid_item")).FirstOrDefault(g => g.PropertyDescriptor?.Name == name);
+            row("ConstraintType").Select();
+            // As the row's drop-down list does with the pick: its text into the row's box, then set.
+            var box = Field<Control>(view, "grid_textbox");
+            box.GetType().GetProperty("Text", BindingFlags.Public | BindingFlags.Instance | BindingFlags.DeclaredOnly).SetValue(box, "Constraint.List");
+            view.GetType().GetMethod("TrySetEntry", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { row("ConstraintType"), "Constraint.List" });
+            Assert.NotNull(row("ValueList"));
+            row("ValueList").Select();
+            var answer = new Timer { Interval = 100 };
+            answer.Tick += (s, e) =>
+            {
+                var editor = Application.OpenForms.OfType<StringListEditorForm>().FirstOrDefault(f => f.Visible);
+                if (editor == null) return;
+                answer.Stop();
+                Field<TextBox>(editor, "editorTextBox").Lines = new[] { "Private", "City" };
+                Click(Field<Button>(editor, "okButton"));
+            };
+            answer.Start();
+            view.GetType().GetMethod("DialogButtonClicked", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { null, EventArgs.Empty });
             Click(propertyPanel.AcceptButton);
             Click(Field<Button>(form, "okButton"));
+            handed = form.CurrentSchemaCollection["Land"].Classes["Owners"].Properties["OwnerName"];
         });
         Assert.Equal(new[] { "ID", "Name", "Geometry" }, browsed);
         ClassDefinition owners = Described(conn).Classes["Owners"];
         Assert.NotNull(owners);
         Assert.Equal("OwnerName", owners.Properties.Cast<PropertyDefinition>().Single(p => p.Name == "OwnerName").Name);
+        var list = (PropertyValueConstraintList)((DataPropertyDefinition)handed).ValueConstraint;
+        Assert.Equal(new[] { "Private", "City" }, list.ConstraintList.Cast<OSGeo.FDO.Expression.StringValue>().Select(v => v.String).ToArray());
+    }
+
+    static IEnumerable<GridItem> Rows(GridItem item)
+    {
+        foreach (GridItem child in item.GridItems)
+        {
+            yield return child;
+            foreach (GridItem below in Rows(child)) yield return below;
+        }
     }
 
     [Fact]
