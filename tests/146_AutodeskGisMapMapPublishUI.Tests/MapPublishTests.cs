@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -100,6 +101,29 @@ public class MapPublishTests
         return (T)parent.Controls.Find(name, true).FirstOrDefault();
     }
 
+    /// <summary>The window's buttons and labels show their whole captions inside it, and no two buttons read the same.</summary>
+    static void AssertCaptionsShown(Form form)
+    {
+        var captioned = Captioned(form).ToList();
+        foreach (Control c in captioned)
+        {
+            Assert.True(TextRenderer.MeasureText(c.Text, c.Font).Width <= c.Width, form.Name + "." + c.Name + " '" + c.Text + "' " + c.Width);
+            Rectangle inForm = form.RectangleToClient(c.RectangleToScreen(c.ClientRectangle));
+            Assert.True(form.ClientRectangle.Contains(inForm), form.Name + "." + c.Name + " " + inForm + " outside " + form.ClientRectangle);
+        }
+        var buttons = captioned.OfType<Button>().Select(b => b.Text).ToList();
+        Assert.Equal(buttons.Count, buttons.Distinct().Count());
+    }
+
+    static IEnumerable<Control> Captioned(Control parent)
+    {
+        foreach (Control c in parent.Controls)
+        {
+            if (c.Visible && (c is ButtonBase || c is Label) && !(c is LinkLabel) && c.Text.Length > 0) yield return c;
+            foreach (Control below in Captioned(c)) yield return below;
+        }
+    }
+
     // MAPPUBLISHTOMAPGUIDE through CadHost: log in, make a folder, delete a referenced feature source
     // (confirmed), publish the current map (a layer of Bay's roads), close. Each step waits for its
     // window; the clicks that open a modal window are posted.
@@ -126,6 +150,7 @@ public class MapPublishTests
         {
             Form login = forms.FirstOrDefault(f => f.Name == "FormLogin");
             if (login == null) return false;
+            AssertCaptionsShown(login);
             Find<TextBox>(login, "textBox1").Text = "author";
             Find<Button>(login, "buttonOK").PerformClick();
             return true;
@@ -151,6 +176,7 @@ public class MapPublishTests
             Form confirm = forms.FirstOrDefault(f => f.Name == "ConfirmationDialog");
             if (confirm == null) return false;
             shown.Add(confirm.Text);
+            AssertCaptionsShown(confirm);
             Find<Button>(confirm, "buttonYes").PerformClick();
             return true;
         });
