@@ -67,6 +67,8 @@ public class ProgressIndicatorTests
             var dialog = Dialog();
             var cancel = (Button)dialog.Controls.Find("btnCancel", false)[0];
             Assert.True(cancel.Visible);
+            Assert.Equal("Cancel", cancel.Text);
+            dialog.Invoke(new Action(() => Pointer.AssertLaidOut(dialog)));
 
             dialog.Invoke(new Action(cancel.PerformClick));
             Assert.True(WaitFor(progress.IsCanceled));
