@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.Windows.Forms
 Imports CadHost
 
@@ -15,11 +16,18 @@ Public Class BreaklineReportTests
         Dim target As String = Path.Combine(Path.GetTempPath(), "breakline-report" & extension)
         File.Delete(target)
         Dim done As Boolean = False
+        Dim cut As New List(Of String)
         Dim fill As EventHandler =
             Sub(s, e)
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = formName)
                 If dialog Is Nothing OrElse done Then Exit Sub
                 done = True
+                ' Each source's caption, wrapped beside its circle, shows whole (cut, the three read alike).
+                For Each name As String In {"Radio_SurveyDB", "Radio_SurveyFig", "Radio_Surface"}
+                    Dim radio As Control = dialog.Controls.Find(name, True)(0)
+                    Dim text As Size = TextRenderer.MeasureText(radio.Text, radio.Font, New Size(radio.Width - 20, 0), TextFormatFlags.WordBreak)
+                    If text.Height > radio.Height Then cut.Add(name & " " & text.ToString() & " in " & radio.Size.ToString())
+                Next
                 CType(dialog.Controls.Find("Radio_Surface", True)(0), RadioButton).Checked = True
                 Dim list As ListView = dialog.Controls.Find("ListView_CheckSource", True)(0)
                 list.Items(0).Checked = True
@@ -36,6 +44,7 @@ Public Class BreaklineReportTests
             RemoveHandler Application.Idle, fill
         End Try
         Assert.True(done)
+        Assert.Empty(cut)
         Return File.ReadAllText(target)
     End Function
 
