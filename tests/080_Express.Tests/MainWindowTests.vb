@@ -49,21 +49,6 @@ Public Class MainWindowTests
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Each visible control lies inside its container, covers no visible sibling, is reached by the pointer at its
-    ''' middle and, where it is a button, has text.</summary>
-    Private Shared Sub AssertLaidOut(ByVal w As Form, ByVal container As Control)
-        Dim shown = container.Controls.Cast(Of Control)().Where(Function(c) c.Visible).ToArray()
-        For Each c In shown
-            Assert.True(container.ClientRectangle.Contains(c.Bounds), c.Name & " " & c.Bounds.ToString() & " outside " & container.Name)
-            Dim covered = shown.FirstOrDefault(Function(d) d IsNot c AndAlso d.Bounds.IntersectsWith(c.Bounds))
-            Assert.True(covered Is Nothing, c.Name & " covers " & covered?.Name)
-            Dim r = Reached(w, c.PointToScreen(New Point(c.Width \ 2, c.Height \ 2)))
-            Assert.True(r Is c OrElse c.Contains(r), c.Name & " lies under " & r.Name)
-            Assert.True(Not TypeOf c Is ButtonBase OrElse c.Text.Trim().Length > 0, c.Name & " has no text")
-            If Not TypeOf c Is ToolStrip Then AssertLaidOut(w, c)
-        Next
-    End Sub
-
     <Fact>
     Public Sub MainWindowPlacesEachControlWhereThePointerReachesIt()
         Using w = OpenMainWindow()
@@ -75,12 +60,12 @@ Public Class MainWindowTests
             menu.MNUFile.DropDown.Close()
             ' The culvert's results grid shows its three heading rows and three result rows.
             Assert.InRange(Enumerable.Range(0, 6).Sum(Function(r) menu.GridCR.RowHeight(r)), 1, menu.GridCR.ClientSize.Height)
-            AssertLaidOut(w, menu)
+            DialogLayout.AssertLaidOut(menu)
             ' Each page's section types are chosen by a click where they show.
             For Each task In {(menu.TaskBut1, menu.ChPanelGrid), (menu.TaskBut2, menu.InlPanelGrid), (menu.TaskBut3, menu.HydPanelGrid), (menu.TaskBut4, menu.WeirPanelGrid)}
                 Click(w, task.Item1)
                 Assert.True(task.Item2.Visible, task.Item1.Text)
-                AssertLaidOut(w, menu)
+                DialogLayout.AssertLaidOut(menu)
                 For Each section As RadioButton In task.Item2.Controls
                     Click(w, section)
                     Assert.True(section.Checked, section.Text)
