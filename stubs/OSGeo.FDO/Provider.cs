@@ -258,7 +258,7 @@ namespace OSGeo.FDO.Connections
             }
         }
 
-        private static string ValueText(object v)
+        internal static string ValueText(object v)
         {
             if (v is byte[] b) return Convert.ToBase64String(b);
             if (v is DateTime d) return d.ToString("o", CultureInfo.InvariantCulture);
@@ -333,6 +333,10 @@ namespace OSGeo.FDO.Connections
                         xp = new XElement("Raster", new XAttribute("SpatialContext", r.SpatialContextAssociation ?? ""));
                     else continue;
                     xp.Add(new XAttribute("Name", p.Name ?? ""), new XAttribute("Description", p.Description ?? ""));
+                    var vc = (p as DataPropertyDefinition)?.ValueConstraint;
+                    if (vc is PropertyValueConstraintList vl) xp.Add(new XElement("List", vl.ConstraintList.Select(v => ValueXml("Value", v))));
+                    if (vc is PropertyValueConstraintRange vr)
+                        xp.Add(new XElement("Range", new XAttribute("MinInclusive", vr.MinInclusive), new XAttribute("MaxInclusive", vr.MaxInclusive), ValueXml("Min", vr.MinValue), ValueXml("Max", vr.MaxValue)));
                     xc.Add(xp);
                 }
                 xs.Add(xc);
@@ -366,6 +370,16 @@ namespace OSGeo.FDO.Connections
                             HasElevation = (bool)xp.Attribute("HasElevation"), HasMeasure = (bool)xp.Attribute("HasMeasure")
                         };
                     else p = new RasterPropertyDefinition(pn, pd) { SpatialContextAssociation = NullIfEmpty((string)xp.Attribute("SpatialContext")) };
+                    XElement xl = xp.Element("List"), xr = xp.Element("Range");
+                    if (xl != null)
+                    {
+                        var vl = new PropertyValueConstraintList();
+                        vl.ConstraintList.AddRange(xl.Elements("Value").Select(ValueOf));
+                        ((DataPropertyDefinition)p).ValueConstraint = vl;
+                    }
+                    if (xr != null)
+                        ((DataPropertyDefinition)p).ValueConstraint = new PropertyValueConstraintRange(ValueOf(xr.Element("Min")), ValueOf(xr.Element("Max")))
+                        { MinInclusive = (bool)xr.Attribute("MinInclusive"), MaxInclusive = (bool)xr.Attribute("MaxInclusive") };
                     c.Properties.Add(p);
                     p.ElementState = SchemaElementState.SchemaElementState_Unchanged;
                 }
@@ -385,6 +399,20 @@ namespace OSGeo.FDO.Connections
         }
 
         static string NullIfEmpty(string s) { return string.IsNullOrEmpty(s) ? null : s; }
+
+        /// <summary>A constraint's value: its value class, and its text unless it is null.</summary>
+        static XElement ValueXml(string tag, DataValue v)
+        {
+            return v == null ? null : new XElement(tag, new XAttribute("Type", v.GetType().Name), v.IsNull() ? null : new XAttribute("Text", Store.ValueText(v.Raw)));
+        }
+
+        static DataValue ValueOf(XElement x)
+        {
+            if (x == null) return null;
+            var v = (DataValue)Activator.CreateInstance(typeof(DataValue).Assembly.GetType("OSGeo.FDO.Expression." + (string)x.Attribute("Type"), true));
+            v.SetRaw((string)x.Attribute("Text"));
+            return v;
+        }
 
         public static FeatureSchema Copy(FeatureSchema s) { return Read(Write(s)); }
     }

@@ -260,8 +260,11 @@ public class SchemaEditorTests
         ClassDefinition owners = Described(conn).Classes["Owners"];
         Assert.NotNull(owners);
         Assert.Equal("OwnerName", owners.Properties.Cast<PropertyDefinition>().Single(p => p.Name == "OwnerName").Name);
-        var list = (PropertyValueConstraintList)((DataPropertyDefinition)handed).ValueConstraint;
-        Assert.Equal(new[] { "Private", "City" }, list.ConstraintList.Cast<OSGeo.FDO.Expression.StringValue>().Select(v => v.String).ToArray());
+        foreach (var property in new[] { handed, owners.Properties["OwnerName"] })
+        {
+            var list = (PropertyValueConstraintList)((DataPropertyDefinition)property).ValueConstraint;
+            Assert.Equal(new[] { "Private", "City" }, list.ConstraintList.Cast<OSGeo.FDO.Expression.StringValue>().Select(v => v.String).ToArray());
+        }
     }
 
     static IEnumerable<GridItem> Rows(GridItem item)
