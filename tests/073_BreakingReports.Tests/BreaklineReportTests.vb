@@ -31,6 +31,13 @@ Public Class BreaklineReportTests
                 CType(dialog.Controls.Find("Radio_Surface", True)(0), RadioButton).Checked = True
                 Dim list As ListView = dialog.Controls.Find("ListView_CheckSource", True)(0)
                 list.Items(0).Checked = True
+                ' The buttons, the check box and the list's headers show words, whole (they read as cut keys: Button_CreateRe, Button_, CheckBox1).
+                For Each c As Control In {"Button_CreateReport", "Button_Save", "Button_Help", "Button_Done", "CheckBox1"}.Select(Function(n) dialog.Controls.Find(n, True)(0))
+                    If c.Text = c.Name OrElse TextRenderer.MeasureText(c.Text, c.Font).Width > c.Width - If(TypeOf c Is CheckBox, 20, 8) Then cut.Add(c.Name & " '" & c.Text & "' in " & c.Size.ToString())
+                Next
+                For Each h As ColumnHeader In list.Columns
+                    If TextRenderer.MeasureText(h.Text, list.Font).Width > h.Width Then cut.Add("column '" & h.Text & "' in " & h.Width)
+                Next
                 settings(dialog)
                 dialog.Controls.Find("TextBox_SaveReport", True)(0).Text = target
                 CType(dialog.Controls.Find("Button_CreateReport", True)(0), Button).PerformClick()
