@@ -18,7 +18,7 @@ namespace OSGeo.FDO.Schema
     public enum OrderType { OrderType_Ascending, OrderType_Descending }
     public enum ObjectType { ObjectType_Value, ObjectType_Collection, ObjectType_OrderedCollection }
     public enum SchemaElementNameType { SchemaElementNameType_Datastore, SchemaElementNameType_Schema, SchemaElementNameType_Class, SchemaElementNameType_Property, SchemaElementNameType_Description }
-    public enum PropertyValueConstraintType { PropertyValueConstraintType_Range, PropertyValueConstraintType_List }
+    public enum PropertyValueConstraintType { PropertyValueConstraintType_Range = 1, PropertyValueConstraintType_List = 2 }
 
     /// <summary>A property holding objects of a class (a value, a collection or an ordered collection).</summary>
     public class ObjectPropertyDefinition : PropertyDefinition

@@ -265,6 +265,15 @@ public class SchemaEditorTests
             var list = (PropertyValueConstraintList)((DataPropertyDefinition)property).ValueConstraint;
             Assert.Equal(new[] { "Private", "City" }, list.ConstraintList.Cast<OSGeo.FDO.Expression.StringValue>().Select(v => v.String).ToArray());
         }
+        // Opened again, the property shows its List constraint with the values.
+        Edit(conn, form =>
+        {
+            Select(form, Node(form, "Land", "Owners", "OwnerName"));
+            var rows = Rows(Field<GridItem>(Field<PropertyGrid>(Panel(form), "propertyGridAttributes"), "root_grid_item")).ToList();
+            Assert.Equal(2, rows.Single(g => g.PropertyDescriptor?.Name == "ConstraintType").Value);
+            Assert.Equal(new[] { "Private", "City" }, ((ConstraintList)rows.Single(g => g.PropertyDescriptor?.Name == "ValueList").Value).ConstraintValueList.Cast<string>());
+            Click(Field<Button>(form, "cancelButton"));
+        });
     }
 
     static IEnumerable<GridItem> Rows(GridItem item)
