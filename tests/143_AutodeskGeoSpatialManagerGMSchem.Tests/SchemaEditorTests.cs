@@ -260,8 +260,20 @@ public class SchemaEditorTests
         ClassDefinition owners = Described(conn).Classes["Owners"];
         Assert.NotNull(owners);
         Assert.Equal("OwnerName", owners.Properties.Cast<PropertyDefinition>().Single(p => p.Name == "OwnerName").Name);
-        var list = (PropertyValueConstraintList)((DataPropertyDefinition)handed).ValueConstraint;
-        Assert.Equal(new[] { "Private", "City" }, list.ConstraintList.Cast<OSGeo.FDO.Expression.StringValue>().Select(v => v.String).ToArray());
+        foreach (var property in new[] { handed, owners.Properties["OwnerName"] })
+        {
+            var list = (PropertyValueConstraintList)((DataPropertyDefinition)property).ValueConstraint;
+            Assert.Equal(new[] { "Private", "City" }, list.ConstraintList.Cast<OSGeo.FDO.Expression.StringValue>().Select(v => v.String).ToArray());
+        }
+        // Opened again, the property shows its List constraint with the values.
+        Edit(conn, form =>
+        {
+            Select(form, Node(form, "Land", "Owners", "OwnerName"));
+            var rows = Rows(Field<GridItem>(Field<PropertyGrid>(Panel(form), "propertyGridAttributes"), "root_grid_item")).ToList();
+            Assert.Equal(2, rows.Single(g => g.PropertyDescriptor?.Name == "ConstraintType").Value);
+            Assert.Equal(new[] { "Private", "City" }, ((ConstraintList)rows.Single(g => g.PropertyDescriptor?.Name == "ValueList").Value).ConstraintValueList.Cast<string>());
+            Click(Field<Button>(form, "cancelButton"));
+        });
     }
 
     static IEnumerable<GridItem> Rows(GridItem item)
