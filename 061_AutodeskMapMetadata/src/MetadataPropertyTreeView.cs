@@ -52,6 +52,8 @@ namespace Autodesk.Map.Metadata
             ((CustomDataGridView)(object)this.DataGridView).ProcessShiftTabKey += new KeyEventHandler(MetadataPropertyTreeView_ProcessShiftTabKey);
             _xmlService = xmlService;
             _tooltipContent = new ToolTip();
+            // The row's overview goes when the pointer leaves the tree (as it does when the tree's tab or window goes away under it).
+            DataGridView.MouseLeave += (s, e) => { _contentTimer.Enabled = false; _oldToolTipRowIndex = -1; _tooltipContent.Hide(this); };
             _errorToolTip = new ToolTip();
             // The error tooltip stays for 5 seconds and appears after 1 second; ShowAlways lets it
             // show even when the form is not active.

@@ -54,6 +54,13 @@ namespace Autodesk.Map.Metadata.Common.UI
 
         public BindingNavigator Navigator { get { return _navigator; } }
 
+        /// <summary>Shown for a window (Show(owner)), the navigator goes when that window closes.</summary>
+        protected override void OnShown(EventArgs e)
+        {
+            base.OnShown(e);
+            if (Owner != null) Owner.FormClosed += (s, a) => Hide();
+        }
+
         public object BindingDataSource
         {
             get { return _source.DataSource; }
@@ -105,7 +112,7 @@ namespace Autodesk.Map.Metadata.Common.UI
         {
             base.OnClick(e);
             _popup.Location = PointToScreen(new Point(0, Height));
-            _popup.Show();
+            _popup.Show(FindForm());
         }
 
         protected override void OnPaint(PaintEventArgs e)

@@ -299,7 +299,7 @@ namespace Autodesk.Map.Metadata.Common.UI
         }
 
         public DataGridView DataGridView { get { return _grid; } }
-        public new ContextMenuStrip ContextMenu { get; set; }
+        public new ContextMenuStrip ContextMenu { get { return _grid.ContextMenuStrip; } set { _grid.ContextMenuStrip = value; } }
         public IPropertyTreeViewHandler Handler { get; set; }
         public bool ShowGridLines { get; set; }
         public bool ShowLines { get; set; } = true;

@@ -1,4 +1,6 @@
+using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
@@ -43,6 +45,40 @@ public class MetadataEditorTests
                 Metadata saved = service.DeserializerMetadata(stream);
                 Assert.Equal("Parcels 2024", saved.Content.SelectSingleNode("idinfo/citation/citeinfo/title").InnerText);
             }
+        }
+    }
+
+    // The overview of the row the pointer rests on shows below the pointer (the tooltip's colour there), and goes when the
+    // pointer leaves the tree and when the editor closes.
+    [Fact]
+    public void RowOverviewGoesWithThePointerAndTheEditor()
+    {
+        MetadataService service = MetadataTestSupport.Start("FGDC");
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+            editor.InitializeUI();
+            editor.Show();
+            Application.DoEvents();
+            MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
+            Rectangle row = view.DataGridView.GetCellDisplayRectangle(0, MetadataTestSupport.Find(view.RootNode, "citeinfo").RowIndex, false);
+            Point on = view.DataGridView.PointToScreen(new Point(row.X + 10, row.Y + row.Height / 2));
+            Func<int, bool> shownAfter = ms =>
+            {
+                for (DateTime end = DateTime.Now.AddMilliseconds(ms); DateTime.Now < end; System.Threading.Thread.Sleep(20)) Application.DoEvents();
+                using (var screen = new Bitmap(40, 6))
+                {
+                    using (Graphics g = Graphics.FromImage(screen)) g.CopyFromScreen(on.X + 8, on.Y + 52, 0, 0, screen.Size);
+                    return Enumerable.Range(0, 40).Any(x => screen.GetPixel(x, 3).ToArgb() == SystemColors.Info.ToArgb());
+                }
+            };
+            Action hover = () => { Cursor.Position = new Point(on.X - 1, on.Y); Application.DoEvents(); Cursor.Position = on; Assert.True(shownAfter(1500), "no overview"); };
+            hover();
+            Cursor.Position = new Point(editor.Right + 20, on.Y);
+            Assert.False(shownAfter(300), "overview after the pointer left");
+            hover();
+            MetadataTestSupport.All(editor).OfType<Button>().Single(b => b.Name == "_btnOk").PerformClick();
+            Assert.False(shownAfter(300), "overview after the editor closed");
         }
     }
 

@@ -16,8 +16,9 @@ public class FGDCEditorLayoutTests
     // container, show the front one; the description pane is 061's).
     static void Check(Control c, string path, List<string> faults)
     {
+        // A scrolling container scrolls its content up and down; across, what passes its client area is cut.
         ScrollableControl scroll = c as ScrollableControl;
-        Rectangle area = scroll != null && scroll.AutoScroll ? scroll.DisplayRectangle : c.ClientRectangle;
+        Rectangle area = scroll != null && scroll.AutoScroll ? new Rectangle(0, scroll.DisplayRectangle.Y, c.ClientSize.Width, scroll.DisplayRectangle.Height) : c.ClientRectangle;
         List<Control> shown = c.Controls.Cast<Control>().Where(k => k.Visible).ToList();
         for (int i = 0; i < shown.Count; i++)
         {
@@ -39,12 +40,14 @@ public class FGDCEditorLayoutTests
         for (int i = 0; i < 3; i++) Application.DoEvents();
         Check(form, form.Name + state, faults);
         // What shows now is taken here; a choice's own exploration takes what appears with it.
-        List<Control> here = MetadataTestSupport.All(form).Where(c => (c is RadioButton || c is TabControl) && c.Visible && !done.Contains(c)).OrderBy(c => -Depth(c)).ToList();
+        List<Control> here = MetadataTestSupport.All(form).Where(c => (c is RadioButton || c is TabControl || c is ComboBox) && c.Visible && !done.Contains(c)).OrderBy(c => -Depth(c)).ToList();
         done.UnionWith(here);
         foreach (Control c in here.Where(c => c.Visible))
         {
             TabControl tabs = c as TabControl;
-            if (tabs == null) { ((RadioButton)c).Checked = true; Explore(form, state + "/" + c.Name, faults, done); }
+            ComboBox list = c as ComboBox;
+            if (list != null) for (int i = 0; i < list.Items.Count; i++) { list.SelectedIndex = i; Explore(form, state + "/" + list.Name + "=" + list.Text, faults, done); }
+            else if (tabs == null) { ((RadioButton)c).Checked = true; Explore(form, state + "/" + c.Name, faults, done); }
             else for (int i = 0; i < tabs.TabCount; i++) { tabs.SelectedIndex = i; Explore(form, state + "/" + tabs.TabPages[i].Name, faults, done); }
         }
     }

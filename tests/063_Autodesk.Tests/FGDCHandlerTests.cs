@@ -106,7 +106,8 @@ public class FGDCHandlerTests
 
     /// <summary>The contact row's text opens the contact editor (a citation row's the same way); the address page's
     /// arrow, as the mouse moves over it, shows the address navigator, whose Add new makes the new address the current
-    /// one; the saved contact, both addresses kept, reaches the document and its row is not flagged.</summary>
+    /// one; the saved contact, both addresses kept, reaches the document and its row is not flagged; the navigators
+    /// (the addresses', a telephone's) close with the editor.</summary>
     [Fact]
     public void ContactEditorOpensFromItsRowsTextAndItsAddressArrowShowsTheAddresses()
     {
@@ -116,14 +117,25 @@ public class FGDCHandlerTests
         {
             editor.Metadata = metadata;
             SimplePopupWindow navigator = null;
+            Form phones = null;
             MetadataPropertyTreeView view = Show(editor, 0);
             Assert.Equal("FGDCContactinfoEditor", EditInDialog(view, "cntinfo", "FGDCContactinfoEditor", form =>
             {
                 Button header = MetadataTestSupport.All(form).OfType<ExpandablePage>().Select(p => p.Controls.OfType<Button>().Single())
                     .Single(b => b.Text == Autodesk.Map.Metadata.FGDC.ResourceMgr.Instance.GetString("ContactInfo_Title_ContactAddress"));
+                // The arrow is the header's only sign of the navigator: it shows at the header's right end.
+                using (var face = new System.Drawing.Bitmap(header.Width, header.Height))
+                {
+                    header.DrawToBitmap(face, new System.Drawing.Rectangle(0, 0, header.Width, header.Height));
+                    Assert.True(Enumerable.Range(header.Width - 20, 16).Any(x => Enumerable.Range(3, 16).Any(y => face.GetPixel(x, y).ToArgb() != header.BackColor.ToArgb())), "no navigator arrow");
+                }
                 typeof(Control).GetMethod("OnMouseMove", BindingFlags.NonPublic | BindingFlags.Instance)
                     .Invoke(header, new object[] { new MouseEventArgs(MouseButtons.None, 0, header.Width - 12, header.Height / 2, 0) });
                 navigator = Application.OpenForms.OfType<SimplePopupWindow>().FirstOrDefault(f => f.Visible);
+                PopupNavigator voice = MetadataTestSupport.All(form).OfType<PopupNavigator>().Single(n => n.Name == "navigatorVoiceTele");
+                typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(voice, new object[] { EventArgs.Empty });
+                phones = voice.PopupForm;
+                Assert.True(phones.Visible);
                 Action<string, string> type = (name, text) => MetadataTestSupport.All(form).Single(t => t.Name == name).Text = text;
                 type("textBoxPerson", "Ann Smith");
                 foreach (string city in new[] { "Springfield", "Shelbyville" })
@@ -137,6 +149,8 @@ public class FGDCHandlerTests
             }));
             Assert.NotNull(navigator);
             Assert.Equal("2 of 2", navigator.Navigator.PositionItem.Text + " " + navigator.Navigator.CountItem.Text.Replace("{", "").Replace("}", ""));
+            // The navigators went with the contact editor.
+            Assert.False(navigator.Visible || phones.Visible, "a navigator stayed after its editor closed");
             navigator.Dispose();
             Assert.Equal("Ann Smith", Text(metadata, "idinfo/ptcontac/cntinfo/cntperp/cntper"));
             Assert.Equal(new[] { "Springfield", "Shelbyville" }, metadata.Content.SelectNodes("idinfo/ptcontac/cntinfo/cntaddr/city").Cast<XmlNode>().Select(n => n.InnerText));

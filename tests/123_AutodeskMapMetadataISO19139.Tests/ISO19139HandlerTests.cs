@@ -110,12 +110,16 @@ public class ISO19139HandlerTests
             MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
 
             Func<string> attributes = WhenShown("MetadataAttributeEditor");
-            // The tree's menu opened over the code list's row, its Edit attribute clicked.
+            // The tree's menu opened by a right click on the code list's row, its Edit attribute clicked.
             PropertyTreeNode role = MetadataTestSupport.Find(view.RootNode, "role");
             view.DataGridView.CurrentCell = view.DataGridView[0, role.RowIndex];
             Rectangle cell = view.DataGridView.GetCellDisplayRectangle(0, role.RowIndex, false);
-            Cursor.Position = view.DataGridView.PointToScreen(new Point(cell.X + 5, cell.Y + cell.Height / 2));
-            view.ContextMenu.Show(Cursor.Position);
+            Point at = new Point(cell.X + 5, cell.Y + cell.Height / 2);
+            Cursor.Position = view.DataGridView.PointToScreen(at);
+            foreach (int message in new[] { 0x204, 0x205 }) // the right button down and up
+                typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view.DataGridView,
+                    new object[] { Message.Create(view.DataGridView.Handle, message, (IntPtr)(message == 0x204 ? 2 : 0), (IntPtr)((at.Y << 16) | at.X)) });
+            Assert.True(view.ContextMenu.Visible && view.ContextMenu.Items["EditAttribute"].Visible, "no menu with Edit attribute");
             typeof(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic | BindingFlags.Instance)
                 .Invoke(view.ContextMenu, new object[] { new ToolStripItemClickedEventArgs(view.ContextMenu.Items["EditAttribute"]) });
             view.ContextMenu.Close();

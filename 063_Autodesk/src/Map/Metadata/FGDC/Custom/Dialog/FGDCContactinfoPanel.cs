@@ -444,7 +444,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
                 // pointer at (400, 300) it opens at (410, 250).
                 this.navigatorFullAddress.Location = new Point(objPoint.X + 10, Cursor.Position.Y-50);
                 this.navigatorFullAddress.Opacity = 0.5;
-                this.navigatorFullAddress.Show();
+                this.navigatorFullAddress.Show(this.FindForm());
             }
         }
 

@@ -25,7 +25,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             _horizontalPanel.Dock = DockStyle.Fill;
             _horizontalPanel.MetadataElementSelected += new MetadataElementSelectedHanlder(_horizontalPanel_MetadataElementSelected);
             this.Controls.Add(_horizontalPanel);
-            Size = new Size(525, 520);
+            Size = new Size(610, 520); // the planar parameters' boxes reach 551 px into their panel
             Text = "Horizontal coordinate system";
             if (_spEditor.Height > 108)
             {

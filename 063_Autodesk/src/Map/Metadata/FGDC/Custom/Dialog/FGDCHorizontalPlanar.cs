@@ -2237,7 +2237,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 						// descriptor lookups strip to find the key.
 						textBox.Name = "textBox" + project.Parameters[i];
 						textBox.Enter += new EventHandler(this.param_DescriptorEvent);
-						x = TEXTBOXXLEFT;
+						x = Math.Max(TEXTBOXXLEFT, label.Right + 6); // past a label longer than the column
 						y = TEXTBOXYTOP + i * ADDY;
 						textBox.Location = new System.Drawing.Point(x, y);
 						textBox.Size = new System.Drawing.Size(180, 20);
