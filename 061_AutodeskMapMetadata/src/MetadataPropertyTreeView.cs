@@ -121,6 +121,7 @@ namespace Autodesk.Map.Metadata
                 MetadataPropertyTreeNode node = e.ClickedItem.Tag as MetadataPropertyTreeNode;
                 if (node != null)
                 {
+                    ContextMenu.Close(); // before the dialog: after it the menu stayed open over the tree
                     MetadataAttributeEditor attributeEditor = new MetadataAttributeEditor(node);
                     attributeEditor.ShowDialog();
                 }

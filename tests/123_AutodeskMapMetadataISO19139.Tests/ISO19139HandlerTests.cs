@@ -110,19 +110,22 @@ public class ISO19139HandlerTests
             MetadataPropertyTreeView view = MetadataTestSupport.All(editor).OfType<MetadataPropertyTreeView>().Single();
 
             Func<string> attributes = WhenShown("MetadataAttributeEditor");
-            // The tree's menu opened by a right click on the code list's row, its Edit attribute clicked.
+            // The tree's menu opened by a right click on the code list's row, its Edit attribute clicked: the menu goes.
+            Action<Control, Point, int> click = (control, at, button) => // the pointer's move there, a button's down and up
+            {
+                Cursor.Position = control.PointToScreen(at);
+                foreach (int message in new[] { 0x200, button, button + 1 })
+                    typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control,
+                        new object[] { Message.Create(control.Handle, message, (IntPtr)(message == button ? (button == 0x204 ? 2 : 1) : 0), (IntPtr)((at.Y << 16) | at.X)) });
+            };
             PropertyTreeNode role = MetadataTestSupport.Find(view.RootNode, "role");
             view.DataGridView.CurrentCell = view.DataGridView[0, role.RowIndex];
             Rectangle cell = view.DataGridView.GetCellDisplayRectangle(0, role.RowIndex, false);
-            Point at = new Point(cell.X + 5, cell.Y + cell.Height / 2);
-            Cursor.Position = view.DataGridView.PointToScreen(at);
-            foreach (int message in new[] { 0x204, 0x205 }) // the right button down and up
-                typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view.DataGridView,
-                    new object[] { Message.Create(view.DataGridView.Handle, message, (IntPtr)(message == 0x204 ? 2 : 0), (IntPtr)((at.Y << 16) | at.X)) });
-            Assert.True(view.ContextMenu.Visible && view.ContextMenu.Items["EditAttribute"].Visible, "no menu with Edit attribute");
-            typeof(ToolStrip).GetMethod("OnItemClicked", BindingFlags.NonPublic | BindingFlags.Instance)
-                .Invoke(view.ContextMenu, new object[] { new ToolStripItemClickedEventArgs(view.ContextMenu.Items["EditAttribute"]) });
-            view.ContextMenu.Close();
+            click(view.DataGridView, new Point(cell.X + 5, cell.Y + cell.Height / 2), 0x204);
+            ToolStripItem edit = view.ContextMenu.Items["EditAttribute"];
+            Assert.True(view.ContextMenu.Visible && edit.Visible, "no menu with Edit attribute");
+            click(view.ContextMenu, new Point(edit.Bounds.X + edit.Bounds.Width / 2, edit.Bounds.Y + edit.Bounds.Height / 2), 0x201);
+            Assert.False(view.ContextMenu.Visible, "the menu stayed after its item was clicked");
             Assert.True(attributes() == "", attributes() ?? "no attribute editor");
 
             // A citation's editor as its complex-value popup opens it (its second button: the editor itself).
