@@ -426,11 +426,6 @@ namespace Autodesk.AutoCAD.Customization
 				this.m_selectionByClick = false;
 				this.Parent.CommandSelected();
 			}
-			if ( MouseButtons.Right == e.Button && Keys.None == ModifierKeys )
-			{
-				this.createContextMenu(false);
-			}
-			else
 			if ( MouseButtons.Left == e.Button && Keys.None == ModifierKeys )
 			{
 				//
@@ -454,6 +449,14 @@ namespace Autodesk.AutoCAD.Customization
 			// Forward to the base for proper event handling.
 
 			base.OnMouseClick(e);
+		}
+
+		protected override void WndProc(ref Message m)
+		{
+			// The menu is made for the selection as it is asked for (WM_CONTEXTMENU): Mono shows it before the click ends.
+			if ( 0x7B == m.Msg && Keys.None == ModifierKeys )
+				this.createContextMenu(false);
+			base.WndProc(ref m);
 		}
 
 		protected override void OnLostFocus(EventArgs e)

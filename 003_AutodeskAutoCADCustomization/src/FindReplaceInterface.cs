@@ -52,7 +52,10 @@ namespace Autodesk.AutoCAD.Customization
       {
         m_nodesTotal = m_treeview.GetNodeCount(true);
         m_treeview.HideSelection = false;
+        // Every branch filled at once: the tree lays out and draws its rows again when the update ends.
+        m_treeview.BeginUpdate();
         m_treeview.LoadNodes();
+        m_treeview.EndUpdate();
       }
       
       string macroName = null;

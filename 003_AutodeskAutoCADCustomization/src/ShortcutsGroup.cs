@@ -730,9 +730,9 @@ namespace Autodesk.AutoCAD.Customization
                     }
 
                     if (changed) {
-                        // The neighbouring row is kept as a fallback selection in case the edited
-                        // entry no longer passes the current filter after repopulate.
-                        int indexToSelectAfterDelete = listView1.indexToSelectAfterDelete();
+                        // The neighbouring row of the selected one (none while no row is selected) is kept as a
+                        // fallback selection in case the edited entry no longer passes the current filter after repopulate.
+                        int indexToSelectAfterDelete = (0 < listView1.SelectedIndices.Count) ? listView1.indexToSelectAfterDelete() : -1;
                         UidPair nextReselection = (-1 < indexToSelectAfterDelete) ? (listView1.Items[indexToSelectAfterDelete].Tag as ShortcutsEntry).UidPair : null;
 
                         repopulate();

@@ -245,6 +245,9 @@ namespace Autodesk.AutoCAD.Customization
 
         private void ReportClick(Point location)
         {
+            // Mono reports a release where the pointer is by then (a menu shown inside the click): outside the rows it hits none.
+            if (!ClientRectangle.Contains(location))
+                return;
             ListViewHitTestInfo hit = HitTest(location);
             if (hit.Item == null || hit.SubItem == null || SubItemClicked == null)
                 return;

@@ -144,6 +144,9 @@ public class CommandTests : IDisposable
             if (form == null || done)
                 return;
             done = true;
+            // The Keyboard Shortcuts node shown first: its pane lists the keys it is told of.
+            TreeNode shortcuts = Find(form.TreeViewControl.TreeView.Nodes, n => ((CUITreeNode)n).NodeType == NodeTypes.KeyboardShortCuts);
+            form.TreeViewControl.TreeView.SelectNodes(new ArrayList { shortcuts });
             TreeNode node = Find(form.TreeViewControl.TreeView.Nodes, n => n.Tag is MenuAccelerator);
             form.CustPagePropertyControl.SetProperties((MenuAccelerator)node.Tag, (CUITreeNode)node);
             // The grid's editor of the Keys property, as its button opens it.

@@ -65,9 +65,14 @@ public class TransferTests : IDisposable
     static void Click(Control window, Point screen)
     {
         Control c = At(window, screen);
+        Send(c, 0x201, 1, screen);
+        Send(c, 0x202, 0, screen);
+    }
+
+    static void Send(Control c, int msg, int wParam, Point screen)
+    {
         Point p = c.PointToClient(screen);
-        foreach (int msg in new[] { 0x201, 0x202 })
-            WndProc.Invoke(c, new object[] { Message.Create(c.Handle, msg, (IntPtr)(msg == 0x201 ? 1 : 0), (IntPtr)((p.Y << 16) | (p.X & 0xFFFF))) });
+        WndProc.Invoke(c, new object[] { Message.Create(c.Handle, msg, (IntPtr)wParam, (IntPtr)((p.Y << 16) | (p.X & 0xFFFF))) });
     }
 
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(k => new[] { k }.Concat(All(k))); }
@@ -167,8 +172,8 @@ public class TransferTests : IDisposable
 
     /// <summary>The Customize tab's panes laid out, and the command list worked as a user works it: the file's
     /// node reached in the tree, the Keyboard Shortcuts node showing the shortcut keys, a command chosen in
-    /// the list showing its properties and button image, its macro changed in the grid, New and Delete in
-    /// the list; OK saves the file.</summary>
+    /// the list showing its properties and button image, its macro and (a picture's path) small image changed in the grid,
+    /// New in the list and Delete from a row's menu by the pointer; OK saves the file.</summary>
     [Fact]
     public void TheCustomizeTabsPanesAreLaidOutAndTheCommandListChangesTheFile()
     {
@@ -177,13 +182,18 @@ public class TransferTests : IDisposable
         string[] shortcuts = null;
         string chosen = null, deleted = null;
         int macros = MacroCount(main);
+        Control rows = null;
+        string image = Path.Combine(dir, "Ann.bmp");
+        using (var bitmap = new Bitmap(16, 16))
+            bitmap.Save(image, System.Drawing.Imaging.ImageFormat.Bmp);
         WithPluginStrings(() => Run("cui", f =>
         {
             MainForm form = f as MainForm;
             if (form == null)
             {
-                // The delete confirmation.
-                All(f).OfType<Button>().Where(b => b.Text == "Yes").ToList().ForEach(b => b.PerformClick());
+                // The delete confirmation's Yes, by the pointer.
+                Button yes = All(f).OfType<Button>().Single(b => b.Text == "Yes");
+                Click(f, Cursor.Position = Center(yes, yes.ClientRectangle));
                 return;
             }
             if (done)
@@ -213,6 +223,8 @@ public class TransferTests : IDisposable
             AssertLaidOut(form.CustPagePropertyControl);
             object selected = form.CustPagePropertyControl.PropertyGrid.SelectedObject;
             TypeDescriptor.GetProperties(selected)["PROP_Name_Macro"].SetValue(selected, "^C^C_textedit");
+            // Its small image typed as the full path of a picture.
+            TypeDescriptor.GetProperties(selected)["PROP_Name_Small_image"].SetValue(selected, image);
             // Renamed in the list: the name typed, Enter ends the edit.
             commands.CommandRename(entry.UidPair);
             TextBox name = commands.ListView.Controls.OfType<TextBox>().Single(t => t.Visible);
@@ -221,11 +233,34 @@ public class TransferTests : IDisposable
             // New adds a command to the main file; Delete takes another one out.
             commands.CommandNew();
             Assert.Equal(entries.Count + 1, commands.Entries.Count);
-            UidPair other = entries.First(e => e != entry).UidPair;
+            // Delete from the menu of another command's row, by the pointer: the first right-click shows the menu made
+            // for that row; its Delete is clicked in it.
+            CommandListEntry other = entries.First(e => e != entry);
             deleted = other.Uid;
-            SelectedUidList delete = new SelectedUidList();
-            delete.Add(other);
-            commands.CommandDelete(delete);
+            Point row = Center(commands.ListView, Enumerable.Range(0, commands.ListView.VirtualListSize).Select(i => commands.ListView.Items[i]).Single(i => i.SubItems[1].Text == other.CommandName).Bounds);
+            rows = (Control)typeof(ListView).GetField("item_control", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(commands.ListView);
+            using (Timer menuShown = new Timer { Interval = 50 })
+            {
+                menuShown.Tick += (s, e) =>
+                {
+                    // The menu on screen (Mono's popup window of it) with its items placed.
+                    Menu menu = commands.ListView.ContextMenu;
+                    Control popup = menu == null ? null : (Control)typeof(Menu).GetField("Wnd", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(menu);
+                    MenuItem delete = menu == null ? null : menu.MenuItems.Cast<MenuItem>().SingleOrDefault(i => i.Text == "CM_Delete");
+                    Rectangle bounds = delete == null ? Rectangle.Empty : (Rectangle)typeof(MenuItem).GetField("bounds", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(delete);
+                    if (popup == null || !popup.Visible || bounds.IsEmpty)
+                        return;
+                    menuShown.Stop();
+                    // The pointer moved onto the item and clicked: while the menu is up the form holds the pointer.
+                    Point item = Cursor.Position = Center(popup, bounds);
+                    Send(form, 0x201, 1, item);
+                    Send(form, 0x202, 0, item);
+                };
+                menuShown.Start();
+                Cursor.Position = row;
+                Send(rows, 0x204, 2, row);
+                Send(rows, 0x205, 0, row);
+            }
             ((Button)form.AcceptButton).PerformClick();
         }));
         Assert.True(done);
@@ -235,11 +270,17 @@ public class TransferTests : IDisposable
         Assert.Equal("Zoom", saved.getMenuMacro(chosen).macro.Name);
         Assert.Null(saved.getMenuMacro(deleted));
         Assert.Equal(macros, MacroCount(saved));
+        using (MenuPackage package = new MenuPackage())
+        {
+            package.OpenPackageForRead(MainFile);
+            Assert.True(package.HasPart("Ann.bmp"));
+        }
     }
 
     /// <summary>Replace from the command list's menu: the search dialog laid out on both its tabs, the chosen
-    /// command's name in its search box; a text of the command's macro found, replaced and closed. Then the
-    /// tree's Find finds a command's node by its name (its properties' enums read); OK saves the macro.</summary>
+    /// command's name in its search box, the tree's rows where a click reaches them; a text of the command's macro
+    /// found, replaced and closed. Then the tree's Find finds a command's node by its name (its properties' enums
+    /// read); OK saves the macro.</summary>
     [Fact]
     public void ReplaceFromTheCommandListReplacesTextInAMacroAndTheTreesFindFindsANode()
     {
@@ -258,6 +299,10 @@ public class TransferTests : IDisposable
             else if (f is FindReplace && searches % 2 == 0)
             {
                 TabControl tabs = All(f).OfType<TabControl>().Single();
+                // The tree, every branch filled for the search, has its rows laid out again: a click on a row reaches its node.
+                TreeView tree = ((MainForm)f.Owner).TreeViewControl.TreeView;
+                for (TreeNode n = tree.TopNode; n != null && n.Bounds.Y < tree.ClientSize.Height; n = n.NextVisibleNode)
+                    Assert.Same(n, tree.GetNodeAt(n.Bounds.X + 1, n.Bounds.Y + n.Bounds.Height / 2));
                 if (searches++ == 0)
                     foreach (TabPage page in tabs.TabPages)
                     {

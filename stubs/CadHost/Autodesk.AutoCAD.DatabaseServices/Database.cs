@@ -348,9 +348,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     internal sealed class CadHostServices : HostApplicationServices
     {
+        /// <summary>A file that exists, by its path (a relative one from the current folder), else in the folders the host
+        /// searches: the drawing's folder and the support folder beside the host; FileNotFound where none holds it.</summary>
         public override string FindFile(string fileName, Database database, FindFileHint hint)
         {
-            return null;
+            string[] folders = { Environment.CurrentDirectory, database == null || database.Filename == "" ? null : Path.GetDirectoryName(database.Filename),
+                Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "support") };
+            return folders.Where(f => f != null).Select(f => Path.GetFullPath(Path.Combine(f, fileName))).FirstOrDefault(File.Exists)
+                ?? throw new Exception(ErrorStatus.FileNotFound);
         }
     }
 
