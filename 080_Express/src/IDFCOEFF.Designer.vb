@@ -382,6 +382,7 @@ Partial Class IDFCOEFF
         Me.FlowLayoutPanelTopButtons.PerformLayout()
         Me.TableLayoutPanel1.ResumeLayout(False)
         Me.ResumeLayout(False)
+        Me.PerformLayout()
 
     End Sub
     Friend WithEvents FlowLayoutPanelTopButtons As System.Windows.Forms.FlowLayoutPanel
