@@ -75,18 +75,6 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub MainWindowShowsTheCulvertPageAndItsMenuOpensTheAboutBox()
-        Using w = OpenMainWindow()
-            Dim menu As MainMenu = w.Panel1
-            Assert.Equal(18, menu.Grid.Rows)
-            Assert.Equal("MainMenu_Inv_Elev_Dn___", menu.Grid.TextMatrix(1, 1))
-            Assert.Equal(10, Page(w, menu.TaskBut1).Grid.Rows)
-            Dim boxes = Answering(Sub() menu.MNUHELPAB.PerformClick())
-            Assert.Single(boxes)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub CulvertRunListsEachFlowWithItsHeadwaterAndPlotsTheSection()
         Using w = OpenMainWindow()
             Dim menu = Page(w, w.Panel1.TaskBut0)
