@@ -40,7 +40,17 @@ for dll in tests/*.Tests/bin/*.Tests.dll; do
     failed=$((failed + 1))
   fi
 done
-# The failed tests by name, so the end of the log tells which they are.
-grep -h -o '<test name="[^"]*"[^>]*result="Fail"' out/test-results/*.xml | sed 's/<test name="\([^"]*\)".*/failed: \1/'
+# The failed tests by name, with the first lines of their messages and stacks, so the end of the log tells
+# which they are and why.
+python3 - out/test-results/*.xml <<'EOF'
+import sys, xml.etree.ElementTree as ET
+for results in sys.argv[1:]:
+    for test in ET.parse(results).iter('test'):
+        if test.get('result') == 'Fail':
+            print('failed: ' + test.get('name'))
+            for part, lines in (('message', 8), ('stack-trace', 6)):
+                for line in (test.findtext('failure/' + part) or '').splitlines()[:lines]:
+                    print('  ' + line)
+EOF
 echo "$passed passed, $failed failed"
 [ "$failed" -eq 0 ]

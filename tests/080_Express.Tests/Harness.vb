@@ -16,6 +16,8 @@ Module Harness
         LocalRootFolderIDF = DataDir
         MainMenu.m_bRunningFromC3D = True
         MainMenu.InitializeAtStartUp()
+        ' The values each section type keeps for its radio button start empty, as in a program just started.
+        ClearAllVariables()
     End Sub
 
     Public Function OpenMainWindow() As MainWindow
