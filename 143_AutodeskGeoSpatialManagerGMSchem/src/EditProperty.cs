@@ -17,8 +17,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         /// <summary>The data type of the data property being edited (the constraint converter reads it).</summary>
         public static DataType dataType = DataType.DataType_String;
 
-        private readonly Property _property;
-        private readonly bool _isCreating;
+        private Property _property;
+        private bool _isCreating;
         private PropertyAttributesCollection _attributes;
         private TextBox EditName;
         private TextBox EditDescription;
@@ -39,6 +39,14 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 
         public override Button AcceptButton { get { return buttonOK; } }
         public override Button CancelButton { get { return buttonCancel; } }
+
+        /// <summary>The panel kept for reuse shows the other panel's property.</summary>
+        public override void Clone(BaseControl control)
+        {
+            _property = ((EditProperty)control)._property;
+            _isCreating = ((EditProperty)control)._isCreating;
+            base.Clone(control);
+        }
 
         private void InitializeComponent()
         {
@@ -76,9 +84,9 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             ComboType.DataSource = SchemaEditorForm.ProviderCapabilities.PropertyTypeTable;
             ComboType.SelectedValue = (int)_property.Type;
             _attributes = _property.Properties ?? PropertyAttributesCollectionFactory.CreateAttributesCollection(_property.Type, _property);
-            propertyGridAttributes.SelectedObject = _attributes;
             if (_attributes is DataPropertyAttributesCollection data)
                 dataType = data.DataType;
+            propertyGridAttributes.SelectedObject = _attributes;
             bool isModifiable = SchemaEditorForm.ProviderCapabilities.SupportsSchemaModification;
             EditName.Enabled = _isCreating || (!_property.IsCreated && isModifiable);
             ComboType.Enabled = _isCreating;

@@ -340,12 +340,11 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 doc.MinValueIncluded = _minInclusive;
                 doc.MaxValue = _maxValue;
                 doc.MaxValueIncluded = _maxInclusive;
-                // With no constraint, Range is chosen as the type, but it has no bounds, so
-                // Update(Property) writes back an empty range rather than nothing.
+                // With no constraint, the type is none (0), so Update(Property) writes back none.
                 if (dpd.ValueConstraint == null)
                 {
-                    _constraintType = (int)PropertyValueConstraintType.PropertyValueConstraintType_Range;
-                    doc.ConstraintType = (int)PropertyValueConstraintType.PropertyValueConstraintType_Range;
+                    _constraintType = 0;
+                    doc.ConstraintType = 0;
                 }
                 else
                 {

@@ -98,7 +98,12 @@ namespace OSGeo.FDO.Expression
             if (v is string s) return "'" + s.Replace("'", "''") + "'";
             if (v is bool b) return b ? "TRUE" : "FALSE";
             if (v is DateTime d) return "TIMESTAMP '" + d.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "'";
-            if (v is double dv) return dv.ToString("0.0##############", CultureInfo.InvariantCulture);
+            if (v is double dv)
+            {
+                // The pattern gives 15 digits: a double that needs more (3562323.7249266002) takes 17.
+                string t = dv.ToString("0.0##############", CultureInfo.InvariantCulture);
+                return double.Parse(t, CultureInfo.InvariantCulture) == dv ? t : dv.ToString("G17", CultureInfo.InvariantCulture);
+            }
             return Convert.ToString(v, CultureInfo.InvariantCulture);
         }
     }

@@ -322,7 +322,7 @@ namespace OSGeo.FDO.Geometry
     /// <summary>FGF text (WKT with an optional XYZ/XYM/XYZM dimension word).</summary>
     internal static class Wkt
     {
-        static string Num(double d) { return d.ToString("R", CultureInfo.InvariantCulture); }
+        static string Num(double d) { return Connections.Store.ValueText(d); }
 
         static void Pos(IDirectPosition p, int dim, StringBuilder sb)
         {

@@ -262,7 +262,12 @@ namespace OSGeo.FDO.Connections
         {
             if (v is byte[] b) return Convert.ToBase64String(b);
             if (v is DateTime d) return d.ToString("o", CultureInfo.InvariantCulture);
-            if (v is double x) return x.ToString("R", CultureInfo.InvariantCulture);
+            // Mono's "R" gives some doubles one digit short (3562323.7249266002 as 3562323.7249266): those take 17 digits.
+            if (v is double x)
+            {
+                string r = x.ToString("R", CultureInfo.InvariantCulture);
+                return double.Parse(r, CultureInfo.InvariantCulture) == x ? r : x.ToString("G17", CultureInfo.InvariantCulture);
+            }
             if (v is float f) return f.ToString("R", CultureInfo.InvariantCulture);
             return Convert.ToString(v, CultureInfo.InvariantCulture);
         }
@@ -333,10 +338,7 @@ namespace OSGeo.FDO.Connections
                         xp = new XElement("Raster", new XAttribute("SpatialContext", r.SpatialContextAssociation ?? ""));
                     else continue;
                     xp.Add(new XAttribute("Name", p.Name ?? ""), new XAttribute("Description", p.Description ?? ""));
-                    var vc = (p as DataPropertyDefinition)?.ValueConstraint;
-                    if (vc is PropertyValueConstraintList vl) xp.Add(new XElement("List", vl.ConstraintList.Select(v => ValueXml("Value", v))));
-                    if (vc is PropertyValueConstraintRange vr)
-                        xp.Add(new XElement("Range", new XAttribute("MinInclusive", vr.MinInclusive), new XAttribute("MaxInclusive", vr.MaxInclusive), ValueXml("Min", vr.MinValue), ValueXml("Max", vr.MaxValue)));
+                    xp.Add(ConstraintXml((p as DataPropertyDefinition)?.ValueConstraint));
                     xc.Add(xp);
                 }
                 xs.Add(xc);
@@ -370,16 +372,7 @@ namespace OSGeo.FDO.Connections
                             HasElevation = (bool)xp.Attribute("HasElevation"), HasMeasure = (bool)xp.Attribute("HasMeasure")
                         };
                     else p = new RasterPropertyDefinition(pn, pd) { SpatialContextAssociation = NullIfEmpty((string)xp.Attribute("SpatialContext")) };
-                    XElement xl = xp.Element("List"), xr = xp.Element("Range");
-                    if (xl != null)
-                    {
-                        var vl = new PropertyValueConstraintList();
-                        vl.ConstraintList.AddRange(xl.Elements("Value").Select(ValueOf));
-                        ((DataPropertyDefinition)p).ValueConstraint = vl;
-                    }
-                    if (xr != null)
-                        ((DataPropertyDefinition)p).ValueConstraint = new PropertyValueConstraintRange(ValueOf(xr.Element("Min")), ValueOf(xr.Element("Max")))
-                        { MinInclusive = (bool)xr.Attribute("MinInclusive"), MaxInclusive = (bool)xr.Attribute("MaxInclusive") };
+                    if (p is DataPropertyDefinition dp) dp.ValueConstraint = ConstraintOf(xp, XNamespace.None);
                     c.Properties.Add(p);
                     p.ElementState = SchemaElementState.SchemaElementState_Unchanged;
                 }
@@ -399,6 +392,32 @@ namespace OSGeo.FDO.Connections
         }
 
         static string NullIfEmpty(string s) { return string.IsNullOrEmpty(s) ? null : s; }
+
+        /// <summary>A data property's value constraint: its list values, or its range with bounds and inclusiveness
+        /// (null: none). The schema's XML file holds it in the same form.</summary>
+        internal static XElement ConstraintXml(PropertyValueConstraint vc)
+        {
+            if (vc is PropertyValueConstraintList vl) return new XElement("List", vl.ConstraintList.Select(v => ValueXml("Value", v)));
+            if (vc is PropertyValueConstraintRange vr)
+                return new XElement("Range", new XAttribute("MinInclusive", vr.MinInclusive), new XAttribute("MaxInclusive", vr.MaxInclusive), ValueXml("Min", vr.MinValue), ValueXml("Max", vr.MaxValue));
+            return null;
+        }
+
+        /// <summary>The value constraint a property's element holds (its List or Range child in namespace ns).</summary>
+        internal static PropertyValueConstraint ConstraintOf(XElement xp, XNamespace ns)
+        {
+            XElement xl = xp.Element(ns + "List"), xr = xp.Element(ns + "Range");
+            if (xl != null)
+            {
+                var vl = new PropertyValueConstraintList();
+                vl.ConstraintList.AddRange(xl.Elements(ns + "Value").Select(ValueOf));
+                return vl;
+            }
+            if (xr != null)
+                return new PropertyValueConstraintRange(ValueOf(xr.Element(ns + "Min")), ValueOf(xr.Element(ns + "Max")))
+                { MinInclusive = (bool)xr.Attribute("MinInclusive"), MaxInclusive = (bool)xr.Attribute("MaxInclusive") };
+            return null;
+        }
 
         /// <summary>A constraint's value: its value class, and its text unless it is null.</summary>
         static XElement ValueXml(string tag, DataValue v)

@@ -149,7 +149,7 @@ namespace OSGeo.FDO.Common.Xml
 
         public void Dispose() { Close(); }
 
-        internal static string Num(double d) { return d.ToString("R", CultureInfo.InvariantCulture); }
+        internal static string Num(double d) { return Connections.Store.ValueText(d); }
     }
 
 }
