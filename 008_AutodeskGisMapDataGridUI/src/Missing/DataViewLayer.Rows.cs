@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using Autodesk.Gis.Map.Platform;
 using Autodesk.AutoCAD.EditorInput;
 
@@ -66,6 +67,15 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                             minX = Math.Min(minX, e.MinX); minY = Math.Min(minY, e.MinY); maxX = Math.Max(maxX, e.MaxX); maxY = Math.Max(maxY, e.MaxY);
                         }
                 }
+            // A point (or points at one place) is shown with the extent of its layer over the root of their count
+            // around it, as the survey's zoom to points does.
+            AcMapLayer layer = AcMapMap.GetCurrentMap().GetLayers().Cast<AcMapLayer>().FirstOrDefault(l => l.Name == m_layerName);
+            if (minX == maxX && minY == maxY && layer != null)
+            {
+                OSGeo.MapGuide.MgEnvelope extent = layer.GetExtents();
+                double dx = extent.Width / Math.Sqrt(rows.Count), dy = extent.Height / Math.Sqrt(rows.Count);
+                minX -= dx; minY -= dy; maxX += dx; maxY += dy;
+            }
             if (minX <= maxX)
                 AcMapMap.GetCurrentMap().ZoomToExtent(new OSGeo.MapGuide.MgEnvelope(minX, minY, maxX, maxY));
         }

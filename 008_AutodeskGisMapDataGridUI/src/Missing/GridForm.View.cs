@@ -26,6 +26,9 @@ namespace Autodesk.Gis.Map.DataGrid.UI
             toolStripComboBoxData.Size = toolStripComboBox.Size;
             toolStripComboBoxData.Control.MinimumSize = new System.Drawing.Size(toolStripComboBox.Width, 0);
             toolStripTextBoxRow.Control.MinimumSize = new System.Drawing.Size(50, 0);
+            // The tree is not scaled to the strip's font as it joins the strip (Mono's host would keep the slot's size, the tree
+            // lying over Zoom to).
+            ((ContainerControl)toolStripComboBoxData.Control).AutoScaleMode = AutoScaleMode.None;
             int index = toolStripTop.Items.IndexOf(toolStripComboBox);
             toolStripTop.Items.Remove(toolStripComboBox);
             toolStripTop.Items.Insert(index, toolStripComboBoxData);

@@ -69,6 +69,49 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                 TopLeftHeaderCellMouseDown(this, e);
             base.OnCellMouseDown(e);
         }
+
+        /// <summary>A right button press leaves the current cell and the selection as they are (Mono's grid moves them to
+        /// the row pressed, and the row menu's Select then unselected it).</summary>
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            if (e.Button != MouseButtons.Right)
+                base.OnMouseDown(e);
+        }
+
+        /// <summary>Selects every cell, and every row where the row headers select rows (Mono's grid selects only the
+        /// cells, and the rows read as not selected).</summary>
+        public new void SelectAll()
+        {
+            base.SelectAll();
+            if (SelectionMode == DataGridViewSelectionMode.RowHeaderSelect)
+                foreach (DataGridViewRow row in Rows)
+                    row.Selected = true;
+        }
+
+        /// <summary>
+        /// The menu the pointer asks for (WM_CONTEXTMENU, at a point on the screen) is the one the cell's
+        /// CellContextMenuStripNeeded hands out, else its row's RowContextMenuStripNeeded: Mono's grid raises neither.
+        /// </summary>
+        protected override void WndProc(ref Message m)
+        {
+            if (m.Msg == 0x7B)
+            {
+                System.Drawing.Point at = PointToClient(new System.Drawing.Point((short)(long)m.LParam, (short)((long)m.LParam >> 16)));
+                HitTestInfo hit = HitTest(at.X, at.Y);
+                var cell = new DataGridViewCellContextMenuStripNeededEventArgs(hit.ColumnIndex, hit.RowIndex);
+                if (hit.Type != DataGridViewHitTestType.None && hit.Type <= DataGridViewHitTestType.TopLeftHeader)
+                    OnCellContextMenuStripNeeded(cell);
+                var row = new DataGridViewRowContextMenuStripNeededEventArgs(hit.RowIndex) { ContextMenuStrip = cell.ContextMenuStrip };
+                if (row.ContextMenuStrip == null && hit.RowIndex >= 0)
+                    OnRowContextMenuStripNeeded(row);
+                if (row.ContextMenuStrip != null)
+                {
+                    row.ContextMenuStrip.Show(this, at);
+                    return;
+                }
+            }
+            base.WndProc(ref m);
+        }
     }
 
     /// <summary>The wait cursor while the object lives; the cursor before it comes back on Dispose.</summary>
