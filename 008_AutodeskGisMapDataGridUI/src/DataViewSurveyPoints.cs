@@ -43,9 +43,12 @@ namespace Autodesk.Gis.Map.DataGrid.UI {
         if (m_layerName == null)
           m_layerName = ""; /* Don't like it - but it's easier. */
 
-        // m_engine is not assigned in the shown constructor, so these lookups run only if it is
-        // already set.
+        // The survey engine open on the view's store (none: no scope is looked up, and the view follows no
+        // engine); the handlers are those the disposal detaches.
+        m_engine = GetSurveyEngine();
         if (m_engine != null) {
+          SurveyEngine.SurveyEngineToBeRemoved += SurveyEngine_OnSurveyEngineToBeRemoved;
+          SurveyEngine.UngroupedPointsModifiedEvent += SurveyEngine_OnDataStoreUngroupedPointsModified;
           if (!string.IsNullOrEmpty(name.Project)) {
             m_project = m_engine.Project(name.Project);
           }

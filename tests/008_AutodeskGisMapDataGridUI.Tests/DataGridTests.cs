@@ -319,8 +319,7 @@ public class DataGridTests
     // A right-click on a cell opens the cell menu: Copy, Cut and Paste take that cell's text to the clipboard, blank it
     // in the data store and write it back; Edit edits that cell. A right-click on a row header opens the row menu: Select
     // selects that row, Zoom to shows the selected rows, Select none and Select all select none and all. A survey point's
-    // row header opens the row menu with the survey point items: Copy point puts the selected point on the survey's
-    // clipboard.
+    // row header opens the row menu with the survey point items: Copy point and Paste point copy the point into a group.
     [Fact]
     public void RightClickOnACellOrARowHeaderOpensItsMenuForIt()
     {
@@ -359,22 +358,29 @@ public class DataGridTests
         Assert.Equal(new[] { "Oak Lane", "Oakwood" }, selected);
         Assert.Equal(new[] { 30.0, 20, 60, 40 }, view);
 
-        Run("\n+MapSurveyPointsTable\nsite\n\n\n\n1\n", form =>
+        // The survey opened on a copy of site (its engine names the store after the file): P2, in no group, is copied and
+        // pasted into North's group Trees (shown as +MapSurveyPointsTable shows it).
+        string yard = Path.Combine(Path.GetTempPath(), "yard-" + Guid.NewGuid().ToString("N") + ".sdf"), store = Path.GetFileNameWithoutExtension(yard);
+        File.Copy(SiteFile, yard);
+        Run("\n+MapSurveyPointsTable\n" + store + "\n\n\n\n1\n", form =>
         {
             ContextMenuStrip menu = RightClick(form, -1, 0);
             Assert.Equal(new[] { "Export", "Select", "Select all", "Select none", "Zoom to", "Create point", "Create COGO point", "Remove point", "Delete point", "Copy point", "Paste point", "Help" }, Shown(menu));
             Choose(menu, "Select");
             Choose(RightClick(form, -1, 0), "Copy point");
-            var engine = Autodesk.Gis.Map.Survey.SurveyEngine.SurveyEngines.Cast<Autodesk.Gis.Map.Survey.SurveyEngine>().First(e => e.FeatureSourceId.Name == "site");
-            Assert.Equal(new[] { Convert.ToInt64(Grid(form)["ObjectId", 0].Value) }, engine.Clipboard.Select(i => i.Id));
-        }, () =>
+            form.SelectSurveyPointData(store, "North", "", "Trees", false);
+            Choose(RightClick(form, -1, 0), "Paste point");
+        }, () => new Autodesk.Gis.Map.Survey.SurveyEngine(yard));
+        var grouped = new List<long>();
+        using (IConnection connection = Open(yard))
+        using (var select = (ISelect)connection.CreateCommand(CommandType.CommandType_Select))
         {
-            // The survey opened (its engine, which names the store site as the grid does).
-            string folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(folder);
-            File.Copy(SiteFile, Path.Combine(folder, "site.sdf"));
-            new Autodesk.Gis.Map.Survey.SurveyEngine(Path.Combine(folder, "site.sdf"));
-        });
+            select.SetFeatureClassName("Survey:PointGroupList");
+            using (IFeatureReader reader = select.Execute())
+                while (reader.ReadNext())
+                    grouped.Add(reader.GetInt64("PointId"));
+        }
+        Assert.Equal(new long[] { 1, 2 }, grouped.OrderBy(p => p));
     }
 
     [Fact]
