@@ -129,20 +129,23 @@ public class DataGridTests
         return Enumerable.Range(0, grid.RowCount).Select(r => Convert.ToString(grid[name, r].Value)).ToArray();
     }
 
-    /// <summary>Runs the script; while the palette shows, the check runs on its form, then the palette is closed.</summary>
-    static string Run(string script, Action<GridForm> check = null, Action inDrawing = null)
+    /// <summary>Runs the script; while the palette shows, the check runs on its form (the answers' lines answering what it
+    /// asks), then the palette is closed.</summary>
+    static string Run(string script, Action<GridForm> check = null, Action inDrawing = null, string answers = "")
     {
         var timer = new Timer { Interval = 100 };
         Exception failure = null;
+        bool checking = false;
         timer.Tick += (s, e) =>
         {
             Form window = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.Controls.OfType<GridForm>().Any());
             if (window == null) return;
             timer.Stop();
-            try { check?.Invoke(window.Controls.OfType<GridForm>().Single()); }
+            try { checking = true; check?.Invoke(window.Controls.OfType<GridForm>().Single()); }
             catch (Exception x) { failure = x; }
             finally
             {
+                checking = false;
                 // The palette hides on close; an error's tool tip (a window of one label) closes with it.
                 foreach (Form tip in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.FormBorderStyle == FormBorderStyle.None).ToList())
                     tip.Close();
@@ -152,10 +155,11 @@ public class DataGridTests
         timer.Start();
         var output = new StringWriter();
         var lines = new StringReader(script);
+        var answered = new StringReader(answers);
         Host.Run(new[] { Plugin }, new Script(() =>
         {
             if (inDrawing != null) { inDrawing(); inDrawing = null; }
-            return lines.ReadLine();
+            return checking ? answered.ReadLine() : lines.ReadLine();
         }), output);
         timer.Stop();
         if (failure != null)
@@ -318,14 +322,16 @@ public class DataGridTests
 
     // A right-click on a cell opens the cell menu: Copy, Cut and Paste take that cell's text to the clipboard, blank it
     // in the data store and write it back; Edit edits that cell. A right-click on a row header opens the row menu: Select
-    // selects that row, Zoom to shows the selected rows, Select none and Select all select none and all. A survey point's
-    // row header opens the row menu with the survey point items: Copy point and Paste point copy the point into a group.
+    // selects that row, Zoom to and Export show and write the selected rows, Select none and Select all select none and
+    // all. A survey point's row header opens the row menu with the survey point items: Copy point and Paste point copy
+    // the point into a group.
     [Fact]
     public void RightClickOnACellOrARowHeaderOpensItsMenuForIt()
     {
         string[] selected = null;
         double[] view = null;
-        Run("+MapDataGrid\n\n\n\nLots\n", form =>
+        string csv = Path.Combine(Path.GetTempPath(), "Lots-" + Guid.NewGuid().ToString("N") + ".csv");
+        Run("SETVAR\nFILEDIA\n0\n+MapDataGrid\n\n\n\nLots\n", form =>
         {
             DataGridViewEx grid = Grid(form);
             string[] names = Column(form, "Name");
@@ -350,13 +356,15 @@ public class DataGridTests
             selected = grid.SelectedRows.Cast<DataGridViewRow>().Select(r => names[r.Index]).OrderBy(n => n).ToArray();
             Choose(RightClick(form, -1, mill), "Zoom to");
             view = View();
+            Choose(RightClick(form, -1, mill), "Export");
             Choose(RightClick(form, -1, mill), "Select none");
             Assert.Empty(grid.SelectedRows);
             Choose(RightClick(form, -1, mill), "Select all");
             Assert.Equal(3, grid.SelectedRows.Count);
-        }, () => AddLots());
+        }, () => AddLots(), csv + "\n");
         Assert.Equal(new[] { "Oak Lane", "Oakwood" }, selected);
         Assert.Equal(new[] { 30.0, 20, 60, 40 }, view);
+        Assert.Equal(new[] { "ID,Name,Area", "1,Oak Lane,120.5", "3,Oakwood,300" }, File.ReadAllLines(csv));
 
         // The survey opened on a copy of site (its engine names the store after the file): P2, in no group, is copied and
         // pasted into North's group Trees (shown as +MapSurveyPointsTable shows it).
