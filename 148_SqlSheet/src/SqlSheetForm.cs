@@ -101,8 +101,22 @@ namespace Renritor.SqlSheet
                             statusLabel.Text = reader.RecordsAffected + " rows affected";
                             return;
                         }
+                        // The values as the rows hold them (DataTable.Load takes a REAL column as the provider's single-precision float).
                         DataTable table = new DataTable();
-                        table.Load(reader);
+                        for (int i = 0; i < reader.FieldCount; i++)
+                        {
+                            string name = reader.GetName(i);
+                            for (int n = 1; table.Columns.Contains(name); n++)
+                                name = reader.GetName(i) + n;
+                            table.Columns.Add(name, reader.GetFieldType(i) == typeof(float) ? typeof(object) : reader.GetFieldType(i));
+                        }
+                        object[] values = new object[reader.FieldCount];
+                        while (reader.Read())
+                        {
+                            for (int i = 0; i < values.Length; i++)
+                                values[i] = Renritor.Data.Attribute.Read(reader, i);
+                            table.Rows.Add(values);
+                        }
                         resultGrid.DataSource = table;
                         statusLabel.Text = table.Rows.Count + " rows";
                     }

@@ -88,7 +88,7 @@ namespace OSGeo.FDO.Connections
                                 var row = new Dictionary<string, object>();
                                 for (int i = 0; i < reader.FieldCount; i++)
                                     if (i != geom)
-                                        row[reader.GetName(i)] = reader.IsDBNull(i) ? null : ToType(types[i], reader.GetFieldType(i) == typeof(float) ? reader.GetDouble(i) : reader.GetValue(i));
+                                        row[reader.GetName(i)] = reader.IsDBNull(i) ? null : reader.GetFieldType(i) == typeof(float) ? Real(reader, i) : ToType(types[i], reader.GetValue(i));
                                 // The text as stored, whatever the column's declared type (POINT reads as an integer).
                                 if (cls is FeatureClass && geom >= 0 && !reader.IsDBNull(geom))
                                     row["GEOM"] = factory.GetFgf(factory.CreateGeometry(reader.GetString(geom)));
@@ -101,6 +101,19 @@ namespace OSGeo.FDO.Connections
                 }
             }
             return store;
+        }
+
+        /// <summary>A REAL column's value as the row holds it: the 8-byte float SQLite keeps (its provider reads a single-precision one), else the text of a value that is no number.</summary>
+        private static object Real(IDataRecord reader, int i)
+        {
+            try
+            {
+                return reader.GetDouble(i);
+            }
+            catch (InvalidCastException)
+            {
+                return reader.GetString(i);
+            }
         }
     }
 }

@@ -38,9 +38,35 @@ namespace Renritor.Web.Site.Tests
             return Regex.Match(page, "name=\"([^\"]*\\$" + suffix + ")\"").Groups[1].Value;
         }
 
+        /// <summary>
+        /// Manholes at national-grid places, their values with more digits than a single-precision float holds (SQLite's
+        /// REAL is an 8-byte float), with entries finding them by their coordinates: 4 step by step by X, 5 a flat search by
+        /// X (with suggestions) and Y.
+        /// </summary>
+        private const string NationalGridManholes = "DELETE FROM TB_POSITIONFINDER_STEP WHERE POSITIONFINDER_ID IN (4, 5);"
+            + "INSERT OR REPLACE INTO WW_MANHOLE (ID, NAME, X, Y, COVER_LEVEL, DEPTH, GEOM) VALUES"
+            + " (308, 'SV-308', 3512345.37, 5401234.63, 409.123456789, 1.23456789, 'POINT (3512345.37 5401234.63)'),"
+            + " (309, 'SV-309', 3512351.93, 5401240.18, 409.2, 1.5, 'POINT (3512351.93 5401240.18)');"
+            + "INSERT OR REPLACE INTO TB_POSITIONFINDER VALUES (4, 'Manhole by X', 0, 'WW_MANHOLE', 'ID', NULL), (5, 'Manhole by place', 1, 'WW_MANHOLE', 'ID', 'GEOM');"
+            + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (4, 1, 'X', 'X', 0, 'SELECT X, X FROM WW_MANHOLE ORDER BY X', 'SELECT ID FROM WW_MANHOLE WHERE X = {0}', 'No manhole'),"
+            + " (5, 1, 'X', 'X', 3, NULL, NULL, NULL), (5, 2, 'Y', 'Y', 2, NULL, NULL, NULL);";
+
+        /// <summary>Runs statements on the site's database.</summary>
+        internal static void Execute(Site site, string sql)
+        {
+            using (SqliteConnection connection = new SqliteConnection("Data Source=" + Path.Combine(site.OutFolder, Site.Service + ".db")))
+            using (SqliteCommand command = connection.CreateCommand())
+            {
+                connection.Open();
+                command.CommandText = sql;
+                command.ExecuteNonQuery();
+            }
+        }
+
         [Fact]
         public void StandardSearchListsEachStepsValuesFromTheChosenOnes()
         {
+            Execute(site, NationalGridManholes);
             Browser browser = new Browser(site.BaseUrl);
             Assert.StartsWith("ExecuteNotLogIn<", browser.Get("TBWebPositionFinder.aspx"));
             MapPageTests.OpenMap(browser);
@@ -59,11 +85,19 @@ namespace Renritor.Web.Site.Tests
             Assert.Contains("WebCtrlPositionFinderStandardDisplay", page);
             // Signed in with the map server's map interface, it is highlighted on the session's map.
             Assert.Contains("<Class id=\\\"Wastewater:Manhole\\\"><ID>3</ID></Class>", page);
+
+            // A manhole is found by its national-grid X as its row holds it.
+            page = ChooseEntry(browser, "4");
+            Assert.Contains("<option value=\"3512345.37\">3512345.37</option>", page);
+            page = PostBack(browser, page, Field(page, "Dropdownlist1"), "3512345.37");
+            page = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string> { { Field(page, "butOk"), "OK" } });
+            Assert.Contains("<Class id=\\\"Wastewater:Manhole\\\"><ID>308</ID></Class>", page);
         }
 
         [Fact]
         public void FlatSearchSuggestsValuesAndListsTheMatchingRows()
         {
+            Execute(site, NationalGridManholes);
             Browser browser = new Browser(site.BaseUrl);
             LoginTests.OpenWorkspace(browser);
 
@@ -82,6 +116,17 @@ namespace Renritor.Web.Site.Tests
             string results = browser.Get(address);
             Assert.Contains("PositionFinderDataResultRecords", results);
             Assert.Contains("<td>MH-002</td>", results);
+
+            // By a national-grid X: the suggestions are the values the rows hold; the one row found is taken at once (its
+            // result page sends the finder's form back), which shows the row's X and Y.
+            page = ChooseEntry(browser, "5");
+            answer = browser.PostBody("AutoComplete.asmx/GetAutoCompleteResult", "prefix=35123&fieldNumber=1");
+            Assert.Contains("<anyType xsi:type=\"xsd:string\">3512345.37</anyType>", answer);
+            Assert.Contains("<anyType xsi:type=\"xsd:string\">3512351.93</anyType>", answer);
+            page = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string> { { Field(page, "Input1"), "3512345.37" }, { Field(page, "butFind"), "WebCtrlPositionFinderFlatFind" } });
+            Assert.Contains("window.opener.document", browser.Get(Regex.Unescape(Regex.Match(page, @"window.open \('([^']*)'").Groups[1].Value)));
+            page = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string>());
+            Assert.Contains("value=\"5401234.63\"", page);
         }
     }
 
@@ -99,16 +144,10 @@ namespace Renritor.Web.Site.Tests
         public void PlugInSearchAsksForTheNamedParametersAndFindsTheGeometry()
         {
             // The entry's first three statements name the plug-in's assembly (from the site's bin folder), namespace and class.
-            using (SqliteConnection connection = new SqliteConnection("Data Source=" + Path.Combine(site.OutFolder, Site.Service + ".db")))
-            using (SqliteCommand command = connection.CreateCommand())
-            {
-                connection.Open();
-                command.CommandText = "INSERT INTO TB_POSITIONFINDER VALUES (3, 'Coordinates', 2, NULL, NULL, NULL);"
-                    + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (3, 1, 'East', NULL, 2, '../../../tests/028_part.Tests/bin/028_part.Tests.dll', NULL, NULL);"
-                    + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (3, 2, 'North', NULL, 2, 'Renritor.Web.Site.Tests', NULL, NULL);"
-                    + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (3, 3, NULL, NULL, 2, 'CoordinatePlugIn', NULL, NULL);";
-                command.ExecuteNonQuery();
-            }
+            PositionFinderTests.Execute(site, "INSERT INTO TB_POSITIONFINDER VALUES (3, 'Coordinates', 2, NULL, NULL, NULL);"
+                + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (3, 1, 'East', NULL, 2, '../../../tests/028_part.Tests/bin/028_part.Tests.dll', NULL, NULL);"
+                + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (3, 2, 'North', NULL, 2, 'Renritor.Web.Site.Tests', NULL, NULL);"
+                + "INSERT INTO TB_POSITIONFINDER_STEP VALUES (3, 3, NULL, NULL, 2, 'CoordinatePlugIn', NULL, NULL);");
             Browser browser = new Browser(site.BaseUrl);
             LoginTests.OpenWorkspace(browser);
 

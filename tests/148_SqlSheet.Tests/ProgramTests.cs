@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Autodesk.UUDM.Embedded;
@@ -42,7 +43,7 @@ namespace SqlSheet.Tests
         {
             string database = FormScript.SampleDatabase("148-sqlsheet");
             string rows = null, changed = null, error = null, after = null;
-            string[] names = null;
+            string[] names = null, values = null;
             FormScript script = new FormScript();
             script.On("SqlSheetForm", f =>
                 {
@@ -56,6 +57,15 @@ namespace SqlSheet.Tests
                     names = new[] { grid.Rows[0].Cells[0].Value.ToString(), grid.Rows[1].Cells[0].Value.ToString(), grid.Columns[1].Name };
                 }))
                 .On("SqlSheetForm", RunSql("UPDATE WW_PIPE SET MATERIAL = 'PE' WHERE DIAMETER_MM < 350", f => changed = Status(f)))
+                // A national-grid manhole's values have more digits than a single-precision float holds (SQLite's REAL is an
+                // 8-byte float); another's cover level and depth are text that is no number, which SQLite keeps in its REAL column.
+                .On("SqlSheetForm", RunSql("INSERT INTO WW_MANHOLE (ID, NAME, X, Y, COVER_LEVEL, DEPTH) VALUES (308, 'SV-308', 3512345.37, 5401234.63, 409.123456789, 1.23456789),"
+                    + " (309, 'SV-309', 3512351.93, 5401240.18, '412,30', '')", f => { }))
+                .On("SqlSheetForm", RunSql("SELECT X, Y, COVER_LEVEL, DEPTH FROM WW_MANHOLE WHERE ID > 300 ORDER BY ID", f =>
+                {
+                    DataGridView grid = FormScript.Find<DataGridView>(f, "ResultGrid");
+                    values = grid.Rows.Cast<DataGridViewRow>().SelectMany(r => r.Cells.Cast<DataGridViewCell>()).Select(c => (string)c.FormattedValue).ToArray();
+                }))
                 .On("SqlSheetForm", RunSql("SELECT * FROM NO_SUCH_TABLE", f => error = Status(f)))
                 .On("SqlSheetForm", RunSql("SELECT MATERIAL FROM WW_PIPE WHERE ID = 1", f =>
                 {
@@ -68,6 +78,7 @@ namespace SqlSheet.Tests
             Assert.Equal("2 rows", rows);
             Assert.Equal(new[] { "MH-002", "MH-003", "DEPTH" }, names);
             Assert.Equal("1 rows affected", changed);
+            Assert.Equal(new[] { "3512345.37", "5401234.63", "409.123456789", "1.23456789", "3512351.93", "5401240.18", "412,30", "" }, values);
             Assert.Contains("no such table: NO_SUCH_TABLE", error);
             Assert.Equal("PE", after);
         }

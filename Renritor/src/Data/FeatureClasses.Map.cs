@@ -167,10 +167,22 @@ namespace Renritor.Data
             get { return Value == null || Value is DBNull; }
         }
 
-        /// <summary>The value a row holds in a column: SQLite keeps a REAL as an 8-byte float, which its provider reads as a single-precision one.</summary>
-        internal static object Read(IDataRecord row, int i)
+        /// <summary>
+        /// The value a row holds in a column: SQLite keeps a REAL as an 8-byte float, which its provider reads as a
+        /// single-precision one, and a value that is no number (such as '412,30' or '') as its text.
+        /// </summary>
+        public static object Read(IDataRecord row, int i)
         {
-            return row.GetFieldType(i) == typeof(float) && !row.IsDBNull(i) ? row.GetDouble(i) : row.GetValue(i);
+            if (row.GetFieldType(i) != typeof(float) || row.IsDBNull(i))
+                return row.GetValue(i);
+            try
+            {
+                return row.GetDouble(i);
+            }
+            catch (InvalidCastException)
+            {
+                return row.GetString(i);
+            }
         }
     }
 

@@ -3,6 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
+using System.Globalization;
 using System.Text.RegularExpressions;
 using Renritor.Exception;
 
@@ -109,7 +110,7 @@ namespace Renritor.Data
 
         private static string Text(IDataRecord row, int i)
         {
-            return row.IsDBNull(i) ? null : row.GetValue(i).ToString();
+            return row.IsDBNull(i) ? null : Convert.ToString(Attribute.Read(row, i), CultureInfo.InvariantCulture);
         }
 
         public long ID { get; private set; }
@@ -161,8 +162,8 @@ namespace Renritor.Data
                 {
                     if (reader.IsDBNull(reader.FieldCount - 1))
                         continue;
-                    string value = reader.GetValue(reader.FieldCount - 1).ToString();
-                    result.Add(new PFSeqResult(reader.IsDBNull(0) ? value : reader.GetValue(0).ToString(), value));
+                    string value = Text(reader, reader.FieldCount - 1);
+                    result.Add(new PFSeqResult(Text(reader, 0) ?? value, value));
                 }
             }
             return result;
@@ -214,8 +215,8 @@ namespace Renritor.Data
                 {
                     string[] row = new string[reader.FieldCount - 1];
                     for (int i = 0; i < row.Length; i++)
-                        row[i] = reader.IsDBNull(i + 1) ? string.Empty : reader.GetValue(i + 1).ToString();
-                    result.Add(new PFFlatResult(reader.GetValue(0).ToString(), row));
+                        row[i] = Text(reader, i + 1) ?? string.Empty;
+                    result.Add(new PFFlatResult(Text(reader, 0) ?? string.Empty, row));
                 }
             }
             return result;

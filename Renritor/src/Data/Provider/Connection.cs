@@ -94,7 +94,7 @@ namespace Renritor.Data.Provider
 
         public string GetString(int field)
         {
-            return Convert.ToString(reader.GetValue(field), System.Globalization.CultureInfo.InvariantCulture);
+            return Convert.ToString(Attribute.Read(reader, field), System.Globalization.CultureInfo.InvariantCulture);
         }
 
         public void Dispose()
