@@ -46,7 +46,7 @@ namespace Renritor.Plot.Data
                 {
                     while (reader.Read())
                         scales.Add(new PlotScaleDef(reader.IsDBNull(0) ? string.Empty : reader.GetString(0),
-                            new Scale(reader.IsDBNull(1) ? 0 : Convert.ToDouble(reader.GetValue(1)), reader.IsDBNull(2) ? 0 : Convert.ToDouble(reader.GetValue(2)))));
+                            new Scale(reader.IsDBNull(1) ? 0 : Convert.ToDouble(Renritor.Data.Attribute.Read(reader, 1)), reader.IsDBNull(2) ? 0 : Convert.ToDouble(Renritor.Data.Attribute.Read(reader, 2)))));
                 }
                 return scales;
             }
