@@ -451,12 +451,24 @@ namespace Autodesk.AutoCAD.Customization
 			base.OnMouseClick(e);
 		}
 
+		// Whether the list's menu is up: Mono shows it within WM_CONTEXTMENU's handling.
+		private bool m_menuShown = false;
+
 		protected override void WndProc(ref Message m)
 		{
 			// The menu is made for the selection as it is asked for (WM_CONTEXTMENU): Mono shows it before the click ends.
-			if ( 0x7B == m.Msg && Keys.None == ModifierKeys )
+			bool menu = 0x7B == m.Msg;
+			if ( menu && Keys.None == ModifierKeys )
 				this.createContextMenu(false);
+			this.m_menuShown |= menu;
 			base.WndProc(ref m);
+			this.m_menuShown &= !menu;
+		}
+
+		protected override bool ProcessCmdKey(ref Message msg, Keys keyData)
+		{
+			// Mono's menu closes on Escape but leaves the key to the dialog's Cancel button: the menu takes it.
+			return base.ProcessCmdKey(ref msg, keyData) || (this.m_menuShown && Keys.Escape == keyData);
 		}
 
 		protected override void OnLostFocus(EventArgs e)
@@ -589,7 +601,7 @@ namespace Autodesk.AutoCAD.Customization
 				}
 
 				// select the next item whose name starts with the typed characters
-				char findChar = Convert.ToChar(e.KeyValue);
+				char findChar = Convert.ToChar((int)e.KeyCode);
 				if ((Keys.None == Control.ModifierKeys) && SelectedIndices.Count == 1)
 				{
 					// Restarting the timer keeps the typed prefix alive while keys come less than

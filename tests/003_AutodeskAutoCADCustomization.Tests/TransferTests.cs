@@ -15,6 +15,7 @@ public class TransferTests : IDisposable
 {
     static readonly string Bin = Path.GetDirectoryName(typeof(TransferTests).Assembly.Location);
     static readonly MethodInfo WndProc = typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance);
+    static readonly Type XplatUI = typeof(Control).Assembly.GetType("System.Windows.Forms.XplatUI");
     readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "cuixfer-" + Guid.NewGuid().ToString("N"))).FullName;
     string MainFile { get { return Path.Combine(dir, "quadator.cuix"); } }
 
@@ -73,6 +74,29 @@ public class TransferTests : IDisposable
     {
         Point p = c.PointToClient(screen);
         WndProc.Invoke(c, new object[] { Message.Create(c.Handle, msg, (IntPtr)wParam, (IntPtr)((p.Y << 16) | (p.X & 0xFFFF))) });
+    }
+
+    /// <summary>A key pressed (WM_KEYDOWN) or released (WM_KEYUP) as Mono's own input (SendKeys) gives it: an X key event in the
+    /// window's queue, read by Mono's keyboard (so Control.ModifierKeys holds Ctrl and Shift while they are down).</summary>
+    static void Key(Control c, int msg, Keys key)
+    {
+        Assembly forms = typeof(Control).Assembly;
+        Type msgType = forms.GetType("System.Windows.Forms.MSG");
+        object input = Activator.CreateInstance(msgType);
+        msgType.GetField("message", BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).SetValue(input, Enum.ToObject(forms.GetType("System.Windows.Forms.Msg"), msg));
+        msgType.GetField("wParam", BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).SetValue(input, (IntPtr)(int)key);
+        var queue = new System.Collections.Queue();
+        queue.Enqueue(input);
+        XplatUI.GetMethod("SendInput", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, new object[] { c.Handle, queue });
+        Application.DoEvents();
+    }
+
+    /// <summary>Ctrl (or another modifier) held while the action runs.</summary>
+    static void With(Control c, Keys modifier, Action action)
+    {
+        Key(c, 0x100, modifier);
+        action();
+        Key(c, 0x101, modifier);
     }
 
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(k => new[] { k }.Concat(All(k))); }
@@ -171,16 +195,18 @@ public class TransferTests : IDisposable
     }
 
     /// <summary>The Customize tab's panes laid out, and the command list worked as a user works it: the file's
-    /// node reached in the tree, the Keyboard Shortcuts node showing the shortcut keys, a command chosen in
+    /// node reached in the tree, the Keyboard Shortcuts node showing the shortcut keys under their headings, a command chosen in
     /// the list showing its properties and button image, its macro and (a picture's path) small image changed in the grid,
-    /// New in the list and Delete from a row's menu by the pointer; OK saves the file.</summary>
+    /// New in the list, rows chosen by Ctrl+click and Shift+click, Ctrl+C pasted on a toolbar, Ctrl+D, a row's menu closed
+    /// by Escape and Delete from it by the pointer; OK saves the file.</summary>
     [Fact]
     public void TheCustomizeTabsPanesAreLaidOutAndTheCommandListChangesTheFile()
     {
         CustomizationSection main = AddShortcut("CTRL+ALT+T");
         bool done = false;
         string[] shortcuts = null;
-        string chosen = null, deleted = null;
+        string chosen = null, deleted = null, duplicated = null;
+        string[] copied = null, headings = null;
         int macros = MacroCount(main);
         Control rows = null;
         string image = Path.Combine(dir, "Ann.bmp");
@@ -212,7 +238,9 @@ public class TransferTests : IDisposable
             TreeNode keys = Nodes(tree.Nodes).First(n => ((CUITreeNode)n).NodeType == NodeTypes.KeyboardShortCuts);
             form.TreeViewControl.TreeView.SelectNodes(new System.Collections.ArrayList { keys });
             AssertLaidOut(form.ShortcutsGroup);
-            shortcuts = All(form.ShortcutsGroup).OfType<ListView>().Single().Items.Cast<ListViewItem>().Select(i => i.SubItems[2].Text).ToArray();
+            ListView keysList = All(form.ShortcutsGroup).OfType<ListView>().Single();
+            shortcuts = keysList.Items.Cast<ListViewItem>().Select(i => i.SubItems[2].Text).ToArray();
+            headings = keysList.Columns.Cast<ColumnHeader>().Select(c => c.Text).ToArray();
             // A command chosen in the list: its properties and its button image pane (the image's name, none here, blank).
             List<CommandListEntry> entries = commands.Entries.Cast<CommandListEntry>().ToList();
             CommandListEntry entry = entries[0];
@@ -233,12 +261,42 @@ public class TransferTests : IDisposable
             // New adds a command to the main file; Delete takes another one out.
             commands.CommandNew();
             Assert.Equal(entries.Count + 1, commands.Entries.Count);
+            // Rows chosen by the pointer with Ctrl and Shift held (Circle, the new command, Open, Zoom): Ctrl+click the second,
+            // Shift+click the fourth (the row between them as well), Ctrl+click the second off again.
+            ListView list = commands.ListView;
+            rows = (Control)typeof(ListView).GetField("item_control", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(list);
+            Action<int, int> clickRow = (i, keys) =>
+            {
+                Point p = Center(list, list.Items[i].Bounds);
+                Send(rows, 0x201, 1 | keys, p);
+                Send(rows, 0x202, keys, p);
+            };
+            Func<int, CommandListEntry> entryAt = i => commands.Entries.Cast<CommandListEntry>().Single(e => e.CommandName == list.Items[i].SubItems[1].Text);
+            list.SelectedIndices.Clear();
+            list.Focus();
+            With(list, Keys.ControlKey, () => clickRow(1, 8));
+            With(list, Keys.ShiftKey, () => clickRow(3, 4));
+            Assert.Equal(new[] { 1, 2, 3 }, list.SelectedIndices.Cast<int>());
+            With(list, Keys.ControlKey, () => clickRow(1, 8));
+            Assert.Equal(new[] { 2, 3 }, list.SelectedIndices.Cast<int>());
+            // Ctrl+C copies their commands, Ctrl+V on the Draw toolbar in the tree makes them its buttons.
+            copied = new[] { 2, 3 }.Select(i => entryAt(i).Uid).ToArray();
+            With(list, Keys.ControlKey, () => { Key(list, 0x100, Keys.C); Key(list, 0x101, Keys.C); });
+            form.TreeViewControl.TreeView.SelectNodes(new System.Collections.ArrayList { Nodes(tree.Nodes).First(n => n.Tag is Toolbar && ((Toolbar)n.Tag).Name == "Draw") });
+            tree.Focus();
+            With(tree, Keys.ControlKey, () => { Key(tree, 0x100, Keys.V); Key(tree, 0x101, Keys.V); });
+            // The third row alone (a plain click); Ctrl+D duplicates its command.
+            list.Focus();
+            clickRow(2, 0);
+            duplicated = entryAt(2).Uid;
+            With(list, Keys.ControlKey, () => { Key(list, 0x100, Keys.D); Key(list, 0x101, Keys.D); });
+            Assert.Equal(entries.Count + 2, commands.Entries.Count);
             // Delete from the menu of another command's row, by the pointer: the first right-click shows the menu made
-            // for that row; its Delete is clicked in it.
+            // for that row; Escape closes it, and the dialog stays; its Delete is clicked in the menu shown again.
             CommandListEntry other = entries.First(e => e != entry);
             deleted = other.Uid;
             Point row = Center(commands.ListView, Enumerable.Range(0, commands.ListView.VirtualListSize).Select(i => commands.ListView.Items[i]).Single(i => i.SubItems[1].Text == other.CommandName).Bounds);
-            rows = (Control)typeof(ListView).GetField("item_control", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(commands.ListView);
+            int menus = 0;
             using (Timer menuShown = new Timer { Interval = 50 })
             {
                 menuShown.Tick += (s, e) =>
@@ -251,25 +309,42 @@ public class TransferTests : IDisposable
                     if (popup == null || !popup.Visible || bounds.IsEmpty)
                         return;
                     menuShown.Stop();
+                    if (menus++ == 0)
+                    {
+                        // Escape (WM_KEYDOWN) for the menu's own loop to read.
+                        Type msg = typeof(Control).Assembly.GetType("System.Windows.Forms.Msg");
+                        XplatUI.GetMethod("PostMessage", BindingFlags.NonPublic | BindingFlags.Static, null, new[] { typeof(IntPtr), msg, typeof(IntPtr), typeof(IntPtr) }, null)
+                            .Invoke(null, new object[] { list.Handle, Enum.ToObject(msg, 0x100), (IntPtr)(int)Keys.Escape, IntPtr.Zero });
+                        return;
+                    }
                     // The pointer moved onto the item and clicked: while the menu is up the form holds the pointer.
                     Point item = Cursor.Position = Center(popup, bounds);
                     Send(form, 0x201, 1, item);
                     Send(form, 0x202, 0, item);
                 };
-                menuShown.Start();
                 Cursor.Position = row;
-                Send(rows, 0x204, 2, row);
-                Send(rows, 0x205, 0, row);
+                for (int shown = 1; shown <= 2; shown++)
+                {
+                    menuShown.Start();
+                    Send(rows, 0x204, 2, row);
+                    Send(rows, 0x205, 0, row);
+                    Assert.Equal(shown, menus);
+                    Assert.Equal(DialogResult.None, form.DialogResult);
+                }
             }
             ((Button)form.AcceptButton).PerformClick();
         }));
         Assert.True(done);
         Assert.Contains("JT_Key_Ctrl_Alt+T", shortcuts);
+        Assert.Equal(new[] { "Status", "Name", "Keys", "Type", "Source" }, headings);
         CustomizationSection saved = new CustomizationSection(MainFile);
         Assert.Equal("^C^C_textedit", saved.getMenuMacro(chosen).macro.Command);
         Assert.Equal("Zoom", saved.getMenuMacro(chosen).macro.Name);
         Assert.Null(saved.getMenuMacro(deleted));
-        Assert.Equal(macros, MacroCount(saved));
+        Assert.Equal(macros + 1, MacroCount(saved));
+        string[] draw = saved.MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.Name == "Draw").ToolbarItems.Cast<ToolbarButton>().Select(b => b.MacroID).ToArray();
+        Assert.Equal(copied, draw.Skip(draw.Length - 2));
+        Assert.Equal(2, saved.MenuGroup.MacroGroups.Cast<MacroGroup>().SelectMany(g => g.MenuMacros.Cast<MenuMacro>()).Count(m => m.macro.Command == saved.getMenuMacro(duplicated).macro.Command));
         using (MenuPackage package = new MenuPackage())
         {
             package.OpenPackageForRead(MainFile);
