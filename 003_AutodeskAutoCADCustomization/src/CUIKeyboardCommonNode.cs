@@ -205,11 +205,12 @@ namespace Autodesk.AutoCAD.Customization
 			bool insertAfter = (noMode == MultiSelectTreeview.NodeOverMode.Top ? false : true);				
 			TreeNode iNode = getInsertionNode(insertionNode, insertAfter);
 			// The index is taken from the parent's Nodes, yet it is used both for the accelerator
-			// position and for inserting into this node's Nodes.
+			// position and for inserting into this node's Nodes, past whose end (Mono's Insert
+			// does not take such an index as the end) the new key goes last.
 			int insertIndex = getInsertionIndex(Parent.Nodes, iNode);
 			MenuAccelerator newAccelerator = new MenuAccelerator(newMenuMacro, mCUIFile.MenuGroup, insertIndex);
 			TreeNode newNode = new CUIShortcutKeyNode(newAccelerator, mCUIFile);
-			Nodes.Insert(insertIndex, newNode);
+			Nodes.Insert(Math.Min(insertIndex, Nodes.Count), newNode);
 
 			return newNode;
 		}

@@ -91,7 +91,7 @@ public class CommandTests : IDisposable
             if (form == null || done)
                 return;
             done = true;
-            TreeView tree = form.TreeViewControl.TreeView;
+            MultiSelectTreeview tree = form.TreeViewControl.TreeView;
             Assert.Equal("QUADATOR", tree.Nodes[0].Text);
             TreeNode draw = Child(Collection(tree, typeof(ToolbarCollection)), n => n.Tag is Toolbar && ((Toolbar)n.Tag).Name == "Draw");
             // Selecting the toolbar shows its properties; its name is changed in the grid.
@@ -100,11 +100,20 @@ public class CommandTests : IDisposable
             PropertyGrid grid = form.CustPagePropertyControl.PropertyGrid;
             PropertyDescriptor name = TypeDescriptor.GetProperties(grid.SelectedObject).Cast<PropertyDescriptor>().First(p => p.Name == "PROP_Name_Name");
             name.SetValue(grid.SelectedObject, "Drawing");
+            // A command made a shortcut key: Ctrl+C on its row in the list, Ctrl+V on the tree's Shortcut Keys (none yet).
+            CommandListView list = form.CommandListControl.ListView;
+            list.ScrollToSingleUid(form.CommandListControl.Entries.Cast<CommandListEntry>().Single(e => e.CommandName == "Line").UidPair);
+            list.Focus();
+            TransferTests.CtrlKey(list, Keys.C);
+            tree.SelectNodes(new ArrayList { Find(tree.Nodes, n => ((CUITreeNode)n).NodeType == NodeTypes.ShortcutKeys) });
+            tree.Focus();
+            TransferTests.CtrlKey(tree, Keys.V);
             ((Button)form.AcceptButton).PerformClick();
         });
         Assert.True(done);
         CustomizationSection saved = new CustomizationSection(MainFile);
         Assert.Equal("Drawing", saved.MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.ElementID == "ID_TbDraw").Name);
+        Assert.Equal("^C^C_line", saved.getMenuMacro(saved.MenuGroup.Accelerators.Cast<MenuAccelerator>().Single().MacroID).macro.Command);
     }
 
     static TreeNode Find(TreeNodeCollection nodes, Func<TreeNode, bool> match)

@@ -78,7 +78,7 @@ public class TransferTests : IDisposable
 
     /// <summary>A key pressed (WM_KEYDOWN) or released (WM_KEYUP) as Mono's own input (SendKeys) gives it: an X key event in the
     /// window's queue, read by Mono's keyboard (so Control.ModifierKeys holds Ctrl and Shift while they are down).</summary>
-    static void Key(Control c, int msg, Keys key)
+    internal static void Key(Control c, int msg, Keys key)
     {
         Assembly forms = typeof(Control).Assembly;
         Type msgType = forms.GetType("System.Windows.Forms.MSG");
@@ -92,12 +92,15 @@ public class TransferTests : IDisposable
     }
 
     /// <summary>Ctrl (or another modifier) held while the action runs.</summary>
-    static void With(Control c, Keys modifier, Action action)
+    internal static void With(Control c, Keys modifier, Action action)
     {
         Key(c, 0x100, modifier);
         action();
         Key(c, 0x101, modifier);
     }
+
+    /// <summary>Ctrl held while the key is pressed.</summary>
+    internal static void CtrlKey(Control c, Keys key) { With(c, Keys.ControlKey, () => { Key(c, 0x100, key); Key(c, 0x101, key); }); }
 
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(k => new[] { k }.Concat(All(k))); }
 
@@ -281,15 +284,15 @@ public class TransferTests : IDisposable
             Assert.Equal(new[] { 2, 3 }, list.SelectedIndices.Cast<int>());
             // Ctrl+C copies their commands, Ctrl+V on the Draw toolbar in the tree makes them its buttons.
             copied = new[] { 2, 3 }.Select(i => entryAt(i).Uid).ToArray();
-            With(list, Keys.ControlKey, () => { Key(list, 0x100, Keys.C); Key(list, 0x101, Keys.C); });
+            CtrlKey(list, Keys.C);
             form.TreeViewControl.TreeView.SelectNodes(new System.Collections.ArrayList { Nodes(tree.Nodes).First(n => n.Tag is Toolbar && ((Toolbar)n.Tag).Name == "Draw") });
             tree.Focus();
-            With(tree, Keys.ControlKey, () => { Key(tree, 0x100, Keys.V); Key(tree, 0x101, Keys.V); });
+            CtrlKey(tree, Keys.V);
             // The third row alone (a plain click); Ctrl+D duplicates its command.
             list.Focus();
             clickRow(2, 0);
             duplicated = entryAt(2).Uid;
-            With(list, Keys.ControlKey, () => { Key(list, 0x100, Keys.D); Key(list, 0x101, Keys.D); });
+            CtrlKey(list, Keys.D);
             Assert.Equal(entries.Count + 2, commands.Entries.Count);
             // Delete from the menu of another command's row, by the pointer: the first right-click shows the menu made
             // for that row; Escape closes it, and the dialog stays; its Delete is clicked in the menu shown again.
