@@ -16,7 +16,7 @@ namespace Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
 
     public class Printer
     {
-        // Everything is drawn in hundredths of an inch (Graphics.PageUnit Inch, PageScale 0.01).
+        // Everything is drawn in hundredths of an inch (measured at PageUnit Inch, PageScale 0.01).
         private readonly PrintDocument document = new PrintDocument();
         private readonly List<List<Action<Graphics>>> pages = new List<List<Action<Graphics>>>();
         private List<Action<Graphics>> page;
@@ -264,8 +264,10 @@ namespace Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
         private void PrintPage(object sender, PrintPageEventArgs e)
         {
             var g = e.Graphics;
-            g.PageUnit = GraphicsUnit.Inch;
-            g.PageScale = 0.01f;
+            // libgdiplus draws no line or fill at a PageScale other than 1, and draws text as if in pixels
+            // whatever the page unit: hundredths of an inch are pixels scaled by the world transform.
+            g.PageUnit = GraphicsUnit.Pixel;
+            g.ScaleTransform(g.DpiX / 100, g.DpiY / 100);
             g.SmoothingMode = SmoothingMode.AntiAlias;
             foreach (var draw in pages[printing]) draw(g);
             e.HasMorePages = ++printing < pages.Count;
