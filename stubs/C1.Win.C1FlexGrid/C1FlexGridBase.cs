@@ -247,6 +247,9 @@ namespace C1.Win.C1FlexGrid
             {
                 var combo = new ComboBox { DropDownStyle = list.StartsWith("|") ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList };
                 combo.Items.AddRange(list.TrimStart('|').Split('|'));
+                // The list drops as wide as its widest entry, however narrow the cell.
+                combo.DropDownWidth = ColPixels(c);
+                foreach (string item in combo.Items) combo.DropDownWidth = Math.Max(combo.DropDownWidth, TextRenderer.MeasureText(item, Font).Width + SystemInformation.VerticalScrollBarWidth);
                 combo.Text = cells[r][c];
                 combo.SelectedIndex = combo.Items.IndexOf(cells[r][c]);
                 combo.SelectionChangeCommitted += (s, e) => BeginInvokeFinish();
@@ -254,14 +257,19 @@ namespace C1.Win.C1FlexGrid
             }
             else editor = new TextBox { Text = cells[r][c], BorderStyle = BorderStyle.None };
             editor.Bounds = CellRect(r, c);
-            editor.KeyDown += (s, e) =>
-            {
-                if (e.KeyCode == Keys.Enter) { FinishEditing(); e.Handled = true; }
-                else if (e.KeyCode == Keys.Escape) CancelEditing();
-            };
             editor.Leave += (s, e) => FinishEditing();
             Controls.Add(editor);
             editor.Focus();
+            return true;
+        }
+
+        // Enter and Escape in the open editor end or cancel its edit, and the grid keeps the focus; they do not
+        // reach the form's AcceptButton or CancelButton.
+        protected override bool ProcessDialogKey(Keys keyData)
+        {
+            if (editor == null || (keyData != Keys.Enter && keyData != Keys.Escape)) return base.ProcessDialogKey(keyData);
+            if (keyData == Keys.Enter) FinishEditing(); else CancelEditing();
+            Focus();
             return true;
         }
 

@@ -57,7 +57,9 @@ Public Class MainWindowTests
             Dim file = menu.MNUFile.Bounds
             Click(w, menu.MainMenu1, New Point(file.X + file.Width \ 2, file.Y + file.Height \ 2))
             Assert.True(menu.MNUFile.DropDown.Visible)
-            menu.MNUFile.DropDown.Close()
+            ' A second click closes it, as a user does (DropDown.Close() would leave it taking the keys of later tests).
+            Click(w, menu.MainMenu1, New Point(file.X + file.Width \ 2, file.Y + file.Height \ 2))
+            Assert.False(menu.MNUFile.DropDown.Visible)
             ' The culvert's results grid shows its three heading rows and three result rows.
             Assert.InRange(Enumerable.Range(0, 6).Sum(Function(r) menu.GridCR.RowHeight(r)), 1, menu.GridCR.ClientSize.Height)
             DialogLayout.AssertLaidOut(menu)
