@@ -195,4 +195,64 @@ public class FGDCHandlerTests
             }
         }
     }
+    static readonly MethodInfo WndProc = typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance);
+
+    // A key pressed on the focused control as the message loop hands it on: first to the control's and the dialog's keys
+    // (an Accept button's Return), then, if none took it, to the control.
+    static void Press(Control control, Keys key)
+    {
+        foreach (int msg in key == Keys.Return ? new[] { 0x100, 0x102, 0x101 } : new[] { 0x100, 0x101 })
+        {
+            Message m = Message.Create(control.Handle, msg, (IntPtr)(msg == 0x102 ? '\r' : (int)key), IntPtr.Zero);
+            if (control.PreProcessControlMessage(ref m) != PreProcessControlState.MessageProcessed) WndProc.Invoke(control, new object[] { m });
+            Application.DoEvents();
+        }
+    }
+
+    /// <summary>A Lambert Conformal Conic system (with its ellipsoid) made by keys in the horizontal editor: Return in the
+    /// open Encoding type list takes the entry and keeps the dialog, the two parallels' boxes read as the first and the
+    /// second, and the saved record passes the editor's Audit.</summary>
+    [Fact]
+    public void LambertConformalConicChosenByKeysIsSavedAndPassesAudit()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            MetadataPropertyTreeView view = Show(editor, 3);
+            string chosen = null, labels = null;
+            bool kept = false;
+            EditInDialog(view, "horizsys", "FGDCHorizontalEditor", form =>
+            {
+                Func<string, Control> named = name => MetadataTestSupport.All(form).Single(c => c.Name == name);
+                ((RadioButton)named("radioButtonPlanar")).Checked = true;
+                ((RadioButton)named("radioButtonMapProjection")).Checked = true;
+                var list = (ComboBox)named("comboBoxEncodingType");
+                list.Focus();
+                list.DroppedDown = true;
+                for (int i = 0; i < 8; i++) Press(list, Keys.Down);
+                Press(list, Keys.Return);
+                kept = form.Visible && !list.DroppedDown;
+                chosen = list.Text;
+                labels = named("labelstdparll1").Text + " " + named("labelstdparll2").Text;
+                string[] values = { "54.5", "56.25", "9.75", "55.125", "450000", "6100000" };
+                string[] boxes = { "stdparll1", "stdparll2", "longcm", "latprjo", "feast", "fnorth" };
+                for (int i = 0; i < boxes.Length; i++) named("textBox" + boxes[i]).Text = values[i];
+                named("comboBoxellips").Text = "GRS 1980";
+                named("textBoxsemiaxis").Text = "6378137";
+                named("textBoxdenflat").Text = "298.257222101";
+            });
+            Assert.True(kept, "Return in the open list closed the dialog");
+            Assert.Equal("Lambert Conformal Conic", chosen);
+            Func<string, string> text = name => Autodesk.Map.Metadata.FGDC.ResourceMgr.Instance.GetString(name);
+            Assert.Equal(text("StandardParallel1") + text("ColonSign") + " " + text("StandardParallel2") + text("ColonSign"), labels);
+            Assert.Equal(new[] { "54.5", "56.25", "9.75", "55.125", "450000", "6100000" },
+                metadata.Content.SelectNodes("spref/horizsys/planar/mapproj/lambertc/*").Cast<XmlNode>().Select(n => n.InnerText));
+
+            MetadataTestSupport.All(editor).OfType<ToolStrip>().SelectMany(t => t.Items.Cast<ToolStripItem>()).Single(i => i.Name == "_tsbAudit").PerformClick();
+            var row = (MetadataPropertyTreeNode)MetadataTestSupport.Find(Tab(editor, 3).RootNode, "horizsys");
+            Assert.True(row.Valid, row.ErrorMessage);
+        }
+    }
 }

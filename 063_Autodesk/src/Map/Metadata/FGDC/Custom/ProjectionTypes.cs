@@ -329,7 +329,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom
             ptype.DisplayName = "Local Planar";
 
             //Parmameters display names..
-            _params.Add("stdparll1", ResourceMgr.Instance.GetString("StandardParallel2"));
+            _params.Add("stdparll1", ResourceMgr.Instance.GetString("StandardParallel1"));
             _params.Add("stdparll2", ResourceMgr.Instance.GetString("StandardParallel2"));
             _params.Add("longcm", ResourceMgr.Instance.GetString("LongitudeofCentralMeridian2"));
             _params.Add("latprjo", ResourceMgr.Instance.GetString("LatitudeofProjectionOrigin2"));
