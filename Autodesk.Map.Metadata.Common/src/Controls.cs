@@ -115,7 +115,9 @@ namespace Autodesk.Map.Metadata.Common.UI
         public TabAlignment Alignment { get { return _tabs.Alignment; } set { _tabs.Alignment = value; } }
         public int TabHeight { get; set; } = 20;
         public Rectangle TabBarBounds { get { return new Rectangle(0, 0, Width, TabHeight); } }
-        public int SelectedIndex { get { return _tabs.SelectedIndex; } set { _tabs.SelectedIndex = value; } }
+        // Mono's TabControl without a window (a dialog's window goes when the dialog ends) only notes the index and shows the
+        // new page when its window is made, leaving the page shown before over it: only the selected page shows.
+        public int SelectedIndex { get { return _tabs.SelectedIndex; } set { _tabs.SelectedIndex = value; foreach (Control tab in _tabs.TabPages) tab.Visible = tab == _tabs.SelectedTab; } }
 
         internal void PagesChanged()
         {

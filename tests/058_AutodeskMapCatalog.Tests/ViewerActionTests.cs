@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -109,7 +110,9 @@ public class ViewerActionTests
     }
 
     // Edit opens the metadata editor on the selected file's metadata, every control placed and named and the property
-    // tree taking most of its height; a value changed in its property tree is kept beside the file on OK.
+    // tree taking most of its height; a value changed in its property tree is kept beside the file on OK. The editor
+    // opened again (it is reused; its metadata set while hidden) shows the page of the tab clicked first, Spatial
+    // Reference, where the page left on Data Quality covered it.
     [Fact]
     public void EditedMetadataIsKeptOnOk()
     {
@@ -117,6 +120,7 @@ public class ViewerActionTests
         string folder = Folder();
         string misplaced = null;
         int treeHeight = 0, editorHeight = 0;
+        bool reopened = false;
         WhenViewerShown(viewer =>
         {
             TreeNode root = Connect(viewer, folder);
@@ -130,14 +134,38 @@ public class ViewerActionTests
                 treeHeight = view.Height;
                 editorHeight = editor.ClientSize.Height;
                 Assert.True(view.CommitValue(FindNode(view.RootNode, "abstract"), "Roads and streets"));
+                ClickTab(editor, "dataqual");
                 All(editor).OfType<Button>().Single(b => b.Name == "_btnOk").PerformClick();
+            });
+            Click(viewer, "_tsbEditMetadata");
+            WhenShown(f => f is MetadataEditor, f =>
+            {
+                TabControl tabs = ClickTab((MetadataEditor)f, "spref");
+                // What the pointer reaches in the middle of the page.
+                Control at = f;
+                Point screen = tabs.PointToScreen(new Point(tabs.DisplayRectangle.X + tabs.DisplayRectangle.Width / 2, tabs.DisplayRectangle.Y + 40));
+                for (Control k; (k = at.GetChildAtPoint(at.PointToClient(screen), GetChildAtPointSkip.Invisible)) != null; at = k) { }
+                for (; at != null && !(at is MetadataPropertyTreeView); at = at.Parent) { }
+                reopened = at != null && FindNode(((MetadataPropertyTreeView)at).RootNode, "horizsys") != null;
+                All(f).OfType<Button>().Single(b => b.Name == "_btnOk").PerformClick();
             });
             Click(viewer, "_tsbEditMetadata");
         });
         string output = Run("MAPMETADATAVIEWER\n");
+        Assert.True(reopened, "the Spatial Reference tab of the reopened editor shows no property tree");
         Assert.True(misplaced == "", misplaced);
         Assert.True(treeHeight > editorHeight / 2, treeHeight + " of " + editorHeight);
         Assert.Equal("Roads and streets", Saved(Path.Combine(folder, "roads.sdf")).Content.SelectSingleNode("idinfo/descript/abstract").InnerText);
+    }
+
+    /// <summary>Clicks the tab of the section in the editor's tab strip.</summary>
+    static TabControl ClickTab(MetadataEditor editor, string section)
+    {
+        TabControl tabs = All(editor).OfType<TabControl>().First();
+        Rectangle tab = tabs.GetTabRect(Array.IndexOf(MetadataService.Instance.Handler.GetMetadtaTabs(editor.RootNode), section));
+        Pointer.Click(editor, tabs.PointToScreen(new Point(tab.X + tab.Width / 2, tab.Y + tab.Height / 2)));
+        Application.DoEvents();
+        return tabs;
     }
 
     static PropertyTreeNode FindNode(PropertyTreeNode node, string name)
