@@ -11,7 +11,8 @@ using Xunit;
 /// <summary>What the metadata tests share (compiled into each handler's tests): the service started on this folder, controls and nodes found by name.</summary>
 static class MetadataTestSupport
 {
-    static string Install { get { return AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar; } }
+    // The test assembly's folder (a runner without a test domain has its own as the domain's base).
+    static string Install { get { return Path.GetDirectoryName(typeof(MetadataTestSupport).Assembly.Location) + Path.DirectorySeparatorChar; } }
 
     /// <summary>
     /// Points the service at the installation (the test folder: handlers, Support/Metadata) and a new user folder, whose
