@@ -245,9 +245,6 @@ Module Module2
         Select Case ChMethod(Sc)
 
             Case ExpressEnums.EnumChMethod.ExpressApp_Q_vs_Depth
-                Call ChCritical()
-                ' Recomputed after ChCritical, which leaves the section values of its last trial
-                ' depth.
                 Call ComputeArea(D)
 
                 If ChType(Sc) = ExpressEnums.EnumChType.ExpressApp_User_defined Then
@@ -258,6 +255,10 @@ Module Module2
                 x = x * (ChSLINV(Sc) * 0.01) ^ 0.5
                 x = x / ChNVC(Sc)
                 ChQ(0).EngValue = x
+                ' The critical depth of this depth's flow; the section is recomputed after ChCritical,
+                ' which leaves the section values of its last trial depth.
+                Call ChCritical()
+                Call ComputeArea(D)
                 ChDepth(0).EngValue = D
                 ChVel(0).EngValue = ChQ(0).EngValue / ChArea(0).EngValue
                 ' Energy level is depth plus velocity head.

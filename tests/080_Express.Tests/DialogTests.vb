@@ -12,14 +12,15 @@ Public Class DialogTests
     Private Shared Sub InDialog(Of T As Form)(ByVal open As Action, ByVal user As Action(Of T))
         Dim failure As Exception = Nothing
         Dim shown As Boolean
+        Dim clock As Stopwatch = Stopwatch.StartNew()
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
+                                   ' The dialog is taken once the window manager has activated it (or has failed to for 10 s).
                                    Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
-                                   If f Is Nothing Then Return
+                                   If f Is Nothing OrElse (Not IsActive(f) AndAlso clock.Elapsed.TotalSeconds < 10) Then Return
                                    timer.Stop()
                                    shown = True
                                    Try
-                                       If Form.ActiveForm IsNot f Then f.GetType().GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
                                        AssertLaidOut(f)
                                        user(f)
                                    Catch ex As Exception
@@ -50,6 +51,7 @@ Public Class DialogTests
             Dim menu = HydrographPage(w, True, "ExpressApp_TR55")
             InDialog(Of TR55)(Sub() menu.Grid.StartEditing(5, 2),
                               Sub(f)
+                                  Assert.Equal("TR55_Sheet_flow_time___", f.SHEETPANEL.Text)
                                   f.SHEETN(0).Text = "0.24" : f.SHEETL(0).Text = "100" : f.SHEETP2(0).Text = "3.5" : f.SHEETS(0).Text = "2"
                                   f.SHALLOWL(0).Text = "500" : f.SHALLOWS(0).Text = "1" : f.SHALLOWV(0).Text = "TR55_Unpaved"
                                   f.CHANNELA(0).Text = "10" : f.CHANNELW(0).Text = "8" : f.CHANNELS(0).Text = "0.5" : f.CHANNELN(0).Text = "0.035" : f.CHANNELL(0).Text = "1000"
@@ -83,13 +85,15 @@ Public Class DialogTests
             Dim menu = HydrographPage(w, True, "MainMenu_Kirpich")
             InDialog(Of LagKirpich)(Sub() menu.Grid.StartEditing(5, 2),
                                     Sub(f)
+                                        Assert.Equal("LagKirpich_Kirpich_Method", f.Frame2.Text)
                                         f.FlowLength.Text = "2500" : f.Slope.Text = "3"
                                         f.COMPUTEBUT.PerformClick()
                                     End Sub)
             ' Kirpich: 0.0078 L^0.77 (S / 100)^-0.385 = 12.5 min, stored whole.
             Assert.Equal("12", menu.Grid.TextMatrix(5, 2))
             Enter(menu, 2, "1", 3, "80", 4, "ExpressApp_Lag")
-            InDialog(Of LagKirpich)(Sub() menu.Grid.StartEditing(5, 2), Sub(f) f.COMPUTEBUT.PerformClick())
+            InDialog(Of LagKirpich)(Sub() menu.Grid.StartEditing(5, 2),
+                                    Sub(f) f.COMPUTEBUT.PerformClick())
             ' Lag: 1.67 L^0.8 (1000 / CN - 9)^0.7 / (1900 S^0.5) h = 38 min on the same length and slope.
             Assert.Equal("38", menu.Grid.TextMatrix(5, 2))
         End Using

@@ -10,6 +10,7 @@ Module Harness
     Public ReadOnly DataDir As String = Path.Combine(Path.GetTempPath(), "express-tests")
 
     Public Sub StartBehindCheck()
+        StartWindowManager()
         Directory.CreateDirectory(DataDir)
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HHApps", "Express", "Express.ini"), Path.Combine(DataDir, "Express.ini"), True)
         LocalRootFolderExpress = DataDir
@@ -22,19 +23,53 @@ Module Harness
 
     Public Function OpenMainWindow() As MainWindow
         StartBehindCheck()
-        Dim w As New MainWindow()
-        w.Show()
-        Application.DoEvents()
-        Return w
+        Return Show(New MainWindow())
     End Function
 
-    ''' <summary>Shows a form and, where no window manager activates it (bare Xvfb), activates it as one would.</summary>
-    Public Function Show(Of T As Form)(ByVal form As T) As T
+    Private WindowManager As Process
+
+    ''' <summary>
+    ''' Starts a window manager on the tests' display, as a desktop has one (the README starts the program with one):
+    ''' under Mono only a window manager activates a window, and the dialogs set themselves up when activated. It is
+    ''' ready once it activates a window shown on the display.
+    ''' </summary>
+    Private Sub StartWindowManager()
+        If WindowManager IsNot Nothing Then Return
+        WindowManager = Process.Start(New ProcessStartInfo("jwm") With {.UseShellExecute = False, .RedirectStandardError = True})
+        WindowManager.BeginErrorReadLine()
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() If Not WindowManager.HasExited Then WindowManager.Kill()
+        For i As Integer = 1 To 20
+            Using probe As New Form()
+                If Activate(probe, 1) Then Return
+            End Using
+        Next
+        Throw New TimeoutException("the window manager activates no window")
+    End Sub
+
+    ''' <summary>Shows a form and waits until the window manager has activated it.</summary>
+    Private Function Activate(ByVal form As Form, ByVal seconds As Double) As Boolean
         Dim activated As Boolean
         AddHandler form.Activated, Sub() activated = True
         form.Show()
-        Application.DoEvents()
-        If Not activated Then form.GetType().GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {EventArgs.Empty})
+        Dim clock As Stopwatch = Stopwatch.StartNew()
+        Do Until activated OrElse clock.Elapsed.TotalSeconds > seconds
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        Return activated
+    End Function
+
+    Private ReadOnly GetActive As Reflection.MethodInfo = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("GetActive", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+
+    ''' <summary>Whether the window manager has made the form the active window (Mono's Form.ActiveForm tells no form
+    ''' once a dialog has been closed and is shown again).</summary>
+    Public Function IsActive(ByVal form As Form) As Boolean
+        Return form.IsHandleCreated AndAlso CType(GetActive.Invoke(Nothing, Nothing), IntPtr) = form.Handle
+    End Function
+
+    ''' <summary>Shows a form as the program does; the window manager activates it.</summary>
+    Public Function Show(Of T As Form)(ByVal form As T) As T
+        Assert.True(Activate(form, 10), form.Name & " is not activated")
         Return form
     End Function
 

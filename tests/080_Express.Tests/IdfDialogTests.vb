@@ -8,7 +8,6 @@ Imports Express
 ''' </summary>
 Public Class IdfDialogTests
     Private Shared ReadOnly WndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
-    Private Shared ReadOnly Activate As MethodInfo = GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance)
 
     ''' <summary>Clicks the middle of a control as the pointer would, after checking that no other control covers it there.</summary>
     Private Shared Sub Click(ByVal c As Control, Optional ByVal at As Point? = Nothing)
@@ -54,18 +53,17 @@ Public Class IdfDialogTests
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    Dim top As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
-                                   ' A dialog is taken on the tick after the one that first finds it on top, once its Load has run.
+                                   ' A dialog is taken on the tick after the one that first finds it on top, once its Load has run
+                                   ' and the window manager has activated it.
                                    If top IsNot seen Then
                                        seen = top
-                                       ' Where no window manager activates the dialog (bare Xvfb), it is activated as one would.
-                                       If top IsNot Nothing AndAlso Form.ActiveForm IsNot top Then Activate.Invoke(top, {EventArgs.Empty})
                                        Return
                                    End If
                                    If top Is Nothing Then Return
                                    If failed Is Nothing AndAlso clock.Elapsed.TotalSeconds > 30 Then failed = New TimeoutException(top.Name & " is left open")
                                    If failed IsNot Nothing Then
                                        top.Close()
-                                   ElseIf queue.Count > 0 AndAlso top.Name = queue.Peek().Key Then
+                                   ElseIf queue.Count > 0 AndAlso top.Name = queue.Peek().Key AndAlso IsActive(top) Then
                                        ' Run after the tick, so that a dialog the step opens is driven by the next ticks.
                                        Dim act As Action(Of Form) = queue.Dequeue().Value
                                        top.BeginInvoke(Sub()
