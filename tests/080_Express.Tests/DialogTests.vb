@@ -12,12 +12,15 @@ Public Class DialogTests
     Private Shared Sub InDialog(Of T As Form)(ByVal open As Action, ByVal user As Action(Of T))
         Dim failure As Exception = Nothing
         Dim shown As Boolean
+        Dim active As Boolean
         Dim clock As Stopwatch = Stopwatch.StartNew()
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
-                                   ' The dialog is taken once the window manager has activated it (or has failed to for 10 s).
+                                   ' The dialog is taken on the tick after the window manager has activated it (so that its
+                                   ' Activated has run), or after 10 s without.
                                    Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
-                                   If f Is Nothing OrElse (Not IsActive(f) AndAlso clock.Elapsed.TotalSeconds < 10) Then Return
+                                   If f Is Nothing Then Return
+                                   If Not active AndAlso clock.Elapsed.TotalSeconds < 10 Then active = IsActive(f) : Return
                                    timer.Stop()
                                    shown = True
                                    Try
@@ -70,6 +73,8 @@ Public Class DialogTests
             Dim menu = HydrographPage(w, False, "MainMenu_FAA")
             InDialog(Of FAA)(Sub() menu.Grid.StartEditing(5, 2),
                              Sub(f)
+                                 ' It opens on the page's runoff coefficient, with no Tc computed yet.
+                                 Assert.Equal({menu.Grid.TextMatrix(3, 2), String.Empty}, {f.RUNOFFC.Text, f.ComputedTc.Text})
                                  f.FlowLength.Text = "300" : f.Slope.Text = "2" : f.RUNOFFC.Text = "0.5"
                                  f.COMPUTEBUT.PerformClick()
                                  ' 1.8 (1.1 - C) L^0.5 / S^0.333 = 14.85 min, stored whole.

@@ -49,12 +49,13 @@ Public Class IdfDialogTests
         Dim queue As New Queue(Of KeyValuePair(Of String, Action(Of Form)))(steps)
         Dim failed As Exception = Nothing
         Dim seen As Form = Nothing
+        Dim active As Form = Nothing
         Dim clock As Stopwatch = Stopwatch.StartNew()
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    Dim top As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
-                                   ' A dialog is taken on the tick after the one that first finds it on top, once its Load has run
-                                   ' and the window manager has activated it.
+                                   ' A dialog is taken on the tick after the one that first finds it on top, once its Load has run,
+                                   ' and after the one that finds it activated by the window manager, once its Activated has run.
                                    If top IsNot seen Then
                                        seen = top
                                        Return
@@ -63,7 +64,9 @@ Public Class IdfDialogTests
                                    If failed Is Nothing AndAlso clock.Elapsed.TotalSeconds > 30 Then failed = New TimeoutException(top.Name & " is left open")
                                    If failed IsNot Nothing Then
                                        top.Close()
-                                   ElseIf queue.Count > 0 AndAlso top.Name = queue.Peek().Key AndAlso IsActive(top) Then
+                                   ElseIf active IsNot top Then
+                                       If IsActive(top) Then active = top
+                                   ElseIf queue.Count > 0 AndAlso top.Name = queue.Peek().Key Then
                                        ' Run after the tick, so that a dialog the step opens is driven by the next ticks.
                                        Dim act As Action(Of Form) = queue.Dequeue().Value
                                        top.BeginInvoke(Sub()

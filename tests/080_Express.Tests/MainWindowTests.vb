@@ -113,6 +113,25 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub ChannelDepthTableGivesEachRowsOwnCriticalDepth()
+        Using w = OpenMainWindow()
+            Dim menu = Page(w, w.Panel1.TaskBut1)
+            Page(w, menu.RadioButton1)
+            Enter(menu, 3, "3;3", 4, "1", 5, "100", 6, "1.75", 7, "0.015")
+            ' Compute by: the list's first entry, Q vs Depth, as picked.
+            Assert.True(menu.Grid.StartEditing(8, 2))
+            menu.Grid.Editor.Text = menu.Grid.ComboList.Split("|"c)(0)
+            menu.Grid.FinishEditing()
+            Enter(menu, 9, "5")
+            Run(menu)
+            ' Triangular z 3;3, five rows to 1 ft at 1.75 % and n 0.015: at 0.20 ft Manning gives 0.327 cfs, whose
+            ' critical depth (4.5 yc^5 = Q^2 / g) is 0.24 ft; at 0.40 ft, 2.076 cfs and 0.50 ft.
+            Assert.Equal({"0.20", "0.327", "0.24"}, {menu.GridCR.TextMatrix(2, 0), menu.GridCR.TextMatrix(2, 1), menu.GridCR.TextMatrix(2, 5)})
+            Assert.Equal({"0.40", "2.076", "0.50"}, {menu.GridCR.TextMatrix(3, 0), menu.GridCR.TextMatrix(3, 1), menu.GridCR.TextMatrix(3, 5)})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub InletRunSplitsTheFlowIntoCapturedAndBypass()
         Using w = OpenMainWindow()
             Dim menu = Page(w, w.Panel1.TaskBut2)

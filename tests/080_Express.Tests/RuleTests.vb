@@ -54,19 +54,4 @@ Public Class RuleTests
             End Try
         End Using
     End Sub
-
-    <Fact>
-    Public Sub DepthTableRowsCriticalDepthIsThatOfItsOwnFlow()
-        StartBehindCheck()
-        Sc = 1
-        ChType(Sc) = ExpressEnums.EnumChType.ExpressApp_Triangular
-        ChMethod(Sc) = ExpressEnums.EnumChMethod.ExpressApp_Q_vs_Depth
-        SideSlopeL(Sc) = 3 : SideSlopeR(Sc) = 3 : DepthDia(Sc).EngValue = 1 : ChSLINV(Sc) = 1.75 : ChNVC(Sc) = 0.015
-        ReDim ChQ(0), ChDepth(0), ChArea(0), ChVel(0), ChWp(0), ChYc(0), ChTopWid(0), ChEGL(0)
-        ' A deeper row first, as the table runs: its flow must not be the next row's.
-        ComputeChannel(0.4!)
-        ComputeChannel(0.2!)
-        ' Triangular z 3;3 at 0.20 ft: Manning gives 0.33 cfs, whose critical depth (4.5 yc^5 = Q^2 / g) is 0.24 ft.
-        Assert.Equal({"0.33", "0.24", "0.12"}, {Format(ChQ(0).EngValue, "0.00"), Format(ChYc(0).EngValue, "0.00"), Format(ChArea(0).EngValue, "0.00")})
-    End Sub
 End Class
