@@ -40,6 +40,9 @@ Partial Public Class MainMenu
                     GetChannelData = True
                     SaveRow = Grid.Row
                     StaElev.ShowDialog()
+                    ' Each dialog set up on activation is disposed on its return, so that its next opening is a new
+                    ' window, activated and set up again: under Mono a dialog shown a second time is not activated.
+                    StaElev.Dispose()
                     ' On a dialog's return the page is laid out anew from what it stored, as the page's activation did
                     ' when it was a window of its own.
                     MainMenu_Activated(Me, New EventArgs)
@@ -50,6 +53,7 @@ Partial Public Class MainMenu
                         SaveRow = Grid.Row
                         GetChannelData = True
                         COMPC.ShowDialog()
+                        COMPC.Dispose()
                         Exit Sub
                     Case 5
                         Select Case TcMethod(Sc)
@@ -57,18 +61,21 @@ Partial Public Class MainMenu
                                 SaveRow = Grid.Row
                                 GetChannelData = True
                                 FAA.ShowDialog()
+                                FAA.Dispose()
                                 MainMenu_Activated(Me, New EventArgs)
                                 Exit Sub
                             Case ExpressEnums.EnumTcMethod.ExpressApp_TR55
                                 GetChannelData = True
                                 SaveRow = Grid.Row
                                 TR55.ShowDialog()
+                                TR55.Dispose()
                                 MainMenu_Activated(Me, New EventArgs)
                                 Exit Sub
                             Case ExpressEnums.EnumTcMethod.MainMenu_Kirpich
                                 GetChannelData = True
                                 SaveRow = Grid.Row
                                 LagKirpich.ShowDialog()
+                                LagKirpich.Dispose()
                                 MainMenu_Activated(Me, New EventArgs)
                                 Exit Sub
                             Case ExpressEnums.EnumTcMethod.ExpressApp_Lag
@@ -86,6 +93,7 @@ Partial Public Class MainMenu
                                     GetChannelData = True
                                     SaveRow = Grid.Row
                                     LagKirpich.ShowDialog()
+                                    LagKirpich.Dispose()
                                     MainMenu_Activated(Me, New EventArgs)
                                 End If
                         End Select

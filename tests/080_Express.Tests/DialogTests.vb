@@ -97,8 +97,12 @@ Public Class DialogTests
             ' Kirpich: 0.0078 L^0.77 (S / 100)^-0.385 = 12.5 min, stored whole.
             Assert.Equal("12", menu.Grid.TextMatrix(5, 2))
             Enter(menu, 2, "1", 3, "80", 4, "ExpressApp_Lag")
+            ' Opened again, it shows the stored length and slope under the Lag method's caption.
             InDialog(Of LagKirpich)(Sub() menu.Grid.StartEditing(5, 2),
-                                    Sub(f) f.COMPUTEBUT.PerformClick())
+                                    Sub(f)
+                                        Assert.Equal({"2500.00", "3", "LagKirpich_Lag_Method"}, {f.FlowLength.Text, f.Slope.Text, f.Frame2.Text})
+                                        f.COMPUTEBUT.PerformClick()
+                                    End Sub)
             ' Lag: 1.67 L^0.8 (1000 / CN - 9)^0.7 / (1900 S^0.5) h = 38 min on the same length and slope.
             Assert.Equal("38", menu.Grid.TextMatrix(5, 2))
         End Using
