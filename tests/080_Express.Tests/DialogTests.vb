@@ -12,14 +12,18 @@ Public Class DialogTests
     Private Shared Sub InDialog(Of T As Form)(ByVal open As Action, ByVal user As Action(Of T))
         Dim failure As Exception = Nothing
         Dim shown As Boolean
+        Dim active As Boolean
+        Dim clock As Stopwatch = Stopwatch.StartNew()
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
+                                   ' The dialog is taken on the tick after the window manager has activated it (so that its
+                                   ' Activated has run), or after 10 s without.
                                    Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
                                    If f Is Nothing Then Return
+                                   If Not active AndAlso clock.Elapsed.TotalSeconds < 10 Then active = IsActive(f) : Return
                                    timer.Stop()
                                    shown = True
                                    Try
-                                       If Form.ActiveForm IsNot f Then f.GetType().GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
                                        AssertLaidOut(f)
                                        user(f)
                                    Catch ex As Exception
@@ -50,6 +54,7 @@ Public Class DialogTests
             Dim menu = HydrographPage(w, True, "ExpressApp_TR55")
             InDialog(Of TR55)(Sub() menu.Grid.StartEditing(5, 2),
                               Sub(f)
+                                  Assert.Equal("TR55_Sheet_flow_time___", f.SHEETPANEL.Text)
                                   f.SHEETN(0).Text = "0.24" : f.SHEETL(0).Text = "100" : f.SHEETP2(0).Text = "3.5" : f.SHEETS(0).Text = "2"
                                   f.SHALLOWL(0).Text = "500" : f.SHALLOWS(0).Text = "1" : f.SHALLOWV(0).Text = "TR55_Unpaved"
                                   f.CHANNELA(0).Text = "10" : f.CHANNELW(0).Text = "8" : f.CHANNELS(0).Text = "0.5" : f.CHANNELN(0).Text = "0.035" : f.CHANNELL(0).Text = "1000"
@@ -68,6 +73,8 @@ Public Class DialogTests
             Dim menu = HydrographPage(w, False, "MainMenu_FAA")
             InDialog(Of FAA)(Sub() menu.Grid.StartEditing(5, 2),
                              Sub(f)
+                                 ' It opens on the page's runoff coefficient, with no Tc computed yet.
+                                 Assert.Equal({menu.Grid.TextMatrix(3, 2), String.Empty}, {f.RUNOFFC.Text, f.ComputedTc.Text})
                                  f.FlowLength.Text = "300" : f.Slope.Text = "2" : f.RUNOFFC.Text = "0.5"
                                  f.COMPUTEBUT.PerformClick()
                                  ' 1.8 (1.1 - C) L^0.5 / S^0.333 = 14.85 min, stored whole.
@@ -83,13 +90,19 @@ Public Class DialogTests
             Dim menu = HydrographPage(w, True, "MainMenu_Kirpich")
             InDialog(Of LagKirpich)(Sub() menu.Grid.StartEditing(5, 2),
                                     Sub(f)
+                                        Assert.Equal("LagKirpich_Kirpich_Method", f.Frame2.Text)
                                         f.FlowLength.Text = "2500" : f.Slope.Text = "3"
                                         f.COMPUTEBUT.PerformClick()
                                     End Sub)
             ' Kirpich: 0.0078 L^0.77 (S / 100)^-0.385 = 12.5 min, stored whole.
             Assert.Equal("12", menu.Grid.TextMatrix(5, 2))
             Enter(menu, 2, "1", 3, "80", 4, "ExpressApp_Lag")
-            InDialog(Of LagKirpich)(Sub() menu.Grid.StartEditing(5, 2), Sub(f) f.COMPUTEBUT.PerformClick())
+            ' Opened again, it shows the stored length and slope under the Lag method's caption.
+            InDialog(Of LagKirpich)(Sub() menu.Grid.StartEditing(5, 2),
+                                    Sub(f)
+                                        Assert.Equal({"2500.00", "3", "LagKirpich_Lag_Method"}, {f.FlowLength.Text, f.Slope.Text, f.Frame2.Text})
+                                        f.COMPUTEBUT.PerformClick()
+                                    End Sub)
             ' Lag: 1.67 L^0.8 (1000 / CN - 9)^0.7 / (1900 S^0.5) h = 38 min on the same length and slope.
             Assert.Equal("38", menu.Grid.TextMatrix(5, 2))
         End Using
