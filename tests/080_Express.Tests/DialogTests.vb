@@ -123,25 +123,6 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Public Sub StaElevTakesTheLowestPointAsTheInvert()
-        Using w = OpenMainWindow()
-            Dim menu As MainMenu = w.Panel1
-            menu.TaskBut1.PerformClick()
-            menu.RadioButton5.PerformClick()
-            Application.DoEvents()
-            InDialog(Of StaElev)(Sub() menu.Grid.StartEditing(4, 2),
-                                 Sub(f)
-                                     Type(f.GridStaElev, 1, 1, "0") : Type(f.GridStaElev, 1, 2, "105")
-                                     Type(f.GridStaElev, 2, 1, "10") : Type(f.GridStaElev, 2, 2, "100.5")
-                                     Type(f.GridStaElev, 50, 1, "20") : Type(f.GridStaElev, 50, 2, "104")
-                                     f.OKButton.PerformClick()
-                                 End Sub)
-        End Using
-        Assert.Equal(10.0!, StaEl(2, 0, Sc).Value)
-        Assert.Equal(100.5!, ChInvEl(Sc).Value)
-    End Sub
-
-    <Fact>
     Public Sub COMPCWeighsTheCoefficientsByArea()
         Using w = OpenMainWindow()
             Dim menu = HydrographPage(w, False, "MainMenu_User")

@@ -51,13 +51,15 @@ Public Class GridTests
     Private Shared Sub InDialog(Of T As Form)(ByVal open As Action, ByVal user As Func(Of T, IEnumerable(Of Action)))
         Dim failure As Exception = Nothing
         Dim steps As IEnumerator(Of Action) = Nothing
+        Dim clock As Stopwatch = Stopwatch.StartNew()
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
                                    If f Is Nothing Then Return
                                    Try
                                        If steps Is Nothing Then
-                                           If Form.ActiveForm IsNot f Then f.GetType().GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                           ' The first step waits until the window manager has activated the dialog (its Activated sets it up).
+                                           If Not IsActive(f) AndAlso clock.Elapsed.TotalSeconds < 10 Then Return
                                            steps = user(f).GetEnumerator()
                                        End If
                                        If steps.MoveNext() Then steps.Current()() Else timer.Stop()
@@ -81,8 +83,10 @@ Public Class GridTests
             InDialog(Of StaElev)(Sub() OpenCell(menu, menu.TaskBut1, menu.RadioButton5, 4),
                                  Function(f)
                                      Dim grid = f.GridStaElev
-                                     ' Row 1's station cell is current: each value is typed and Enter ends its edit; a click moves on.
-                                     Dim steps = Typed("0", Keys.Enter).ToList()
+                                     ' The dialog is laid out; row 1's station cell is current: each value is typed and Enter ends its
+                                     ' edit; a click moves on.
+                                     Dim steps As New List(Of Action) From {Sub() AssertLaidOut(f)}
+                                     steps.AddRange(Typed("0", Keys.Enter))
                                      For Each entry In {(1, 2, "105"), (2, 1, "10"), (2, 2, "100.5"), (3, 1, "99")}
                                          steps.Add(Sub() Click(grid, Cell(grid, entry.Item1, entry.Item2)))
                                          steps.AddRange(Typed(entry.Item3, If(entry.Item3 = "99", Keys.Escape, Keys.Enter)))
@@ -96,8 +100,9 @@ Public Class GridTests
                                      Return steps
                                  End Function)
         End Using
-        ' The rows as typed, and nothing below them, come back to the main window.
+        ' The rows as typed, and nothing below them, come back to the main window; the lowest point is the invert.
         Assert.Equal({0!, 105.0!, 10.0!, 100.5!, 20.0!, 104.0!, 0!}, {StaEl(1, 0, Sc).Value, StaEl(1, 1, Sc).Value, StaEl(2, 0, Sc).Value, StaEl(2, 1, Sc).Value, StaEl(3, 0, Sc).Value, StaEl(3, 1, Sc).Value, StaEl(4, 0, Sc).Value})
+        Assert.Equal(100.5!, ChInvEl(Sc).Value)
     End Sub
 
     <Fact>
