@@ -322,8 +322,12 @@ namespace MapHost
             Editor editor = Application.DocumentManager.MdiActiveDocument.Editor;
             ViewTableRecord view = editor.GetCurrentView();
             view.CenterPoint = new Autodesk.AutoCAD.Geometry.Point2d((extent.LowerLeft.X + extent.UpperRight.X) / 2, (extent.LowerLeft.Y + extent.UpperRight.Y) / 2);
-            view.Width = extent.GetWidth();
-            view.Height = extent.GetHeight();
+            // An extent without size (one point) is centred at the view's size.
+            if (extent.GetWidth() > 0 || extent.GetHeight() > 0)
+            {
+                view.Width = extent.GetWidth();
+                view.Height = extent.GetHeight();
+            }
             editor.SetCurrentView(view);
         }
 
