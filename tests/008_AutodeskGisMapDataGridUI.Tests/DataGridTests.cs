@@ -21,7 +21,8 @@ using Xunit;
 // SDF files of the feature data stand-in.
 public class DataGridTests
 {
-    static readonly string Plugin = typeof(GridApp).Assembly.Location;
+    // The grid and the survey module, whose commands the survey points' menu items send.
+    static readonly string[] Plugins = { typeof(GridApp).Assembly.Location, typeof(Autodesk.Gis.Map.Survey.SurveyEngine).Assembly.Location };
     static readonly string Samples = Path.Combine(Path.GetDirectoryName(typeof(DataGridTests).Assembly.Location), "samples");
     static readonly string Folder = "Library://Grid" + Guid.NewGuid().ToString("N") + "/";
     static readonly string ParcelsFile = Path.Combine(Path.GetTempPath(), "Parcels-" + Guid.NewGuid().ToString("N") + ".sdf");
@@ -54,7 +55,7 @@ public class DataGridTests
 
         Autodesk.Gis.Map.Survey.SurveyEngine.CreateDataStore(SiteFile, "LL84", "", "");
         Insert(SiteFile, "Survey:Project", ("Name", new StringValue("North")));
-        Insert(SiteFile, "Survey:PointGroup", ("Name", new StringValue("Trees")), ("ProjectId", new Int32Value(1)));
+        Insert(SiteFile, "Survey:PointGroup", ("Name", new StringValue("Trees")), ("ProjectId", new Int32Value(1)), ("Visible", new BooleanValue(true)));
         Insert(SiteFile, "Survey:SurveyPoint", ("Name", new StringValue("P1")), ("Code", new StringValue("TREE")), ("ProjectId", new Int32Value(1)));
         Insert(SiteFile, "Survey:SurveyPoint", ("Name", new StringValue("P2")), ("Code", new StringValue("POLE")), ("ProjectId", new Int32Value(1)));
         Insert(SiteFile, "Survey:SurveyPoint", ("Name", new StringValue("P3")), ("Code", new StringValue("CURB")));
@@ -156,7 +157,7 @@ public class DataGridTests
         var output = new StringWriter();
         var lines = new StringReader(script);
         var answered = new StringReader(answers);
-        Host.Run(new[] { Plugin }, new Script(() =>
+        Host.Run(Plugins, new Script(() =>
         {
             if (inDrawing != null) { inDrawing(); inDrawing = null; }
             return checking ? answered.ReadLine() : lines.ReadLine();
@@ -324,7 +325,8 @@ public class DataGridTests
     // in the data store and write it back; Edit edits that cell. A right-click on a row header opens the row menu: Select
     // selects that row, Zoom to and Export show and write the selected rows, Select none and Select all select none and
     // all. A survey point's row header opens the row menu with the survey point items: Copy point and Paste point copy
-    // the point into a group.
+    // the point into a group, Remove point (Yes, 1001, to its question) takes the selected point out of the group shown,
+    // Delete point (Yes) deletes it from the store.
     [Fact]
     public void RightClickOnACellOrARowHeaderOpensItsMenuForIt()
     {
@@ -378,17 +380,36 @@ public class DataGridTests
             Choose(RightClick(form, -1, 0), "Copy point");
             form.SelectSurveyPointData(store, "North", "", "Trees", false);
             Choose(RightClick(form, -1, 0), "Paste point");
-        }, () => new Autodesk.Gis.Map.Survey.SurveyEngine(yard));
-        var grouped = new List<long>();
-        using (IConnection connection = Open(yard))
+            // The grid reloads its rows when the program is next idle, as between two clicks.
+            Application.RaiseIdle(EventArgs.Empty);
+            Assert.Equal(new[] { "P1", "P2" }, Column(form, "Name").OrderBy(n => n));
+            int p1 = Array.IndexOf(Column(form, "Name"), "P1");
+            Choose(RightClick(form, -1, p1), "Select");
+            Choose(RightClick(form, -1, p1), "Remove point");
+            Application.RaiseIdle(EventArgs.Empty);
+            Assert.Equal(new[] { "P2" }, Column(form, "Name"));
+            form.SelectSurveyPointData(store, "North", "", "", false);
+            p1 = Array.IndexOf(Column(form, "Name"), "P1");
+            Choose(RightClick(form, -1, p1), "Select");
+            Choose(RightClick(form, -1, p1), "Delete point");
+        }, () => new Autodesk.Gis.Map.Survey.SurveyEngine(yard), "1001\n1001\n");
+        Assert.Equal(new long[] { 2 }, Stored(yard, "Survey:PointGroupList", "PointId"));
+        Assert.Equal(new long[] { 2, 3 }, Stored(yard, "Survey:SurveyPoint", "ObjectId").OrderBy(p => p));
+    }
+
+    /// <summary>A column of the store's class, as numbers.</summary>
+    static List<long> Stored(string file, string className, string column)
+    {
+        var values = new List<long>();
+        using (IConnection connection = Open(file))
         using (var select = (ISelect)connection.CreateCommand(CommandType.CommandType_Select))
         {
-            select.SetFeatureClassName("Survey:PointGroupList");
+            select.SetFeatureClassName(className);
             using (IFeatureReader reader = select.Execute())
                 while (reader.ReadNext())
-                    grouped.Add(reader.GetInt64("PointId"));
+                    values.Add(reader.GetInt64(column));
         }
-        Assert.Equal(new long[] { 1, 2 }, grouped.OrderBy(p => p));
+        return values;
     }
 
     [Fact]

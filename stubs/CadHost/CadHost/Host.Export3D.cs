@@ -1,5 +1,6 @@
 // Stand-in for the CAD program's command line: the command running now, text sent to the command line
-// by a running command or a window (it runs in turn, before the next typed line), and the typed lines.
+// by a running command or a window (it runs in turn once the command or prompt running ends, before the
+// next typed line; the words after a sent command answer that command's prompts), and the typed lines.
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
@@ -35,6 +36,8 @@ namespace CadHost
         private sealed class CommandLine : TextReader
         {
             public readonly Queue<string> Sent = new Queue<string>();
+            /// <summary>Whether prompts take the sent lines: while a command that was sent runs.</summary>
+            public bool Feeding;
             private readonly TextReader typed;
             private readonly BlockingCollection<string> lines;
 
@@ -47,12 +50,23 @@ namespace CadHost
                 new Thread(() => { for (string line; (line = typed.ReadLine()) != null;) lines.Add(line); lines.CompleteAdding(); }) { IsBackground = true }.Start();
             }
 
-            public override string ReadLine()
+            public override string ReadLine() { bool sent; return Read(Feeding, out sent); }
+
+            /// <summary>The next command's line: a sent one first (its command's prompts then take the sent
+            /// lines), else a typed one. A prompt a window shows while it waits takes a typed line.</summary>
+            public string NextCommand()
+            {
+                Feeding = false;
+                return Read(true, out Feeding);
+            }
+
+            private string Read(bool takeSent, out bool sent)
             {
                 string line = null;
-                while (Sent.Count == 0 && lines != null && !lines.TryTake(out line, 20) && !lines.IsCompleted)
+                while (!(takeSent && Sent.Count > 0) && lines != null && !lines.TryTake(out line, 20) && !lines.IsCompleted)
                     PumpMessages();
-                return Sent.Count > 0 ? Sent.Dequeue() : lines == null ? typed.ReadLine() : line;
+                sent = takeSent && Sent.Count > 0;
+                return sent ? Sent.Dequeue() : lines == null ? typed.ReadLine() : line;
             }
         }
 

@@ -68,7 +68,7 @@ namespace CadHost
             try
             {
                 string line;
-                while ((line = Host.input.ReadLine() ?? WaitForOpenForms()) != null)
+                while ((line = commandLine.NextCommand() ?? WaitForOpenForms()) != null)
                 {
                     line = line.Trim();
                     if (line.Length > 0)
@@ -244,7 +244,8 @@ namespace CadHost
                     System.Windows.Forms.Application.Run(context);
                 }
             }
-            return commandLine.Sent.Count > 0 ? commandLine.Sent.Dequeue() : null;
+            commandLine.Feeding = commandLine.Sent.Count > 0;
+            return commandLine.Feeding ? commandLine.Sent.Dequeue() : null;
         }
 
         /// <summary>What the program shows when a plug-in throws: the error on the command line.</summary>
