@@ -131,22 +131,23 @@ public class DataGridTests
     }
 
     /// <summary>Runs the script; while the palette shows, the check runs on its form (the answers' lines answering what it
-    /// asks), then the palette is closed.</summary>
+    /// asks, then what the commands it sent ask), then the palette is closed.</summary>
     static string Run(string script, Action<GridForm> check = null, Action inDrawing = null, string answers = "")
     {
         var timer = new Timer { Interval = 100 };
         Exception failure = null;
-        bool checking = false;
+        bool checking = false, checkedOnce = false;
         timer.Tick += (s, e) =>
         {
             Form window = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.Controls.OfType<GridForm>().Any());
-            if (window == null) return;
-            timer.Stop();
-            try { checking = true; check?.Invoke(window.Controls.OfType<GridForm>().Single()); }
+            if (window == null || checking) return;
+            // Once checked, the palette that a command sent from it shows again is closed as well.
+            try { checking = true; if (!checkedOnce) check?.Invoke(window.Controls.OfType<GridForm>().Single()); }
             catch (Exception x) { failure = x; }
             finally
             {
                 checking = false;
+                checkedOnce = true;
                 // The palette hides on close; an error's tool tip (a window of one label) closes with it.
                 foreach (Form tip in Application.OpenForms.Cast<Form>().Where(f => f.Visible && f.FormBorderStyle == FormBorderStyle.None).ToList())
                     tip.Close();
@@ -160,7 +161,7 @@ public class DataGridTests
         Host.Run(Plugins, new Script(() =>
         {
             if (inDrawing != null) { inDrawing(); inDrawing = null; }
-            return checking ? answered.ReadLine() : lines.ReadLine();
+            return checking ? answered.ReadLine() : lines.ReadLine() ?? (checkedOnce ? answered.ReadLine() : null);
         }), output);
         timer.Stop();
         if (failure != null)
@@ -326,7 +327,7 @@ public class DataGridTests
     // selects that row, Zoom to and Export show and write the selected rows, Select none and Select all select none and
     // all. A survey point's row header opens the row menu with the survey point items: Copy point and Paste point copy
     // the point into a group, Remove point (Yes, 1001, to its question) takes the selected point out of the group shown,
-    // Delete point (Yes) deletes it from the store.
+    // Delete point (Yes) deletes it from the store, Create point makes one where the user then points, in the project shown.
     [Fact]
     public void RightClickOnACellOrARowHeaderOpensItsMenuForIt()
     {
@@ -392,9 +393,11 @@ public class DataGridTests
             p1 = Array.IndexOf(Column(form, "Name"), "P1");
             Choose(RightClick(form, -1, p1), "Select");
             Choose(RightClick(form, -1, p1), "Delete point");
-        }, () => new Autodesk.Gis.Map.Survey.SurveyEngine(yard), "1001\n1001\n");
-        Assert.Equal(new long[] { 2 }, Stored(yard, "Survey:PointGroupList", "PointId"));
-        Assert.Equal(new long[] { 2, 3 }, Stored(yard, "Survey:SurveyPoint", "ObjectId").OrderBy(p => p));
+            Choose(RightClick(form, -1, 0), "Create point");
+        }, () => new Autodesk.Gis.Map.Survey.SurveyEngine(yard), "1001\n1001\n15,25\n");
+        // P1 is out of Trees and deleted; the point made at the prompt (4) is in North's unclassified points.
+        Assert.Equal(new long[] { 2, 4 }, Stored(yard, "Survey:PointGroupList", "PointId").OrderBy(p => p));
+        Assert.Equal(new long[] { 2, 3, 4 }, Stored(yard, "Survey:SurveyPoint", "ObjectId").OrderBy(p => p));
     }
 
     /// <summary>A column of the store's class, as numbers.</summary>

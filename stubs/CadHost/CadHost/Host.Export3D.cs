@@ -36,8 +36,8 @@ namespace CadHost
         private sealed class CommandLine : TextReader
         {
             public readonly Queue<string> Sent = new Queue<string>();
-            /// <summary>Whether prompts take the sent lines: while a command that was sent runs.</summary>
-            public bool Feeding;
+            /// <summary>While a command that was sent runs, the sent lines queued before it began: its prompts take them.</summary>
+            public int Feeding;
             private readonly TextReader typed;
             private readonly BlockingCollection<string> lines;
 
@@ -50,14 +50,23 @@ namespace CadHost
                 new Thread(() => { for (string line; (line = typed.ReadLine()) != null;) lines.Add(line); lines.CompleteAdding(); }) { IsBackground = true }.Start();
             }
 
-            public override string ReadLine() { bool sent; return Read(Feeding, out sent); }
+            public override string ReadLine()
+            {
+                bool sent;
+                string line = Read(Feeding > 0, out sent);
+                Feeding -= sent ? 1 : 0;
+                return line;
+            }
 
             /// <summary>The next command's line: a sent one first (its command's prompts then take the sent
-            /// lines), else a typed one. A prompt a window shows while it waits takes a typed line.</summary>
+            /// lines queued now), else a typed one. A prompt a window shows while it waits takes a typed line.</summary>
             public string NextCommand()
             {
-                Feeding = false;
-                return Read(true, out Feeding);
+                bool sent;
+                Feeding = 0;
+                string line = Read(true, out sent);
+                Feeding = sent ? Sent.Count : 0;
+                return line;
             }
 
             private string Read(bool takeSent, out bool sent)

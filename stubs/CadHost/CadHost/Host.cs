@@ -244,8 +244,9 @@ namespace CadHost
                     System.Windows.Forms.Application.Run(context);
                 }
             }
-            commandLine.Feeding = commandLine.Sent.Count > 0;
-            return commandLine.Feeding ? commandLine.Sent.Dequeue() : null;
+            string line = commandLine.Sent.Count > 0 ? commandLine.Sent.Dequeue() : null;
+            commandLine.Feeding = commandLine.Sent.Count;
+            return line;
         }
 
         /// <summary>What the program shows when a plug-in throws: the error on the command line.</summary>
