@@ -100,9 +100,9 @@ namespace OSGeo.FDO.Expression
             if (v is DateTime d) return "TIMESTAMP '" + d.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) + "'";
             if (v is double dv)
             {
-                // The pattern gives 15 digits: a double that needs more (3562323.7249266002) takes 17.
+                // The pattern gives 15 digits: a double that needs more (3562323.7249266002) takes the store's text.
                 string t = dv.ToString("0.0##############", CultureInfo.InvariantCulture);
-                return double.Parse(t, CultureInfo.InvariantCulture) == dv ? t : dv.ToString("G17", CultureInfo.InvariantCulture);
+                return double.Parse(t, CultureInfo.InvariantCulture) == dv ? t : Connections.Store.ValueText(dv);
             }
             return Convert.ToString(v, CultureInfo.InvariantCulture);
         }
