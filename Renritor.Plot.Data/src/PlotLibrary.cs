@@ -46,10 +46,18 @@ namespace Renritor.Plot.Data
                 {
                     while (reader.Read())
                         scales.Add(new PlotScaleDef(reader.IsDBNull(0) ? string.Empty : reader.GetString(0),
-                            new Scale(reader.IsDBNull(1) ? 0 : Convert.ToDouble(Renritor.Data.Attribute.Read(reader, 1)), reader.IsDBNull(2) ? 0 : Convert.ToDouble(Renritor.Data.Attribute.Read(reader, 2)))));
+                            new Scale(ScaleNumber(reader, 1), ScaleNumber(reader, 2))));
                 }
                 return scales;
             }
+        }
+
+        /// <summary>A scale row's numerator or denominator; 0 (no valid scale, so the row is not offered) for none or a
+        /// value that is no number, which the row keeps as its text (such as '' or '412,30').</summary>
+        private static double ScaleNumber(IDataRecord row, int i)
+        {
+            object value = Renritor.Data.Attribute.Read(row, i);
+            return value is DBNull || value is string ? 0 : Convert.ToDouble(value);
         }
 
         public IPlotDisplayModelInfo CreatePlotDisplayModelInfoInstance()

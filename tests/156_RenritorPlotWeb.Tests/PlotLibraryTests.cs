@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Text.RegularExpressions;
 using Renritor.Data;
 using Renritor.Data.Provider;
 using Renritor.Data.Sys;
@@ -37,7 +38,7 @@ namespace Renritor.Plot.Web.Tests
         /// A session's web client as 158's Client makes it: in a domain of its own over the built site's bin
         /// (out/web/bin, the map server web tier's webconfig.ini above the site), started as the web product.
         /// </summary>
-        private void SignIn()
+        private string SignIn()
         {
             string bin = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "out", "web", "bin")) + Path.DirectorySeparatorChar;
             domain = AppDomain.CreateDomain("plot session", null, new AppDomainSetup { ApplicationBase = bin });
@@ -51,6 +52,7 @@ namespace Renritor.Plot.Web.Tests
             for (int i = 0; i < 300 && !opener.IsWorkspaceReady; i++)
                 System.Threading.Thread.Sleep(100);
             Assert.True(opener.IsWorkspaceReady);
+            return database;
         }
 
         /// <summary>The plot fly-in for one request, as page 083 has the client show it: posted values in, its page out.</summary>
@@ -67,7 +69,7 @@ namespace Renritor.Plot.Web.Tests
         [Fact]
         public void TheFlyInMakesAPlotFromTheChosenTemplateOnceItsMapIsCaptured()
         {
-            SignIn();
+            string database = SignIn();
             string page = Request();
             Assert.Contains(">Plot library</a>", page);
             Assert.Contains(">Network plans</a>", page);
@@ -93,13 +95,23 @@ namespace Renritor.Plot.Web.Tests
             int n = boxes.Length;
             page = Request("EventGuid", capture, "EventValue", "", boxes[n - 4], "1000", boxes[n - 3], "2000", boxes[n - 2], "0", boxes[n - 1], "0");
             Assert.Contains("The specified scale is invalid", page);
-            page = Request("EventGuid", capture, "EventValue", "", boxes[n - 4], "1000", boxes[n - 3], "2000", boxes[n - 2], "0", boxes[n - 1], "250");
+            // The scale chosen from the connection's scales: rows whose denominator is no number (kept as text) are left out.
+            FormScript.Execute(database, "INSERT INTO PLT_SCALE_DEF VALUES (4, '1:blank', 1, ''), (5, '1:412,30', 1, '412,30')");
+            page = Request("EventGuid", Event(page, "value='...'[^\\n]*?GUID"), "EventValue", "");
+            string chooser = page.Substring(page.IndexOf(">Select scale <"));
+            Assert.Equal(new[] { "1:250", "1:500", "1:1000" }, Regex.Matches(chooser, "<option value='([^']*)'").Cast<Match>().Select(m => m.Groups[1].Value).ToArray());
+            page = Request("EventGuid", Regex.Match(chooser, "<select name='([0-9a-f-]+)'").Groups[1].Value, "EventValue", "1:500");
+            page = Request("EventGuid", Event(page, "value='Select'[^\\n]*?GUID"), "EventValue", "");
+            page = Request("EventGuid", capture, "EventValue", "", boxes[n - 4], "1000", boxes[n - 3], "2000", boxes[n - 2], "0");
             Assert.Contains(">Captured<", page);
 
             // Created, the plot stands in the library (the template's place is the root) and its preview opens.
             page = Request("EventGuid", create, "EventValue", "", TextBoxes(page)[0], "Pump station");
             Assert.Contains(">Pump station</a>", page);
             Assert.Contains("<div class='DocumentFormCaption'>Plot preview", page);
+            system = new SysConnection(new ConnectionIdentifier.SQLite(database));
+            IPlot made = PlotConnectionFactory.Instance.CreateConnection(new TBConnection(system)).Library.Root.Children.OfType<IPlot>().Single(p => p.Name == "Pump station");
+            Assert.Equal(500, made.GetMap(0).PlotMapScale.Denominator);
         }
 
         private IPlotConnection Plots()
