@@ -109,7 +109,8 @@ namespace OSGeo.FDO.Schema
     {
         public FeatureSchemaCollection(SchemaElement parent) : base(parent) { }
 
-        /// <summary>Writes each schema as an xs:schema: an element and complex type per class, an element per property.</summary>
+        /// <summary>Writes each schema as an xs:schema: an element and complex type per class, an element per property,
+        /// each with its description.</summary>
         public void WriteXml(Common.Xml.XmlWriter writer)
         {
             foreach (var s in this)
@@ -118,17 +119,14 @@ namespace OSGeo.FDO.Schema
                 writer.WriteAttribute("targetNamespace", "http://fdo.osgeo.org/schemas/feature/" + s.Name);
                 writer.WriteAttribute("elementFormDefault", "qualified");
                 writer.WriteAttribute("attributeFormDefault", "unqualified");
-                writer.WriteStartElement("xs:annotation");
-                writer.WriteStartElement("xs:documentation");
-                writer.WriteCharacters(s.Description);
-                writer.WriteEndElement();
-                writer.WriteEndElement();
+                WriteDocumentation(writer, s.Description);
                 foreach (var c in s.Classes)
                 {
                     writer.WriteStartElement("xs:element");
                     writer.WriteAttribute("name", c.Name);
                     writer.WriteAttribute("type", s.Name + ":" + c.Name + "Type");
                     writer.WriteAttribute("abstract", c.IsAbstract ? "true" : "false");
+                    WriteDocumentation(writer, c.Description);
                     writer.WriteStartElement("xs:key");
                     writer.WriteAttribute("name", c.Name + "Key");
                     foreach (var id in c.IdentityProperties)
@@ -148,6 +146,7 @@ namespace OSGeo.FDO.Schema
                     {
                         writer.WriteStartElement("xs:element");
                         writer.WriteAttribute("name", p.Name);
+                        WriteDocumentation(writer, p.Description);
                         if (p is DataPropertyDefinition d)
                         {
                             writer.WriteAttribute("type", "fdo:" + d.DataType.ToString().Substring("DataType_".Length).ToLowerInvariant());
@@ -181,6 +180,16 @@ namespace OSGeo.FDO.Schema
                 }
                 writer.WriteEndElement();
             }
+        }
+
+        /// <summary>Writes a schema's, class's or property's description as the element's xs:annotation.</summary>
+        static void WriteDocumentation(Common.Xml.XmlWriter writer, string description)
+        {
+            writer.WriteStartElement("xs:annotation");
+            writer.WriteStartElement("xs:documentation");
+            writer.WriteCharacters(description);
+            writer.WriteEndElement();
+            writer.WriteEndElement();
         }
 
         /// <summary>Writes an element (a property's value constraint in the store's form) with its children, named in fdo's namespace.</summary>

@@ -160,7 +160,7 @@ namespace OSGeo.FDO.Schema
         public static FeatureSchema Read(XElement xs)
         {
             string ns = (string)xs.Attribute("targetNamespace") ?? "";
-            var schema = new FeatureSchema(ns.Substring(ns.LastIndexOf('/') + 1), (string)xs.Element(Xs + "annotation")?.Element(Xs + "documentation") ?? "");
+            var schema = new FeatureSchema(ns.Substring(ns.LastIndexOf('/') + 1), Documentation(xs));
             foreach (XElement element in xs.Elements(Xs + "element"))
             {
                 string name = (string)element.Attribute("name");
@@ -168,7 +168,7 @@ namespace OSGeo.FDO.Schema
                 var properties = type == null ? new List<XElement>() : type.Descendants(Xs + "element").ToList();
                 string geometryName = (string)type?.Attribute(Fdo + "geometryName");
                 bool feature = geometryName != null || properties.Any(p => (string)p.Attribute("type") == "gml:AbstractGeometryType");
-                ClassDefinition cls = feature ? (ClassDefinition)new FeatureClass(name, "") : new Class(name, "");
+                ClassDefinition cls = feature ? (ClassDefinition)new FeatureClass(name, Documentation(element)) : new Class(name, Documentation(element));
                 cls.IsAbstract = (string)element.Attribute("abstract") == "true";
                 foreach (XElement p in properties)
                     cls.Properties.Add(ReadProperty(p));
@@ -182,16 +182,22 @@ namespace OSGeo.FDO.Schema
             return schema;
         }
 
+        /// <summary>The description an element's xs:annotation holds.</summary>
+        static string Documentation(XElement e)
+        {
+            return (string)e.Element(Xs + "annotation")?.Element(Xs + "documentation") ?? "";
+        }
+
         static PropertyDefinition ReadProperty(XElement p)
         {
-            string name = (string)p.Attribute("name");
+            string name = (string)p.Attribute("name"), description = Documentation(p);
             string type = (string)p.Attribute("type") ?? "";
             if (type == "gml:AbstractGeometryType")
             {
                 int types = 0;
                 foreach (string t in ((string)p.Attribute(Fdo + "geometricTypes") ?? "").Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries))
                     types |= (int)Enum.Parse(typeof(GeometricType), "GeometricType_" + t, true);
-                return new GeometricPropertyDefinition(name, "")
+                return new GeometricPropertyDefinition(name, description)
                 {
                     GeometryTypes = types,
                     HasMeasure = (string)p.Attribute(Fdo + "hasMeasure") == "true",
@@ -200,13 +206,13 @@ namespace OSGeo.FDO.Schema
                 };
             }
             if (type == "fdo:RasterPropertyType")
-                return new RasterPropertyDefinition(name, "")
+                return new RasterPropertyDefinition(name, description)
                 {
                     DefaultImageXSize = (int?)p.Attribute(Fdo + "defaultImageXSize") ?? 0,
                     DefaultImageYSize = (int?)p.Attribute(Fdo + "defaultImageYSize") ?? 0,
                     SpatialContextAssociation = (string)p.Attribute(Fdo + "srsName"),
                 };
-            return new DataPropertyDefinition(name, "")
+            return new DataPropertyDefinition(name, description)
             {
                 DataType = (DataType)Enum.Parse(typeof(DataType), "DataType_" + type.Substring(type.IndexOf(':') + 1), true),
                 Nullable = (string)p.Attribute("minOccurs") == "0",
