@@ -511,6 +511,82 @@ public class DataGridTests
         });
     }
 
+    /// <summary>A key pressed and let go as the display sends it to the window with the keyboard focus (the window under an
+    /// open menu): its messages wait in the queue for the message loop running then.</summary>
+    static void Press(Keys key, Control window = null)
+    {
+        Type xplatUI = typeof(Control).Assembly.GetType("System.Windows.Forms.XplatUI"), msg = typeof(Control).Assembly.GetType("System.Windows.Forms.Msg");
+        object focus = window?.Handle ?? xplatUI.GetMethod("GetFocus", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, null);
+        foreach (int message in new[] { 0x100, 0x101 })
+            xplatUI.GetMethod("PostMessage", BindingFlags.NonPublic | BindingFlags.Static, null, new[] { typeof(IntPtr), msg, typeof(IntPtr), typeof(IntPtr) }, null)
+                .Invoke(null, new[] { focus, Enum.ToObject(msg, message), (IntPtr)(int)key, IntPtr.Zero });
+    }
+
+    // While CadHost waits for a typed line (it reads the console on a thread of its own and handles the windows' messages
+    // meanwhile), keys typed in the palette act as in a window of its own: a name typed over Mill Road's and Enter is in the
+    // store at once (the cell below, Oakwood's, is current); one typed over Oakwood's and Tab is stored and moves on to its
+    // Area, where Escape drops the 9 typed; Escape closes a row's menu.
+    [Fact]
+    public void KeysTypedInThePaletteActWhileTheCommandLineWaits()
+    {
+        var lines = new StringReader(File.ReadAllText(Path.Combine(Samples, "MapDataGridPlus.txt")));
+        var closed = new System.Threading.ManualResetEventSlim();
+        var seen = new List<string>();
+        Exception failure = null;
+        GridForm form = null;
+        ContextMenuStrip menu = null;
+        int mill = 0, wood = 0, step = 0;
+        Action<string> see = what => seen.Add(what + " " + StoredNames()[Convert.ToInt32(Grid(form)["ID", mill].Value)] + ", " + StoredNames()[Convert.ToInt32(Grid(form)["ID", wood].Value)]
+            + " " + Grid(form).CurrentCell.OwningColumn.Name + " " + Grid(form).CurrentCell.RowIndex + " " + Grid(form).CurrentCell.FormattedValue + (Grid(form).IsCurrentCellInEditMode ? " editing" : ""));
+        Action[] steps =
+        {
+            () =>
+            {
+                DataGridViewEx grid = Grid(form);
+                string[] names = Column(form, "Name");
+                mill = Array.IndexOf(names, "Mill Road");
+                wood = Array.IndexOf(names, "Oakwood");
+                System.Drawing.Rectangle cell = grid.GetCellDisplayRectangle(grid.Columns["Name"].Index, mill, false);
+                Pointer.Click(form.FindForm(), grid.PointToScreen(new System.Drawing.Point(cell.X + cell.Width / 2, cell.Y + cell.Height / 2)));
+            },
+            () => Press(Keys.E), () => Press(Keys.L), () => Press(Keys.M), () => Press(Keys.Enter),
+            () => { see("Enter"); Press(Keys.B); }, () => Press(Keys.Tab),
+            () => { see("Tab"); Press(Keys.D9); }, () => Press(Keys.Escape),
+            () => { see("Escape"); menu = RightClick(form, -1, mill); Press(Keys.Escape, Grid(form)); },
+            () => seen.Add(menu.Visible ? "menu open" : "menu closed"),
+        };
+        var timer = new Timer { Interval = 100 };
+        timer.Tick += (s, e) =>
+        {
+            Form window = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.Controls.OfType<GridForm>().Any());
+            if (window == null || closed.IsSet) return;
+            form = window.Controls.OfType<GridForm>().Single();
+            try { steps[step++](); }
+            catch (Exception x) { failure = x; }
+            if (failure == null && step < steps.Length) return;
+            form.DataView.SetPropertyValue(mill, "Name", "Mill Road", true);
+            form.DataView.SetPropertyValue(wood, "Name", "Oakwood", true);
+            window.Close();
+            closed.Set();
+        };
+        TextReader console = Console.In;
+        Console.SetIn(new Script(() => lines.ReadLine() ?? (closed.Wait(60000) ? null : null)));
+        var output = new StringWriter();
+        try
+        {
+            timer.Start();
+            Host.Run(Plugins, Console.In, output);
+        }
+        finally
+        {
+            timer.Stop();
+            Console.SetIn(console);
+        }
+        if (failure != null)
+            throw new Exception(output.ToString(), failure);
+        Assert.Equal(new[] { "Enter elm, Oakwood Name " + wood + " Oakwood", "Tab elm, b Area " + wood + " 300", "Escape elm, b Area " + wood + " 300", "menu closed" }, seen);
+    }
+
     [Fact]
     public void ColumnHeaderOrdersTheRows()
     {

@@ -79,13 +79,56 @@ namespace CadHost
             }
         }
 
-        /// <summary>The windows' messages waiting now, then the program's idle time.</summary>
+        /// <summary>The windows' messages waiting now, then the program's idle time. Mono's DoEvents hands keys to
+        /// their windows without the program's message loop's pre-processing of dialog keys (Enter ending a
+        /// cell's edit, Tab, Escape, the arrows): the keys it takes go through it first (DialogKeys).</summary>
         private static void PumpMessages()
         {
             if (!HasDisplay)
                 return;
-            System.Windows.Forms.Application.DoEvents();
+            if (dialogKeys == null)
+                System.Windows.Forms.Application.AddMessageFilter(dialogKeys = new DialogKeys());
+            bool pumping = DialogKeys.Pumping;
+            System.Windows.Forms.Form dialog = DialogKeys.Dialog;
+            DialogKeys.Pumping = true;
+            DialogKeys.Dialog = DialogKeys.TopDialog();
+            try { System.Windows.Forms.Application.DoEvents(); }
+            finally { DialogKeys.Pumping = pumping; DialogKeys.Dialog = dialog; }
             System.Windows.Forms.Application.RaiseIdle(EventArgs.Empty);
+        }
+
+        private static DialogKeys dialogKeys;
+
+        /// <summary>Pre-processes a key the command line's pump takes, as the program's message loop does; a modal
+        /// dialog opened meanwhile runs a message loop of its own, which does so itself.</summary>
+        private sealed class DialogKeys : System.Windows.Forms.IMessageFilter
+        {
+            /// <summary>While the thread pumps for the command line: the modal dialog on top when it began.</summary>
+            [ThreadStatic] public static bool Pumping;
+            [ThreadStatic] public static System.Windows.Forms.Form Dialog;
+
+            public static System.Windows.Forms.Form TopDialog()
+            {
+                return System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().LastOrDefault(f => f.Modal);
+            }
+
+            /// <summary>The menu that takes the keys while it is open (Mono's loop hands them to it first).</summary>
+            private static readonly System.Reflection.PropertyInfo KeyboardCapture = typeof(System.Windows.Forms.Application)
+                .GetProperty("KeyboardCapture", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static);
+
+            /// <summary>WM_KEYDOWN to WM_SYSKEYUP but WM_DEADCHAR: true where the key was a dialog key of an open
+            /// menu or of the window it was sent to.</summary>
+            public bool PreFilterMessage(ref System.Windows.Forms.Message m)
+            {
+                if (!Pumping || m.Msg < 0x100 || m.Msg > 0x106 || m.Msg == 0x103 || TopDialog() != Dialog)
+                    return false;
+                var menu = (System.Windows.Forms.Control)KeyboardCapture?.GetValue(null);
+                System.Windows.Forms.Message toMenu = m;
+                toMenu.HWnd = menu?.Handle ?? IntPtr.Zero;
+                System.Windows.Forms.Control control = System.Windows.Forms.Control.FromHandle(m.HWnd);
+                return menu != null && menu.PreProcessControlMessage(ref toMenu) == System.Windows.Forms.PreProcessControlState.MessageProcessed
+                    || control != null && control.PreProcessControlMessage(ref m) == System.Windows.Forms.PreProcessControlState.MessageProcessed;
+            }
         }
     }
 }
