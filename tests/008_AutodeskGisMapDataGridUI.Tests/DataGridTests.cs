@@ -281,7 +281,7 @@ public class DataGridTests
     }
 
     // Zoom to (the top strip's button, clicked with the pointer where it shows: off, then on with Oak Lane and Oakwood
-    // selected) and the cell menu's Zoom to (on Mill Road) set the drawing's view on those rows' parcels; the cell
+    // selected) and the cell menu's Zoom to (on Mill Road) set the drawing's view (square) on those rows' parcels; the cell
     // menu's Zoom to on one well centres the view on it, the wells' extent around it (as the survey's zoom to a point).
     [Fact]
     public void ZoomToShowsTheSelectedRowsFeatures()
@@ -312,9 +312,9 @@ public class DataGridTests
         }, () => AddLots());
         Run("+MapDataGrid\n\n\n\nWells\n", form => Choose(RightClick(form, Grid(form).Columns["Name"].Index, Array.IndexOf(Column(form, "Name"), "W1")), "Zoom to"),
             () => AddLots("Wells", "Wells"));
-        Assert.Equal(new[] { 30.0, 20, 60, 40 }, views[0]);
-        Assert.Equal(new[] { 25.0, 2.5, 10, 5 }, views[1]);
-        Assert.Equal(new[] { 10.0, 20, 40, 80 }, View());
+        Assert.Equal(new[] { 30.0, 20, 60, 60 }, views[0]);
+        Assert.Equal(new[] { 25.0, 2.5, 10, 10 }, views[1]);
+        Assert.Equal(new[] { 10.0, 20, 80, 80 }, View());
     }
 
     static string[] Shown(ContextMenuStrip menu)
@@ -366,7 +366,7 @@ public class DataGridTests
             Assert.Equal(3, grid.SelectedRows.Count);
         }, () => AddLots(), csv + "\n");
         Assert.Equal(new[] { "Oak Lane", "Oakwood" }, selected);
-        Assert.Equal(new[] { 30.0, 20, 60, 40 }, view);
+        Assert.Equal(new[] { 30.0, 20, 60, 60 }, view);
         Assert.Equal(new[] { "ID,Name,Area", "1,Oak Lane,120.5", "3,Oakwood,300" }, File.ReadAllLines(csv));
 
         // The survey opened on a copy of site (its engine names the store after the file): P2, in no group, is copied and
