@@ -22,6 +22,8 @@ namespace Autodesk.Map.Metadata
             Button cancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, Dock = DockStyle.Bottom };
             AcceptButton = ok;
             CancelButton = cancel;
+            // Return in the open list takes the entry (Mono's list leaves it to OK).
+            _standard.PreviewKeyDown += (s, e) => e.IsInputKey |= e.KeyCode == Keys.Return && _standard.DroppedDown;
             Controls.AddRange(new Control[] { _longitude, _latitude, _autoGenerate, _autoUpdate, _standard, ok, cancel });
             MetadataConfiguration config = service.MetadataConfiguration;
             foreach (MetadataStandard standard in config.MetadataStandard)

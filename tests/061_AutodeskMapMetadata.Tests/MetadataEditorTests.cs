@@ -114,4 +114,34 @@ public class MetadataEditorTests
             }
         }
     }
+
+    /// <summary>The options dialog (as MAPMETADATAOPTIONS shows it) and the template import dialog, each driven by keys:
+    /// Return in the open list takes the entry and keeps the dialog; Return in a box then presses OK, which takes it.</summary>
+    [Fact]
+    public void ReturnInAnOpenListTakesTheEntryAndReturnInABoxPressesOK()
+    {
+        MetadataService service = MetadataTestSupport.Start("FGDC");
+        string template = Path.GetTempFileName();
+        var chosen = new List<string>();
+        Func<Form, Control, DialogResult> keys = (form, box) =>
+        {
+            form.Shown += (s, e) => form.BeginInvoke((MethodInvoker)(() =>
+            {
+                chosen.Add(MetadataTestSupport.Choose(form, MetadataTestSupport.All(form).OfType<ComboBox>().Single()));
+                box.Focus();
+                MetadataTestSupport.Press(box, Keys.Return);
+                if (form.DialogResult == DialogResult.None) { chosen.Add("Return in the box kept the dialog"); form.Close(); }
+            }));
+            return form.ShowDialog();
+        };
+        using (Form options = service.CreateMetadataOptionsEditor())
+            Assert.Equal(DialogResult.OK, keys(options, MetadataTestSupport.All(options).OfType<CheckBox>().First()));
+        var import = new Autodesk.Map.Metadata.Dialog.MetadataTemplateImportDialog(new[] { new MetadataTemplate { Name = "Parcels" }, new MetadataTemplate { Name = "Roads" } });
+        MetadataTestSupport.All(import).Single(c => c.Name == "_txtPath").Text = template;
+        Assert.Equal(DialogResult.OK, keys(import, MetadataTestSupport.All(import).Single(c => c.Name == "_txtPath")));
+        Assert.Equal(new[] { "Default", "Parcels" }, chosen);
+        Assert.Equal("Default", service.Standard);
+        Assert.Contains("CurrentStandard=\"Default\"", File.ReadAllText(MetadataConstants.METADATA_CONFIGURATION_FILE_NEW));
+        Assert.Equal("Parcels", import.TemplateName);
+    }
 }

@@ -63,10 +63,11 @@ public class FGDCHandlerTests
     }
 
     // Starts editing the element's custom cell in the property tree and answers the modal dialog of the given
-    // type as a user would (a timer fills it and clicks the button); answers the dialog's type name.
+    // type as a user would (a timer fills it and clicks the button, if the dialog is still up); answers the dialog's type name.
     static string EditInDialog(MetadataPropertyTreeView view, string element, string dialogType, Action<Form> fill, string button = "_btnSave")
     {
         PropertyTreeNode node = MetadataTestSupport.Find(view.RootNode, element);
+        if (node.NodeType == PropertyTreeNodeType.Collection) node = (PropertyTreeNode)node.Nodes[0]; // its first entry
         Assert.Equal(PropertyTreeNodeDataType.Customized, node.DataType);
 
         view.DataGridView.CurrentCell = view.DataGridView[1, node.RowIndex];
@@ -82,7 +83,7 @@ public class FGDCHandlerTests
             timer.Stop();
             dialog = form.GetType().Name;
             fill(form);
-            MetadataTestSupport.All(form).OfType<Button>().Single(b => b.Name == button).PerformClick();
+            if (form.Visible) MetadataTestSupport.All(form).OfType<Button>().Single(b => b.Name == button).PerformClick();
         };
         timer.Start();
         cell.PerformEdit(-1);
@@ -195,22 +196,8 @@ public class FGDCHandlerTests
             }
         }
     }
-    static readonly MethodInfo WndProc = typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance);
-
-    // A key pressed on the focused control as the message loop hands it on: first to the control's and the dialog's keys
-    // (an Accept button's Return), then, if none took it, to the control.
-    static void Press(Control control, Keys key)
-    {
-        foreach (int msg in key == Keys.Return ? new[] { 0x100, 0x102, 0x101 } : new[] { 0x100, 0x101 })
-        {
-            Message m = Message.Create(control.Handle, msg, (IntPtr)(msg == 0x102 ? '\r' : (int)key), IntPtr.Zero);
-            if (control.PreProcessControlMessage(ref m) != PreProcessControlState.MessageProcessed) WndProc.Invoke(control, new object[] { m });
-            Application.DoEvents();
-        }
-    }
-
     /// <summary>A Lambert Conformal Conic system (with its ellipsoid) made by keys in the horizontal editor: Return in the
-    /// open Encoding type list takes the entry and keeps the dialog, the two parallels' boxes read as the first and the
+    /// open Encoding type and Planar distance units lists takes the entry and keeps the dialog, the two parallels' boxes read as the first and the
     /// second, and the saved record passes the editor's Audit.</summary>
     [Fact]
     public void LambertConformalConicChosenByKeysIsSavedAndPassesAudit()
@@ -221,20 +208,15 @@ public class FGDCHandlerTests
         {
             editor.Metadata = metadata;
             MetadataPropertyTreeView view = Show(editor, 3);
-            string chosen = null, labels = null;
-            bool kept = false;
+            string chosen = null, units = null, labels = null;
             EditInDialog(view, "horizsys", "FGDCHorizontalEditor", form =>
             {
                 Func<string, Control> named = name => MetadataTestSupport.All(form).Single(c => c.Name == name);
                 ((RadioButton)named("radioButtonPlanar")).Checked = true;
                 ((RadioButton)named("radioButtonMapProjection")).Checked = true;
-                var list = (ComboBox)named("comboBoxEncodingType");
-                list.Focus();
-                list.DroppedDown = true;
-                for (int i = 0; i < 8; i++) Press(list, Keys.Down);
-                Press(list, Keys.Return);
-                kept = form.Visible && !list.DroppedDown;
-                chosen = list.Text;
+                chosen = MetadataTestSupport.Choose(form, (ComboBox)named("comboBoxEncodingType"), 8);
+                ((TabControl)named("tabControlPlanar")).SelectedIndex = 1;
+                units = MetadataTestSupport.Choose(form, (ComboBox)named("textBoxplandu"));
                 labels = named("labelstdparll1").Text + " " + named("labelstdparll2").Text;
                 string[] values = { "54.5", "56.25", "9.75", "55.125", "450000", "6100000" };
                 string[] boxes = { "stdparll1", "stdparll2", "longcm", "latprjo", "feast", "fnorth" };
@@ -243,8 +225,9 @@ public class FGDCHandlerTests
                 named("textBoxsemiaxis").Text = "6378137";
                 named("textBoxdenflat").Text = "298.257222101";
             });
-            Assert.True(kept, "Return in the open list closed the dialog");
             Assert.Equal("Lambert Conformal Conic", chosen);
+            Assert.Equal(Autodesk.Map.Metadata.FGDC.ResourceMgr.Instance.GetString("HorizontalPlanar_Meters"), units);
+            Assert.Equal(units, Text(metadata, "spref/horizsys/planar/planci/plandu"));
             Func<string, string> text = name => Autodesk.Map.Metadata.FGDC.ResourceMgr.Instance.GetString(name);
             Assert.Equal(text("StandardParallel1") + text("ColonSign") + " " + text("StandardParallel2") + text("ColonSign"), labels);
             Assert.Equal(new[] { "54.5", "56.25", "9.75", "55.125", "450000", "6100000" },
@@ -254,5 +237,39 @@ public class FGDCHandlerTests
             var row = (MetadataPropertyTreeNode)MetadataTestSupport.Find(Tab(editor, 3).RootNode, "horizsys");
             Assert.True(row.Valid, row.ErrorMessage);
         }
+    }
+
+    /// <summary>In the lists of the FGDC dialogs (their shared Save is the default button), each opened and moved one
+    /// entry down by keys, Return takes the entry and keeps the dialog; Return in a box then presses Save, and the saved
+    /// record holds the entries chosen.</summary>
+    [Fact]
+    public void ReturnInAnOpenListTakesTheEntryAndReturnInABoxSaves()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" }, { "AUTOSYNC_FORMAT_NAME", "SDF" } });
+        var chosen = new List<string>();
+        var unsaved = new List<string>();
+        Func<Form, string, Control> named = (form, name) => MetadataTestSupport.All(form).Single(c => c.Name == name);
+        Func<string, string, string[], Action<Form>> choose = (box, text, lists) => form =>
+        {
+            if (box == "textBoxLatitudeResolution") ((RadioButton)named(form, "radioButtonGeographic")).Checked = true;
+            chosen.AddRange(lists.Select(name => MetadataTestSupport.Choose(form, (ComboBox)named(form, name))));
+            named(form, box).Text = text;
+            named(form, box).Focus();
+            MetadataTestSupport.Press(named(form, box), Keys.Return);
+            if (form.Visible) unsaved.Add(box);
+        };
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            EditInDialog(Show(editor, 3), "horizsys", "FGDCHorizontalEditor", choose("textBoxLatitudeResolution", "0.5", new[] { "comboBoxGeographicCoordinateUnits", "comboBoxhorizdn", "comboBoxellips" }));
+            EditInDialog(Tab(editor, 0), "citeinfo", "FGDCCitationinfoEditor", choose("textBoxTitle", "Parcels", new[] { "comboBoxGeospatil" }));
+            EditInDialog(Tab(editor, 0), "cntinfo", "FGDCContactinfoEditor", choose("textBoxCity", "Springfield", new[] { "comboBoxAddressType" }));
+            EditInDialog(Tab(editor, 5), "stdorder", "FGDCStandardOrderProcessEditor", choose("textBoxFees", "none", new[] { "comboBoxFormatName" }));
+        }
+        Assert.Equal(chosen, new[] { "spref/horizsys/geograph/geogunit", "spref/horizsys/geodetic/horizdn", "spref/horizsys/geodetic/ellips", "idinfo/citation/citeinfo/geoform",
+            "idinfo/ptcontac/cntinfo/cntaddr/addrtype", "distinfo/stdorder/digform/digtinfo/formname" }.Select(path => Text(metadata, path)));
+        Assert.Empty(unsaved);
+        Assert.Equal("0.5", Text(metadata, "spref/horizsys/geograph/latres"));
     }
 }

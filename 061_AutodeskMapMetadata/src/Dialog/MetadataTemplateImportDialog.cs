@@ -17,6 +17,8 @@ namespace Autodesk.Map.Metadata.Dialog
         public MetadataTemplateImportDialog(ICollection<MetadataTemplate> templates)
         {
             InitializeComponent();
+            // Return in the open list takes the entry (Mono's list leaves it to OK).
+            _cbbName.PreviewKeyDown += (s, e) => e.IsInputKey |= e.KeyCode == Keys.Return && _cbbName.DroppedDown;
             foreach (MetadataTemplate tmp in templates)
             {
                 _cbbName.Items.Add(tmp.Name);

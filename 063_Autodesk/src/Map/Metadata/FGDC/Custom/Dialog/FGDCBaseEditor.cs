@@ -62,6 +62,20 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             get { return true; }
         }
 
+        /// <summary>
+        /// Return in an open drop-down list takes its highlighted entry: the list is left the key (Mono's lists do not
+        /// claim it, so Save took it and closed the dialog). Elsewhere Return presses Save.
+        /// </summary>
+        protected override bool ProcessDialogKey(Keys keyData)
+        {
+            Control focused = this;
+            while (focused is ContainerControl && ((ContainerControl)focused).ActiveControl != null)
+                focused = ((ContainerControl)focused).ActiveControl;
+            if (keyData == Keys.Return && focused is ComboBox && ((ComboBox)focused).DroppedDown)
+                return false;
+            return base.ProcessDialogKey(keyData);
+        }
+
         #region Event Handler
         /// <summary>
         /// The event handler when dialog close and descendant dialog can be saved.

@@ -108,8 +108,6 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 			this.SetPositionandUIEnable();
 			this.textBoxplandu.Enter += new EventHandler(this.textBoxplandu_Enter);
 			this.comboBoxEncodingType.Enter += new EventHandler(this.comboBoxEncodingType_Enter);
-			// Return in the open list takes the entry; Mono would pass it on to the dialog's Save as well.
-			this.comboBoxEncodingType.PreviewKeyDown += delegate(object sender, PreviewKeyDownEventArgs e) { e.IsInputKey |= e.KeyCode == Keys.Return && this.comboBoxEncodingType.DroppedDown; };
 			ucPair.DescriptorEvent += new EventHandler<DescriptorEventArgs>(uc_DescriptorEvent);
 			ucDistance.DescriptorEvent += new EventHandler<DescriptorEventArgs>(uc_DescriptorEvent);
 			ucRowColumn.DescriptorEvent += new EventHandler<DescriptorEventArgs>(uc_DescriptorEvent);
