@@ -151,6 +151,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         public OracleCSPicker(ArrayList lstCS)
         {
             InitializeComponent();
+            // Return in the open list takes the entry (Mono's list leaves it to OK).
+            comboBox1.PreviewKeyDown += (s, e) => e.IsInputKey |= e.KeyCode == Keys.Return && comboBox1.DroppedDown;
             InitializeCoordinateSystem(lstCS);
         }
 

@@ -542,6 +542,10 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         private RDBMSDataStoreCreator()
         {
             InitializeComponent();
+            // Return in the open list takes the entry (Mono's list leaves it to OK); its character, which Mono's list
+            // hands on to its text box, does not clear the entry taken.
+            cmbTableSpace.PreviewKeyDown += (s, e) => e.IsInputKey |= e.KeyCode == Keys.Return && cmbTableSpace.DroppedDown;
+            cmbTableSpace.KeyPress += (s, e) => e.Handled |= e.KeyChar == '\r';
         }
         /// <summary>
         /// Checks run in a fixed order. The first failure shows its message, usually moves focus to

@@ -127,9 +127,9 @@ public class MetadataEditorTests
         {
             form.Shown += (s, e) => form.BeginInvoke((MethodInvoker)(() =>
             {
-                chosen.Add(MetadataTestSupport.Choose(form, MetadataTestSupport.All(form).OfType<ComboBox>().Single()));
+                chosen.Add(DialogKeys.Choose(form, MetadataTestSupport.All(form).OfType<ComboBox>().Single()));
                 box.Focus();
-                MetadataTestSupport.Press(box, Keys.Return);
+                DialogKeys.Press(box, Keys.Return);
                 if (form.DialogResult == DialogResult.None) { chosen.Add("Return in the box kept the dialog"); form.Close(); }
             }));
             return form.ShowDialog();

@@ -214,9 +214,9 @@ public class FGDCHandlerTests
                 Func<string, Control> named = name => MetadataTestSupport.All(form).Single(c => c.Name == name);
                 ((RadioButton)named("radioButtonPlanar")).Checked = true;
                 ((RadioButton)named("radioButtonMapProjection")).Checked = true;
-                chosen = MetadataTestSupport.Choose(form, (ComboBox)named("comboBoxEncodingType"), 8);
+                chosen = DialogKeys.Choose(form, (ComboBox)named("comboBoxEncodingType"), 8);
                 ((TabControl)named("tabControlPlanar")).SelectedIndex = 1;
-                units = MetadataTestSupport.Choose(form, (ComboBox)named("textBoxplandu"));
+                units = DialogKeys.Choose(form, (ComboBox)named("textBoxplandu"));
                 labels = named("labelstdparll1").Text + " " + named("labelstdparll2").Text;
                 string[] values = { "54.5", "56.25", "9.75", "55.125", "450000", "6100000" };
                 string[] boxes = { "stdparll1", "stdparll2", "longcm", "latprjo", "feast", "fnorth" };
@@ -253,10 +253,10 @@ public class FGDCHandlerTests
         Func<string, string, string[], Action<Form>> choose = (box, text, lists) => form =>
         {
             if (box == "textBoxLatitudeResolution") ((RadioButton)named(form, "radioButtonGeographic")).Checked = true;
-            chosen.AddRange(lists.Select(name => MetadataTestSupport.Choose(form, (ComboBox)named(form, name))));
+            chosen.AddRange(lists.Select(name => DialogKeys.Choose(form, (ComboBox)named(form, name))));
             named(form, box).Text = text;
             named(form, box).Focus();
-            MetadataTestSupport.Press(named(form, box), Keys.Return);
+            DialogKeys.Press(named(form, box), Keys.Return);
             if (form.Visible) unsaved.Add(box);
         };
         using (MetadataEditor editor = service.CreateMetadataEditor())

@@ -379,4 +379,45 @@ public class SchemaEditorTests
         Assert.Equal(new[] { "Parcels", "Class1" }, before);
         Assert.Equal(new[] { "Parcels" }, after);
     }
+
+    /// <summary>The Oracle data store dialog as the add-on opens it, and the coordinate system picker its button opens,
+    /// driven by keys: Return in an open list (the tablespaces, the picker's categories) keeps the dialog; Return
+    /// elsewhere presses OK, and the dialog answers the tablespace and the coordinate system chosen.</summary>
+    [Fact]
+    public void ReturnInAnOpenListKeepsTheOracleDataStoreDialogs()
+    {
+        var names = new System.Collections.ArrayList { "WGS 84", "NZGD2000" };
+        RDBMSDataStoreCreator creator = RDBMSDataStoreCreator.OracleInstance("Parcels", "secret", "", "USERS", new System.Collections.ArrayList(),
+            new System.Collections.ArrayList { "USERS", "DATA" }, new System.Collections.ArrayList { 8307, 2193 }, names, new System.Collections.ArrayList { "", "" }, "WGS 84", new System.Collections.ArrayList(), 0.0005);
+        var seen = new List<string>();
+        var picking = new Timer { Interval = 100 };
+        picking.Tick += (s, e) =>
+        {
+            OracleCSPicker picker = Application.OpenForms.OfType<OracleCSPicker>().FirstOrDefault(f => f.Visible);
+            if (picker == null) return;
+            picking.Stop();
+            seen.Add(DialogKeys.Choose(picker, Field<ComboBox>(picker, "comboBox1")));
+            var list = Field<ListBox>(picker, "lstCoordinateSystem");
+            Field<ComboBox>(picker, "comboBox1").DroppedDown = false;
+            list.Focus();
+            DialogKeys.Press(list, Keys.Down);
+            DialogKeys.Press(list, Keys.Down);
+            DialogKeys.Press(list, Keys.Return);
+        };
+        creator.Shown += (s, e) => creator.BeginInvoke((MethodInvoker)(() =>
+        {
+            seen.Add(DialogKeys.Choose(creator, Field<ComboBox>(creator, "cmbTableSpace")));
+            picking.Start();
+            Field<Button>(creator, "btnCSPicker").PerformClick();
+            Field<TextBox>(creator, "EditName").Focus();
+            DialogKeys.Press(Field<TextBox>(creator, "EditName"), Keys.Return);
+            if (creator.DialogResult == DialogResult.None) { seen.Add("Return in the name kept the dialog"); creator.Close(); }
+        }));
+        DialogResult result = creator.ShowDialog();
+        // The picker's category list is empty (nothing fills it): Return keeps the picker, with nothing to take.
+        Assert.Equal(new[] { "DATA", "comboBox1 stayed open" }, seen);
+        Assert.Equal(DialogResult.OK, result);
+        Assert.Equal("DATA", creator.TableSpace);
+        Assert.Equal("NZGD2000", creator.CSName);
+    }
 }
