@@ -130,7 +130,7 @@ namespace Autodesk.AutoCAD.Customization
 
       if (replace) {
         tabControl1.SelectedTab = tabReplace;
-        CancelButton            = btnCloseR;
+        setCancelButton();
       }
 
       processHistory();
@@ -1022,6 +1022,10 @@ namespace Autodesk.AutoCAD.Customization
     public void allowReplace(bool replaceAllowed) {
       m_replaceAllowed = replaceAllowed;
       enableFindReplaceButtons();
+    }
+
+    protected override bool ProcessDialogKey(Keys keyData) {
+      return !OpenList.TakesKey(this, keyData) && base.ProcessDialogKey(keyData);
     }
 
     /// <summary>

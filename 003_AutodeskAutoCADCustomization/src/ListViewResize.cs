@@ -16,8 +16,6 @@ namespace Autodesk.AutoCAD.Customization
 		}
 #region ScrollBar
 		private const int kScrollbarWidth = 16 ;
-		private const int kKeysColumnWidth = 80 ;
-		private const int kTypeColumnWidth = 40 ;
 		/// <summary>
 		/// Static: a new value applies to every instance at its next resize.
 		/// </summary>
@@ -74,10 +72,10 @@ namespace Autodesk.AutoCAD.Customization
 
 			// this Column is always for icons -- do not resize
 			Columns [0].Width = ListViewResize.kIconColumnWidth ;
-			// Needs four or more columns; keys and type keep set widths and every loop below skips
-			// them.
-			Columns[2].Width = ListViewResize.kKeysColumnWidth ;
-			Columns[3].Width = ListViewResize.kTypeColumnWidth ;
+			// Needs four or more columns; keys and type hold their longest text and every loop below
+			// skips them.
+			Columns[2].Width = -1 ;
+			Columns[3].Width = -1 ;
 
 			// set all columns to auto-size
 			for ( i = 1 ; i < columnsCount ; i++ )
@@ -99,8 +97,8 @@ namespace Autodesk.AutoCAD.Customization
 			int verticalSize = this.ClientSize.Width - 
 				(ListViewResize.kScrollbarWidth +
 				ListViewResize.kIconColumnWidth +
-				ListViewResize.kKeysColumnWidth +
-				ListViewResize.kTypeColumnWidth) ;
+				Columns[2].Width +
+				Columns[3].Width) ;
 			int totalColWidth = 0 ;
 			for ( i = 1 ; i < columnsCount ; i++ )
 			{
@@ -115,8 +113,8 @@ namespace Autodesk.AutoCAD.Customization
 					}
 				}
 			}
-			// Example: client width 554 minus 16 + 18 + 80 + 40 = 154 leaves 400 for the scaled
-			// columns.
+			// Example: client width 554 minus 16 + 18 and keys and type widths of 80 + 40 leaves 400
+			// for the scaled columns.
 			float ratio = (float) verticalSize / (float) totalColWidth ;
 			totalColWidth = 0 ;
 			int lastColumn = columnsCount - 1 ;

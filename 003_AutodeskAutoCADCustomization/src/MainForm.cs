@@ -108,11 +108,18 @@ namespace Autodesk.AutoCAD.Customization
                 OnTabChanged();
         }
 
-        /// <summary>The command list is filled once the dialog is laid out, so its columns share the list's width.</summary>
+        /// <summary>The command list is filled once the dialog is laid out, so its columns share the list's width; the
+        /// shortcuts of the open files are listed then too, so the keys dialog knows the keys they hold.</summary>
         protected override void OnLoad(EventArgs e)
         {
             base.OnLoad(e);
             PopulateCustomizeTabCommandList(Document.MainCuiDoc);
+            ShowShortcuts();
+        }
+
+        protected override bool ProcessDialogKey(Keys keyData)
+        {
+            return !OpenList.TakesKey(this, keyData) && base.ProcessDialogKey(keyData);
         }
 
         protected override void OnFormClosed(FormClosedEventArgs e)
@@ -211,6 +218,7 @@ namespace Autodesk.AutoCAD.Customization
                     entries.Add(new ShortcutsEntry(cs, ovr, ovr.ElementID, ovr.Name, ovr.OverrideShortcutKey, new ShortcutsFilter(ShortcutsGroup.Type.TemporaryOverride, ShortcutsGroup.Status.Active)));
             }
             shortcutsGroup.SetEntries(entries, ShortcutsGroup.Type.All);
+            KeyToCommandMap.reinit(entries);
         }
 
         /// <summary>

@@ -2287,19 +2287,18 @@ namespace Autodesk.AutoCAD.Customization
         /// </summary>
         protected override void OnDragOver(DragEventArgs e)
         {
-            // Scroll the tree when dragging near its borders
+            // Scroll the tree when dragging at its borders
             Point pt = PointToClient(new Point(e.X, e.Y));
-            int distanceFromBottom = Height - pt.Y;
-            // The lower quarter scrolls the tree down one node. Anywhere above it scrolls up one
-            // node. For a height of 400, distanceFromBottom below 100 scrolls down, and from 101
-            // to 399 scrolls up.
-            if (distanceFromBottom < Height / 4 && distanceFromBottom > 0)
+            int distanceFromBottom = ClientSize.Height - pt.Y;
+            // Only the row at the bottom edge scrolls the tree down one node (at each DragOver),
+            // and the row at the top edge up one node; elsewhere the rows stay under the pointer.
+            if (distanceFromBottom < ItemHeight && distanceFromBottom > 0)
             {
                 TreeNode node = GetNodeAt(pt.X, pt.Y);
                 if (node != null && node.NextVisibleNode != null)
                     node.NextVisibleNode.EnsureVisible();
             }
-            if (distanceFromBottom > Height / 4 && distanceFromBottom < Height)
+            if (pt.Y < ItemHeight && pt.Y >= 0)
             {
                 TreeNode node = GetNodeAt(pt.X, pt.Y);
                 if (node != null && node.PrevVisibleNode != null)

@@ -89,6 +89,27 @@ namespace Autodesk.AutoCAD.Customization
         }
     }
 
+    /// <summary>
+    /// Return or Escape pressed in an open drop-down list of a dialog is the list's: it takes the entry (or leaves
+    /// it) and the dialog stays. Mono's list does not claim them as input keys, so they reached the dialog's
+    /// default or cancel button; the dialogs leave them to the list while one is open.
+    /// </summary>
+    internal static class OpenList
+    {
+        public static bool TakesKey(Control dialog, Keys keyData)
+        {
+            return (keyData == Keys.Return || keyData == Keys.Escape) && IsOpen(dialog);
+        }
+
+        static bool IsOpen(Control container)
+        {
+            foreach (Control c in container.Controls)
+                if (c is ComboBox && ((ComboBox)c).DroppedDown || IsOpen(c))
+                    return true;
+            return false;
+        }
+    }
+
     /// <summary>Whether a quick-properties object type shows its tooltip.</summary>
     public enum UIObjectTooltipEnabledState
     {

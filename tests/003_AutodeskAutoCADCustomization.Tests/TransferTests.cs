@@ -34,14 +34,17 @@ public class TransferTests : IDisposable
 
     /// <summary>The model reads the plug-in's strings from the satellite beside AcCustomize.dll, which it finds in the
     /// program's folder by a path the runner's base folder (no trailing separator) does not give: they are
-    /// handed to it as that lookup does while the action runs.</summary>
+    /// handed to it as that lookup does while the action runs (the modifiers' names the keyboard's classifier
+    /// keeps read from them again).</summary>
     static void WithPluginStrings(Action action)
     {
         Assembly model = typeof(CustomizationSection).Assembly;
         FieldInfo strings = model.GetType("Autodesk.AutoCAD.Customization.LocalAPIResources").GetField("rm_", BindingFlags.NonPublic | BindingFlags.Static);
+        Action forget = () => { foreach (string name in new[] { "m_kAlt", "m_kCtrl", "m_kShift" }) typeof(KeyClassifier).GetField(name, BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, null); };
         strings.SetValue(null, Activator.CreateInstance(model.GetType("Autodesk.AutoCAD.Customization.MyResourceManager"), "Autodesk.AutoCAD.Customization.LocalResources", typeof(MainForm).Assembly));
+        forget();
         try { action(); }
-        finally { strings.SetValue(null, null); }
+        finally { strings.SetValue(null, null); forget(); }
     }
 
     /// <summary>The main file's first command given a shortcut key.</summary>
@@ -101,6 +104,19 @@ public class TransferTests : IDisposable
 
     /// <summary>Ctrl held while the key is pressed.</summary>
     internal static void CtrlKey(Control c, Keys key) { With(c, Keys.ControlKey, () => { Key(c, 0x100, key); Key(c, 0x101, key); }); }
+
+    /// <summary>A key pressed on the focused control as the message loop hands it on: first to the control's and the
+    /// dialog's keys (the default button's Return), then, if none took it, to the control.</summary>
+    static void Press(Control c, Keys key)
+    {
+        foreach (int msg in new[] { 0x100, 0x101 })
+        {
+            Message m = Message.Create(c.Handle, msg, (IntPtr)(int)key, IntPtr.Zero);
+            if (c.PreProcessControlMessage(ref m) != PreProcessControlState.MessageProcessed)
+                WndProc.Invoke(c, new object[] { m });
+            Application.DoEvents();
+        }
+    }
 
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(k => new[] { k }.Concat(All(k))); }
 
@@ -193,8 +209,105 @@ public class TransferTests : IDisposable
                 properties["PROP_Name_Macro"].SetValue(selected, "^C^C_textedit");
                 ((Button)form.AcceptButton).PerformClick();
             }));
-        Assert.Equal("JT_Key_Ctrl_Alt+T", keys);
+        Assert.Equal("Ctrl+Alt+T", keys);
         Assert.Equal("^C^C_textedit", new CustomizationSection(MainFile).MenuGroup.Accelerators[0].MenuMacroReference.macro.Command);
+    }
+
+    /// <summary>A command dragged from the list onto Shortcut Keys in the opened tree (it scrolls; the node on its
+    /// second lowest row, the pointer held there) becomes a shortcut key there. Given Ctrl+Shift+Q in the keys dialog,
+    /// which another command holds, the dialog names that command and asks before taking it. The shortcut rows read
+    /// their keys and types whole; Return in the open Type list takes the entry and keeps the dialog, Return then
+    /// presses OK, which saves the key.</summary>
+    [Fact]
+    public void ACommandDroppedOnShortcutKeysIsGivenAKeyAnotherHoldsAndTheRowsReadApart()
+    {
+        CustomizationSection main = AddShortcut("CTRL+SHIFT+Q");
+        new TemporaryOverride(main.MenuGroup, main.MenuGroup.MacroGroups[0].MenuMacros[2]).OverrideShortcutKey = "F8";
+        Assert.True(main.Save());
+        bool done = false, asked = false, kept = false;
+        string assignedTo = null, dropped = null;
+        string[][] rows = null, overrides = null;
+        WithPluginStrings(() => Run("cui", f =>
+        {
+            KeysDialog keysDialog = f as KeysDialog;
+            if (keysDialog != null)
+            {
+                KeyTextBox box = All(keysDialog).OfType<KeyTextBox>().Single();
+                box.Focus();
+                With(box, Keys.ControlKey, () => With(box, Keys.ShiftKey, () => Press(box, Keys.Q)));
+                assignedTo = All(keysDialog).Single(c => c.Name == "labelAssignedTo").Text;
+                Button ok = (Button)keysDialog.AcceptButton;
+                Click(keysDialog, Center(ok, ok.ClientRectangle));
+                return;
+            }
+            if (f.GetType().DeclaringType == typeof(MessageBox))
+            {
+                asked = true;
+                Button ok = All(f).OfType<Button>().Single(b => b.Text == "OK");
+                Click(f, Center(ok, ok.ClientRectangle));
+                return;
+            }
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            MultiSelectTreeview tree = form.TreeViewControl.TreeView;
+            // The tree opened (it scrolls), the dialog made taller until two thirds of a row show below the tree's last
+            // whole one; Shortcut Keys on that last whole row.
+            TreeNode shortcutKeys = Nodes(tree.Nodes).ToList().Single(n => ((CUITreeNode)n).NodeType == NodeTypes.ShortcutKeys);
+            for (int i = 0; i < 40 && tree.ClientSize.Height % tree.ItemHeight < tree.ItemHeight * 2 / 3; i++)
+            {
+                form.Height++;
+                Application.DoEvents();
+            }
+            TreeNode top = shortcutKeys;
+            for (int i = tree.ClientSize.Height / tree.ItemHeight - 1; i > 0; i--)
+                top = top.PrevVisibleNode;
+            tree.TopNode = top;
+            // Circle dragged from the list: the drag enters the tree, stays over Shortcut Keys a while and is let go.
+            CommandListView list = form.CommandListControl.ListView;
+            list.ScrollToSingleUid(form.CommandListControl.Entries.Cast<CommandListEntry>().Single(e => e.CommandName == "Circle").UidPair);
+            DataObject data = new DataObject(form.CommandListControl.entriesForUids(list.SelectedUids));
+            Point p = Cursor.Position = Center(tree, shortcutKeys.Bounds);
+            foreach (string step in new[] { "OnDragEnter", "OnDragOver", "OnDragOver", "OnDragOver", "OnDragDrop" })
+                typeof(Control).GetMethod(step, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(tree, new object[] { new DragEventArgs(data, 1, p.X, p.Y, DragDropEffects.Copy | DragDropEffects.Move, DragDropEffects.Move) });
+            TreeNode key = shortcutKeys.Nodes.Cast<TreeNode>().LastOrDefault();
+            dropped = key == null ? null : ((MenuAccelerator)key.Tag).MenuMacroReference.macro.Name;
+            if (dropped == "Circle")
+            {
+                // Its keys given in the keys dialog, which the Keys property's button opens.
+                object selected = form.CustPagePropertyControl.PropertyGrid.SelectedObject;
+                PropertyDescriptor keysProperty = TypeDescriptor.GetProperties(selected)["PROP_Name_Shortcut_keys"];
+                var editor = (System.Drawing.Design.UITypeEditor)keysProperty.GetEditor(typeof(System.Drawing.Design.UITypeEditor));
+                keysProperty.SetValue(selected, editor.EditValue(null, null, keysProperty.GetValue(selected)));
+            }
+            // The Keyboard Shortcuts pane: each row's name, keys and type.
+            tree.SelectNodes(new System.Collections.ArrayList { Nodes(tree.Nodes).First(n => ((CUITreeNode)n).NodeType == NodeTypes.KeyboardShortCuts) });
+            ListView keysList = All(form.ShortcutsGroup).OfType<ListView>().Single();
+            Func<string[][]> shown = () => keysList.Items.Cast<ListViewItem>().Select(i => new[] { 1, 2, 3 }.Select(c =>
+                TextRenderer.MeasureText(i.SubItems[c].Text, keysList.Font, Size.Empty, TextFormatFlags.NoPadding).Width <= keysList.Columns[c].Width ? i.SubItems[c].Text : "cut: " + i.SubItems[c].Text).ToArray()).ToArray();
+            rows = shown();
+            // Temporary override chosen in the open Type list by keys.
+            ComboBox types = All(form.ShortcutsGroup).OfType<ComboBox>().OrderBy(c => c.Left).First();
+            types.Focus();
+            types.DroppedDown = true;
+            Press(types, Keys.Down);
+            Press(types, Keys.Down);
+            Press(types, Keys.Return);
+            kept = form.Visible && form.DialogResult == DialogResult.None && !types.DroppedDown;
+            overrides = shown();
+            Press(types, Keys.Return);
+        }));
+        Assert.Equal("Circle", dropped);
+        Assert.Equal("Line", assignedTo);
+        Assert.True(asked);
+        Assert.True(kept, "Return in the open list closed the dialog");
+        string[] line = { "Line", "Ctrl+Shift+Q", "Accelerator" }, circle = { "Circle", "Ctrl+Shift+Q", "Accelerator" };
+        Assert.Equal(new[] { circle, line }, rows.Where(r => r[2] != "Temporary override").OrderBy(r => r[0]));
+        Assert.Equal(new[] { "F8", "Temporary override" }, overrides.Single().Skip(1));
+        MenuAccelerator[] saved = new CustomizationSection(MainFile).MenuGroup.Accelerators.Cast<MenuAccelerator>().ToArray();
+        Assert.Equal(new[] { "Line", "Circle" }, saved.Select(a => a.MenuMacroReference.macro.Name));
+        Assert.Equal(saved[0].AcceleratorShortcutKey, saved[1].AcceleratorShortcutKey);
     }
 
     /// <summary>The Customize tab's panes laid out, and the command list worked as a user works it: the file's
@@ -338,7 +451,7 @@ public class TransferTests : IDisposable
             ((Button)form.AcceptButton).PerformClick();
         }));
         Assert.True(done);
-        Assert.Contains("JT_Key_Ctrl_Alt+T", shortcuts);
+        Assert.Contains("Ctrl+Alt+T", shortcuts);
         Assert.Equal(new[] { "Status", "Name", "Keys", "Type", "Source" }, headings);
         CustomizationSection saved = new CustomizationSection(MainFile);
         Assert.Equal("^C^C_textedit", saved.getMenuMacro(chosen).macro.Command);
@@ -357,12 +470,13 @@ public class TransferTests : IDisposable
 
     /// <summary>Replace from the command list's menu: the search dialog laid out on both its tabs, the chosen
     /// command's name in its search box, the tree's rows where a click reaches them; a text of the command's macro
-    /// found, replaced and closed. Then the tree's Find finds a command's node by its name (its properties' enums
-    /// read); OK saves the macro.</summary>
+    /// found (Return presses Find), replaced and closed. Then the tree's Find: Return in the open list of earlier
+    /// searches takes the entry and keeps the dialog, without searching; it finds a command's node by its name (its
+    /// properties' enums read); OK saves the macro.</summary>
     [Fact]
     public void ReplaceFromTheCommandListReplacesTextInAMacroAndTheTreesFindFindsANode()
     {
-        string line = null, searched = null, treeFound = null;
+        string line = null, searched = null, treeFound = null, chosen = null;
         int searches = 0;
         WithPluginStrings(() => Run("cui", f =>
         {
@@ -388,13 +502,25 @@ public class TransferTests : IDisposable
                         AssertLaidOut(page, "labelResult", "labelResultR");
                     }
                 ComboBox[] boxes = All(tabs.SelectedTab).OfType<ComboBox>().OrderBy(c => c.Top).ToArray();
+                Label result = All(tabs.SelectedTab).OfType<Label>().Single(l => l.Name.StartsWith("labelResult"));
                 searched = searched ?? boxes[0].Text;
                 boxes[0].Text = searches == 1 ? "_line" : "circle";
                 if (searches == 1)
                     boxes[1].Text = "_pline";
-                foreach (string button in searches == 1 ? new[] { "Find", "Replace" } : new[] { "Find" })
-                    All(tabs.SelectedTab).OfType<Button>().Single(b => b.Text == button).PerformClick();
-                treeFound = All(tabs.SelectedTab).OfType<Label>().Single(l => l.Name.StartsWith("labelResult")).Text;
+                else
+                {
+                    // The earlier search chosen in the open list by keys.
+                    boxes[0].Focus();
+                    boxes[0].DroppedDown = true;
+                    Press(boxes[0], Keys.Down);
+                    Press(boxes[0], Keys.Return);
+                    chosen = (f.Visible && !boxes[0].DroppedDown ? "kept " : "closed ") + boxes[0].Text + " " + result.Text;
+                    boxes[0].Text = "circle";
+                }
+                Press(boxes[0], Keys.Return);
+                if (searches == 1)
+                    All(tabs.SelectedTab).OfType<Button>().Single(b => b.Text == "Replace").PerformClick();
+                treeFound = result.Text;
                 All(tabs.SelectedTab).OfType<Button>().Single(b => b.Text == "Close").PerformClick();
             }
             else if (form != null && searches % 2 == 1 && FindReplace.Instance == null)
@@ -406,6 +532,7 @@ public class TransferTests : IDisposable
             }
         }));
         Assert.Equal("Line", searched);
+        Assert.Equal("kept _line ", chosen);
         Assert.StartsWith("DLG_Find_Search_string_found DLG_Find_tree_node 'Circle'", treeFound);
         Assert.Equal("^C^C_pline", new CustomizationSection(MainFile).getMenuMacro(line).macro.Command);
     }
