@@ -215,6 +215,12 @@ Friend Class TR55
         SaveTR55(4, HYD_RADIO)
     End Sub
 	
+	' Return in an open list takes its entry and keeps the dialog; Mono would pass it on to Compute as well.
+	Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+		If keyData = Keys.Return AndAlso TypeOf ActiveControl Is ComboBox AndAlso CType(ActiveControl, ComboBox).DroppedDown Then Return False
+		Return MyBase.ProcessDialogKey(keyData)
+	End Function
+
 	Private Sub EXITBUT_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EXITBUT.Click
 		DialogResult = System.Windows.Forms.DialogResult.Cancel
 		Me.Close()

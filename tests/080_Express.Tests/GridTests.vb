@@ -1,6 +1,6 @@
 Imports Express
 
-''' <summary>The grids' cell editors, driven by pointer and key messages as a user types into them.</summary>
+''' <summary>The grids' cell editors and the dialogs' lists, driven by pointer and key messages as a user types into them.</summary>
 Public Class GridTests
     Private Shared ReadOnly XplatUI As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
     Private Shared ReadOnly WndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
@@ -119,6 +119,38 @@ Public Class GridTests
                 Assert.True(TextRenderer.MeasureText(item, list.Font).Width <= list.ClientSize.Width, item & " is wider than the list, " & list.ClientSize.Width)
             Next
             combo.DroppedDown = False
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReturnInAnOpenListOfTR55TakesTheEntryAndKeepsTheDialog()
+        Using w = OpenMainWindow()
+            Dim menu As MainMenu = w.Panel1
+            ' The SCS hydrograph's Tc method TR55, from its list; its Tc cell opens the dialog.
+            menu.TaskBut3.PerformClick()
+            menu.RadioButton13.PerformClick()
+            Choose(menu, 4, 2)
+            InDialog(Of TR55)(Sub() OpenCell(menu, menu.TaskBut3, menu.RadioButton13, 5),
+                              Function(f)
+                                  Dim computed = Function() f.TCPANEL.Text <> "TR55_Time_of_conc___Tc___"
+                                  Dim steps As New List(Of Action) From {Sub() AssertLaidOut(f)}
+                                  ' In each kind of list (a fixed list and one that also takes typing) a click drops it, Down
+                                  ' highlights the next entry and Return takes it: the list closes, the dialog stays and nothing
+                                  ' is computed.
+                                  For Each entry In {(f.SHALLOWV(0), "TR55_Unpaved"), (f.SHEETN(0), "0.013")}
+                                      Dim list As ComboBox = entry.Item1
+                                      steps.Add(Sub() Click(list, New Point(list.Width - 8, list.Height \ 2)))
+                                      steps.Add(Sub() Assert.True(list.DroppedDown, list.Name))
+                                      steps.AddRange(Press(Keys.Down, Keys.Return))
+                                      steps.Add(Sub() Assert.Equal({entry.Item2, "False", "False"}, {list.Text, list.DroppedDown.ToString(), computed().ToString()}))
+                                  Next
+                                  ' Return elsewhere presses Compute, the default button.
+                                  steps.Add(Sub() Click(f.SHEETL(0), New Point(4, f.SHEETL(0).Height \ 2)))
+                                  steps.AddRange(Typed("100", Keys.Return))
+                                  steps.Add(Sub() Assert.True(computed(), f.TCPANEL.Text))
+                                  steps.Add(Sub() Click(f.EXITBUT, New Point(f.EXITBUT.Width \ 2, f.EXITBUT.Height \ 2)))
+                                  Return steps
+                              End Function)
         End Using
     End Sub
 End Class

@@ -129,6 +129,13 @@ Module Harness
         Next
     End Sub
 
+    ''' <summary>Opens a value cell of the page's input grid and takes the entry at a position of the list the page built.</summary>
+    Public Sub Choose(ByVal menu As MainMenu, ByVal row As Integer, ByVal entry As Integer)
+        Assert.True(menu.Grid.StartEditing(row, 2))
+        Assert.IsType(Of ComboBox)(menu.Grid.Editor).SelectedIndex = entry
+        menu.Grid.FinishEditing()
+    End Sub
+
     ''' <summary>Draws printed pages into bitmaps.</summary>
     Public Class PagePrinter
         Inherits PrintController

@@ -97,6 +97,23 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub CulvertRunTakesTheInletEdgeAndStartChosenFromTheirLists()
+        Using w = OpenMainWindow()
+            Dim menu = Page(w, w.Panel1.TaskBut0)
+            Enter(menu, 1, "100", 2, "50", 4, "100.15", 5, "24", 11, "106", 12, "20", 13, "40", 14, "10", 15, "20", 16, "5")
+            ' Each Run takes the entry chosen just before. Inlet edge, at 20 cfs under submerged inlet control HW = INVU +
+            ' D (c (Q / A D^0.5)^2 + Y - S / 2), Q / A D^0.5 = 4.50: Mitered (c 0.0463, Y 0.75) 103.52, Projecting (c 0.0317,
+            ' Y 0.69) 102.81. Starting water surface at 10 cfs: Normal at the normal depth (Manning, 1.286 ft), (dc+D)/2 at
+            ' the mean of the critical depth (A^3 / T = Q^2 / g: 1.131 ft) and the rise.
+            For Each c In {(10, 1, 5, 9, "103.52"), (10, 0, 5, 9, "102.81"), (17, 2, 3, 7, "101.29"), (17, 3, 3, 7, "101.57")}
+                Choose(menu, c.Item1, c.Item2)
+                Run(menu)
+                Assert.Equal(c.Item5, menu.GridCR.TextMatrix(c.Item3, c.Item4))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ChannelRunGivesTheNormalDepthOfAKnownFlow()
         Using w = OpenMainWindow()
             Dim menu = Page(w, w.Panel1.TaskBut1)
@@ -120,10 +137,8 @@ Public Class MainWindowTests
             Dim menu = Page(w, w.Panel1.TaskBut1)
             Page(w, menu.RadioButton1)
             Enter(menu, 3, "3;3", 4, "1", 5, "100", 6, "1.75", 7, "0.015")
-            ' Compute by: the list's first entry, Q vs Depth, as picked.
-            Assert.True(menu.Grid.StartEditing(8, 2))
-            menu.Grid.Editor.Text = menu.Grid.ComboList.Split("|"c)(0)
-            menu.Grid.FinishEditing()
+            ' Compute by: the list's first entry, Q vs Depth.
+            Choose(menu, 8, 0)
             Enter(menu, 9, "5")
             Run(menu)
             ' Triangular z 3;3, five rows to 1 ft at 1.75 % and n 0.015: at 0.20 ft Manning gives 0.327 cfs, whose
@@ -137,13 +152,37 @@ Public Class MainWindowTests
     Public Sub InletRunSplitsTheFlowIntoCapturedAndBypass()
         Using w = OpenMainWindow()
             Dim menu = Page(w, w.Panel1.TaskBut2)
-            Enter(menu, 2, "MainMenu_On_grade", 3, "10", 4, "6", 10, "2", 12, "2", 13, "0.013", 14, "ExpressApp_Known_Q", 15, "3")
+            Enter(menu, 3, "10", 4, "6", 10, "2", 12, "2", 13, "0.013", 14, "ExpressApp_Known_Q", 15, "3")
+            Choose(menu, 2, 1)
             Run(menu)
             ' 3 cfs on grade: captured plus bypass is the total, efficiency is captured / total.
             Assert.Equal({"3.00", "2.48", "0.52", "83"}, {menu.GridCR.TextMatrix(3, 0), menu.GridCR.TextMatrix(3, 1), menu.GridCR.TextMatrix(3, 2), menu.GridCR.TextMatrix(3, 4)})
             ' The gutter is filled with concrete, and the water laid over it not-xor (DrawMode 10).
             Assert.True(Pixels(menu, RGB(244, 244, 244)) > 1000)
             Assert.True(Pixels(menu, RGB(146 Xor 11, 219 Xor 11, 255 Xor 11)) > 1000)
+            ' In a sag all is captured, at the depressed curb weir's depth (Q / (2.3 (L + 1.8 W)))^0.67 + a = 2.61 + 2 in.
+            Choose(menu, 2, 0)
+            Run(menu)
+            Assert.Equal({"3.00", "3.00", "0.00", "4.61", "100"}, Enumerable.Range(0, 5).Select(Function(c) menu.GridCR.TextMatrix(3, c)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SyntheticStormHydrographPeaksAtTheHandValue()
+        Using w = OpenMainWindow()
+            Dim menu = Page(w, w.Panel1.TaskBut3)
+            Page(w, menu.RadioButton13)
+            ' Tc by the user's entry, the first of its list; Synthetic, the first of the distribution's.
+            Choose(menu, 4, 0)
+            Enter(menu, 2, "10", 3, "80", 5, "10")
+            Choose(menu, 6, 0)
+            Enter(menu, 7, "1")
+            Run(menu)
+            ' The 2-year IDF curve 56.2 / (t + 8.5)^0.79 in/h gives 1.99 in over the hour, in 1-min steps nested about
+            ' the middle; CN 80 leaves 0.558 in of runoff; the triangular unit hydrograph rises to 484 A / Tp =
+            ' 75.6 cfs/in at 6 min and ends at 16: the peak, 17.53 cfs, comes at 39 min.
+            Assert.Equal({"39", "17.53"}, {menu.GridCR.TextMatrix(42, 0), menu.GridCR.TextMatrix(42, 1)})
+            Assert.Equal(17.53, Math.Round(QPK(Sc).Value, 2), 2)
         End Using
     End Sub
 
