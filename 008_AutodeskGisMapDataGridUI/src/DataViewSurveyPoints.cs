@@ -49,6 +49,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI {
         if (m_engine != null) {
           SurveyEngine.SurveyEngineToBeRemoved += SurveyEngine_OnSurveyEngineToBeRemoved;
           SurveyEngine.UngroupedPointsModifiedEvent += SurveyEngine_OnDataStoreUngroupedPointsModified;
+          m_engine.EndHeavyOperationEvent += SurveyEngine_OnEndHeavyOperation;
           if (!string.IsNullOrEmpty(name.Project)) {
             m_project = m_engine.Project(name.Project);
           }
@@ -102,6 +103,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI {
       if (m_engine != null) {
         SurveyEngine.SurveyEngineToBeRemoved -= SurveyEngine_OnSurveyEngineToBeRemoved;
         SurveyEngine.UngroupedPointsModifiedEvent -= SurveyEngine_OnDataStoreUngroupedPointsModified;
+        m_engine.EndHeavyOperationEvent -= SurveyEngine_OnEndHeavyOperation;
         m_engine = null;
       }
       // Reset to empty rather than null, matching the constructor, which never leaves it null.
@@ -593,6 +595,15 @@ namespace Autodesk.Gis.Map.DataGrid.UI {
           raise_ReloadNeeded();
         }
       }
+    }
+
+    /// <summary>
+    /// The engine has deleted, removed or copied points (the Delete point item's deletion runs in the command it
+    /// sends, after the click): the view reads the store again. A refresh of the display changes no point.
+    /// </summary>
+    public void SurveyEngine_OnEndHeavyOperation(object sender, HeavyOperationEventArgs e) {
+      if (e.Action != HeavyOperationType.Refresh)
+        raise_ReloadNeeded();
     }
 
     public unsafe void SurveyEngine_OnSurveyEngineToBeRemoved(SurveyEngine engine) {

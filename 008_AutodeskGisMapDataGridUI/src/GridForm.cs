@@ -311,9 +311,11 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                     );
                     if (null != surveyDataName)
                     {
-                        // Survey views are compared by the string form of their data names.
+                        // Survey views are compared by the string form of their data names. The view shown
+                        // is read again: the survey engine shows it after changing its points (Create point).
                         if (m_rDataView.DataName.ToString() == surveyDataName.ToString())
                         {
+                            ReloadDataView();
                             return;
                         }
                     }

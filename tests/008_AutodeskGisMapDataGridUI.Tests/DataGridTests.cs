@@ -131,8 +131,8 @@ public class DataGridTests
     }
 
     /// <summary>Runs the script; while the palette shows, the check runs on its form (the answers' lines answering what it
-    /// asks, then what the commands it sent ask), then the palette is closed.</summary>
-    static string Run(string script, Action<GridForm> check = null, Action inDrawing = null, string answers = "")
+    /// asks, then what the commands it sent ask; a line STEP runs the step there), then the palette is closed.</summary>
+    static string Run(string script, Action<GridForm> check = null, Action inDrawing = null, string answers = "", Action step = null)
     {
         var timer = new Timer { Interval = 100 };
         Exception failure = null;
@@ -161,7 +161,9 @@ public class DataGridTests
         Host.Run(Plugins, new Script(() =>
         {
             if (inDrawing != null) { inDrawing(); inDrawing = null; }
-            return checking ? answered.ReadLine() : lines.ReadLine() ?? (checkedOnce ? answered.ReadLine() : null);
+            string line = checking ? answered.ReadLine() : lines.ReadLine() ?? (checkedOnce ? answered.ReadLine() : null);
+            if (line == "STEP") { step(); line = answered.ReadLine(); }
+            return line;
         }), output);
         timer.Stop();
         if (failure != null)
@@ -327,7 +329,8 @@ public class DataGridTests
     // selects that row, Zoom to and Export show and write the selected rows, Select none and Select all select none and
     // all. A survey point's row header opens the row menu with the survey point items: Copy point and Paste point copy
     // the point into a group, Remove point (Yes, 1001, to its question) takes the selected point out of the group shown,
-    // Delete point (Yes) deletes it from the store, Create point makes one where the user then points, in the project shown.
+    // Delete point (Yes) deletes it from the store, Create point makes one where the user then points, in the project shown;
+    // the project's unclassified points shown follow each (its rows are the store's once the command each sends has run).
     [Fact]
     public void RightClickOnACellOrARowHeaderOpensItsMenuForIt()
     {
@@ -372,6 +375,8 @@ public class DataGridTests
         // The survey opened on a copy of site (its engine names the store after the file): P2, in no group, is copied and
         // pasted into North's group Trees (shown as +MapSurveyPointsTable shows it).
         string yard = Path.Combine(Path.GetTempPath(), "yard-" + Guid.NewGuid().ToString("N") + ".sdf"), store = Path.GetFileNameWithoutExtension(yard);
+        GridForm shown = null;
+        var rows = new List<string[]>();
         File.Copy(SiteFile, yard);
         Run("\n+MapSurveyPointsTable\n" + store + "\n\n\n\n1\n", form =>
         {
@@ -389,12 +394,19 @@ public class DataGridTests
             Choose(RightClick(form, -1, p1), "Remove point");
             Application.RaiseIdle(EventArgs.Empty);
             Assert.Equal(new[] { "P2" }, Column(form, "Name"));
-            form.SelectSurveyPointData(store, "North", "", "", false);
-            p1 = Array.IndexOf(Column(form, "Name"), "P1");
-            Choose(RightClick(form, -1, p1), "Select");
-            Choose(RightClick(form, -1, p1), "Delete point");
+            form.SelectSurveyPointData(store, "North", "", "", true);
+            Assert.Equal(new[] { "P1" }, Column(form, "Name"));
+            Choose(RightClick(form, -1, 0), "Select");
+            Choose(RightClick(form, -1, 0), "Delete point");
             Choose(RightClick(form, -1, 0), "Create point");
-        }, () => new Autodesk.Gis.Map.Survey.SurveyEngine(yard), "1001\n1001\n15,25\n");
+            shown = form;
+        }, () => new Autodesk.Gis.Map.Survey.SurveyEngine(yard), "1001\n1001\nSTEP\n15,25\nSTEP\n", () =>
+        {
+            // Before the point is picked the deletion has run, then the point's command.
+            Application.RaiseIdle(EventArgs.Empty);
+            rows.Add(Column(shown, "ObjectId"));
+        });
+        Assert.Equal(new[] { new string[0], new[] { "4" } }, rows);
         // P1 is out of Trees and deleted; the point made at the prompt (4) is in North's unclassified points.
         Assert.Equal(new long[] { 2, 4 }, Stored(yard, "Survey:PointGroupList", "PointId").OrderBy(p => p));
         Assert.Equal(new long[] { 2, 3, 4 }, Stored(yard, "Survey:SurveyPoint", "ObjectId").OrderBy(p => p));

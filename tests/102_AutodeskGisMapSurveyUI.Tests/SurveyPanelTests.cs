@@ -16,8 +16,9 @@ using Xunit;
 // point group to the project (the tree shows them), the project is renamed in the tree and the data menu's
 // Import ASCII reads a point file into the store; the data menu's Import LandXML reads a file into a
 // new project, the project's Import ASCII adds a point file's points to it, the data menu's Export
-// writes that project to a LandXML file and its table button shows its points in 008's grid palette;
-// then, on the command line, a point is made in the first project (MAPSURVEYCREATEPOINT) and the view
+// writes that project to a LandXML file and its table button shows its points in 008's grid palette; the
+// tree's right-clicks give each node its menu, and the project's Import ASCII through the file dialog leaves
+// no progress window; then, on the command line, a point is made in the first project (MAPSURVEYCREATEPOINT) and the view
 // zoomed to it (MAPSURVEYZOOMTOPROJECT); last the store (whose groups hold points) is disconnected and opened
 // again, and the panel's Zoom To on the file's point group centres the drawing (in LL84) on its point.
 public class SurveyPanelTests
@@ -66,7 +67,9 @@ public class SurveyPanelTests
         File.WriteAllText(csv, "1,5500140,500220,100,TREE\n2,5500150,500230,101,CP\n");
         File.WriteAllText(store, "11,5500160,500240,102,FENCE\n12,5500170,500250,103,FENCE\n");
         SurveyManagerPanel panel = null;
-        string[] points = null;
+        string[] points = null, shown = null;
+        var menus = new List<string>();
+        bool browse = false, pickerKept = false, accepted = false;
         var seen = new HashSet<Form>();
         EventHandler drive = (s, e) =>
         {
@@ -83,14 +86,30 @@ public class SurveyPanelTests
                         Field<Button>(dialog, "btnOk").PerformClick();
                         break;
                     case "OpenFileDetailDialog":
-                        ((Autodesk.Gis.Map.Shared.Controls.CommonFileDetailDialog)dialog).FileName = dialog.Text == "Open Data File" ? file : xml;
-                        Click(dialog, "ok");
+                        ((Autodesk.Gis.Map.Shared.Controls.CommonFileDetailDialog)dialog).FileName = browse ? ascii : dialog.Text == "Open Data File" ? file : xml;
+                        if (!browse)
+                        {
+                            Click(dialog, "ok");
+                            break;
+                        }
+                        // Return in the open format list takes the entry; then Return presses OK.
+                        ComboBox formats = All(dialog).OfType<ComboBox>().Single();
+                        formats.Focus();
+                        formats.DroppedDown = true;
+                        Press(formats, Keys.Down);
+                        Press(formats, Keys.Return);
+                        pickerKept = dialog.DialogResult == DialogResult.None && !formats.DroppedDown;
+                        Press(formats, Keys.Return);
                         break;
                     case "AsciiImportUI":
-                        Field<TextBox>(dialog, "txtFileLocation").Text = ascii;
+                        if (browse)
+                            Pointer.Click(dialog, Field<Button>(dialog, "btnBrowse"));
+                        else
+                            Field<TextBox>(dialog, "txtFileLocation").Text = ascii;
                         Field<ComboBox>(dialog, "cboFormat").SelectedItem = Field<ComboBox>(dialog, "cboFormat").Items.Cast<Autodesk.Gis.Map.Survey.ImportExport.SvIoFormat>().First(f => f.Name == "PNEZDC");
                         Field<ComboBox>(dialog, "cboCoordSys").Text = "UTM84-32N";
                         Field<Button>(dialog, "btnOk").PerformClick();
+                        accepted = dialog.DialogResult == DialogResult.OK;
                         break;
                     case "ExportUI":
                         // The file name as the grid's file editor sets it; the project checked in the tree.
@@ -133,6 +152,24 @@ public class SurveyPanelTests
             DataGridView grid = Application.OpenForms.Cast<Form>().Where(f => f.Visible).SelectMany(All).OfType<DataGridView>().Single();
             points = Enumerable.Range(0, grid.RowCount).Select(r => grid["Name", r].Value + " " + grid["Description", r].Value + grid["Code", r].Value).ToArray();
         };
+        // With the store's node selected, a right-click on the project Site opens its menu (under Mono the menu opens before the
+        // tree's click selects the node), one on the store's node while it is up the store's, one on Site again Site's, whose
+        // New Point Group adds a group to it; Site's Import ASCII picks its file in the file dialog.
+        Action rightClicks = () =>
+        {
+            CustomTreeView tree = All(panel).OfType<CustomTreeView>().First();
+            tree.SelectedNode = tree.Nodes[0];
+            ToolStripMenuItem newObject = Field<ToolStripMenuItem>(panel, "tsmrNewObject");
+            RightClick(panel, @"Survey Data File\Site");
+            menus.Add(newObject.Text);
+            RightClick(panel, "Survey Data File");
+            menus.Add(newObject.Text);
+            Choose(RightClick(panel, @"Survey Data File\Site"), newObject);
+            browse = true;
+            Choose(RightClick(panel, @"Survey Data File\Site"), Field<ToolStripMenuItem>(panel, "tsmrImportAscii"));
+            browse = false;
+            shown = Application.OpenForms.Cast<Form>().Where(f => f.Visible).Select(f => f.Text).ToArray();
+        };
         // The store disconnected (its command runs), then opened again and the file's point group zoomed to in a drawing in LL84.
         double[] projectView = null;
         Action disconnect = () =>
@@ -150,12 +187,29 @@ public class SurveyPanelTests
             Field<ToolStripMenuItem>(panel, "tsmrZoomTo").PerformClick();
         };
         Application.Idle += drive;
+        // What a window's handler throws (Mono passes it to the application's handler, the CAD program ends).
+        Exception thrown = null;
+        System.Threading.ThreadExceptionEventHandler onThrow = (s, e) => thrown = thrown ?? e.Exception;
+        Application.ThreadException += onThrow;
         var output = new StringWriter();
+        // A desktop's window manager, under which Mono's Form.Close leaves a window shown in a dialog (the import's progress
+        // window) on the screen once another modal dialog was opened there; it is up once it activates a window.
+        var windowManager = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("jwm") { UseShellExecute = false, RedirectStandardError = true });
+        windowManager.BeginErrorReadLine();
+        using (var probe = new Form())
+        {
+            bool active = false;
+            probe.Activated += (s, e) => active = true;
+            probe.Show();
+            for (var clock = System.Diagnostics.Stopwatch.StartNew(); !active && clock.Elapsed.TotalSeconds < 20; System.Threading.Thread.Sleep(10))
+                Application.DoEvents();
+        }
         try
         {
-            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location, typeof(Autodesk.Gis.Map.DataGrid.UI.GridApp).Assembly.Location }, new Script(new[] { steps, table, disconnect, reopen }, "MAPSURVEYPANEL", "STEP", "", "STEP", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
+            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location, typeof(Autodesk.Gis.Map.DataGrid.UI.GridApp).Assembly.Location }, new Script(new[] { steps, table, rightClicks, disconnect, reopen }, "MAPSURVEYPANEL", "STEP", "", "STEP", "STEP", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
                 "MAPSURVEYZOOMTOPROJECT", Store(file), "1", "N", "STEP", "STEP", "CLOSEPANE"), output); }
-            finally { Application.Idle -= drive; }
+            finally { Application.Idle -= drive; Application.ThreadException -= onThrow; windowManager.Kill(); }
+            Assert.Null(thrown);
             Assert.DoesNotContain("Failed to", output.ToString());
             Assert.DoesNotContain("; error", output.ToString());
             Assert.Contains("SurveyErrorMessage=The folder '" + missing + "' does not exist.", output.ToString());
@@ -169,6 +223,13 @@ public class SurveyPanelTests
             // The store's own (ungrouped) points: its point file's two.
             Assert.Equal(2, ((SurveyEngine)typeof(SurveyManagerPanel).GetProperty("ActiveSurveyEngine", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(panel)).UnclassifiedPoints.Count);
             Assert.Contains(@"Survey Data File\Site\Control", Nodes(tree.Nodes).Select(n => n.FullPath));
+            Func<string, string> text = Autodesk.Gis.Map.Survey.Resources.LocalizedStrings.GetString;
+            Assert.Equal(new[] { text("RckNewPointGroup"), text("RckNewProject") }, menus);
+            Assert.Contains(Nodes(tree.Nodes), n => n.Parent != null && n.Parent.FullPath == @"Survey Data File\Site" && n.Text.StartsWith("PointGroup"));
+            Assert.True(pickerKept, "Return in the open format list closed the file dialog");
+            // The import done, its progress window is gone.
+            Assert.True(accepted);
+            Assert.DoesNotContain(text("SetupCoordSysTitle"), shown);
             var exported = System.Xml.Linq.XDocument.Load(export).Root;
             System.Xml.Linq.XNamespace ns = "http://www.landxml.org/schema/LandXML-1.2";
             Assert.Equal("Site", (string)exported.Element(ns + "Project").Attribute("name"));
@@ -188,6 +249,37 @@ public class SurveyPanelTests
             Assert.Equal(49.653712, view.CenterPoint.Y, 6);
         }
         finally { Directory.Delete(dir, true); }
+    }
+
+    /// <summary>A right-click (the right button pressed and let go) on the tree's node; the panel's menu.</summary>
+    static ContextMenuStrip RightClick(SurveyManagerPanel panel, string path)
+    {
+        CustomTreeView tree = All(panel).OfType<CustomTreeView>().First();
+        System.Drawing.Rectangle node = Nodes(tree.Nodes).First(n => n.FullPath == path).Bounds;
+        var at = new System.Drawing.Point(node.X + node.Width / 2, node.Y + node.Height / 2);
+        Pointer.Send(tree, 0x204, 2, at);
+        Pointer.Send(tree, 0x205, 0, at);
+        return Field<ContextMenuStrip>(panel, "cmsRightClick");
+    }
+
+    /// <summary>The pointer moves onto the menu's item and clicks it.</summary>
+    static void Choose(ContextMenuStrip menu, ToolStripItem item)
+    {
+        var at = new System.Drawing.Point(item.Bounds.X + item.Width / 2, item.Bounds.Y + item.Height / 2);
+        Pointer.Send(menu, 0x200, 0, at);
+        Pointer.Click(menu, menu.PointToScreen(at));
+    }
+
+    static readonly MethodInfo WndProc = typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance);
+
+    /// <summary>A key pressed on the focused control, as the message loop hands it on: to the control's and the dialog's
+    /// keys first (an Accept button's Return), then to the control if none took it.</summary>
+    static void Press(Control control, Keys key)
+    {
+        Message down = Message.Create(control.Handle, 0x100, (IntPtr)(int)key, IntPtr.Zero);
+        if (control.PreProcessControlMessage(ref down) != PreProcessControlState.MessageProcessed)
+            WndProc.Invoke(control, new object[] { down });
+        Application.DoEvents();
     }
 
     static void Click(Form dialog, string name)

@@ -783,14 +783,6 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             }
         }
 
-        /*************************************************************
-         * Represents a method handling ContextMenuStrip Closing event
-         *************************************************************/
-        private void cmsRightClick_Closing(object sender, ToolStripDropDownClosingEventArgs e)
-        {
-            this.cmsRightClickTooltips.Clear();
-        }
-
         #endregion 
 
     }

@@ -37,6 +37,8 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             if (sn == null || ActiveSurveyEngine == null)
                 return;
 
+            // Cleared here: under Mono the menu shown before may close after this one opens.
+            cmsRightClickTooltips.Clear();
             cmsRightClickTooltips.Add(tsmrHelp, LocalizedStrings.GetString("ttSurveyHelp"));
 
             SurveyTreeElement ste = sn.Tag as SurveyTreeElement;
@@ -125,8 +127,8 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
 
         private void trSurvey_NodeMouseClick(object sender, TreeNodeMouseClickEventArgs e)
         {
-            // A right click does not select a node by default, so the node is selected here before
-            // the menu's Opening handler reads SelectedNode.
+            // A right click does not select a node by default; trSurvey_MouseDown selects it on the
+            // press, before the menu's Opening handler reads SelectedNode.
             trSurvey.SelectedNode = e.Node;
             tsTable.Enabled = (trSurvey.SelectedNode == null) ? false : true;
         }
@@ -471,9 +473,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             tsmrDeleteAllPoints.Enabled &= !isReadOnlySurveyDataStore;
             tsmrPaste.Enabled &= !isReadOnlySurveyDataStore;
 
-            // Tooltips are added after the enabled states are final. The Add calls repeat on every
-            // opening, so they depend on how cmsRightClickTooltips handles an item it already
-            // holds.
+            // Tooltips are added after the enabled states are final.
             ConstructRightClickMenuTooltips(sender);
         }
 

@@ -999,6 +999,11 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
         {
             // Close any possible tooltip if exists
             CloseToolTip(true); 
+
+            // A right click selects the node it is on here, as under Mono the node's menu opens
+            // before NodeMouseClick.
+            if (e.Button == MouseButtons.Right && trSurvey.GetNodeAt(e.Location) != null)
+                trSurvey.SelectedNode = trSurvey.GetNodeAt(e.Location);
             
             /// Check for left button down
             dragBoxFromMouseDown = Rectangle.Empty;

@@ -186,7 +186,6 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             this.cmsRightClick.RenderMode = ToolStripRenderMode.System;
             this.cmsRightClick.Size = new System.Drawing.Size(170, 364);
             this.cmsRightClick.Opening += new System.ComponentModel.CancelEventHandler(this.cmsRightClick_Opening);
-            this.cmsRightClick.Closing += new ToolStripDropDownClosingEventHandler(this.cmsRightClick_Closing);
             this.cmsRightClick.MouseLeave += new System.EventHandler(this.cmsRightClick_MouseLeave);
             // 
             // tsmrShowPointTable

@@ -105,7 +105,9 @@ namespace Autodesk.Gis.Map.UI
         {
             if (window != null)
             {
-                window.Close();
+                // Disposed, not closed: under Mono with a window manager, Close leaves a window shown in a dialog on the
+                // screen once another modal dialog has been opened there (the import's file picker).
+                window.Dispose();
                 window = null;
             }
         }
