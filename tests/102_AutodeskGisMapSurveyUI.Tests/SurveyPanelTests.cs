@@ -19,8 +19,11 @@ using Xunit;
 // writes that project to a LandXML file and its table button shows its points in 008's grid palette; the
 // tree's right-clicks give each node its menu, and the project's Import ASCII through the file dialog leaves
 // no progress window; then, on the command line, a point is made in the first project (MAPSURVEYCREATEPOINT) and the view
-// zoomed to it (MAPSURVEYZOOMTOPROJECT); last the store (whose groups hold points) is disconnected and opened
-// again, and the panel's Zoom To on the file's point group centres the drawing (in LL84) on its point.
+// zoomed to it (MAPSURVEYZOOMTOPROJECT); the first project's point group's menu makes a point (Create New Point, shown in
+// 008's view of the group) and starts a COGO point, the project's Properties stores a value typed in its dialog, Tools >
+// Input runs during a command and without one, and the group's Remove All Points deletes its points; last the store
+// (whose groups hold points) is disconnected and opened again, and the panel's Zoom To on the file's point group
+// centres the drawing (in LL84) on its point.
 public class SurveyPanelTests
 {
     static IEnumerable<Control> All(Control c) { return c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x))); }
@@ -111,6 +114,18 @@ public class SurveyPanelTests
                         Field<Button>(dialog, "btnOk").PerformClick();
                         accepted = dialog.DialogResult == DialogResult.OK;
                         break;
+                    case "SurveyObjEditor":
+                        // The project's Description typed into its row (Enter takes it), then OK.
+                        PropertyGrid properties = All(dialog).OfType<PropertyGrid>().Single();
+                        GridItem root = properties.SelectedGridItem;
+                        while (root.Parent != null)
+                            root = root.Parent;
+                        properties.SelectedGridItem = root.GridItems.Cast<GridItem>().SelectMany(c => c.GridItems.Cast<GridItem>()).First(i => i.Label == "Description");
+                        TextBox value = All(properties).OfType<TextBox>().Single(t => t.Visible);
+                        value.Text = "North lot";
+                        Press(value, Keys.Return);
+                        Pointer.Click(dialog, All(dialog).OfType<Button>().Single(b => b.Text == "OK"));
+                        break;
                     case "ExportUI":
                         // The file name as the grid's file editor sets it; the project checked in the tree.
                         object settings = Field<object>(dialog, "exposeSettings");
@@ -170,6 +185,22 @@ public class SurveyPanelTests
             browse = false;
             shown = Application.OpenForms.Cast<Form>().Where(f => f.Visible).Select(f => f.Text).ToArray();
         };
+        // Lot 4's point group: Create New Point (its point typed at the prompt), shown in 008's view of the group; Lot 4's
+        // Properties; Create COGO Point, during whose prompt Tools > Input sends the COGO command transparently; Tools > Input
+        // with no command running; the group's Remove All Points (Yes typed at its question).
+        string group = @"Survey Data File\Lot 4\PointGroup 1";
+        string[] groupView = null, groupPoints = null;
+        Action newPoint = () => Choose(RightClick(panel, group), Field<ToolStripMenuItem>(panel, "tsmrCreateNewPoint"));
+        Action cogoPoint = () =>
+        {
+            DataGridView grid = Application.OpenForms.Cast<Form>().Where(f => f.Visible).SelectMany(All).OfType<DataGridView>().Single();
+            groupView = Enumerable.Range(0, grid.RowCount).Select(r => Convert.ToString(grid["ObjectId", r].Value)).ToArray();
+            groupPoints = ((SurveyPointGroup)Element(panel, group)).Points.Cast<SurveyPoint>().Where(p => groupView.Contains(p.ObjectId.ToString())).Select(p => p.X + " " + p.Y + " " + p.Z).ToArray();
+            Choose(RightClick(panel, @"Survey Data File\Lot 4"), Field<ToolStripMenuItem>(panel, "tsmrProperties"));
+            Choose(RightClick(panel, group), Field<ToolStripMenuItem>(panel, "tsmrCreateCOGOPoint"));
+        };
+        Action input = () => Field<ToolStripMenuItem>(panel, "tsmCOGOInput").PerformClick();
+        Action removeAll = () => Choose(RightClick(panel, group + @"\<points>"), Field<ToolStripMenuItem>(panel, "tsmrDeleteAllPoints"));
         // The store disconnected (its command runs), then opened again and the file's point group zoomed to in a drawing in LL84.
         double[] projectView = null;
         Action disconnect = () =>
@@ -206,8 +237,8 @@ public class SurveyPanelTests
         }
         try
         {
-            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location, typeof(Autodesk.Gis.Map.DataGrid.UI.GridApp).Assembly.Location }, new Script(new[] { steps, table, rightClicks, disconnect, reopen }, "MAPSURVEYPANEL", "STEP", "", "STEP", "STEP", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
-                "MAPSURVEYZOOMTOPROJECT", Store(file), "1", "N", "STEP", "STEP", "CLOSEPANE"), output); }
+            try { Host.Run(new[] { typeof(SurveyEngine).Assembly.Location, typeof(Autodesk.Gis.Map.DataGrid.UI.GridApp).Assembly.Location }, new Script(new[] { steps, table, rightClicks, newPoint, cogoPoint, input, input, removeAll, disconnect, reopen }, "MAPSURVEYPANEL", "STEP", "", "STEP", "STEP", "MAPSURVEYCREATEPOINT", Store(file), "-1", "1", "-1", "500210,5500130,99",
+                "MAPSURVEYZOOMTOPROJECT", Store(file), "1", "N", "STEP", "500300,5500300,50", "STEP", "STEP", "STEP", "", "STEP", "1001", "STEP", "STEP", "CLOSEPANE"), output); }
             finally { Application.Idle -= drive; Application.ThreadException -= onThrow; windowManager.Kill(); }
             Assert.Null(thrown);
             Assert.DoesNotContain("Failed to", output.ToString());
@@ -247,8 +278,22 @@ public class SurveyPanelTests
             var view = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor.GetCurrentView();
             Assert.Equal(9.002909, view.CenterPoint.X, 6);
             Assert.Equal(49.653712, view.CenterPoint.Y, 6);
+            // The group's view shows its one point, made where it was typed; the project's Description is in the store read
+            // again; Tools > Input sent the COGO command alone during a command (CMDACTIVE), and MAPSURVEYCREATEPOINT with none.
+            Assert.Single(groupView);
+            Assert.Equal(new[] { "500300 5500300 50" }, groupPoints);
+            Assert.Equal("North lot", ((SurveyProject)Element(panel, @"Survey Data File\Lot 4")).Description);
+            Assert.Contains("Command: '_mapcogofunction", output.ToString());
+            Assert.Equal(3, System.Text.RegularExpressions.Regex.Matches(output.ToString(), "Command: _MAPSURVEYCREATEPOINT").Count);
         }
         finally { Directory.Delete(dir, true); }
+    }
+
+    /// <summary>The survey object of the tree's node.</summary>
+    static object Element(SurveyManagerPanel panel, string path)
+    {
+        object tag = Nodes(All(panel).OfType<CustomTreeView>().First().Nodes).First(n => n.FullPath == path).Tag;
+        return tag.GetType().GetProperty("BaseObject").GetValue(tag);
     }
 
     /// <summary>A right-click (the right button pressed and let go) on the tree's node; the panel's menu.</summary>

@@ -283,11 +283,22 @@ namespace Autodesk.Gis.Map.Shared
                 return 1;
             }
 
-            [DllImport("user32.dll")]
-            public static extern IntPtr SetFocus(IntPtr hWnd);
+            /// <summary>Gives the window the focus, from the window itself (it belongs to this process).</summary>
+            public static bool SetFocus(IntPtr hWnd)
+            {
+                Control control = Control.FromHandle(hWnd);
+                return control != null && control.Focus();
+            }
 
-            [DllImport("user32.dll")]
-            public static extern bool UpdateWindow(IntPtr hWnd);
+            /// <summary>Paints what is invalid in the window now, from the window itself.</summary>
+            public static bool UpdateWindow(IntPtr hWnd)
+            {
+                Control control = Control.FromHandle(hWnd);
+                if (control == null)
+                    return false;
+                control.Update();
+                return true;
+            }
 
             /// <summary>The window's bounds on the screen, from the window itself (it belongs to this process).</summary>
             public static bool GetWindowRect(HandleRef hWnd, ref Rectangle rect)

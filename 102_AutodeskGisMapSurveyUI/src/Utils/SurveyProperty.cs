@@ -359,8 +359,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils
           if (attr != null)
           {
             // ReadOnlyAttribute exposes no setter, so its private field is changed through
-            // reflection.
-            FieldInfo fi = attr.GetType().GetField("isReadOnly", BindingFlags.NonPublic | BindingFlags.Instance);
+            // reflection (Mono's is the property's backing field).
+            FieldInfo fi = attr.GetType().GetField("isReadOnly", BindingFlags.NonPublic | BindingFlags.Instance)
+              ?? attr.GetType().GetField("<IsReadOnly>k__BackingField", BindingFlags.NonPublic | BindingFlags.Instance);
             fi.SetValue(attr, isReadOnly, BindingFlags.NonPublic | BindingFlags.Instance, null, null);
 
             // Nested ISurveyBase values are switched recursively, but only when their property

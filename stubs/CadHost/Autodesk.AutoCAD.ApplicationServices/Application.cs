@@ -36,11 +36,14 @@ namespace Autodesk.AutoCAD.ApplicationServices
         /// <summary>Help has no viewer in the console host: the request is shown.</summary>
         public static void InvokeHelp(string helpFile, string helpTopic) { CadHost.Host.Show("Help: " + helpFile + " " + helpTopic); }
 
-        /// <summary>VIEWSIZE is the height of the active drawing's view; the others are kept by name.</summary>
+        /// <summary>VIEWSIZE is the height of the active drawing's view, CMDACTIVE 1 while a command runs (else 0);
+        /// the others are kept by name.</summary>
         public static object GetSystemVariable(string name)
         {
             if (string.Equals(name, "VIEWSIZE", StringComparison.OrdinalIgnoreCase))
                 return DocumentManager.MdiActiveDocument.Editor.GetCurrentView().Height;
+            if (string.Equals(name, "CMDACTIVE", StringComparison.OrdinalIgnoreCase))
+                return (short)(CadHost.Host.CommandInProgress.Length > 0 ? 1 : 0);
             return Runtime.SystemObjects.Variables[name].Value;
         }
 
