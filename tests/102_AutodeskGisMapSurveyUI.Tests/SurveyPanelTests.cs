@@ -285,6 +285,8 @@ public class SurveyPanelTests
             Assert.Equal("North lot", ((SurveyProject)Element(panel, @"Survey Data File\Lot 4")).Description);
             Assert.Contains("Command: '_mapcogofunction", output.ToString());
             Assert.Equal(3, System.Text.RegularExpressions.Regex.Matches(output.ToString(), "Command: _MAPSURVEYCREATEPOINT").Count);
+            // Only the COGO point's and Input's point prompts take the COGO function (Create New Point's takes the point).
+            Assert.Equal(2, System.Text.RegularExpressions.Regex.Matches(output.ToString(), "Pick the new point:'_mapcogofunction").Count);
         }
         finally { Directory.Delete(dir, true); }
     }

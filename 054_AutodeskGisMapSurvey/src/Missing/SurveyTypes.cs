@@ -25,7 +25,8 @@ namespace Autodesk.Gis.Map.Survey
     public enum SurveyEngineCOGOOperationType
     {
         None,
-        NewPoint,
+        // A new point is made by the create-point command alone, with no COGO function after it.
+        NewPoint = None,
         COGOPoint,
         CGO,
         Inverse,
