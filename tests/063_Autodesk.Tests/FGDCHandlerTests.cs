@@ -272,4 +272,40 @@ public class FGDCHandlerTests
         Assert.Empty(unsaved);
         Assert.Equal("0.5", Text(metadata, "spref/horizsys/geograph/latres"));
     }
+
+    /// <summary>No to the citation dialog's unsaved-changes question (on Cancel after an edit), asked once, keeps the dialog
+    /// usable with its edits: Return in a box then saves them.</summary>
+    [Fact]
+    public void NoToTheUnsavedChangesQuestionKeepsTheDialogUsable()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+        int asked = 0;
+        bool saved = false;
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            EditInDialog(Show(editor, 0), "citeinfo", "FGDCCitationinfoEditor", form =>
+            {
+                Func<string, Control> named = name => MetadataTestSupport.All(form).Single(c => c.Name == name);
+                named("textBoxEdition").Text = "2nd";
+                var no = new Timer { Interval = 200 };
+                no.Tick += (s, e) =>
+                {
+                    Form box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm" && f.Visible);
+                    if (box != null && ++asked > 0) MetadataTestSupport.All(box).OfType<Button>().Single(b => b.Text == "No").PerformClick();
+                };
+                no.Start();
+                ((Button)named("_btnCancel")).PerformClick();
+                no.Stop();
+                named("textBoxTitle").Text = "Parcels 2";
+                named("textBoxTitle").Focus();
+                DialogKeys.Press(named("textBoxTitle"), Keys.Return);
+                saved = !form.Visible;
+            });
+        }
+        Assert.Equal(1, asked);
+        Assert.True(saved, "Return did not save");
+        Assert.Equal("2nd Parcels 2", Text(metadata, "idinfo/citation/citeinfo/edition") + " " + Text(metadata, "idinfo/citation/citeinfo/title"));
+    }
 }

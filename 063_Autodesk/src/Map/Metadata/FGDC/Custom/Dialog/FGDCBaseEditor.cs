@@ -111,9 +111,9 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
         /// <param name="e">Data</param>
         private void _btnCancel_Click(object sender, EventArgs e)
         {
-            // Clearing the flag sends this close through the unsaved-changes check.
+            // The button's DialogResult closes the dialog through the unsaved-changes check (Mono closes it as the
+            // result is set: a Close here asked again after No, and the dialog stayed disabled under the second question).
             _IsSaved = false;
-            this.Close();
         }
 
         /// <summary>
