@@ -570,7 +570,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 // this class from its schema.
                 ComboType.SelectedIndexChanged -= ComboType_SelectedIndexChanged;
                 ComboType.DataSource = SchemaEditorForm.ProviderCapabilities.ClassTypeTable;
-                ComboType.SelectedValue = type;
+                ComboType.SelectedValue = (int)type;
                 ComboType.SelectedIndexChanged += ComboType_SelectedIndexChanged;
             }
             {

@@ -140,7 +140,8 @@ namespace OSGeo.FDO.Schema
                     writer.WriteStartElement("xs:complexType");
                     writer.WriteAttribute("name", c.Name + "Type");
                     writer.WriteAttribute("abstract", c.IsAbstract ? "true" : "false");
-                    if (c is FeatureClass fc && fc.GeometryProperty != null) writer.WriteAttribute("fdo:geometryName", fc.GeometryProperty.Name);
+                    // Marks a feature class (empty where it has no geometry), as the reader knows one.
+                    if (c is FeatureClass fc) writer.WriteAttribute("fdo:geometryName", fc.GeometryProperty?.Name ?? "");
                     writer.WriteStartElement("xs:sequence");
                     foreach (var p in c.Properties)
                     {

@@ -9,6 +9,7 @@ using Autodesk.GeoSpatialManager.GMSchemaEditor;
 using OSGeo.FDO.ClientServices;
 using OSGeo.FDO.Commands;
 using OSGeo.FDO.Commands.DataStore;
+using OSGeo.FDO.Commands.Feature;
 using OSGeo.FDO.Commands.Schema;
 using OSGeo.FDO.Connections;
 using OSGeo.FDO.Schema;
@@ -45,6 +46,7 @@ public class SchemaEditorTests
         cls.Properties.Add(geom);
         cls.GeometryProperty = geom;
         schema.Classes.Add(cls);
+        schema.Classes.Add(new OSGeo.FDO.Schema.FeatureClass("Notes", "no geometry"));
         var apply = (IApplySchema)conn.CreateCommand(CommandType.CommandType_ApplySchema);
         apply.FeatureSchema = schema;
         apply.Execute();
@@ -315,20 +317,40 @@ public class SchemaEditorTests
         }
     }
 
+    /// <summary>The existing feature class's description and a property's, edited in their panels, are stored with its
+    /// features kept; the data store exported then (a feature class without geometry too) is imported into another with
+    /// the classes' types and the descriptions.</summary>
     [Fact]
     public void SchemasExportedToXmlAreImportedIntoAnotherDataStore()
     {
         IConnection source = MakeStore(Path.Combine(Path.GetTempPath(), "gm-" + Guid.NewGuid().ToString("N") + ".sdf"));
+        for (int i = 0; i < 2; i++)
+        {
+            var insert = (IInsert)source.CreateCommand(CommandType.CommandType_Insert);
+            insert.SetFeatureClassName("Land:Parcels");
+            insert.Execute().Close();
+        }
         string targetFile = Path.Combine(Path.GetTempPath(), "gm-" + Guid.NewGuid().ToString("N") + ".sdf");
         IConnection target = MakeStore(targetFile, false);
         string xml = Path.Combine(Path.GetTempPath(), "gm-" + Guid.NewGuid().ToString("N") + ".xml");
         // Export (the Save Schema button's file dialog answered with the file): the whole data store.
         Edit(source, form =>
         {
+            foreach (string[] path in new[] { new[] { "Land", "Parcels" }, new[] { "Land", "Parcels", "Area" } })
+            {
+                Select(form, Node(form, path));
+                Field<TextBox>(Panel(form), "EditDescription").Text = "edited " + path.Last();
+                Click(Panel(form).AcceptButton);
+            }
             Select(form, Field<TreeView>(form, "treeViewSchemas").Nodes[0]);
             typeof(SchemaEditorForm).GetMethod("ExportSchemasToXml", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { xml });
             Click(Field<Button>(form, "okButton"));
         });
+        Assert.IsType<OSGeo.FDO.Schema.FeatureClass>(Described(source).Classes["Parcels"]);
+        var select = (ISelect)source.CreateCommand(CommandType.CommandType_Select);
+        select.SetFeatureClassName("Land:Parcels");
+        IFeatureReader features = select.Execute();
+        Assert.True(features.ReadNext() && features.ReadNext() && !features.ReadNext(), "the features are gone");
         // Import as the Load Schema button's action does once its file dialog is answered with the
         // file (the dialog itself is left out), then OK.
         Edit(target, form =>
@@ -349,9 +371,10 @@ public class SchemaEditorTests
         reopened.ConnectionString = "File=" + copy;
         reopened.Open();
         ClassDefinition parcels = Described(reopened).Classes["Parcels"];
+        Assert.Equal(new[] { ClassType.ClassType_FeatureClass, ClassType.ClassType_FeatureClass }, Described(reopened).Classes.Cast<ClassDefinition>().Select(c => c.ClassType).ToArray());
         Assert.Equal(new[] { "ID", "Name", "Area", "Geometry" }, parcels.Properties.Cast<PropertyDefinition>().Select(p => p.Name).ToArray());
-        Assert.Equal("land parcels", parcels.Description);
-        Assert.Equal(new[] { "", "", "area m2", "outline" }, parcels.Properties.Cast<PropertyDefinition>().Select(p => p.Description).ToArray());
+        Assert.Equal("edited Parcels", parcels.Description);
+        Assert.Equal(new[] { "", "", "edited Area", "outline" }, parcels.Properties.Cast<PropertyDefinition>().Select(p => p.Description).ToArray());
         Assert.Equal("ID", parcels.IdentityProperties[0].Name);
         Assert.Equal(40, ((DataPropertyDefinition)parcels.Properties[1]).Length);
         var list = (PropertyValueConstraintList)((DataPropertyDefinition)parcels.Properties["Name"]).ValueConstraint;
@@ -378,8 +401,8 @@ public class SchemaEditorTests
             after = schema.Children.Cast<Item>().Select(i => i.Name).ToArray();
             form.Close();
         });
-        Assert.Equal(new[] { "Parcels", "Class1" }, before);
-        Assert.Equal(new[] { "Parcels" }, after);
+        Assert.Equal(new[] { "Parcels", "Notes", "Class1" }, before);
+        Assert.Equal(new[] { "Parcels", "Notes" }, after);
     }
 
     /// <summary>The Oracle data store dialog as the add-on opens it, and the coordinate system picker its button opens,
