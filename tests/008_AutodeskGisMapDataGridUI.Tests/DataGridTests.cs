@@ -283,7 +283,7 @@ public class DataGridTests
     }
 
     // Zoom to (the top strip's button, clicked with the pointer where it shows: off, then on with Oak Lane and Oakwood
-    // selected) and the cell menu's Zoom to (on Mill Road) set the drawing's view (square) on those rows' parcels; the cell
+    // selected) and the cell menu's Zoom to (on Mill Road) set the drawing's view (at the display's proportions) on those rows' parcels; the cell
     // menu's Zoom to on one well centres the view on it, the wells' extent around it (as the survey's zoom to a point).
     [Fact]
     public void ZoomToShowsTheSelectedRowsFeatures()
@@ -314,9 +314,9 @@ public class DataGridTests
         }, () => AddLots());
         Run("+MapDataGrid\n\n\n\nWells\n", form => Choose(RightClick(form, Grid(form).Columns["Name"].Index, Array.IndexOf(Column(form, "Name"), "W1")), "Zoom to"),
             () => AddLots("Wells", "Wells"));
-        Assert.Equal(new[] { 30.0, 20, 60, 60 }, views[0]);
-        Assert.Equal(new[] { 25.0, 2.5, 10, 10 }, views[1]);
-        Assert.Equal(new[] { 10.0, 20, 80, 80 }, View());
+        Assert.Equal(new[] { 30.0, 20, 60, 45 }, views[0]);
+        Assert.Equal(new[] { 25.0, 2.5, 10, 7.5 }, views[1]);
+        Assert.Equal(new[] { 10.0, 20, 80 * (4 / 3.0), 80 }, View());
     }
 
     static string[] Shown(ContextMenuStrip menu)
@@ -369,7 +369,7 @@ public class DataGridTests
             Assert.Equal(3, grid.SelectedRows.Count);
         }, () => AddLots(), csv + "\n");
         Assert.Equal(new[] { "Oak Lane", "Oakwood" }, selected);
-        Assert.Equal(new[] { 30.0, 20, 60, 60 }, view);
+        Assert.Equal(new[] { 30.0, 20, 60, 45 }, view);
         Assert.Equal(new[] { "ID,Name,Area", "1,Oak Lane,120.5", "3,Oakwood,300" }, File.ReadAllLines(csv));
 
         // The survey opened on a copy of site (its engine names the store after the file): P2, in no group, is copied and

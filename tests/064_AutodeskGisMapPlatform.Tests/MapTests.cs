@@ -122,9 +122,10 @@ public class MapTests
     }
 
     // Valves on one row, 39.75 apart (1000,2000 and 1039.75,2000), labelled with their names 10 points high: a zoom to their
-    // layer fits them into the drawing's view, which keeps its proportions (1024 x 768: 39.75 x 29.8125, the display's
+    // layer fits them into the drawing's view at the display's proportions (1024 x 768: 39.75 x 29.8125, the display's
     // edges at the valves), so that the view's scale is 29.8125 / (768 × 0.0254 / 96) = 1:146.7 and each valve's label
-    // is found at its screen point; a zoom to one point after it keeps the view's size.
+    // is found at its screen point; a zoom to one point after it keeps the view's size. The view before is a box without
+    // height, as 124's Zoom to row on an east-west leg sets it.
     [Fact]
     public void AZoomToFeaturesOnOneRowFitsThemIntoTheViewsProportions()
     {
@@ -163,7 +164,7 @@ public class MapTests
         InDrawing(() =>
         {
             Editor editor = Application.DocumentManager.MdiActiveDocument.Editor;
-            editor.SetCurrentView(new ViewTableRecord { CenterPoint = new Point2d(0, 0), Width = 1024, Height = 768 });
+            editor.SetCurrentView(new ViewTableRecord { CenterPoint = new Point2d(0, 0), Width = 550 });
             AcMapLayer layer = AcMapLayer.Create(definition, Resources);
             AcMapMap.GetCurrentMap().GetLayers().Add(layer);
             layer.ZoomToLayer();

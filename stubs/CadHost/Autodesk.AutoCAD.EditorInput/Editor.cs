@@ -289,12 +289,24 @@ namespace Autodesk.AutoCAD.EditorInput
         public void UpdateScreen() { }
 
         private ObjectId[] implied = new ObjectId[0];
-        private ViewTableRecord view = new ViewTableRecord { Height = 100, Width = 100 };
+        private ViewTableRecord view = Fitted(new ViewTableRecord { Height = 100 });
 
         public ViewTableRecord GetCurrentView() { return view; }
 
-        /// <summary>The console host has no screen: the view is only kept.</summary>
-        public void SetCurrentView(ViewTableRecord value) { view = value; }
+        /// <summary>The console host has no screen: the view is kept as the display shows it.</summary>
+        public void SetCurrentView(ViewTableRecord value) { view = Fitted(value); }
+
+        /// <summary>The view at the display's proportions around the one asked for (a side of 0 follows the other).</summary>
+        private static ViewTableRecord Fitted(ViewTableRecord value)
+        {
+            System.Drawing.Size display = new GraphicsSystem.Manager().DisplaySize;
+            double proportion = (double)display.Width / display.Height;
+            if (value.Width < value.Height * proportion)
+                value.Width = value.Height * proportion;
+            else
+                value.Height = value.Width / proportion;
+            return value;
+        }
 
         /// <summary>The pickfirst selection: what was selected before the command started.</summary>
         public PromptSelectionResult SelectImplied()

@@ -5,7 +5,9 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.Linq;
 using System.Windows.Forms;
+using System.Xml.Linq;
 
 namespace Autodesk.AutoCAD.Windows
 {
@@ -58,7 +60,12 @@ namespace Autodesk.Internal.Windows
                 FormBorderStyle = FormBorderStyle.None, ShowInTaskbar = false, StartPosition = FormStartPosition.Manual,
                 Location = new Point(x, y), AutoSize = true, AutoSizeMode = AutoSizeMode.GrowAndShrink, BackColor = SystemColors.Info
             };
-            window.Controls.Add(new Label { Text = Convert.ToString(Content ?? ContentSource), AutoSize = true, Padding = new Padding(4) });
+            string text = Convert.ToString(Content ?? ContentSource);
+            // Content written as XAML (WPF does not run here) shows the text of its TextBlocks, one a line.
+            XNamespace xaml = "http://schemas.microsoft.com/winfx/2006/xaml/presentation";
+            if (text.Contains(xaml.NamespaceName))
+                text = string.Join(Environment.NewLine, XElement.Parse(text).Descendants(xaml + "TextBlock").Select(e => (string)e.Attribute("Text") ?? e.Value));
+            window.Controls.Add(new Label { Text = text, AutoSize = true, Padding = new Padding(4) });
             window.Show();
         }
 

@@ -322,13 +322,12 @@ namespace MapHost
             Editor editor = Application.DocumentManager.MdiActiveDocument.Editor;
             ViewTableRecord view = editor.GetCurrentView();
             view.CenterPoint = new Autodesk.AutoCAD.Geometry.Point2d((extent.LowerLeft.X + extent.UpperRight.X) / 2, (extent.LowerLeft.Y + extent.UpperRight.Y) / 2);
-            // The extent is fitted into the view, which keeps its proportions; one without size (one point) is
-            // centred at the view's size.
-            double proportion = view.Width / view.Height, width = Math.Max(extent.GetWidth(), extent.GetHeight() * proportion);
-            if (width > 0)
+            // The view is set on the extent (CadHost fits it into the display's proportions); one without size (one
+            // point) is centred at the view's size.
+            if (extent.GetWidth() > 0 || extent.GetHeight() > 0)
             {
-                view.Width = width;
-                view.Height = width / proportion;
+                view.Width = extent.GetWidth();
+                view.Height = extent.GetHeight();
             }
             editor.SetCurrentView(view);
         }
