@@ -211,6 +211,9 @@ namespace Autodesk.AutoCAD.Customization
 			MenuAccelerator newAccelerator = new MenuAccelerator(newMenuMacro, mCUIFile.MenuGroup, insertIndex);
 			TreeNode newNode = new CUIShortcutKeyNode(newAccelerator, mCUIFile);
 			Nodes.Insert(Math.Min(insertIndex, Nodes.Count), newNode);
+			// Listed in the shortcuts table as the table lists the file's keys, so a key it is given enters the key map.
+			MainForm.mainTab.ShortcutsGroup.Add(new ShortcutsEntry(mCUIFile, newAccelerator, newAccelerator.ElementID, newAccelerator.Name, "",
+				new ShortcutsFilter(ShortcutsGroup.Type.Accelerator, ShortcutsGroup.Status.Active)));
 
 			return newNode;
 		}

@@ -95,6 +95,7 @@ namespace Autodesk.AutoCAD.Customization
       // Keys.Control.
       KeyEventArgs e = new KeyEventArgs((Keys)(ea.KeyValue | (int)(ea.Modifiers)));
       OnKeyDown_(e);
+      base.OnPreviewKeyDown(ea);
     }
     //--------------------------------------------------------------------------(
     //--------------------------------------------------------------------------(

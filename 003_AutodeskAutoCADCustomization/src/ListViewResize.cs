@@ -72,10 +72,10 @@ namespace Autodesk.AutoCAD.Customization
 
 			// this Column is always for icons -- do not resize
 			Columns [0].Width = ListViewResize.kIconColumnWidth ;
-			// Needs four or more columns; keys and type hold their longest text and every loop below
-			// skips them.
-			Columns[2].Width = -1 ;
-			Columns[3].Width = -1 ;
+			// Needs four or more columns; keys and type are as wide as their longest text or their heading,
+			// whichever is wider, and every loop below skips them.
+			Columns[2].Width = -2 ;
+			Columns[3].Width = -2 ;
 
 			// set all columns to auto-size
 			for ( i = 1 ; i < columnsCount ; i++ )

@@ -213,20 +213,24 @@ public class TransferTests : IDisposable
         Assert.Equal("^C^C_textedit", new CustomizationSection(MainFile).MenuGroup.Accelerators[0].MenuMacroReference.macro.Command);
     }
 
-    /// <summary>A command dragged from the list onto Shortcut Keys in the opened tree (it scrolls; the node on its
-    /// second lowest row, the pointer held there) becomes a shortcut key there. Given Ctrl+Shift+Q in the keys dialog,
-    /// which another command holds, the dialog names that command and asks before taking it. The shortcut rows read
-    /// their keys and types whole; Return in the open Type list takes the entry and keeps the dialog, Return then
-    /// presses OK, which saves the key.</summary>
+    /// <summary>On a file with no shortcut keys (a temporary override on F8) the shortcut rows and their headings read
+    /// whole. Line pasted on Shortcut Keys (Ctrl+C in the list, Ctrl+V on the node) is given Ctrl+Shift+Q in the keys
+    /// dialog; Circle, dragged from the list onto Shortcut Keys in the opened tree (it scrolls; the node on its second
+    /// lowest row, the pointer held there), becomes a shortcut key there, and given Ctrl+Shift+Q the dialog names Line and
+    /// asks before taking it. The rows read their keys and types whole; Return in Circle's Keys cell ends its edit
+    /// (Ctrl+Shift+W) and keeps the dialog; Return in the open Type list takes the entry and keeps the dialog, Return then
+    /// presses OK, which saves the keys.</summary>
     [Fact]
     public void ACommandDroppedOnShortcutKeysIsGivenAKeyAnotherHoldsAndTheRowsReadApart()
     {
-        CustomizationSection main = AddShortcut("CTRL+SHIFT+Q");
-        new TemporaryOverride(main.MenuGroup, main.MenuGroup.MacroGroups[0].MenuMacros[2]).OverrideShortcutKey = "F8";
+        CustomizationSection main = new CustomizationSection(MainFile);
+        new TemporaryOverride(main.MenuGroup, main.MenuGroup.MacroGroups[0].MenuMacros[2]) { Name = "Ortho", OverrideShortcutKey = "F8" };
         Assert.True(main.Save());
-        bool done = false, asked = false, kept = false;
-        string assignedTo = null, dropped = null;
-        string[][] rows = null, overrides = null;
+        bool done = false, kept = false, cellKept = false;
+        int asked = 0;
+        List<string> assignedTo = new List<string>();
+        string dropped = null;
+        string[][] fresh = null, rows = null, overrides = null;
         WithPluginStrings(() => Run("cui", f =>
         {
             KeysDialog keysDialog = f as KeysDialog;
@@ -235,14 +239,14 @@ public class TransferTests : IDisposable
                 KeyTextBox box = All(keysDialog).OfType<KeyTextBox>().Single();
                 box.Focus();
                 With(box, Keys.ControlKey, () => With(box, Keys.ShiftKey, () => Press(box, Keys.Q)));
-                assignedTo = All(keysDialog).Single(c => c.Name == "labelAssignedTo").Text;
+                assignedTo.Add(All(keysDialog).Single(c => c.Name == "labelAssignedTo").Text);
                 Button ok = (Button)keysDialog.AcceptButton;
                 Click(keysDialog, Center(ok, ok.ClientRectangle));
                 return;
             }
             if (f.GetType().DeclaringType == typeof(MessageBox))
             {
-                asked = true;
+                asked++;
                 Button ok = All(f).OfType<Button>().Single(b => b.Text == "OK");
                 Click(f, Center(ok, ok.ClientRectangle));
                 return;
@@ -252,9 +256,34 @@ public class TransferTests : IDisposable
                 return;
             done = true;
             MultiSelectTreeview tree = form.TreeViewControl.TreeView;
+            // The Keyboard Shortcuts pane: its headings and each row's name, keys and type.
+            TreeNode keyboard = Nodes(tree.Nodes).First(n => ((CUITreeNode)n).NodeType == NodeTypes.KeyboardShortCuts);
+            tree.SelectNodes(new System.Collections.ArrayList { keyboard });
+            ListView keysList = All(form.ShortcutsGroup).OfType<ListView>().Single();
+            Func<string, int, string> whole = (text, c) => TextRenderer.MeasureText(text, keysList.Font, Size.Empty, TextFormatFlags.NoPadding).Width <= keysList.Columns[c].Width ? text : "cut: " + text;
+            Func<string[][]> shown = () => new[] { keysList.Columns.Cast<ColumnHeader>().Select(c => c.Text).ToArray() }
+                .Concat(keysList.Items.Cast<ListViewItem>().Select(i => i.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(c => c.Text).ToArray()))
+                .Select(texts => new[] { 1, 2, 3 }.Select(c => whole(texts[c], c)).ToArray()).ToArray();
+            fresh = shown();
+            // Line pasted on Shortcut Keys and given its key in the keys dialog, which the Keys property's button opens.
+            TreeNode shortcutKeys = Nodes(tree.Nodes).ToList().Single(n => ((CUITreeNode)n).NodeType == NodeTypes.ShortcutKeys);
+            CommandListView list = form.CommandListControl.ListView;
+            Action giveKey = () =>
+            {
+                object selected = form.CustPagePropertyControl.PropertyGrid.SelectedObject;
+                PropertyDescriptor keysProperty = TypeDescriptor.GetProperties(selected)["PROP_Name_Shortcut_keys"];
+                var editor = (System.Drawing.Design.UITypeEditor)keysProperty.GetEditor(typeof(System.Drawing.Design.UITypeEditor));
+                keysProperty.SetValue(selected, editor.EditValue(null, null, keysProperty.GetValue(selected)));
+            };
+            list.ScrollToSingleUid(form.CommandListControl.Entries.Cast<CommandListEntry>().Single(e => e.CommandName == "Line").UidPair);
+            list.Focus();
+            CtrlKey(list, Keys.C);
+            tree.SelectNodes(new System.Collections.ArrayList { shortcutKeys });
+            tree.Focus();
+            CtrlKey(tree, Keys.V);
+            giveKey();
             // The tree opened (it scrolls), the dialog made taller until two thirds of a row show below the tree's last
             // whole one; Shortcut Keys on that last whole row.
-            TreeNode shortcutKeys = Nodes(tree.Nodes).ToList().Single(n => ((CUITreeNode)n).NodeType == NodeTypes.ShortcutKeys);
             for (int i = 0; i < 40 && tree.ClientSize.Height % tree.ItemHeight < tree.ItemHeight * 2 / 3; i++)
             {
                 form.Height++;
@@ -265,7 +294,6 @@ public class TransferTests : IDisposable
                 top = top.PrevVisibleNode;
             tree.TopNode = top;
             // Circle dragged from the list: the drag enters the tree, stays over Shortcut Keys a while and is let go.
-            CommandListView list = form.CommandListControl.ListView;
             list.ScrollToSingleUid(form.CommandListControl.Entries.Cast<CommandListEntry>().Single(e => e.CommandName == "Circle").UidPair);
             DataObject data = new DataObject(form.CommandListControl.entriesForUids(list.SelectedUids));
             Point p = Cursor.Position = Center(tree, shortcutKeys.Bounds);
@@ -274,19 +302,19 @@ public class TransferTests : IDisposable
             TreeNode key = shortcutKeys.Nodes.Cast<TreeNode>().LastOrDefault();
             dropped = key == null ? null : ((MenuAccelerator)key.Tag).MenuMacroReference.macro.Name;
             if (dropped == "Circle")
-            {
-                // Its keys given in the keys dialog, which the Keys property's button opens.
-                object selected = form.CustPagePropertyControl.PropertyGrid.SelectedObject;
-                PropertyDescriptor keysProperty = TypeDescriptor.GetProperties(selected)["PROP_Name_Shortcut_keys"];
-                var editor = (System.Drawing.Design.UITypeEditor)keysProperty.GetEditor(typeof(System.Drawing.Design.UITypeEditor));
-                keysProperty.SetValue(selected, editor.EditValue(null, null, keysProperty.GetValue(selected)));
-            }
-            // The Keyboard Shortcuts pane: each row's name, keys and type.
-            tree.SelectNodes(new System.Collections.ArrayList { Nodes(tree.Nodes).First(n => ((CUITreeNode)n).NodeType == NodeTypes.KeyboardShortCuts) });
-            ListView keysList = All(form.ShortcutsGroup).OfType<ListView>().Single();
-            Func<string[][]> shown = () => keysList.Items.Cast<ListViewItem>().Select(i => new[] { 1, 2, 3 }.Select(c =>
-                TextRenderer.MeasureText(i.SubItems[c].Text, keysList.Font, Size.Empty, TextFormatFlags.NoPadding).Width <= keysList.Columns[c].Width ? i.SubItems[c].Text : "cut: " + i.SubItems[c].Text).ToArray()).ToArray();
+                giveKey();
+            tree.SelectNodes(new System.Collections.ArrayList { keyboard });
             rows = shown();
+            // Circle's Keys cell clicked, Ctrl+Shift+W pressed there, then Return (with the character the loop makes of a key
+            // the cell's box takes).
+            ListViewItem circleRow = keysList.Items.Cast<ListViewItem>().Single(i => i.SubItems[1].Text == "Circle");
+            Click(form, Center(keysList, circleRow.SubItems[2].Bounds));
+            KeyTextBox cell = keysList.Controls.OfType<KeyTextBox>().Single(b => b.Visible);
+            With(cell, Keys.ControlKey, () => With(cell, Keys.ShiftKey, () => Press(cell, Keys.W)));
+            Press(cell, Keys.Return);
+            if (form.DialogResult == DialogResult.None)
+                WndProc.Invoke(cell, new object[] { Message.Create(cell.Handle, 0x102, (IntPtr)'\r', IntPtr.Zero) });
+            cellKept = form.Visible && form.DialogResult == DialogResult.None && !cell.Visible;
             // Temporary override chosen in the open Type list by keys.
             ComboBox types = All(form.ShortcutsGroup).OfType<ComboBox>().OrderBy(c => c.Left).First();
             types.Focus();
@@ -298,16 +326,19 @@ public class TransferTests : IDisposable
             overrides = shown();
             Press(types, Keys.Return);
         }));
+        string[] headings = { "Name", "Keys", "Type" }, ortho = { "Ortho", "F8", "Temporary override" };
+        Assert.Equal(new[] { headings, ortho }, fresh);
         Assert.Equal("Circle", dropped);
-        Assert.Equal("Line", assignedTo);
-        Assert.True(asked);
+        Assert.Equal(new[] { "Unassigned", "Line" }, assignedTo);
+        Assert.Equal(1, asked);
+        Assert.True(cellKept, "Return in the Keys cell closed the dialog");
         Assert.True(kept, "Return in the open list closed the dialog");
         string[] line = { "Line", "Ctrl+Shift+Q", "Accelerator" }, circle = { "Circle", "Ctrl+Shift+Q", "Accelerator" };
-        Assert.Equal(new[] { circle, line }, rows.Where(r => r[2] != "Temporary override").OrderBy(r => r[0]));
-        Assert.Equal(new[] { "F8", "Temporary override" }, overrides.Single().Skip(1));
+        Assert.Equal(new[] { headings, circle, line, ortho }, rows.Take(1).Concat(rows.Skip(1).OrderBy(r => r[0])));
+        Assert.Equal(ortho, overrides.Last());
         MenuAccelerator[] saved = new CustomizationSection(MainFile).MenuGroup.Accelerators.Cast<MenuAccelerator>().ToArray();
         Assert.Equal(new[] { "Line", "Circle" }, saved.Select(a => a.MenuMacroReference.macro.Name));
-        Assert.Equal(saved[0].AcceleratorShortcutKey, saved[1].AcceleratorShortcutKey);
+        Assert.Equal(new[] { "Q", "W" }, saved.Select(a => a.AcceleratorShortcutKey.Substring(a.AcceleratorShortcutKey.Length - 1)));
     }
 
     /// <summary>The Customize tab's panes laid out, and the command list worked as a user works it: the file's
