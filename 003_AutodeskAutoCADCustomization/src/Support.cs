@@ -286,8 +286,10 @@ namespace Autodesk.AutoCAD.Customization
             Rectangle bounds = item.SubItems[subItem].Bounds;
             if (subItem == 0 && Columns.Count > 0)
                 bounds.Width = Columns[0].Width;
-            c.Parent = this;
-            c.Bounds = bounds;
+            // The editor lies over the cell in the list's container: in the list, under Mono, it went below the list's rows
+            // (drawn, if at all, only until an editor was hidden).
+            c.Parent = Parent;
+            c.Bounds = Parent.RectangleToClient(RectangleToScreen(bounds));
             c.Text = item.SubItems[subItem].Text;
             c.Visible = true;
             c.BringToFront();

@@ -309,7 +309,7 @@ public class TransferTests : IDisposable
             // the cell's box takes).
             ListViewItem circleRow = keysList.Items.Cast<ListViewItem>().Single(i => i.SubItems[1].Text == "Circle");
             Click(form, Center(keysList, circleRow.SubItems[2].Bounds));
-            KeyTextBox cell = keysList.Controls.OfType<KeyTextBox>().Single(b => b.Visible);
+            KeyTextBox cell = keysList.Parent.Controls.OfType<KeyTextBox>().Single(b => b.Visible);
             With(cell, Keys.ControlKey, () => With(cell, Keys.ShiftKey, () => Press(cell, Keys.W)));
             Press(cell, Keys.Return);
             if (form.DialogResult == DialogResult.None)
@@ -402,7 +402,7 @@ public class TransferTests : IDisposable
             TypeDescriptor.GetProperties(selected)["PROP_Name_Small_image"].SetValue(selected, image);
             // Renamed in the list: the name typed, Enter ends the edit.
             commands.CommandRename(entry.UidPair);
-            TextBox name = commands.ListView.Controls.OfType<TextBox>().Single(t => t.Visible);
+            TextBox name = commands.Controls.OfType<TextBox>().Single(t => t.Visible && commands.ListView.Bounds.Contains(t.Bounds));
             name.Text = "Zoom";
             WndProc.Invoke(name, new object[] { Message.Create(name.Handle, 0x102, (IntPtr)'\r', IntPtr.Zero) });
             // New adds a command to the main file; Delete takes another one out.
