@@ -361,7 +361,7 @@ namespace Autodesk.AutoCAD.Customization
             bag.AddProperty(this, "Description", LocalAPIResources.GetString("PROP_Name_Description"), typeof(string), Util.PROP_CAT_General, LocalAPIResources.GetString("PROP_Description_Shortcut_Description"), Description);
             string propertyName = LocalAPIResources.GetString("PROP_Name_Shortcut_keys");
             string category = Util.PROP_CAT_Shortcut;
-            bag.AddProperty(this, "OverrideShortcutKey", propertyName, typeof(OverrideKey), category, LocalAPIResources.GetString("PROP_Description_Shortcut_keys"), OverrideShortcutKey, "Autodesk.AutoCAD.Customization.OverrideKeysEditor", PropertyConverters.NOCONVERTER);
+            bag.AddProperty(this, "OverrideShortcutKey", propertyName, typeof(string), category, LocalAPIResources.GetString("PROP_Description_Shortcut_keys"), OverrideShortcutKey, "Autodesk.AutoCAD.Customization.OverrideKeysEditor", PropertyConverters.NOCONVERTER);
             // The last argument is true only for the key-down item, which tells the macro which
             // command row to show.
             DownOverride.MenuMacroReference.macro.addCommandProperty(bag, true, DownOverride.KeyState == OverrideKeyState.Down);

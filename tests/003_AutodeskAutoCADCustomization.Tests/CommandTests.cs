@@ -133,18 +133,19 @@ public class CommandTests : IDisposable
     {
         CustomizationSection main = new CustomizationSection(MainFile);
         new MenuAccelerator(main.MenuGroup.MacroGroups[0].MenuMacros[0], "CTRL+L", main.MenuGroup);
+        new TemporaryOverride(main.MenuGroup, main.MenuGroup.MacroGroups[0].MenuMacros[1]) { Name = "Ortho" };
         Assert.True(main.Save());
-        bool done = false;
+        bool done = false, forOverride = false;
         Run("cui\n", f =>
         {
             KeysDialog keys = f as KeysDialog;
             if (keys != null)
             {
-                // Ctrl+Page Down pressed in the key box: it shows the combination by the keyboard's key names.
+                // Ctrl+Page Down pressed in the key box (F8 in the temporary override's): it shows the combination by the keyboard's key names.
                 KeyTextBox box = All(keys).OfType<KeyTextBox>().Single();
                 typeof(KeyTextBox).GetMethod("OnPreviewKeyDown", BindingFlags.NonPublic | BindingFlags.Instance)
-                    .Invoke(box, new object[] { new PreviewKeyDownEventArgs(Keys.Next | Keys.Control) });
-                Assert.Equal("JT_Key_Ctrl+PAGE DOWN", box.Text);
+                    .Invoke(box, new object[] { new PreviewKeyDownEventArgs(forOverride ? Keys.F8 : Keys.Next | Keys.Control) });
+                Assert.Equal(forOverride ? "F8" : "JT_Key_Ctrl+PAGE DOWN", box.Text);
                 TransferTests.AssertLaidOut(keys);
                 ((Button)keys.AcceptButton).PerformClick();
                 return;
@@ -163,10 +164,21 @@ public class CommandTests : IDisposable
             PropertyDescriptor keysProperty = TypeDescriptor.GetProperties(grid.SelectedObject).Cast<PropertyDescriptor>().First(p => p.Name == "PROP_Name_Shortcut_keys");
             var editor = (System.Drawing.Design.UITypeEditor)keysProperty.GetEditor(typeof(System.Drawing.Design.UITypeEditor));
             keysProperty.SetValue(grid.SelectedObject, editor.EditValue(null, null, keysProperty.GetValue(grid.SelectedObject)));
+            // The temporary override's Keys property chosen in the grid, its button clicked.
+            node = Find(form.TreeViewControl.TreeView.Nodes, n => n.Tag is TemporaryOverride);
+            form.CustPagePropertyControl.SetProperties((TemporaryOverride)node.Tag, (CUITreeNode)node);
+            GridItem root = grid.SelectedGridItem;
+            while (root.Parent != null)
+                root = root.Parent;
+            root.GridItems.Cast<GridItem>().SelectMany(c => c.GridItems.Cast<GridItem>()).Single(i => i.Label == "PROP_Name_Shortcut_keys").Select();
+            forOverride = true;
+            All(grid).OfType<Button>().Single(b => b.Visible).PerformClick();
             ((Button)form.AcceptButton).PerformClick();
         });
         Assert.True(done);
-        Assert.Equal("JT_Key_Ctrl+PAGE DOWN", new CustomizationSection(MainFile).MenuGroup.Accelerators[0].AcceleratorShortcutKey);
+        CustomizationSection saved = new CustomizationSection(MainFile);
+        Assert.Equal("JT_Key_Ctrl+PAGE DOWN", saved.MenuGroup.Accelerators[0].AcceleratorShortcutKey);
+        Assert.Equal("F8", saved.MenuGroup.TemporaryOverrides[0].OverrideShortcutKey);
     }
 
     [Fact]
