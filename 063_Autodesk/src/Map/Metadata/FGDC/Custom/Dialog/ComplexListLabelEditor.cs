@@ -112,6 +112,9 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             _cntinfoType = Helper.Deserialize(editValue, typeof(cntinfoType)) as cntinfoType;
             _handler = new FGDCContactinfoEditor(_cntinfoType);
           }
+          // Owned by the editor, which the window manager keeps it above: once a dialog opened from the editor has
+          // closed, Mono activates the editor again after the popup shows, and an unowned popup was left behind it.
+          _popupWindow.Owner = editingControl.FindForm();
           _popupWindow.Location = editingControl.EditingControlDataGridView.Location;
           // Places the popup directly under column 1 of the edited row, in screen coordinates, at
           // least 160 by 200.
