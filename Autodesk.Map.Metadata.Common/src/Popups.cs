@@ -205,7 +205,8 @@ namespace Autodesk.Map.Metadata.Common.UI
 
         public PopupListLabelEditControl()
         {
-            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, Height = 30, FlowDirection = FlowDirection.RightToLeft };
+            // The buttons' panel grows to hold them where a narrow popup wraps them onto a second row.
+            FlowLayoutPanel buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, AutoSize = true, FlowDirection = FlowDirection.RightToLeft };
             buttons.Controls.Add(MakeButton("OK", () => End(PopupResult.Ok)));
             buttons.Controls.Add(MakeButton("Delete", () => Raise(ItemDelete)));
             buttons.Controls.Add(MakeButton("Edit", () => Raise(ItemEdit)));
