@@ -65,7 +65,15 @@ namespace Autodesk.Map.Metadata.Common.UI
                 NotifyChanged();
                 return;
             }
+            // A handler that ends later (an entry picked in its popup, or a dialog opened from there) hands its result on EditEnd.
+            Handler.EditEnd -= OnHandlerEditEnd;
+            Handler.EditEnd += OnHandlerEditEnd;
             Handler.StartEdit(this, _value ?? new DataGridViewCustomEditingValue(string.Empty, null), ndx < 0 ? DefaultButton : ndx);
+            OnHandlerEditEnd(Handler, EventArgs.Empty);
+        }
+
+        void OnHandlerEditEnd(object sender, EventArgs e)
+        {
             if (Handler.ValueChanged)
             {
                 Value = Handler.ReturnValue;

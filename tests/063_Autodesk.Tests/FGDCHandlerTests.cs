@@ -308,4 +308,26 @@ public class FGDCHandlerTests
         Assert.True(saved, "Return did not save");
         Assert.Equal("2nd Parcels 2", Text(metadata, "idinfo/citation/citeinfo/edition") + " " + Text(metadata, "idinfo/citation/citeinfo/title"));
     }
+
+    /// <summary>A citation picked (double-clicked) in the list its row's arrow shows reaches the document.</summary>
+    [Fact]
+    public void ACitationPickedInTheRowsListReachesTheDocument()
+    {
+        MetadataService service = Start();
+        HistoryHelper.AddToHistory("citeinfo", "Old map&&<citeinfo><title>Old map</title><edition>3rd</edition></citeinfo>", 10);
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            MetadataPropertyTreeView view = Show(editor, 0);
+            view.DataGridView.CurrentCell = view.DataGridView[1, MetadataTestSupport.Find(view.RootNode, "citeinfo").RowIndex];
+            Assert.True(view.DataGridView.BeginEdit(true));
+            ((DataGridViewCustomEditingControl)view.DataGridView.EditingControl).PerformEdit(0);
+            ListBox list = Application.OpenForms.OfType<PopupWindow>().Single(f => f.Visible).Controls[0].Controls.OfType<ListBox>().Single();
+            list.SelectedIndex = list.Items.IndexOf("Old map");
+            typeof(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(list, new object[] { EventArgs.Empty });
+            Assert.True(view.DataGridView.EndEdit());
+        }
+        Assert.Equal("Old map 3rd", Text(metadata, "idinfo/citation/citeinfo/title") + " " + Text(metadata, "idinfo/citation/citeinfo/edition"));
+    }
 }
