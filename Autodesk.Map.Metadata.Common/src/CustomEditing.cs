@@ -74,11 +74,16 @@ namespace Autodesk.Map.Metadata.Common.UI
 
         void OnHandlerEditEnd(object sender, EventArgs e)
         {
-            if (Handler.ValueChanged)
-            {
-                Value = Handler.ReturnValue;
-                NotifyChanged();
-            }
+            IDataGridViewCustomEditingHandler handler = Handler;
+            if (!handler.ValueChanged) return;
+            // The grid may have left the edit while the handler's popup had the focus (Mono ends it on Leave): it is begun
+            // again on the cell for the result.
+            DataGridView grid = EditingControlDataGridView;
+            bool again = grid != null && grid.EditingControl != this && grid.CurrentCellAddress.Y == EditingControlRowIndex && grid.BeginEdit(false);
+            DataGridViewCustomEditingControl target = again ? (DataGridViewCustomEditingControl)grid.EditingControl : this;
+            target.Value = handler.ReturnValue;
+            target.NotifyChanged();
+            if (again) grid.EndEdit();
         }
 
         void NotifyChanged()
