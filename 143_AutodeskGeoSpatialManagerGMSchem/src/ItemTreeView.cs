@@ -31,6 +31,17 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             }
             base.OnEnter(e);
         }
+
+        /// <summary>
+        /// Mono captures the mouse for a press only after the focus it gives has raised OnEnter: where that opened a
+        /// message box (the open panel's check), the box took the button's release, and the tree lets the mouse go.
+        /// </summary>
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            if (Control.MouseButtons == MouseButtons.None)
+                this.Capture = false;
+            base.OnMouseDown(e);
+        }
     }
 
 }

@@ -1761,6 +1761,13 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 				//cancle the event
 				e.Cancel = true;
 			}
+			// A commit that rebuilt the node being selected (a class's property) leaves it out of the tree: the node
+			// rebuilt for its item is selected instead.
+			else if (e.Node.TreeView == null)
+			{
+				e.Cancel = true;
+				m_curSelectedTree.SelectedNode = getNodeFromKeyPath(((ItemTreeNode)e.Node).Item.GetKeyPath('.'));
+			}
 		}
 
 		private void toolStripButtonNewClass_Click(object sender, System.EventArgs e)

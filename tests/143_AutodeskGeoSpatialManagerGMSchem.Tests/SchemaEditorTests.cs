@@ -386,6 +386,67 @@ public class SchemaEditorTests
         Assert.Null(((DataPropertyDefinition)parcels.Properties["ID"]).ValueConstraint);
     }
 
+    /// <summary>A left click as Mono's X11 driver hands it on: the press to the window holding the mouse, else to the
+    /// control under the pointer; the release after it, unless a message box opened meanwhile (it took the release).</summary>
+    static void Click(Control under, System.Drawing.Point at, List<string> boxes)
+    {
+        var grab = new object[] { IntPtr.Zero, false, System.Drawing.Rectangle.Empty };
+        typeof(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("GrabInfo", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, grab);
+        Control target = (IntPtr)grab[0] != IntPtr.Zero ? Control.FromHandle((IntPtr)grab[0]) : under;
+        System.Drawing.Point p = target.PointToClient(under.PointToScreen(at));
+        int seen = boxes.Count;
+        foreach (int msg in new[] { 0x201, 0x202 })
+            if (msg == 0x201 || boxes.Count == seen)
+                typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(target,
+                    new object[] { Message.Create(target.Handle, msg, (IntPtr)(msg == 0x201 ? 1 : 0), (IntPtr)((p.Y << 16) | (p.X & 0xFFFF))) });
+    }
+
+    /// <summary>A new class whose name is emptied, then a click on another node: the warning shows once; a click on the
+    /// name box and the name typed there are kept, and a click on another node commits the class and selects that node
+    /// at once, as it does after a class's description edited (the click on its own property).</summary>
+    [Fact]
+    public void TheEmptyNameWarnsOnceAndTheNextClickSelects()
+    {
+        IConnection conn = MakeStore(Path.Combine(Path.GetTempPath(), "gm-" + Guid.NewGuid().ToString("N") + ".sdf"));
+        var boxes = new List<string>();
+        string[] selected = new string[2];
+        Edit(conn, form =>
+        {
+            var tree = Field<TreeView>(form, "treeViewSchemas");
+            Func<string[], System.Drawing.Point> at = path => { var b = Node(form, path).Bounds; return new System.Drawing.Point(b.X + 5, b.Y + b.Height / 2); };
+            var answer = new Timer { Interval = 100 };
+            answer.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().Where(f => f != form && f.Visible).ToList())
+                {
+                    boxes.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f));
+                    f.Close();
+                }
+            };
+            answer.Start();
+            Select(form, Node(form, "Land"));
+            Field<ToolStripButton>(form, "toolStripButtonNewClass").PerformClick();
+            TextBox name = Field<TextBox>(Panel(form), "EditName");
+            name.Focus();
+            name.Text = "";
+            Click(tree, at(new[] { "Land", "Parcels" }), boxes);
+            Click(name, new System.Drawing.Point(5, 5), boxes);
+            if (name.Focused) name.Text = "Permits";
+            Click(tree, at(new[] { "Land", "Parcels" }), boxes);
+            selected[0] = tree.SelectedNode?.Text;
+            Field<TextBox>(Panel(form), "EditDescription").Text = "parcels of land";
+            Node(form, "Land", "Parcels").Expand();
+            Click(tree, at(new[] { "Land", "Parcels", "Area" }), boxes);
+            selected[1] = tree.SelectedNode?.TreeView == tree ? tree.SelectedNode.Text : null;
+            answer.Stop();
+            Click(Field<Button>(form, "okButton"));
+        });
+        Assert.Equal(new[] { "EditFeatureClass.EmptyName" }, boxes);
+        Assert.Equal(new[] { "Parcels", "Area" }, selected);
+        Assert.NotNull(Described(conn).Classes["Permits"]);
+        Assert.Equal("parcels of land", Described(conn).Classes["Parcels"].Description);
+    }
+
     [Fact]
     public void ANewClassIsUndoneOnTheSchemasCommandStack()
     {
