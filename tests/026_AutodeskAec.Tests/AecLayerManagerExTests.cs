@@ -1,6 +1,8 @@
 using System;
+using System.Drawing;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using Autodesk.Aec;
 using Autodesk.AutoCAD.LayerManager;
@@ -113,5 +115,28 @@ public class AecLayerManagerExTests
             Assert.False(standardFilter.Enabled);
             Assert.False(changeStandard.Enabled);
         });
+    }
+
+    [Fact]
+    public void ButtonsTakeAClickWhereTheyAreOnThePalette()
+    {
+        string[] rows = null;
+        string output = Layer(control =>
+        {
+            // The list's own New Layer and the first button the plug-in inserts in the tree's toolbar, each pressed
+            // at its middle on whatever control lies there, through that control's own mouse handling.
+            foreach (ToolBar bar in new[] { control.ListToolBar, control.TreeToolBar })
+            {
+                Rectangle button = bar.Buttons[0].Rectangle;
+                Point at = bar.Location + (Size)button.Location + new Size(button.Width / 2, button.Height / 2);
+                Control hit = control.GetChildAtPoint(at);
+                MouseEventArgs e = new MouseEventArgs(MouseButtons.Left, 1, at.X - hit.Left, at.Y - hit.Top, 0);
+                foreach (string handler in new[] { "OnMouseDown", "OnMouseUp" })
+                    typeof(Control).GetMethod(handler, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(hit, new object[] { e });
+            }
+            rows = ((ListView)control.Controls["LayerList"]).Items.Cast<ListViewItem>().Select(i => i.Text).ToArray();
+        });
+        Assert.Equal(new[] { "0", "Layer1" }, rows);
+        Assert.Contains("Layer standard [", output);
     }
 }

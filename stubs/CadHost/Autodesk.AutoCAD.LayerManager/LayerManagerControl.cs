@@ -42,6 +42,15 @@ namespace Autodesk.AutoCAD.LayerManager
             if (Update != null)
                 Update(this, e);
         }
+
+        /// <summary>The stand-in's drawing sends no notice of changed objects: after a click (by the pointer,
+        /// on a button or in a menu) the open palette lists the layers again, as LAYERCLICK does.</summary>
+        protected override void OnClick(EventArgs e)
+        {
+            base.OnClick(e);
+            if (PaletteHost.OpenControl != null)
+                PaletteHost.OpenControl.UpdateLayerManagerRequest(LayerManagerControl.RestoreType.Filter, false);
+        }
     }
 
     public class ToolBarButton : System.Windows.Forms.ToolBarButton
@@ -121,7 +130,9 @@ namespace Autodesk.AutoCAD.LayerManager
                 UpdateLayerManagerRequest(RestoreType.Filter, false);
             };
             layers.SelectedIndexChanged += (s, e) => UpdateUI();
-            Controls.AddRange(new Control[] { TreeToolBar, ListToolBar, ListStatusBar, filters, layers });
+            // Plug-ins widen the tree's toolbar for the buttons they add; the list's toolbar lies above the part
+            // that reaches under it.
+            Controls.AddRange(new Control[] { ListToolBar, TreeToolBar, ListStatusBar, filters, layers });
         }
 
         private static MenuItem Item(string text, EventHandler click)

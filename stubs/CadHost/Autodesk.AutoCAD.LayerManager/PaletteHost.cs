@@ -68,6 +68,12 @@ namespace Autodesk.AutoCAD.LayerManager
             current.window.Show();
             if (first && firstRun != null)
                 Raise(() => firstRun(current, EventArgs.Empty));
+            // Mono's ToolBar.Buttons.Insert, unlike Add, leaves the button without its toolbar: it gets no place, and
+            // no click or tooltip finds it. Each button the first run inserted is set in its place again.
+            if (first)
+                foreach (ToolBar bar in new[] { current.LayerManagerControl.TreeToolBar, current.LayerManagerControl.ListToolBar })
+                    for (int i = 0; i < bar.Buttons.Count; i++)
+                        bar.Buttons[i] = bar.Buttons[i];
             current.LayerManagerControl.UpdateLayerManagerRequest(LayerManagerControl.RestoreType.Filter, false);
         }
 
