@@ -482,6 +482,8 @@ Public Class TraverseLeg
     ' The first side has no previous direction to turn from, so only a bearing is allowed there.
     If iSide = 1 AndAlso Me.eAngleType <> AngleType.eBearing Then
       MsgBox(My.Resources.AECCTRT_STR_ANGLE_CANNOT_BE_SPECIFIED_FOR_FIRST_SIDE + vbCrLf + My.Resources.AECCTRT_STR_ENTER_DIRECTION_AT_ROW1, MsgBoxStyle.Critical, My.Resources.AECCTRT_STR_COORDINATE_GEOMETRY_EDITOR)
+      ' The refused angle is not taken: the side keeps its bearing.
+      eAngleType = AngleType.eBearing
       Return False
     End If
 

@@ -191,6 +191,57 @@ Public Class CoGoEditorTests
     End Sub
 
     <Fact>
+    Public Sub TypesTheStartPointAndTheSidesIntoTheGridsNewRow()
+        Dim ends As New List(Of String)
+        Dim script As New FormScript()
+        script.On("DialogBase", Sub(f)
+                                    Dim points As DataGridView = Grid(f, "dataGridPoints")
+                                    TypeInto(points, 3, 0, "1000")
+                                    TypeInto(points, 4, 0, "2000")
+                                    points.CurrentCell = points(1, 1)
+                                    Dim sides As DataGridView = Grid(f)
+                                    TypeInto(sides, 1, 0, "N 90 E")
+                                    TypeInto(sides, 2, 0, "300")
+                                    TypeInto(sides, 1, 1, "N 0 E")
+                                    TypeInto(sides, 2, 1, "200")
+                                    sides.CurrentCell = sides(0, 2)
+                                    sides.BeginEdit(True)
+                                    CType(sides.EditingControl, ComboBox).SelectedIndex = 1 ' a tangent curve
+                                    TypeInto(sides, 3, 2, "100")
+                                    TypeInto(sides, 4, 2, "90")
+                                    sides.CurrentCell = sides(5, 2)
+                                    ends.AddRange(Legs(f).Select(Function(leg) XY(leg.ePt)))
+                                    CloseAll(f)
+                                End Sub)
+        script.Run("AeccCoGoEditor")
+
+        Assert.Equal({"1300.0000,2000.0000", "1300.0000,2200.0000", "1200.0000,2300.0000"}, ends)
+    End Sub
+
+    <Fact>
+    Public Sub ADirectionOfTheFirstSideGivenAsAnAngleIsRefused()
+        Dim seen As New List(Of String)
+        Dim script As New FormScript()
+        script.On("DialogBase", Sub(f)
+                                    ' typed into the new row, then over the bearing of the side
+                                    TypeInto(Grid(f), 1, 0, "45")
+                                    TypeInto(Grid(f), 2, 0, "300")
+                                    Grid(f).CurrentCell = Grid(f)(5, 0)
+                                    seen.Add("[" & CStr(Grid(f)(1, 0).Value) & "] " & String.Join(" ", Legs(f).Select(Function(leg) XY(leg.ePt))))
+                                    TypeInto(Grid(f), 1, 0, "N 90 E")
+                                    Grid(f).CurrentCell = Grid(f)(5, 0)
+                                    TypeInto(Grid(f), 1, 0, "45")
+                                    Grid(f).CurrentCell = Grid(f)(5, 0)
+                                    seen.Add("[" & CStr(Grid(f)(1, 0).Value) & "] " & String.Join(" ", Legs(f).Select(Function(leg) XY(leg.ePt))))
+                                    CloseAll(f)
+                                End Sub)
+        script.Run("AeccCoGoEditor")
+
+        Assert.Equal({"[] ", "[] 300.0000,0.0000"}, seen)
+        Assert.Equal("AECCTRT_STR_ANGLE_CANNOT_BE_SPECIFIED_FOR_FIRST_SIDE" & vbCrLf & "AECCTRT_STR_ENTER_DIRECTION_AT_ROW1", script.Messages.Distinct().Single())
+    End Sub
+
+    <Fact>
     Public Sub UnknownDirectionsAreSolvedWithTheSolutionTheUserPicks()
         Dim ends As New List(Of String)
         Dim script As New FormScript()

@@ -32,6 +32,13 @@ Friend Module Editor
         grid(column, row).Value = text
     End Sub
 
+    ''' <summary>Clicks a cell and types into it: the grid takes the text as the next cell is clicked.</summary>
+    Public Sub TypeInto(grid As DataGridView, column As Integer, row As Integer, text As String)
+        grid.CurrentCell = grid(column, row)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = text
+    End Sub
+
     Public Sub SelectAdjustment(form As Form, index As Integer)
         CType(FormScript.Control(Of ToolStrip)(form, "TraverseToolStrip").Items("AdjustementDropDownList"), ToolStripComboBox).SelectedIndex = index
     End Sub
