@@ -34,10 +34,20 @@ public class AecLayerManagerExTests
         };
         StringWriter output = new StringWriter();
         System.Windows.Forms.Application.Idle += user;
-        try { Host.Run(new[] { Plugin }, new StringReader(File.ReadAllText(Path.Combine(Samples, script)).Replace("LayerFilters.xml", FilterFile)), output); }
+        try { Host.Run(new[] { Plugin }, new Typing(File.ReadAllText(Path.Combine(Samples, script)).Replace("LayerFilters.xml", FilterFile)), output); }
         finally { System.Windows.Forms.Application.Idle -= user; }
         Assert.True(driven);
         return output.ToString();
+    }
+
+    /// <summary>The script's lines, then the lines a drive types for the prompts of what it clicks.</summary>
+    sealed class Typing : StringReader
+    {
+        public static readonly System.Collections.Generic.Queue<string> Typed = new System.Collections.Generic.Queue<string>();
+
+        public Typing(string script) : base(script) { }
+
+        public override string ReadLine() { return base.ReadLine() ?? (Typed.Count > 0 ? Typed.Dequeue() : null); }
     }
 
     static readonly string FilterFile = Path.Combine(Path.GetTempPath(), "layerfilters-" + Guid.NewGuid().ToString("N") + ".xml");
@@ -138,5 +148,37 @@ public class AecLayerManagerExTests
         });
         Assert.Equal(new[] { "0", "Layer1" }, rows);
         Assert.Contains("Layer standard [", output);
+    }
+
+    [Fact]
+    public void AMissingFileToLoadIsAskedAgainAndAClicksErrorKeepsThePaletteTakingClicks()
+    {
+        string[] rows = null;
+        string output = Layer(control =>
+        {
+            Assembly forms = typeof(Control).Assembly;
+            Type msg = forms.GetType("System.Windows.Forms.Msg");
+            var post = forms.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.NonPublic | BindingFlags.Static, null, new[] { typeof(IntPtr), msg, typeof(IntPtr), typeof(IntPtr) }, null);
+            foreach (string[] click in new[] { new[] { "strLoadFilterGroups", "NoSuchFile.xml", "" }, new[] { "strSaveFilterGroupsMenu", Path.Combine("nodir", "f.xml") }, new[] { "New Layer" } })
+            {
+                click.Skip(1).ToList().ForEach(Typing.Typed.Enqueue);
+                ToolBar bar = new[] { control.TreeToolBar, control.ListToolBar }.Single(b => b.Buttons.Cast<System.Windows.Forms.ToolBarButton>().Any(x => x.ToolTipText == click[0]));
+                Rectangle button = bar.Buttons.Cast<System.Windows.Forms.ToolBarButton>().Single(b => b.ToolTipText == click[0]).Rectangle;
+                Point at = control.PointToScreen(bar.Location + (Size)button.Location + new Size(button.Width / 2, button.Height / 2));
+                // The pointer's press and release, to the control holding the pointer, else to the one under it, as
+                // Mono's X11 driver hands them on; the windows' own dispatch runs the handlers.
+                var grab = new object[] { IntPtr.Zero, false, Rectangle.Empty };
+                forms.GetType("System.Windows.Forms.XplatUI").GetMethod("GrabInfo", BindingFlags.NonPublic | BindingFlags.Static).Invoke(null, grab);
+                Control hit = (IntPtr)grab[0] != IntPtr.Zero ? Control.FromHandle((IntPtr)grab[0]) : control.GetChildAtPoint(control.PointToClient(at));
+                Point p = hit.PointToClient(at);
+                foreach (int m in new[] { 0x201, 0x202 })
+                    post.Invoke(null, new object[] { hit.Handle, Enum.ToObject(msg, m), (IntPtr)(m == 0x201 ? 1 : 0), (IntPtr)((p.Y << 16) | p.X) });
+                System.Windows.Forms.Application.DoEvents();
+            }
+            rows = ((ListView)control.Controls["LayerList"]).Items.Cast<ListViewItem>().Select(i => i.Text).ToArray();
+        }, "LAYERFILES.txt");
+        Assert.Contains("Load Layer Filters: NoSuchFile.xml\nFile not found: NoSuchFile.xml\nLoad Layer Filters: \n", output);
+        Assert.Contains("; error: System.IO.DirectoryNotFoundException: ", output);
+        Assert.Equal(new[] { "0", "Layer1" }, rows);
     }
 }

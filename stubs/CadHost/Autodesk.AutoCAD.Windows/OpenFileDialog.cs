@@ -41,11 +41,18 @@ namespace Autodesk.AutoCAD.Windows
         {
             if (Convert.ToInt32(ApplicationServices.Application.GetSystemVariable("FILEDIA")) == 0)
             {
-                string answer = CadHost.Host.Ask(title + ": ");
-                if (string.IsNullOrWhiteSpace(answer))
-                    return DialogResult.Cancel;
-                fileNames = answer.Split(';').Select(f => f.Trim()).Where(f => f.Length > 0).ToArray();
-                return DialogResult.OK;
+                // As the window keeps its dialog open, a name that does not exist is refused and asked again.
+                while (true)
+                {
+                    string answer = CadHost.Host.Ask(title + ": ");
+                    if (string.IsNullOrWhiteSpace(answer))
+                        return DialogResult.Cancel;
+                    fileNames = answer.Split(';').Select(f => f.Trim()).Where(f => f.Length > 0).ToArray();
+                    string missing = (flags & OpenFileDialogFlags.FileMustExist) != 0 ? fileNames.FirstOrDefault(f => !System.IO.File.Exists(f)) : null;
+                    if (missing == null)
+                        return DialogResult.OK;
+                    CadHost.Host.Show("File not found: " + missing);
+                }
             }
             using (System.Windows.Forms.OpenFileDialog dialog = new System.Windows.Forms.OpenFileDialog())
             {

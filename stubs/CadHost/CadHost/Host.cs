@@ -65,6 +65,7 @@ namespace CadHost
             hostThread = System.Threading.Thread.CurrentThread;
             if (HasDisplay)
                 System.Windows.Forms.Application.Idle += EnableForms;
+            System.Windows.Forms.Application.ThreadException += Report;
             try
             {
                 string line;
@@ -79,6 +80,7 @@ namespace CadHost
             {
                 if (HasDisplay)
                     System.Windows.Forms.Application.Idle -= EnableForms;
+                System.Windows.Forms.Application.ThreadException -= Report;
                 for (int i = applications.Count - 1; i >= 0; i--)
                     Report(() => applications[i].Terminate());
             }
@@ -258,9 +260,30 @@ namespace CadHost
             }
             catch (System.Exception e)
             {
-                System.Exception error = e is TargetInvocationException && e.InnerException != null ? e.InnerException : e;
-                output.WriteLine("; error: " + error.GetType().FullName + ": " + error.Message);
+                Report(e);
             }
+        }
+
+        /// <summary>As Report, for what a plug-in throws in a window's event (a click): the windows stay open and take
+        /// the next click (Mono lets the pointer go from a control only after its mouse handler has ended).</summary>
+        private static void Report(object sender, System.Threading.ThreadExceptionEventArgs e)
+        {
+            Report(e.Exception);
+            var controls = new Stack<System.Windows.Forms.Control>(System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Control>());
+            while (controls.Count > 0)
+            {
+                System.Windows.Forms.Control control = controls.Pop();
+                if (control.Capture)
+                    control.Capture = false;
+                foreach (System.Windows.Forms.Control child in control.Controls)
+                    controls.Push(child);
+            }
+        }
+
+        private static void Report(System.Exception e)
+        {
+            System.Exception error = e is TargetInvocationException && e.InnerException != null ? e.InnerException : e;
+            output.WriteLine("; error: " + error.GetType().FullName + ": " + error.Message);
         }
 
         /// <summary>Shows a prompt and reads its answer: the next input line, or null at the end.</summary>
