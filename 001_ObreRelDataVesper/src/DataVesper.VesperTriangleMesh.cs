@@ -309,9 +309,9 @@ namespace ObreRel.Data.Vesper {
                     pts[j].X = surfacePoints[position] + shiftX;
                     pts[j].Y = surfacePoints[position + 1] + shiftY;
                     pts[j].Z = surfacePoints[position + 2];
-                    // The three values are joined with no separator, so two different points can
-                    // in principle produce the same key string.
-                    names[j] = string.Format(CultureInfo.InvariantCulture, "{0:R}{1:R}{2:R}", pts[j].X, pts[j].Y, pts[j].Z);
+                    // The three values are joined with a separator, so two different points
+                    // produce different key strings.
+                    names[j] = string.Format(CultureInfo.InvariantCulture, "{0:R},{1:R},{2:R}", pts[j].X, pts[j].Y, pts[j].Z);
                     position += 3;
                 }
 
@@ -436,8 +436,8 @@ namespace ObreRel.Data.Vesper {
                 }
                 position += 3;
             }
-            // If all points share an X (or a Y), the delta is 0 and the texture coordinate
-            // divisions give NaN or infinity.
+            // If all points share an X (or a Y), the delta is 0 and that texture coordinate
+            // is set to 0.
             double xDelta = xMax - xMin;
             double yDelta = yMax - yMin;
 
@@ -455,7 +455,7 @@ namespace ObreRel.Data.Vesper {
                     pts[j].X = surfacePoints[position] + shiftX;
                     pts[j].Y = surfacePoints[position + 1] + shiftY;
                     pts[j].Z = surfacePoints[position + 2];
-                    names[j] = string.Format(CultureInfo.InvariantCulture, "{0:R}{1:R}{2:R}", pts[j].X, pts[j].Y, pts[j].Z);
+                    names[j] = string.Format(CultureInfo.InvariantCulture, "{0:R},{1:R},{2:R}", pts[j].X, pts[j].Y, pts[j].Z);
                     position += 3;
                 }
 
@@ -477,20 +477,20 @@ namespace ObreRel.Data.Vesper {
                 for (int j = 0; j < 3; j++) {
                     // Repeat texture if repeat rate is negative, stretch texture otherwise.
                     if (uRepeat < 0) {
-                        texturePts[j].X = ((pts[j].X - xMin) / xDelta) * Math.Abs (uRepeat);
+                        texturePts[j].X = (xDelta == 0.0 ? 0.0 : (pts[j].X - xMin) / xDelta) * Math.Abs (uRepeat);
                     }
                     else {
-                        texturePts[j].X = ((pts[j].X - xMin) / xDelta) * (xDelta / uRepeat);
+                        texturePts[j].X = (xDelta == 0.0 ? 0.0 : (pts[j].X - xMin) / xDelta) * (xDelta / uRepeat);
                     }
                     if (vRepeat < 0) {
-                        texturePts[j].Y = ((pts[j].Y - yMin) / yDelta) * Math.Abs (vRepeat);
+                        texturePts[j].Y = (yDelta == 0.0 ? 0.0 : (pts[j].Y - yMin) / yDelta) * Math.Abs (vRepeat);
                     }
                     else {
-                        texturePts[j].Y = ((pts[j].Y - yMin) / yDelta) * (yDelta / vRepeat);
+                        texturePts[j].Y = (yDelta == 0.0 ? 0.0 : (pts[j].Y - yMin) / yDelta) * (yDelta / vRepeat);
                     }
                     // Texture vertices are merged by an exact key in the same way as vertices, so
                     // a texture vertex may be shared by faces whose mesh vertices differ.
-                    string name = string.Format(CultureInfo.InvariantCulture, "{0:R}{1:R}", texturePts[j].X, texturePts[j].Y);
+                    string name = string.Format(CultureInfo.InvariantCulture, "{0:R},{1:R}", texturePts[j].X, texturePts[j].Y);
                     if (texturePositionTable.ContainsKey (name)) {
                         textureIndexes[j] = (int) texturePositionTable[name];
                     }

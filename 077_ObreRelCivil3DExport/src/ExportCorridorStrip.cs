@@ -498,7 +498,7 @@ namespace ObreRel.Civil3D.Export
 	        // The "R" round-trip format makes exactly equal doubles give equal keys, so a point
 	        // shared by neighbouring faces is stored once. The SOE and code tags are appended only
 	        // alongside meshPoints, so index i means the same point in all three lists.
-	        string pointId = string.Format("{0:R}{1:R}{2:R}",
+	        string pointId = string.Format("{0:R},{1:R},{2:R}",
 		        point.BaselineXYZ[0], point.BaselineXYZ[1], point.BaselineXYZ[2]);
 
 	        if (!this.meshPointsCache.Contains(pointId))
@@ -524,7 +524,7 @@ namespace ObreRel.Civil3D.Export
 
         public int AddMapPoint(GeoVector2D point)
         {
-	        string pointId = string.Format("{0:R}{1:R}", point.X, point.Y);
+	        string pointId = string.Format("{0:R},{1:R}", point.X, point.Y);
 
 	        if (!this.mapPointsCache.Contains(pointId))
 	        {

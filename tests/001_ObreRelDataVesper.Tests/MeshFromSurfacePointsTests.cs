@@ -78,4 +78,21 @@ public class MeshFromSurfacePointsTests
         corridor.FromSurfacePoints(points, -7, 2.0, -3.0, 0, 0);
         Assert.Equal(new[] { 0, 1, 2, 7 }, Face(corridor.Faces[0]));
     }
+
+    [Fact]
+    public void PointsWhoseDigitsRunTogetherStayDistinct()
+    {
+        // (1, 23, 0) and (12, 3, 0) both read "1230" when their values are joined.
+        var mesh = new VesperTriangleMesh();
+        Assert.Equal(3, mesh.FromSurfacePoints(new double[] { 0, 0, 0,  1, 23, 0,  12, 3, 0 }, 1, 0, 0));
+        Assert.Equal(new[] { 2, 1, 0, 1 }, Face(mesh.Faces[0]));
+    }
+
+    [Fact]
+    public void WallWithOneXGetsZeroTextureUInsteadOfNaN()
+    {
+        var mesh = new VesperTriangleMesh();
+        mesh.FromSurfacePoints(new double[] { 5, 0, 0,  5, 2, 0,  5, 0, 3 }, 1, 2.0, 2.0, 0, 0);
+        Assert.Equal(new[] { 0.0, 0.0 }, mesh.TextureVertices.Select(t => t.X));
+    }
 }
