@@ -61,7 +61,7 @@ namespace ObreRel.Data.Vesper {
 
         /// <summary>
         /// Clears children before their lists so nested collections are emptied too. Assembly
-        /// handles are not cleared here, so a later Read appends to any handles left over.
+        /// handles are cleared here as well, so a later Read starts from an empty list.
         /// </summary>
         public void Clear(bool initialize) {
             foreach (var featureLine in _featureLines) {
@@ -77,6 +77,7 @@ namespace ObreRel.Data.Vesper {
             _coordinates.Clear();
             _sortedStations.Clear();
             _directions.Clear();
+            _assemblyHandles.Clear();
 
             if (initialize) { Initialize(); }
         }

@@ -195,4 +195,21 @@ public class VesperFileTests : IDisposable
         Assert.IsType<EndOfStreamException>(element.InnerException);
         Assert.False(read.Elements[0].IsRead);
     }
+
+    [Fact]
+    public void BaselineClearedAndReadAgainHoldsOnlyTheNewHandles()
+    {
+        var baseline = new DumpCivil3DCorridorBaseline { AlignmentHandle = "4A" };
+        baseline.AssemblyHandles.Add("5B");
+        var stream = new MemoryStream();
+        baseline.Write(new BinaryWriter(stream));
+
+        var read = new DumpCivil3DCorridorBaseline();
+        stream.Position = 0;
+        read.Read(new BinaryReader(stream));
+        read.Clear(true);
+        stream.Position = 0;
+        read.Read(new BinaryReader(stream));
+        Assert.Equal(new[] { "5B" }, read.AssemblyHandles);
+    }
 }
