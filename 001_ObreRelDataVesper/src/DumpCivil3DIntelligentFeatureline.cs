@@ -12,8 +12,7 @@ namespace ObreRel.Data.Vesper
     {
         #region Attributes
         /// <summary>
-        /// Clear leaves this list untouched, so segments survive a Clear and further Reads append
-        /// to them.
+        /// Clear empties this list; Reads append to it.
         /// </summary>
         readonly List<DumpCivil3DIntelligentFeaturelineSegment> _segments = new List<DumpCivil3DIntelligentFeaturelineSegment>();
         #endregion
@@ -71,6 +70,7 @@ namespace ObreRel.Data.Vesper
         /// <param name="initialize">if set to <c>true</c> [initialize].</param>
         public void Clear(bool initialize)
         {
+            _segments.Clear();
             if (initialize)
             {
                 Initialize();
