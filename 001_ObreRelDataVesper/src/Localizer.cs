@@ -15,8 +15,8 @@ namespace ObreRel.Data.Vesper {
         /// <returns>The localized string.</returns>
         public static string Get(string name) {
             // Missing names give null from the ResourceManager. The lookup uses the current
-            // UI-independent CurrentCulture, not CurrentUICulture.
-            return Manager.GetString(name, CultureInfo.CurrentCulture);
+            // CurrentUICulture, not the formatting CurrentCulture.
+            return Manager.GetString(name, CultureInfo.CurrentUICulture);
         }
 
         /// <summary>

@@ -21,12 +21,12 @@ namespace ObreRel.Civil3D.Export
         }
 
         /// <summary>
-        /// Uses the current culture, so results follow the thread's culture and fall back to
+        /// Uses the current UI culture, so results follow the thread's UI language and fall back to
         /// neutral resources; a missing name gives null.
         /// </summary>
         public static String Get(string name)
         {
-            return manager.GetString(name, CultureInfo.CurrentCulture);
+            return manager.GetString(name, CultureInfo.CurrentUICulture);
         }
 
     }
