@@ -41,9 +41,9 @@ namespace ObreRel.Data.Vesper
             _point[0] = x;
             _point[1] = y;
             _point[2] = z;
-            // Rotation is stored in the array but not in the Rotation property, so the two can
-            // differ.
+            // Rotation is stored in both the array and the Rotation property.
             _point[3] = rotation;
+            Rotation = rotation;
             Number = number;
             Name = name;
             RawDescription = rawDescription;
