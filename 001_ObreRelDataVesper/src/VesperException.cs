@@ -36,10 +36,13 @@ namespace ObreRel.Data.Vesper
 			: base(info, context)
 		{
 			// The saved "callingAssembly" value is never read back. Initialize recomputes it.
-			// Reason is not serialized, so a deserialized instance always has Reason Unknown.
+			// Reason is read back when present; otherwise it stays Unknown.
 			Reason = VesperExceptionReason.Unknown;
 			if (info == null)
 				throw new ArgumentNullException(Localizer.Get("ExceptionErrorArgumentInfoNull"), Localizer.Get("ExceptionErrorSerializationInfoNull"));
+			foreach (SerializationEntry entry in info)
+				if (entry.Name == "reason")
+					Reason = (VesperExceptionReason)info.GetInt32("reason");
 			Initialize();
 		}
 
@@ -126,9 +129,9 @@ namespace ObreRel.Data.Vesper
 		[SecurityPermission(SecurityAction.Demand, SerializationFormatter = true)]
 		public override void GetObjectData(SerializationInfo info, StreamingContext context)
 		{
-			// Only CallingAssembly is stored. Reason is not written, so it is lost across
-			// serialization.
+			// CallingAssembly and Reason are stored.
 			info.AddValue("callingAssembly", CallingAssembly);
+			info.AddValue("reason", (int)Reason);
 			base.GetObjectData(info, context);
 		}
 

@@ -60,13 +60,15 @@ namespace ObreRel.Civil3D.Export
         /// <param name="context">information about the serialized object being thrown</param>
         protected ExportException(SerializationInfo info, StreamingContext context) : base(info, context)
         {
-            // The reason is not taken from the serialization info, so after deserialization it is
-            // always Unknown here.
+            // The reason is read back when present; otherwise it stays Unknown.
             ErrorReason = ExportErrorReason.Unknown;
 
             if (info == null)
                 throw new ArgumentNullException(Localizer.Get("ExceptionErrorArgumentInfoNull"), Localizer.Get("ExceptionErrorSerializationInfoNull"));
 
+            foreach (SerializationEntry entry in info)
+                if (entry.Name == "errorReason")
+                    ErrorReason = (ExportErrorReason)info.GetInt32("errorReason");
             Initialize();
         }
 
@@ -170,8 +172,9 @@ namespace ObreRel.Civil3D.Export
         [SecurityPermission(SecurityAction.Demand, SerializationFormatter = true)]
         public override void GetObjectData(SerializationInfo info, StreamingContext context)
         {
-            // Only the calling assembly is stored; ErrorReason is not serialized.
+            // The calling assembly and ErrorReason are stored.
             info.AddValue("callingAssembly", CallingAssembly);
+            info.AddValue("errorReason", (int)ErrorReason);
             base.GetObjectData(info, context);
         }
     }
