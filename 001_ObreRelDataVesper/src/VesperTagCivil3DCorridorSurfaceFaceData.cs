@@ -156,9 +156,15 @@ namespace ObreRel.Data.Vesper
         /// <param name="doublePrecision">The double precision.</param>
         public override void Read(BinaryReader br, bool doublePrecision)
         {
-            // Offsets are rebuilt on every read, but the other lists are not cleared, so a second
-            // Read appends duplicate faces.
+            // All face lists are rebuilt on every read.
             _offsets.Clear();
+            _linkCodes.Clear();
+            _subAssemblyName.Clear();
+            _subAssemblyClassName.Clear();
+            _appliedMaterialId.Clear();
+            _isSpanMapped.Clear();
+            _station.Clear();
+            _tiling.Clear();
 
             try
             {
@@ -387,10 +393,10 @@ namespace ObreRel.Data.Vesper
 
             for (var i = 0; i < _linkCodes.Count; i++)
             {
-                // This relies on _offsets being filled by a prior Read or Write; on a freshly
-                // built instance it is empty and indexing it throws.
+                // _offsets is filled only by a prior Read or Write; faces without a known offset
+                // show "-" instead.
                 buffer.AppendFormat(CultureInfo.CurrentCulture, "[{0}] {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}\n", i,
-                                    _offsets[i], _appliedMaterialId[i], _tiling[i].X, _tiling[i].Y, _isSpanMapped[i],
+                                    i < _offsets.Count ? (object) _offsets[i] : "-", _appliedMaterialId[i], _tiling[i].X, _tiling[i].Y, _isSpanMapped[i],
                                     _station[i], _subAssemblyName[i], _subAssemblyClassName[i], _linkCodes[i]);
             }
 
