@@ -502,9 +502,10 @@ namespace ObreRel.Data.Vesper
 
     private void Initialize()
     {
-      // ShiftZ is not reset here. Clear with initialize keeps the previous Z shift.
+      // All three shift components are reset here, including on Clear with initialize.
       ShiftX = 0;
       ShiftY = 0;
+      ShiftZ = 0;
     }
 
     /// <summary>
