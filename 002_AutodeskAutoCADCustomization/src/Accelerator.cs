@@ -1162,6 +1162,7 @@ namespace Autodesk.AutoCAD.Customization
                         m_extendedContent = new ToolTipContent();
 
                     m_extendedContent.UriSource = value;
+                    m_extendedContent.SourceKey = null;
 
                     // here we handle case like this: "c:\\abc.htm:a\\b.jpg", colon in UriSource should be escaped
                     int nextIndex = 0;
