@@ -34,8 +34,11 @@ namespace Autodesk.AutoCAD.Customization
 
         public override int GetHashCode()
         {
-            // Uses the object's reference hash, so equal combos can hash differently.
-            return base.GetHashCode();
+            // Combines the same fields that Equals compares.
+            int hash = m_accKey.GetHashCode();
+            hash = hash * 31 + (m_accelChar == null ? 0 : m_accelChar.GetHashCode());
+            hash = hash * 31 + (m_virtualChar == null ? 0 : m_virtualChar.GetHashCode());
+            return hash;
         }
 
         public AcceleratorKeyCombo(AcceleratorKey modifierKey, string acceleratorCharacter, string virtualCharacter)
