@@ -55,7 +55,7 @@ namespace Autodesk.AutoCAD.Customization
             productRoot += "\\Customization";
             RegistryKey cuKey = Registry.CurrentUser;
             // The key is opened read-only under HKEY_CURRENT_USER\<root>\Customization and is
-            // never disposed here.
+            // closed once the value is read.
             cuKey = cuKey.OpenSubKey(productRoot);
 
             if (cuKey == null)
@@ -64,6 +64,7 @@ namespace Autodesk.AutoCAD.Customization
             // The value may be stored as a string or as a DWORD; any other type leaves the mode at
             // 0.
             object qEnvModeObj = cuKey.GetValue("environment");
+            cuKey.Close();
             if (qEnvModeObj is string)
             {
                 String strQModeString = qEnvModeObj as string;
