@@ -514,6 +514,7 @@ namespace Autodesk.AutoCAD.Customization
 						// general catch turns that into a false result.
 						retVal = (MODIFICATIONACTION)System.Enum.Parse(typeof(MODIFICATIONACTION), Reader.Value);
                         paramsRead[1] = true;
+						Reader.Read();
 					}
                     else
 						UnknownNode(retVal);
