@@ -52,10 +52,11 @@ namespace Autodesk.AutoCAD.Customization {
             if (!paramsRead[3] && (object)Reader.LocalName == (object)id75_Name &&
                 (object)Reader.NamespaceURI == (object)id54_Item) {
                 // Name also serves as the default DisplayName. A DisplayName attribute overrides
-                // it, whichever order the two attributes come in, because Name only writes
-                // DisplayName once.
+                // it, whichever order the two attributes come in, because Name writes
+                // DisplayName only if none has been read yet.
                 o.Name = Reader.Value;
-                o.DisplayName = Reader.Value;
+                if (!paramsRead[4])
+                    o.DisplayName = Reader.Value;
                 paramsRead[3] = true;
             }
             else if (!paramsRead[4] && (object)Reader.LocalName == (object) id_DisplayName)

@@ -168,4 +168,16 @@ public class CustomizationFileTests : IDisposable
         Assert.Equal("JT_Key_Ctrl_Shift+NUMPAD7", accelerator.AcceleratorShortcutKey);
         Assert.Equal(accelerator.AcceleratorShortcutKey, new CustomizationSection(file).MenuGroup.Accelerators[0].AcceleratorShortcutKey);
     }
+
+    /// <summary>A menu group whose display name comes before its name keeps that display name.</summary>
+    [Fact]
+    public void AMenuGroupDisplayNameBeforeItsNameIsKept()
+    {
+        string file = Path.Combine(dir, "sample.cui");
+        File.WriteAllText(file, File.ReadAllText(Path.Combine(Samples, "sample.cui")).Replace(
+            "<MenuGroup Name=\"SAMPLE\">", "<MenuGroup DisplayName=\"Sample menus\" Name=\"SAMPLE\">"));
+        CustomizationSection cs = new CustomizationSection(file);
+        Assert.Equal("SAMPLE", cs.MenuGroup.Name);
+        Assert.Equal("Sample menus", cs.MenuGroup.DisplayName);
+    }
 }
