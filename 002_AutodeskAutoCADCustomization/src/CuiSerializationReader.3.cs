@@ -1076,9 +1076,9 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         else
           this.UnknownNode((object) o);
         this.Reader.MoveToContent();
-        // An empty element reached after an item is skipped here, before the loop test. Only an
-        // empty element in first position reaches Read_LSPFile.
-        if (this.Reader.IsEmptyElement)
+        // An empty element other than LSPFile reached after an item is skipped here, before the
+        // loop test. Empty LSPFile elements reach Read_LSPFile in any position.
+        if (this.Reader.IsEmptyElement && (object) this.Reader.LocalName != (object) this.id_LSPFile)
           this.Reader.Skip();
       }
       this.ReadEndElement();
