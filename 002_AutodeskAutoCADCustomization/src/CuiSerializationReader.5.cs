@@ -177,11 +177,14 @@ namespace Autodesk.AutoCAD.Customization {
             }
             Reader.ReadStartElement();
             Reader.MoveToContent();
-            // Only Element nodes are reported here; text or other content between the tags reaches
-            // MoveToContent and is not consumed by anything in this loop.
+            // Every node between the tags, element or not, is passed to UnknownNode, which consumes
+            // it before MoveToContent runs.
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType == System.Xml.XmlNodeType.Element)) {
                         UnknownNode(((object)(data)));
+                }
+                else {
+                    UnknownNode(((object)(data)));
                 }
                 Reader.MoveToContent();
             }
