@@ -643,6 +643,7 @@ namespace Autodesk.AutoCAD.Customization
                 // A workspace matches on ElementID equal to the legacy tab set Id, or on an equal
                 // non-empty Name. Every matching workspace receives the same tab reference
                 // objects; they are not copied per workspace.
+                bool tabsResolved = false;
                 foreach (Workspace ws in workspaces)
                 {
                     // If the current workspace has an ID that matches the stored Id or the Title of a current workspace matches the title 
@@ -655,29 +656,33 @@ namespace Autodesk.AutoCAD.Customization
                         // the new style ribbon workspace data.
                         foreach (WSRibbonTabSourceReference tab in workspaceRibbonTabs)
                         {
-                            // A tab ID without a menu group name falls back to the owning
-                            // customization section's menu group, and its TabId stays as read.
-                            // When the ID does carry a group, the group is split off and TabId
-                            // keeps only the bare ID.
-                            string menuGroupName = RibbonUtil.ExtractMenuGroupName(tab.TabId);
-                            if (string.IsNullOrEmpty(menuGroupName))
+                            if (!tabsResolved)
                             {
-                                tab.MenuGroup = workspaces.Owner.CustomizationSection.MenuGroupName;
-                            }
-                            else
-                            {
-                                tab.MenuGroup = menuGroupName;
-                                tab.TabId = RibbonUtil.ExtractId(tab.TabId);
-                            }
+                                // A tab ID without a menu group name falls back to the owning
+                                // customization section's menu group, and its TabId stays as read.
+                                // When the ID does carry a group, the group is split off and TabId
+                                // keeps only the bare ID.
+                                string menuGroupName = RibbonUtil.ExtractMenuGroupName(tab.TabId);
+                                if (string.IsNullOrEmpty(menuGroupName))
+                                {
+                                    tab.MenuGroup = workspaces.Owner.CustomizationSection.MenuGroupName;
+                                }
+                                else
+                                {
+                                    tab.MenuGroup = menuGroupName;
+                                    tab.TabId = RibbonUtil.ExtractId(tab.TabId);
+                                }
 
-                            // This sets MenuGroup to the same value the if/else above already
-                            // chose. Only the TabId rewrite in the else branch has an effect
-                            // beyond that.
-                            tab.MenuGroup = (string.IsNullOrEmpty(menuGroupName) ? workspaces.Owner.CustomizationSection.MenuGroupName : menuGroupName);
-                            // Appending the tab here mutates tab itself, so any later workspace
-                            // that matches sees the MenuGroup and TabId values already rewritten.
+                                // This sets MenuGroup to the same value the if/else above already
+                                // chose. Only the TabId rewrite in the else branch has an effect
+                                // beyond that.
+                                tab.MenuGroup = (string.IsNullOrEmpty(menuGroupName) ? workspaces.Owner.CustomizationSection.MenuGroupName : menuGroupName);
+                            }
+                            // The MenuGroup and TabId values are rewritten only for the first
+                            // matching workspace; later ones receive the same rewritten tabs.
                             ws.WorkspaceRibbonRoot.WorkspaceTabs.Add(tab);
                         }
+                        tabsResolved = true;
                     }
                 }
             }
