@@ -359,7 +359,7 @@ namespace Autodesk.AutoCAD.Customization
                     {
                         foundPath = CustomizationSection.HostServices.FindFile(shortFileName);
                     }
-                    if (foundPath != null)
+                    if (foundPath != null && String.Equals(foundPath, fullpath, StringComparison.OrdinalIgnoreCase))
                     {
                         fullpath = shortFileName;
                     }
