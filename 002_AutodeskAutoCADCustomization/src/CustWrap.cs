@@ -1031,8 +1031,9 @@ namespace Autodesk.AutoCAD.Customization
 				mp.UpdatePartModifiedDate( streamName );
 			}
 
-			// The stream is closed even when the get call returned null.
-			stream.Close();
+			// The stream is closed when the get call returned one.
+			if ( stream != null )
+				stream.Close();
 		}
 
 		private bool SaveToMenuPackageFormat( bool saveAll )
@@ -1209,6 +1210,7 @@ namespace Autodesk.AutoCAD.Customization
 				GetLooseImagesFromPackage( mp );
 
 				mp.Dispose();
+				mp = null;
 
 				_CustomizationSection.makeClean();
 			}
@@ -1244,6 +1246,11 @@ namespace Autodesk.AutoCAD.Customization
 					// building the message fails.
 					throw new FileSaveException( msg, uaex );
 				}
+			}
+			finally
+			{
+				if ( mp != null )
+					mp.Dispose();
 			}
 
 			return true;
@@ -3386,7 +3393,7 @@ namespace Autodesk.AutoCAD.Customization
 								// if it is not already present (compared case-insensitively). A
 								// label such as "Draw Tools" becomes "Draw_Tools".
 								string alias = mcurrent.pLabel_string;
-								alias.Trim();
+								alias = alias.Trim();
 								alias = alias.Replace( " ", "_" ); // the alias should not contain a space ' '
 								if ( Util.CaseInsensitiveIndexOf( aliasList, alias ) == -1 ) // we don't want to have duplicates
 									aliasList.Add( alias );
@@ -3647,16 +3654,15 @@ namespace Autodesk.AutoCAD.Customization
 
 							// A label starting with "/" carries its mnemonic as the second
 							// character. Those two characters are removed, then "&" is placed at
-							// the first later match, searching from index 2 of the stripped label.
-							// For example "/FFile Find" becomes "File &Find", because the "F" at
-							// index 0 is skipped.
+							// the first match in the stripped label.
+							// For example "/FFile Find" becomes "&File Find".
 							if ( mcurrent.pLabel_string.StartsWith( "/" ) )
 							{
-								// This index assumes the label is at least two characters long
+								// This index assumes the label holds at least one character
 								// after the "/".
 								string labelMnemonicChar = mcurrent.pLabel_string[1].ToString();
 								mcurrent.pLabel_string = mcurrent.pLabel_string.Remove( 0, 2 );
-								int mnemonicIx = mcurrent.pLabel_string.ToUpper().IndexOf( labelMnemonicChar.ToUpper(), 2 );
+								int mnemonicIx = mcurrent.pLabel_string.ToUpper().IndexOf( labelMnemonicChar.ToUpper(), 0 );
 								if ( mnemonicIx >= 0 )
 									mcurrent.pLabel_string = mcurrent.pLabel_string.Insert( mnemonicIx, "&" );
 							}
@@ -3672,7 +3678,7 @@ namespace Autodesk.AutoCAD.Customization
 							{
 								currPopMenu = new PopMenu( mcurrent.pLabel_string, aliasList, mcurrent.pTag_string,
 										customizationSection.MenuGroup );
-								EnumDescConverter.GetEnumValue( typeof( MacroType ),
+								currType = (MacroType) EnumDescConverter.GetEnumValue( typeof( MacroType ),
 										mcurrent.pLabel_string, MacroType.Any );
 
 								aliasList.Clear();
@@ -3991,8 +3997,8 @@ namespace Autodesk.AutoCAD.Customization
 				{
 					ParentCUI.UpdateMenuGroupName( oldName, newName, true );
 					// don't forget to update hashtable...
-					mPartialCUIs.Remove( oldName );
-					mPartialCUIs[newName] = this;
+					ParentCUI.mPartialCUIs.Remove( oldName.ToUpper() );
+					ParentCUI.mPartialCUIs[newName.ToUpper()] = this;
 					// finally mark the Header.cui as modified
 					customizationSection.SetHeaderSectionIsModified();
 				}

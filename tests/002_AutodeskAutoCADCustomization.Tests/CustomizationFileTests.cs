@@ -180,4 +180,17 @@ public class CustomizationFileTests : IDisposable
         Assert.Equal("SAMPLE", cs.MenuGroup.Name);
         Assert.Equal("Sample menus", cs.MenuGroup.DisplayName);
     }
+
+    /// <summary>A legacy menu source's File pull-down gives its items the File type, and a "/"
+    /// mnemonic marks the label's first matching letter.</summary>
+    [Fact]
+    public void ALegacyFileMenuGivesItsTypeAndSlashMnemonicsToItsItems()
+    {
+        string file = Path.Combine(dir, "file.mnu");
+        File.WriteAllText(file, "***MENUGROUP=TYPED\n\n***POP1\n**FILE\nID_MnFile    [File]\nID_New       [/NNew]^C^C_new\n");
+        CustomizationSection cs = new CustomizationSection(file);
+        PopMenuItem item = (PopMenuItem)cs.MenuGroup.PopMenus[0].PopMenuItems[0];
+        Assert.Equal("&New", item.Name);
+        Assert.Equal(MacroType.File, item.MenuMacroReference.macro.type);
+    }
 }
