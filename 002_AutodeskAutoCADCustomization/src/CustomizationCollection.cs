@@ -279,6 +279,16 @@ namespace Autodesk.AutoCAD.Customization
             {
                 return;
             }
+            // When the anchor is itself moved, the moved items go before the next item that stays.
+            if (tabItemInsertBefore != null && movedItems.Contains(tabItemInsertBefore))
+            {
+                int i = List.IndexOf(tabItemInsertBefore);
+                while (i < List.Count && movedItems.Contains(List[i]))
+                {
+                    i++;
+                }
+                tabItemInsertBefore = (i < List.Count) ? List[i] : null;
+            }
             // A scratch collection of the same runtime type is used, so subclass validation still
             // applies. The items pass through its insert hooks too.
             CustomizationCollection tabRest = (CustomizationCollection)Activator.CreateInstance(this.GetType(), true);

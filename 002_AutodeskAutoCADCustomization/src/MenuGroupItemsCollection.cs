@@ -165,6 +165,16 @@ namespace Autodesk.AutoCAD.Customization
             {
                 return;
             }
+            // When the anchor is itself moved, the moved items go before the next item that stays.
+            if (tabItemInsertBefore != null && movedItems.Contains(tabItemInsertBefore))
+            {
+                int i = List.IndexOf(tabItemInsertBefore);
+                while (i < List.Count && movedItems.Contains(List[i]))
+                {
+                    i++;
+                }
+                tabItemInsertBefore = (i < List.Count) ? List[i] : null;
+            }
             MenuGroupItemsCollection tabRest = new MenuGroupItemsCollection(Owner);
             foreach (object o in movedItems)
             {
