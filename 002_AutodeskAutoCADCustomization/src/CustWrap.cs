@@ -389,6 +389,8 @@ namespace Autodesk.AutoCAD.Customization
 			{
 				string msg = LocalAPIResources.GetString( "MSG_FileReadError" );
 				msg = string.Format( msg, Path.GetFileName( _CustomizationSection.CUIFileName ) );
+				if ( fileStream != null )
+					fileStream.Close();
 
 				throw new FileOpenException( msg, ioex );
 
@@ -397,6 +399,8 @@ namespace Autodesk.AutoCAD.Customization
 			{
 				string msg = LocalAPIResources.GetString( "MSG_FileAccessError" );
 				msg = string.Format( msg, Path.GetFileName( _CustomizationSection.CUIFileName ) );
+				if ( fileStream != null )
+					fileStream.Close();
 
 				throw new FileOpenException( msg, uaex );
 			}

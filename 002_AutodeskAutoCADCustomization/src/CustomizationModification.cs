@@ -106,12 +106,14 @@ namespace Autodesk.AutoCAD.Customization
                 // dropped from the message.
                 String msg = "MSG_FileReadError";
                 msg = String.Format(msg, System.IO.Path.GetFileName(CUIXFileName));
+                if (iStream != null) iStream.Close();
                 throw new Autodesk.AutoCAD.Customization.FileOpenException(msg, ioe);
             }
             catch (System.UnauthorizedAccessException uae)
             {
                 String msg = "MSG_FileAccessError";
                 msg = String.Format(msg, System.IO.Path.GetFileName(CUIXFileName));
+                if (iStream != null) iStream.Close();
                 throw new Autodesk.AutoCAD.Customization.FileOpenException(msg, uae);
             }
             catch (System.Exception)
@@ -127,11 +129,12 @@ namespace Autodesk.AutoCAD.Customization
         internal bool Save()
         {
             bool ret = false;
+            System.IO.FileStream oStream = null;
 
             try
             {
                 //open filestream and pass to serializer
-                System.IO.FileStream oStream = new System.IO.FileStream(CUIXFileName, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.Read);
+                oStream = new System.IO.FileStream(CUIXFileName, System.IO.FileMode.Create, System.IO.FileAccess.Write, System.IO.FileShare.Read);
                 System.Xml.Serialization.XmlSerializer parser = new CUIXParser(this);
 
                 parser.Serialize(oStream, this);
@@ -172,6 +175,10 @@ namespace Autodesk.AutoCAD.Customization
                     throw new Autodesk.AutoCAD.Customization.FileSaveException(msg, uae);
                 }
 
+            }
+            finally
+            {
+                if (oStream != null) oStream.Close();
             }
             return ret;
         }
