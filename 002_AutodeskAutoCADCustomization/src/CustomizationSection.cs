@@ -488,7 +488,7 @@ namespace Autodesk.AutoCAD.Customization
       {
         if (string.IsNullOrEmpty(menuGroupName))
         {
-          menuGroupName = System.IO.Path.GetFileNameWithoutExtension(fileName).ToUpper();
+          menuGroupName = (System.IO.Path.GetFileNameWithoutExtension(fileName) ?? string.Empty).ToUpper();
         }
         _menuGroup.Name = menuGroupName.Replace(" ", "_");
       }
@@ -1096,19 +1096,24 @@ namespace Autodesk.AutoCAD.Customization
       }
 
       //first remove them
+      int i = (insertBefore == null) ? container.Count : l.IndexOf(insertBefore);
       foreach (object node in movedItems)
       {
         if (node != null)
         {
-          if (s.IndexOf(node) != -1)
+          int k = s.IndexOf(node);
+          if (k != -1)
           {
             s.Remove(node);
+            if (s == l && k < i)
+            {
+              i--;
+            }
           }
         }
       }
 
       //then insert them
-      int i = (insertBefore == null) ? container.Count : l.IndexOf(insertBefore);
       foreach (object node in movedItems)
       {
         if (node != null)
@@ -1189,7 +1194,7 @@ namespace Autodesk.AutoCAD.Customization
       {
         hklm = HostApplicationServices.Current.RegistryProductRootKey;
       }
-      using (RegistryKey cust = Registry.LocalMachine.OpenSubKey(hklm + @"\Customization", true))
+      using (RegistryKey cust = Registry.LocalMachine.OpenSubKey(hklm + @"\Customization", false))
       {
         if (cust != null)
         {
