@@ -133,10 +133,8 @@ namespace Autodesk.AutoCAD.Customization
 		}
 
 		private static bool isShiftPressed(Keys key) {
-			// Caps Lock reverses Shift. For example, Shift with Caps Lock on counts as unshifted,
-			// and Caps Lock alone counts as shifted. The result therefore depends on the live
-			// keyboard state, not only on key.
-			return isKeyPressed(key, Keys.Shift) ^ isCapsLockDown(); // xor of shift and caps lock.
+			// Only the Shift flag in key counts; the Caps Lock state does not change the result.
+			return isKeyPressed(key, Keys.Shift);
 		}
 
 		private static bool isCtrlPressed(Keys key) {
