@@ -498,9 +498,9 @@ namespace Autodesk.AutoCAD.Customization
             RibbonItem rbn = (RibbonItem)Activator.CreateInstance(GetType(), true);
             if (Parent != null)
             {
-                // The clone is parented to this item, not to this item's parent, and only when
-                // this item has a parent, so a detached item yields a detached clone.
-                rbn.Parent = (CustomizationElement)this;
+                // The clone is parented to this item's parent, and only when this item has a
+                // parent, so a detached item yields a detached clone.
+                rbn.Parent = Parent;
             }
             rbn.CopyFrom(this);
             return rbn;
