@@ -909,7 +909,6 @@ namespace Autodesk.AutoCAD.Customization {
     public ObjectProperty(ObjectProperty source, ObjectType parent, int index)
       : base(source, parent, index) {
       _state = 0;
-      parent.PropCollection.Add(this);
     }
 
     public ObjectProperty(ObjectProperty source, ObjectPropertyCategory parent, int index)
@@ -921,8 +920,6 @@ namespace Autodesk.AutoCAD.Customization {
       _compareByGuid = source.compareByGuid;
       _dispid = source.dispid;
       _guid = source.guid;
-
-      parent.PropertyList.Add(this);
     }
 
     /// <summary>
@@ -940,8 +937,6 @@ namespace Autodesk.AutoCAD.Customization {
         _dispid = o.dispid;
         _guid = o.guid;
       }
-
-      parent.PropertyList.Add(this);
     }
 
 
