@@ -342,8 +342,9 @@ namespace Autodesk.AutoCAD.Customization
                 Revision ver = mac.Revision;
                 // Only user revisions (UserVersion not 0) at or below the current major and minor
                 // version are removed; shipped revisions and newer ones stay.
-                if ((ver.MajorVersion <= CustomizationSection.CurrMajorVer) &&
-                    (ver.MinorVersion <= CustomizationSection.CurrMinorVer) &&
+                if (((ver.MajorVersion < CustomizationSection.CurrMajorVer) ||
+                     ((ver.MajorVersion == CustomizationSection.CurrMajorVer) &&
+                      (ver.MinorVersion <= CustomizationSection.CurrMinorVer))) &&
                     (ver.UserVersion != 0))
                 {
                     // Kill runs before removal so the macro can release its own state while it is
