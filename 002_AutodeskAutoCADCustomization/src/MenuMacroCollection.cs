@@ -135,15 +135,16 @@ namespace Autodesk.AutoCAD.Customization
         }
 
         /// <summary>
-        /// The section is reached through the first item left in the list, so removing the last
-        /// macro leaves its ID in the ID table.
+        /// The section is reached through the first item left in the list, or through the removed
+        /// macro itself when no item is left.
         /// </summary>
         protected void RemoveReferences(object o)
         {
             CustomizationElement ce = o as CustomizationElement;
-            if (List.Count > 0)
+            MenuMacro owner = List.Count > 0 ? this[0] : o as MenuMacro;
+            if (owner != null)
             {
-                this[0].CustomizationSection.UIDTable.Remove(ce.ElementID);
+                owner.CustomizationSection.UIDTable.Remove(ce.ElementID);
             }
         }
 
