@@ -114,6 +114,10 @@ namespace Autodesk.AutoCAD.Customization
             }
             catch (Exception)
             {
+                if (_package != null)
+                {
+                    _package.Close();
+                }
                 _package = null;
             }
 
@@ -139,6 +143,10 @@ namespace Autodesk.AutoCAD.Customization
             }
             catch (Exception)
             {
+                if (_package != null)
+                {
+                    _package.Close();
+                }
                 _package = null;
             }
 
@@ -199,6 +207,21 @@ namespace Autodesk.AutoCAD.Customization
             {
                 Uri partUri = CreateMenuPartUri(partname);
                 _package.DeletePart(partUri);
+                _modificationDates.Remove(partUri);
+
+                List<string> relIds = new List<string>();
+                foreach (PackageRelationship rs in _package.GetRelationships())
+                {
+                    if (rs.TargetMode == TargetMode.Internal
+                        && PackUriHelper.ComparePartUri(PackUriHelper.ResolvePartUri(new Uri("/", UriKind.Relative), rs.TargetUri), partUri) == 0)
+                    {
+                        relIds.Add(rs.Id);
+                    }
+                }
+                foreach (string id in relIds)
+                {
+                    _package.DeleteRelationship(id);
+                }
             }
             catch (Exception)
             {
@@ -587,13 +610,21 @@ namespace Autodesk.AutoCAD.Customization
             }
                 
             Bitmap bmp = null;
-            Stream stream = menuPackage.GetPartStreamForRead(imageName);
-            if (stream != null)
+            try
             {
-                bmp = new Bitmap(stream);
+                Stream stream = menuPackage.GetPartStreamForRead(imageName);
+                if (stream != null)
+                {
+                    using (Bitmap loaded = new Bitmap(stream))
+                    {
+                        bmp = new Bitmap(loaded);
+                    }
+                }
             }
-
-            menuPackage.Dispose();
+            finally
+            {
+                menuPackage.Dispose();
+            }
             return bmp;
         }
 
@@ -617,6 +648,7 @@ namespace Autodesk.AutoCAD.Customization
             {
                 bitmap = new BitmapImage();
                 bitmap.BeginInit();
+                bitmap.CacheOption = BitmapCacheOption.OnLoad;
                 // Rewinds so decoding starts at the beginning of the part data.
                 stream.Seek(0, SeekOrigin.Begin);
                 bitmap.StreamSource = stream;
