@@ -63,8 +63,7 @@ namespace Autodesk.AutoCAD.Customization
             for (int i = 0; i < List.Count;i++)
             {
                 ModificationItem tempMI = List[i] as ModificationItem;
-                // The match ignores case, while Contains(string) below is case-sensitive; the two
-                // can disagree for the same ID.
+                // The match ignores case, as does Contains(string) below.
                 if (Util.IsEqualNoCase(tempMI.ElementID, ElementID)) 
                     return i;
             }
@@ -92,7 +91,7 @@ namespace Autodesk.AutoCAD.Customization
 
             foreach (ModificationItem mi in List)
             {
-                if (mi.ElementID == elementID)
+                if (Util.IsEqualNoCase(mi.ElementID, elementID))
                 {
                     return true;
                 }
