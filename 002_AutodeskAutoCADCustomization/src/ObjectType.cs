@@ -113,8 +113,13 @@ namespace Autodesk.AutoCAD.Customization
 
 		protected override void OnClear()
 		{
-			this.OnCollectionChanged(NotifyCollectionChangedAction.Reset);
 			base.OnClear();
+		}
+
+		protected override void OnClearComplete()
+		{
+			base.OnClearComplete();
+			this.OnCollectionChanged(NotifyCollectionChangedAction.Reset);
 		}
 
 		// Because this class encapsulates a list with many Items, you have to
