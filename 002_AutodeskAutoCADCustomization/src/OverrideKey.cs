@@ -41,8 +41,8 @@ namespace Autodesk.AutoCAD.Customization
 
         static internal bool isFunctionKey(uint scanCode)
         {
-            // Scan codes 0x3B through 0x46 plus 0x57 and 0x58.
-            if (scanCode >= 0x3b && scanCode <= 0x46 || scanCode == 0x57 || scanCode == 0x58)
+            // Scan codes 0x3B through 0x44 plus 0x57 and 0x58.
+            if (scanCode >= 0x3b && scanCode <= 0x44 || scanCode == 0x57 || scanCode == 0x58)
                 return true;
             return false;
 
