@@ -93,8 +93,8 @@ namespace Autodesk.AutoCAD.Customization
                 // Each panel is cloned with Rename, so any clash inside the new set gets a "copy
                 // of" name instead of throwing.
                 ContainerCloneAction action = ContainerCloneAction.Rename;                
-                // Clone adds to clonePanelSet.Panels while this loop enumerates it.
-                foreach (Panel panel in clonePanelSet.Panels)
+                // Clone adds to clonePanelSet.Panels while this loop enumerates the source's panels.
+                foreach (Panel panel in sourcePanelSet.Panels)
                 {
                     clonePanelSet.Panels.Clone(panel, null, ref action);
                 }
