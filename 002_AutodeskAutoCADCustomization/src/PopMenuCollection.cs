@@ -298,9 +298,17 @@ namespace Autodesk.AutoCAD.Customization {
 
                     case ContainerCloneAction.Replace:
                         // Replace is reached only when IsNameFree found a case-insensitive match,
-                        // yet this lookup is case-sensitive, so a name differing only in case
-                        // throws here.
+                        // so an exact match is preferred and a match differing only in case is
+                        // used otherwise.
                         newMenu = FindPopWithName(newName);
+                        if (newMenu == null) {
+                            foreach (PopMenu pm in List) {
+                                if (Util.IsEqualNoCase(pm.Name, newName)) {
+                                    newMenu = pm;
+                                    break;
+                                }
+                            }
+                        }
                         if (newMenu == null)
                             throw new ArgumentNullException();
                         newMenu.Replace(sourceMenu);

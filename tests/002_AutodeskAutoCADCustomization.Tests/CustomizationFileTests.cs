@@ -193,4 +193,18 @@ public class CustomizationFileTests : IDisposable
         Assert.Equal("&New", item.Name);
         Assert.Equal(MacroType.File, item.MenuMacroReference.macro.type);
     }
+
+    /// <summary>A menu copied over from another file, as a transfer does, replaces the menu whose name
+    /// differs from it only in case.</summary>
+    [Fact]
+    public void AMenuNamedInOtherCaseReplacesTheMenu()
+    {
+        CustomizationSection cs = new CustomizationSection(Copy("sample.cui"));
+        string other = Path.Combine(dir, "other.cui");
+        File.WriteAllText(other, File.ReadAllText(Path.Combine(Samples, "sample.cui")).Replace(">&amp;Draw<", ">&amp;DRAW<"));
+        ContainerCloneAction action = ContainerCloneAction.Replace;
+        PopMenu menu = cs.MenuGroup.PopMenus.Clone(new CustomizationSection(other).MenuGroup.PopMenus[0], null, ref action);
+        Assert.Same(cs.MenuGroup.PopMenus[0], menu);
+        Assert.Equal("&DRAW", menu.Name);
+    }
 }
