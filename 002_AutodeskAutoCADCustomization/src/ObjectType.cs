@@ -131,7 +131,7 @@ namespace Autodesk.AutoCAD.Customization
 		public ObjectType this[int index]
 		{
 			get { return ((ObjectType)List[index]); }
-			set { List[index] = value; }
+			set { List[index] = value; this.OnCollectionChanged(NotifyCollectionChangedAction.Reset); }
 		}
 
 		public void Insert(int index, ObjectType value)

@@ -98,9 +98,14 @@ namespace Autodesk.AutoCAD.Customization
 		
 		protected override void OnClear()
 		{
-			// Listeners are told before the base clear runs, while the items are still present.
-			this.OnCollectionChanged(NotifyCollectionChangedAction.Reset);
 			base.OnClear();
+		}
+
+		protected override void OnClearComplete()
+		{
+			// Listeners are told after the items have been removed.
+			base.OnClearComplete();
+			this.OnCollectionChanged(NotifyCollectionChangedAction.Reset);
 		}
 
 		// Because this class encapsulates a list with many Items, you have to
@@ -112,7 +117,7 @@ namespace Autodesk.AutoCAD.Customization
 		public ObjectPropertyBase this[int index]
 		{
 			get {return((ObjectPropertyBase) List[index]);}
-			set {List[index] = value;}
+			set {List[index] = value; this.OnCollectionChanged(NotifyCollectionChangedAction.Reset);}
 		}
 
 		public void Insert(int index, ObjectPropertyBase value)
