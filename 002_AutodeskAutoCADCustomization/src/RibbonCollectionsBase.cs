@@ -365,9 +365,9 @@ namespace Autodesk.AutoCAD.Customization
 				RibbonRow row = Owner.Parent.Parent as RibbonRow;
 				if (row != null)
 				{
-					// The new row panel goes just before the owner item in the row, not at the
-					// given index.
-					row.Items.Insert(row.Items.IndexOf(Owner as RibbonItem), value);
+					// The new row panel goes just before the owner's parent row panel in the row,
+					// not at the given index.
+					row.Items.Insert(row.Items.IndexOf(Owner.Parent as RibbonItem), value);
 				}
 			}
 			else
