@@ -278,7 +278,7 @@ namespace Autodesk.AutoCAD.Customization
 			bag.AddProperty(this, "MacroID", LocalAPIResources.GetString("PROP_Name_UID"), typeof(string), Util.PROP_CAT_Advanced, sDescription, MacroID, true);
 
 			string ribbonType = LocalAPIResources.GetString("NAME_Ribbon");
-			bag.AddProperty(this, "ElementID", LocalAPIResources.GetString("PROP_Name_UID"), typeof(string), Util.PROP_CAT_Advanced, sDescription, ElementID, true);
+			bag.AddProperty(this, "ElementID", LocalAPIResources.GetString("PROP_Name_UID"), typeof(string), Util.PROP_CAT_Advanced, string.Format(LocalAPIResources.GetString("PROP_Description_UID"), ribbonType), ElementID, true);
 			bool hidden = false;
 			if (Parent != null)
 			{
