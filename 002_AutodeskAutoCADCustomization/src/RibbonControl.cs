@@ -282,10 +282,10 @@ namespace Autodesk.AutoCAD.Customization
           Util.PROP_CAT_Display_Name, LocalAPIResources.GetString("PROP_DESC_Name"), Text, true);
 
       bag.AddProperty(this, "MinWidth", LocalAPIResources.GetString("PROP_Name_MinWidth"), typeof(double),
-          Util.PROP_CAT_Display, LocalAPIResources.GetString("PROP_Description_MinWidth"), Double.NaN);
+          Util.PROP_CAT_Display, LocalAPIResources.GetString("PROP_Description_MinWidth"), MinWidth);
 
       bag.AddProperty(this, "MaxWidth", LocalAPIResources.GetString("PROP_Name_MaxWidth"), typeof(double),
-          Util.PROP_CAT_Display, LocalAPIResources.GetString("PROP_Description_MaxWidth"), Double.NaN);
+          Util.PROP_CAT_Display, LocalAPIResources.GetString("PROP_Description_MaxWidth"), MaxWidth);
 
       bag.AddProperty(this, "KeyTip", LocalAPIResources.GetString("PROP_Name_KeyTip"), typeof(string),
         Util.PROP_CAT_Access, LocalAPIResources.GetString("PROP_Description_KeyTip"), KeyTip);
