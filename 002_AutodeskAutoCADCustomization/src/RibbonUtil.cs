@@ -438,9 +438,9 @@ namespace Autodesk.AutoCAD.Customization
 				throw new InvalidCastException(LocalAPIResources.GetString("API_Invalid_Type"));
 			}
 			CopyProperties(item);
-			// This clears the tabs of the element passed in, not of this root, so the source loses
-			// its tab list.
-			item.WorkspaceTabs.Clear();
+			// This clears the tabs of this root; the tabs of the element passed in are not carried
+			// over.
+			WorkspaceTabs.Clear();
 		}
 
 		/// <summary>
