@@ -407,10 +407,9 @@ namespace Autodesk.AutoCAD.Customization
         private void UnqualifyTarget()
         {
             MenuGroup mnugr = Parent.Parent;
-            // This is an ordinal, case-sensitive comparison against the prefix, which the
-            // MenuGroup getter uppercases. The prefix is therefore stripped only when the group
-            // name exactly equals that uppercased text.
-            if (String.CompareOrdinal(mnugr.Name, this.MenuGroup) == 0)
+            // This is a case-insensitive comparison against the prefix, which the MenuGroup
+            // getter uppercases. The prefix is therefore stripped whenever it names the group.
+            if (Util.IsEqualNoCase(mnugr.Name, this.MenuGroup))
             {
                 m_pTargetAlias = UnqualifiedAlias;
             }
@@ -977,10 +976,9 @@ namespace Autodesk.AutoCAD.Customization
                     string oldValue = _macroID;
                     _macroID = value;
                     // While the file is being parsed, macro references are not updated here.
-                    // PostProcess registers them instead through AddMacroRef. The lookup uses the
-                    // new ID, so it must already exist in the UID table.
+                    // PostProcess registers them instead through AddMacroRef.
                     if (!CustomizationSection.IsParsing)
-                        MenuMacroReference.GetCUI().UpdateMacroRef(oldValue, _macroID, this);
+                        GetCUI().UpdateMacroRef(oldValue, _macroID, this);
                     UpdateRevision();
                 }
             }
