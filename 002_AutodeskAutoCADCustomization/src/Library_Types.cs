@@ -1059,20 +1059,16 @@ namespace Autodesk.AutoCAD.Customization
                 return null;
             }
 
-            // A dotted alias is treated as "menugroup.alias": it must start with this section's
-            // menu group name, case-insensitively, or no tab is returned. The prefix plus the dot
-            // is then cut off, so "QUADATOR.Home" with group "QUADATOR" searches for "Home". The length
-            // check assumes the dot sits right after the group name.
+            // A dotted alias beginning with this section's "menugroup." (case-insensitively) has
+            // that prefix cut off, so "QUADATOR.Home" with group "QUADATOR" searches for "Home"; any
+            // other alias is matched as given.
             if (ribbonTabAlias.Contains("."))
             {
-                if (!ribbonTabAlias.StartsWith(this.CustomizationSection.MenuGroupName, StringComparison.InvariantCultureIgnoreCase))
+                string groupPrefix = this.CustomizationSection.MenuGroupName + ".";
+                if (ribbonTabAlias.StartsWith(groupPrefix, StringComparison.InvariantCultureIgnoreCase))
                 {
-                    return null;
+                    ribbonTabAlias = ribbonTabAlias.Substring(groupPrefix.Length);
                 }
-
-                // Strip "groupname." so the remaining text can be compared against the bare
-                // aliases.
-                ribbonTabAlias = ribbonTabAlias.Substring(this.CustomizationSection.MenuGroupName.Length + 1);
             }
 
 

@@ -151,13 +151,12 @@ namespace Autodesk.AutoCAD.Customization {
             }
 
             // Prefix handling is the same as for toolbars: "<group>.<alias>" has the group and the
-            // dot removed, and other groups never match.
+            // dot removed; any other alias is matched as given.
             if (toolbarAlias.Contains(".")) {
-                if (!toolbarAlias.StartsWith(this.Owner.CustomizationSection.MenuGroupName, StringComparison.InvariantCultureIgnoreCase)) {
-                    return null;
+                string groupPrefix = this.Owner.CustomizationSection.MenuGroupName + ".";
+                if (toolbarAlias.StartsWith(groupPrefix, StringComparison.InvariantCultureIgnoreCase)) {
+                    toolbarAlias = toolbarAlias.Substring(groupPrefix.Length);
                 }
-
-                toolbarAlias = toolbarAlias.Substring(Owner.CustomizationSection.MenuGroupName.Length + 1);
             }
 
             foreach (QuickAccessToolbar tb in List) {

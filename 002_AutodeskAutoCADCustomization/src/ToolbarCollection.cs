@@ -84,15 +84,12 @@ namespace Autodesk.AutoCAD.Customization {
             if (toolbarAlias == null)
                 return null;
 
-            // A dotted alias is read as "<MenuGroupName>.<alias>". Aliases qualified with another
-            // group return null, and the prefix plus the dot is removed before matching.
+            // A dotted alias beginning with "<MenuGroupName>." has that prefix plus the dot removed
+            // before matching; any other alias is matched as given.
             if (toolbarAlias.Contains(".")) {
-                if (!toolbarAlias.StartsWith(this.Owner.CustomizationSection.MenuGroupName, StringComparison.InvariantCultureIgnoreCase))
-                    return null;
-
-                // Only the prefix is checked, not the dot position, so with group "QUADATOR" the alias
-                // "ACADX.TB" also passes and is cut to "TB" after five characters.
-                toolbarAlias = toolbarAlias.Substring(Owner.CustomizationSection.MenuGroupName.Length + 1);
+                string groupPrefix = this.Owner.CustomizationSection.MenuGroupName + ".";
+                if (toolbarAlias.StartsWith(groupPrefix, StringComparison.InvariantCultureIgnoreCase))
+                    toolbarAlias = toolbarAlias.Substring(groupPrefix.Length);
             }
 
             foreach (Toolbar tb in List) {
@@ -223,7 +220,7 @@ namespace Autodesk.AutoCAD.Customization {
                     throw new DuplicateContainerException((string)null);
                 if (action == ContainerCloneAction.Replace) {
                     // Replace clears the existing toolbar's buttons and rebuilds them from the
-                    // menu items, using the menu's macro IDs directly without copying the macros.
+                    // menu items, copying each item's macro.
                     Toolbar replacedToolbar = FindToolbarWithName(sourceMenu.DisplayName);
                     // remove all of the old buttons from the toolbar                      
                     replacedToolbar.ToolbarItems.Clear();
@@ -235,7 +232,8 @@ namespace Autodesk.AutoCAD.Customization {
                             // an empty button.
                             ToolbarButton tempButton = new ToolbarButton(replacedToolbar);
                             if (tempButton != null && !sourceItem.IsSeparator) { 
-                                tempButton.MacroID = sourceItem.MacroID;
+                                MenuMacro tempMacro = tempButton.CustomizationSection.CloneMenuMacro(sourceItem.MenuMacroReference, false);
+                                tempButton.MacroID = tempMacro.ElementID;
                                 tempButton.Name = sourceItem.DisplayName;
                             }
                         }
@@ -268,8 +266,7 @@ namespace Autodesk.AutoCAD.Customization {
                         if (sourceItem != null) {
                             ToolbarButton tempButton = new ToolbarButton(newToolbar);
                             if (tempButton != null && !sourceItem.IsSeparator) { 
-                                // Each button gets its own copied macro, unlike the Replace path,
-                                // which shares macro IDs.
+                                // Each button gets its own copied macro, as on the Replace path.
                                 MenuMacro tempMacro = tempButton.CustomizationSection.CloneMenuMacro(sourceItem.MenuMacroReference, false);                            
                                 tempButton.MacroID = tempMacro.ElementID;
                                 tempButton.Name = sourceItem.DisplayName;
