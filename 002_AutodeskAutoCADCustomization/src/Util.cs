@@ -187,10 +187,11 @@ namespace Autodesk.AutoCAD.Customization
 
             string newText = s;
             // The escaped two-character sequences are replaced before raw CR. For "a\\nb", the
-            // result is "a b". A raw LF character is left unchanged.
+            // result is "a b". Raw CR and LF characters are replaced as well.
             newText = newText.Replace("\\r", " ");
             newText = newText.Replace("\\n", " ");
             newText = newText.Replace("\r", " ");
+            newText = newText.Replace("\n", " ");
 
             return newText;
         }
