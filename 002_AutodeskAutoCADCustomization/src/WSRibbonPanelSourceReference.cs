@@ -345,8 +345,8 @@ namespace Autodesk.AutoCAD.Customization
       IHostServices host = CustomizationSection.HostServices;
       if (host != null && host.EnterpriseCUIFile() != null)
       {
-        host.EnterpriseCUIFile();
-        foreach (Workspace wks in CustomizationSection.Workspaces)
+        var enterpriseSection = host.EnterpriseCUIFile();
+        foreach (Workspace wks in enterpriseSection.Workspaces)
         {
           colWorkspaces.Add(wks);
         }
