@@ -291,9 +291,9 @@ namespace Autodesk.AutoCAD.Customization
             {
                 if (value == null)
                     throw new ArgumentNullException("WorkspaceRibbonRoot cannot be set to null.");
-                // A root that already has a parent is kept with its identifiers. An unowned root
-                // is treated as foreign and rebuilt through PrivateSetWorkspaceRibbonRoot.
-                if (value.Parent != null)
+                // A root already owned by this workspace is kept with its identifiers. Any other
+                // root is treated as foreign and rebuilt through PrivateSetWorkspaceRibbonRoot.
+                if (value.Parent == this)
                     _workspaceRibbonRoot = value;
                 else
                     PrivateSetWorkspaceRibbonRoot(value);
