@@ -643,9 +643,9 @@ namespace Autodesk.AutoCAD.Customization
 
                     // save the panel ids for any custom panels before renaming them
                     System.Collections.Specialized.StringDictionary customPanelMapping = new System.Collections.Specialized.StringDictionary();
-                    // Assumes the local tab has at least as many items as the source, in the same
-                    // order. Position idx is used to pair old and new panel IDs.
-                    for (int idx = 0; idx < sourceTab.Items.Count; ++idx)
+                    // Assumes the local tab's items are in the same order as the source, up to the
+                    // shorter of the two. Position idx is used to pair old and new panel IDs.
+                    for (int idx = 0; idx < sourceTab.Items.Count && idx < tab.Items.Count; ++idx)
                     {
                         string oldPanelId = sourceTab.Items[idx].PanelId;
                         string newPanelId = tab.Items[idx].PanelId;
