@@ -170,9 +170,15 @@ namespace Autodesk.AutoCAD.Customization
 			if (HasResourceId(resourceId))
 			{
 				m_resourceIndices.Remove(resourceId);
-				// ArrayList.Remove deletes the first matching entry by ordinal equality, while the
-				// hashtable compares ignoring case.
-				m_resourceIds.Remove(resourceId);
+				// The list entry is matched ignoring case, as the hashtable compares.
+				for (int k = 0; k < m_resourceIds.Count; k++)
+				{
+					if (String.Compare((string)m_resourceIds[k], resourceId, true) == 0)
+					{
+						m_resourceIds.RemoveAt(k);
+						break;
+					}
+				}
 			}
 		}
 
@@ -227,11 +233,13 @@ namespace Autodesk.AutoCAD.Customization
 			// The index is read before the id is removed, because resourceIndex returns -1 once
 			// the id is gone.
 			int i = resourceIndex(resourceId);
-			// Later entries shift down by one in the cache and image list, but indices stored for
-			// other ids are not adjusted.
+			// Later entries shift down by one in the cache and image list, and indices stored for
+			// the ids after it are lowered to match.
 			m_imageCache.RemoveAt(i);
 			RemoveResourceId(resourceId);
 			m_ImageList.Images.RemoveAt(i);
+			for (int k = i; k < m_resourceIds.Count; k++)
+				m_resourceIndices[m_resourceIds[k]] = k;
 		}
 
 		/// <summary>
@@ -340,8 +348,7 @@ namespace Autodesk.AutoCAD.Customization
 			// if we don't have this resource already, we'll add it
 			if (!HasResourceId(path))
 			{
-				// A file that cannot be read as an image is ignored, yet the method still
-				// refreshes the buttons and returns true.
+				// A file that cannot be read as an image makes the method return false.
 				try
 				{
 					System.Drawing.Bitmap bitmap = new Bitmap(path);
@@ -350,6 +357,7 @@ namespace Autodesk.AutoCAD.Customization
 				}
 				catch
 				{
+					return false;
 				}
 			}
 			else
