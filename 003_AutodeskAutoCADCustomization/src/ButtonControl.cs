@@ -72,8 +72,9 @@ namespace Autodesk.AutoCAD.Customization {
         #endregion
 
         protected override void Dispose(bool disposing) {
-            // Cleared on every Dispose path so Instance never hands out a disposed control.
-            m_instance = null;
+            // Cleared when this control is the current instance so Instance never hands out a disposed control.
+            if (m_instance == this)
+                m_instance = null;
             if (disposing) {
                 if (components != null) {
                     components.Dispose();
@@ -219,7 +220,10 @@ namespace Autodesk.AutoCAD.Customization {
                 // cached bitmap itself.
                 image = BitmapManipulator.MakeTransparentBitmapCopy(image, kDisplaySize);
             }
+            Image oldImage = pictureBox.Image;
             pictureBox.Image = image;
+            if (oldImage != null && oldImage != image)
+                oldImage.Dispose();
             nameLabel.Text = selectedResourceId();
         }
 
