@@ -59,8 +59,8 @@ namespace Autodesk.AutoCAD.Customization
                                              ref MacroCloneAction mAction, ref ContainerCloneAction cAction)
         {
             // An insertion position is only taken from the drop target when that target is a
-            // shortcut key node; otherwise the file is inserted at the front, index 0.
-            object insertionNodeTag = nodeOver is CUIShortcutKeyNode ? CUITreeNode.getInsertionNodeTag(nodeOver, noMode != MultiSelectTreeview.NodeOverMode.Top) : null;
+            // LISP file node; otherwise the file is inserted at the front, index 0.
+            object insertionNodeTag = nodeOver is CUILispFileNode ? CUITreeNode.getInsertionNodeTag(nodeOver, noMode != MultiSelectTreeview.NodeOverMode.Top) : null;
 
             CUILispFileNode sourceFileNode = sourceNode as CUILispFileNode;
             if (sourceFileNode != null)
@@ -72,9 +72,13 @@ namespace Autodesk.AutoCAD.Customization
                 int insIndex = 0;
                 if (insertionNodeTag != null)
                 {
-                    // This looks up the index of the source path, not of the target. A path not in
-                    // the list gives -1.
-                    insIndex = files.IndexOf(source);
+                    // This looks up the index of the target path.
+                    insIndex = files.IndexOf(insertionNodeTag as string);
+                }
+                else if (nodeOver is CUILispFileNode)
+                {
+                    // Dropped after the last file: it is appended.
+                    insIndex = files.Count;
                 }
                 files.Insert(insIndex, source);
                 return source;
