@@ -188,10 +188,10 @@ namespace Autodesk.AutoCAD.Customization
       }
 
       // The tree index and the model index are the same number. For example, a Middle drop onto a
-      // menu with 4 children and no target gives location 4 (append); a Top or Bottom drop with no
-      // target gives 0.
+      // menu with 4 children, or a drop after its last child, gives location 4 (append); a Top or
+      // Bottom drop with no target gives 0.
       int location = ((tNode != null) ? tNode.Index :
-        (noMode == MultiSelectTreeview.NodeOverMode.Middle)? pmNode.Nodes.Count : 0 );
+        (noMode == MultiSelectTreeview.NodeOverMode.Middle || insertionNode != null)? pmNode.Nodes.Count : 0 );
 
       PopMenuItem item = new PopMenuItem(mMacro, mMacro.macro.Name, 
         ((tNode != null) ?  tNode.Tag as PopMenuItemBase : null), popMenu, location);
