@@ -163,7 +163,7 @@ namespace Autodesk.AutoCAD.Customization
 			// Duplicate check for rename: a name equal to the current label is not a clash; any
 			// other menu group with that name is.
 			string name2 = name.ToUpper();
-			return (name2 != Text && cuiFileFromGroup(name2) != null);
+			return (name2 != Text.ToUpper() && cuiFileFromGroup(name2) != null);
 		}
 		#endregion
 
@@ -408,7 +408,7 @@ namespace Autodesk.AutoCAD.Customization
                     cuis.Remove(name);
                 }
 
-                CustomizationSection nextCui = insertionNode != null ? insertionNode.Tag as CustomizationSection : null;
+                CustomizationSection nextCui = nextNode != null ? nextNode.Tag as CustomizationSection : null;
                 // With no insertion node the dragged files go to the end of the list.
                 int index = nextCui != null ? cuis.IndexOf(nextCui.CUIFileName) : cuis.Count;
                 foreach (string name in cuiNames)
@@ -542,9 +542,10 @@ namespace Autodesk.AutoCAD.Customization
             // the entry for this file again after the repopulate.
             TreeNode node = ctv.TreeViewControl.TreeView.Nodes[0].Nodes[ctv.TreeViewControl.TreeView.Nodes[0].Nodes.Count - 1];
             node.Expand();
-            foreach (CUIPartialCUIFileNode n in node.Nodes)
+            foreach (TreeNode child in node.Nodes)
             {
-                if (n.CUIFileDoc == this.CUIFileDoc)
+                CUIPartialCUIFileNode n = child as CUIPartialCUIFileNode;
+                if (n != null && n.CUIFileDoc == this.CUIFileDoc)
                 {
                     n.Expand();
                 }
