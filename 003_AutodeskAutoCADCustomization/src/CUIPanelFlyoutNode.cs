@@ -35,8 +35,8 @@ namespace Autodesk.AutoCAD.Customization
 			get
 			{
 				ToolbarFlyout tFlyout = Tag as ToolbarFlyout;
-				// This returns null when no tool panel has the referenced alias, and callers other
-				// than setNewName use the result without checking.
+				// This returns null when no tool panel has the referenced alias, so callers check
+				// the result before use.
 				return mCUIFile.MenuGroup.ToolPanels.FindToolPanelWithAlias(tFlyout.ToolbarReference) as ToolPanel;
 			}
 		}
@@ -140,6 +140,8 @@ namespace Autodesk.AutoCAD.Customization
 				return parentHandleReordering(nodes, insertionNode, insertAfter);
 			}
 
+			if (ToolPanel == null)
+				return Nodes;
 			return reOrderingNodes(ToolPanel.ToolbarItems, nodes, insertionNode, insertAfter);
 		}
 
@@ -158,7 +160,7 @@ namespace Autodesk.AutoCAD.Customization
 			if (panelItemNode != null || separatorNode != null)
 			{
 				ToolbarButton tb = panelItemNode.Tag as ToolbarButton;
-				if (tb != null)
+				if (tb != null && ToolPanel != null)
 				{
 					tExit = ToolPanel.ToolbarItems.Clone(tb, tbiToInsert);
 				}
@@ -170,7 +172,10 @@ namespace Autodesk.AutoCAD.Customization
 		{
 			// Only buttons and separators are shown; any other item type in the flyout's tool
 			// panel gets no node.
-			foreach (ToolbarItemBase tbi in ToolPanel.ToolbarItems)
+			ToolPanel toolPanel = ToolPanel;
+			if (toolPanel == null)
+				return;
+			foreach (ToolbarItemBase tbi in toolPanel.ToolbarItems)
 			{
 				ToolbarButton b = tbi as ToolbarButton;
 
@@ -192,6 +197,8 @@ namespace Autodesk.AutoCAD.Customization
 
 		private TreeNode commandListDrop(CustomizationSection cui, ToolPanel tp, CUITreeNode flyoutNode, CommandListEntry cle, TreeNode insertionNode, MultiSelectTreeview.NodeOverMode noMode, MacroCloneAction macroAction)
 		{
+			if (tp == null)
+				return null;
 			object tag = getInsertionNodeTag(insertionNode, noMode != MultiSelectTreeview.NodeOverMode.Top);
 			if (tag == null && insertionNode == null)
 			{

@@ -1524,7 +1524,7 @@ namespace Autodesk.AutoCAD.Customization
                     container = cuisubp.PopMenu.PopMenuItems;
                 if (cuiflyo != null)
                     container = cuiflyo.Toolbar.ToolbarItems;
-                if (cuifly != null)
+                if (cuifly != null && cuifly.ToolPanel != null)
                     container = cuifly.ToolPanel.ToolbarItems;
                 if (wsQat != null)
                 {
@@ -1976,6 +1976,8 @@ namespace Autodesk.AutoCAD.Customization
             else if (parentNode is CUIPanelFlyoutNode)
             {
                 CUIPanelFlyoutNode panelFlyNode = parentNode as CUIPanelFlyoutNode;
+                if (panelFlyNode.ToolPanel == null)
+                    return;
                 destCC = panelFlyNode.ToolPanel.ToolbarItems;
             }
             else if (parentNode is CUIMenusNode || parentNode is CUIToolbarsNode || parentNode is CUIPanelsNode)
