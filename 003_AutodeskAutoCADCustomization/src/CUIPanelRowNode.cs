@@ -415,8 +415,9 @@ namespace Autodesk.AutoCAD.Customization
 		}
 
 		/// <summary>
-		/// Shared by row and flyout nodes. The tree node is inserted at the same index as the new
-		/// item in the tool panel, and the node returned is looked up by its tag.
+		/// Shared by row and flyout nodes. The tree node is inserted at the new item's place in the
+		/// row (its tool panel index less the row's start), and the node returned is looked up by
+		/// its tag.
 		/// </summary>
 		static internal TreeNode commandListDrop(CustomizationSection cui, ToolPanel tp, CUITreeNode parentNode, CommandListEntry cle, TreeNode insertionNode, MultiSelectTreeview.NodeOverMode noMode, MacroCloneAction macroAction)
 		{
@@ -432,6 +433,7 @@ namespace Autodesk.AutoCAD.Customization
 			// With no item to insert before, the new item goes at this row's break, which is the
 			// end of the row.
 			int idx = tag != null ? tp.ToolbarItems.IndexOf(tag as ToolbarItemBase) : tp.indexOfRowBreak(node_row.RowIndex);
+			int nodeIdx = node_row != null ? idx - tp.indexOfRowStart(node_row.RowIndex) : idx;
 			MultiSelectTreeview tv = parentNode.TreeView as MultiSelectTreeview;
 
 			if (cle.Source == CommandList.kControl)
@@ -443,7 +445,7 @@ namespace Autodesk.AutoCAD.Customization
 
 				TreeNode newTn = new CUIPanelControlNode(tc, cui);
 
-				parentNode.Nodes.Insert(idx, newTn);
+				parentNode.Nodes.Insert(nodeIdx, newTn);
 
 				return tv.FindTreeNodeTag(tc, parentNode.Nodes);
 			}
@@ -455,7 +457,7 @@ namespace Autodesk.AutoCAD.Customization
 			ToolbarButton tb = new ToolbarButton(newMacro.ElementID, null, tp, idx);
 			TreeNode newNode = new CUIPanelItemNode(tb, cui);
 
-			parentNode.Nodes.Insert(idx, newNode);
+			parentNode.Nodes.Insert(nodeIdx, newNode);
 			return tv.FindTreeNodeTag(tb, parentNode.Nodes);
 		}
 	}
