@@ -94,12 +94,13 @@ namespace Autodesk.AutoCAD.Customization
 			RibbonRow rowDest = container.Tag as RibbonRow;
 			if (rowDest == null)
 				return;
+			int insertIndex = insertionNode != null ? insertionNode.Index : rowDest.Items.Count;
 			foreach (System.Windows.Forms.TreeNode treenodeCUIT in treenodes) {
 				RibbonItem item = treenodeCUIT.Tag as RibbonItem;
 				if (item != null) {
-					// Each item goes in at the same fixed index, so a multi-node move lands in
-					// reverse order. With no insertion node, items are appended.
-					rowDest.Items.Insert(insertionNode != null ? insertionNode.Index : rowDest.Items.Count, item);
+					// Each item goes in after the previous one, so a multi-node move keeps its
+					// order. With no insertion node, items are appended.
+					rowDest.Items.Insert(insertIndex++, item);
 					rowSource.Items.Remove(item);
 				}
 			}
