@@ -161,7 +161,7 @@ namespace Autodesk.AutoCAD.Customization
         /// <summary>
         /// The tab and workspace-tab nodes that reference this panel must be found before the panel
         /// is removed, because the lookup uses the panel's ElementID. They are rebuilt after the
-        /// removal. The search stops at the first tab that references the panel.
+        /// removal. Every tab that references the panel is collected.
         /// </summary>
         protected override bool OnDeleteElement()
         {
@@ -173,9 +173,9 @@ namespace Autodesk.AutoCAD.Customization
                 {
                     CUIRibbonTabSourceNode tsnode = MSTreeView.FindTreeNodeTag(ts) as CUIRibbonTabSourceNode;
                     if (tsnode == null)
-                        break;
+                        continue;
                     tabsToUpdate.Add(tsnode);
-                    break;
+                    continue;
                 }
             }
 
