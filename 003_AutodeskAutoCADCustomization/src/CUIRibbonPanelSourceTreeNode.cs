@@ -76,11 +76,12 @@ namespace Autodesk.AutoCAD.Customization
         }
         void cm_NewTab_Click(object sender, EventArgs e)
         {
-            // Assumes the grandparent is the root tabs node; any other grandparent causes a null
-            // dereference.
+            // Expects the grandparent to be the root tabs node; under any other grandparent no
+            // tab is created.
             CUIRootRibbonTabsNode tabSrcsNode = this.Parent.Parent as CUIRootRibbonTabsNode;
 
-            tabSrcsNode.CreateNewRibbonTab();
+            if (tabSrcsNode != null)
+                tabSrcsNode.CreateNewRibbonTab();
         }
 
         protected override void cm_Remove_Click(object sender, EventArgs e)
