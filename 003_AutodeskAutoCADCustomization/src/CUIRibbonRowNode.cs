@@ -325,7 +325,7 @@ namespace Autodesk.AutoCAD.Customization
 
             // An insertion node that is not Top asks for the position after it.
             TreeNode ribbonInsertionNode = getInsertionNode(insertionNode, !(noMode == MultiSelectTreeview.NodeOverMode.Top));
-            if (ribbonInsertionNode == null && insertionNode == null)
+            if (ribbonInsertionNode == null && insertionNode == null && noMode == MultiSelectTreeview.NodeOverMode.Top)
                 ribbonInsertionNode = ribbonElementNode.FirstNode;
             // With no insertion node, Top inserts at 0 and anything else appends: with 3 children
             // the index is 3.
