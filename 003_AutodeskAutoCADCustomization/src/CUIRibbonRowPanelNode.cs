@@ -67,6 +67,7 @@ namespace Autodesk.AutoCAD.Customization
             // is marked modified so the change is saved.
             RibbonRow cloneNode = new RibbonRow(RowPanel);
             cloneNode.CopyFrom(srcNode.Row);
+            RowPanel.Items.Add(cloneNode);
 
             CUIRibbonRowNode newNode = new CUIRibbonRowNode(cloneNode, CUIFile);
             Nodes.Add(newNode);

@@ -375,4 +375,43 @@ public class CommandTests : IDisposable
     {
         Assert.Contains("INITIALSETUP_CommandNotIntalled", Run("INITIALSETUP\n"));
     }
+
+    /// <summary>A ribbon panel's sub-panel holds one row; that row copied (Ctrl+C) and pasted (Ctrl+V) on the
+    /// sub-panel gives it a second row, which OK saves.</summary>
+    [Fact]
+    public void CuiPastesACopiedRowOnARibbonSubPanelAndOkSavesIt()
+    {
+        CustomizationSection main = new CustomizationSection(MainFile);
+        RibbonPanelSource panel = new RibbonPanelSource(main.MenuGroup.RibbonRoot) { Name = "Rows", Text = "Rows" };
+        main.MenuGroup.RibbonRoot.RibbonPanelSources.Add(panel);
+        RibbonRow top = new RibbonRow(panel);
+        panel.Items.Add(top);
+        RibbonRowPanel sub = new RibbonRowPanel(top);
+        top.Items.Add(sub);
+        RibbonRow row = new RibbonRow(sub);
+        sub.Items.Add(row);
+        RibbonCommandButton button = new RibbonCommandButton(row);
+        button.CopyFrom(main.MenuGroup.MacroGroups[0].MenuMacros[0].macro);
+        row.Items.Add(button);
+        Assert.True(main.Save());
+        bool done = false;
+        Run("cui\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            MultiSelectTreeview tree = form.TreeViewControl.TreeView;
+            TreeNode subNode = Find(tree.Nodes, n => n.Tag is RibbonRowPanel);
+            tree.SelectNodes(new ArrayList { Child(subNode, n => n.Tag is RibbonRow) });
+            tree.Focus();
+            TransferTests.CtrlKey(tree, Keys.C);
+            tree.SelectNodes(new ArrayList { subNode });
+            TransferTests.CtrlKey(tree, Keys.V);
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.True(done);
+        RibbonPanelSource saved = new CustomizationSection(MainFile).MenuGroup.RibbonRoot.RibbonPanelSources.Cast<RibbonPanelSource>().Single(p => p.Name == "Rows");
+        Assert.Equal(2, ((RibbonRowPanel)((RibbonRow)saved.Items[0]).Items[0]).Items.Count);
+    }
 }
