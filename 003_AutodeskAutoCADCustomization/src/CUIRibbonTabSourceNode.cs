@@ -58,14 +58,16 @@ namespace Autodesk.AutoCAD.Customization
                 {
                     // tab in this CUI as well
                     MSTreeView.SetCheckState(this, CheckState.Checked, true);
+                    break;
                 }
                 else
                 {
                     string sLabel = (!string.IsNullOrEmpty(TabSource.Text)) ? TabSource.Text : TabSource.Name;
                     // sLabel equals Text unless Text is empty, so this only applies when the tab
-                    // has a title; any non-matching reference from a workspace of another file
-                    // triggers it.
-                    if (sLabel == TabSource.Text && this.CUIFile != ws.CustomizationSection)
+                    // has a title; a reference from a workspace of another file whose tab has the
+                    // same title triggers it.
+                    if (sLabel == TabSource.Text && this.CUIFile != ws.CustomizationSection &&
+                        string.CompareOrdinal(wsTabSrcRef.TabSource.Text, sLabel) == 0)
                     {
                         // tab exists in another CUI file, add as tri-state with checbox unchecked
                         MSTreeView.SetCheckState(this, CheckState.Indeterminate, false);
@@ -222,9 +224,8 @@ namespace Autodesk.AutoCAD.Customization
 
             CUIRibbonPanelSourceReferenceNode node = new CUIRibbonPanelSourceReferenceNode(
                 panelRef, mCUIFile);
-            // The node is added at the end of the tree even when the data was inserted in the
-            // middle, so the tree order can differ until the next rebuild.
-            Nodes.Add(node);
+            // The node is placed at the same position the data was given in the tab source.
+            Nodes.Insert(TabSource.Items.IndexOf(panelRef), node);
 
             this.Ribbon.SetIsModified();
 
