@@ -213,15 +213,17 @@ namespace Autodesk.AutoCAD.Customization
         // Loads all the child nodes for this node.
         internal override void PopulateChildNodes()
         {
-            // This assumes Tabs is not null.
+            // A selector without a tab list has no child nodes.
             String[] tabs = TabSelector.Tabs;
+            if (tabs == null)
+                return;
             foreach (String tabName in tabs)
             {
                 RibbonTabSource tabSource = CUIFile.MenuGroup.RibbonRoot.FindTab(tabName);
-                // The loop stops at the first tab name that is not found, so later tabs in the
-                // selector are not shown.
+                // A tab name that is not found is skipped, and later tabs in the selector are
+                // still shown.
                 if (tabSource == null)
-                    break;
+                    continue;
                 CUIRibbonTabNode nTab = new CUIRibbonTabNode(tabSource, CUIFile);
                 Nodes.Add(nTab);
             }
@@ -239,7 +241,7 @@ namespace Autodesk.AutoCAD.Customization
             if (tab != null && iNode != null)
             {
                 String tabName = tab.ElementID;
-                if (TabSelector.Contains(tabName))
+                if (TabSelector.Contains(tabName) && tabName != iNode.TabSource.ElementID)
                 {
                     // The tab is removed before it is reinserted, so it is not listed twice. If
                     // Insert fails, the tab stays removed and the children are not rebuilt.
@@ -416,8 +418,10 @@ namespace Autodesk.AutoCAD.Customization
                         {
                             // Nested items are cloned with bFromToolbar true, so any flyout inside
                             // them is looked up as a toolbar. Items that cannot be converted come
-                            // back as null and are still added to the split button.
+                            // back as null and are skipped.
                             item = CloneToolbarOrDashBoardItem(titem, btn, true);
+                            if (item == null)
+                                continue;
                             btn.Items.Add(item);
 
                             // The split button takes its images from the first child command
@@ -453,6 +457,8 @@ namespace Autodesk.AutoCAD.Customization
                         foreach (ToolbarItemBase titem in tpl.ToolbarItems)
                         {
                             item = CloneToolbarOrDashBoardItem(titem, btn, true);
+                            if (item == null)
+                                continue;
                             btn.Items.Add(item);
 
                             if (btn.SmallImage == null && btn.LargeImage == null)
