@@ -378,14 +378,16 @@ namespace Autodesk.AutoCAD.Customization
         /// </summary>
         internal void PopulateChildNodes(bool forceExitLazyMode)
         {
-            // In lazy mode, exitLazyLoadMode already calls PopulateChildNodes, so the call after
-            // it runs population a second time.
+            // In lazy mode, exitLazyLoadMode already calls PopulateChildNodes, so population is
+            // not run a second time.
             if (forceExitLazyMode && mLazyLoad)
             {
                 exitLazyLoadMode();
             }
-
-            PopulateChildNodes();
+            else
+            {
+                PopulateChildNodes();
+            }
 
             if (forceExitLazyMode)
             {
@@ -1250,9 +1252,9 @@ namespace Autodesk.AutoCAD.Customization
             {
                 if (item != null)
                 {
-                    // This is a substring test against a space-separated list. Only ids in that
+                    // The id must match a whole entry of a space-separated list. Only ids in that
                     // list are copied, so custom commands on the current toolbar are not copied.
-                    if ("AcQATNew AcQATOpen AcQATSave AcQATUndo AcQATRedo AcQATPlot".Contains(item.Id))  // do not add custom QAT commands
+                    if (Array.IndexOf("AcQATNew AcQATOpen AcQATSave AcQATUndo AcQATRedo AcQATPlot".Split(' '), item.Id) >= 0)  // do not add custom QAT commands
                     {
                     QuickAccessToolbarStandardItem qatItem = new QuickAccessToolbarStandardItem(qatToolbar);
                     qatItem.Id = item.Id;
@@ -1545,7 +1547,11 @@ namespace Autodesk.AutoCAD.Customization
         /// </summary>
         internal CUIRibbonPanelSourceNode CreateNewRibbonSourcePanel()
         {
-            CUITreeNode parent = GetRibbonPanelsNode();
+            CUITreeNode parent = GetRibbonPanelsNode() ?? (this as CUIRootRibbonPanelsNode);
+            if (null == parent)
+            {
+                return null;
+            }
             bool nameexist = true;
             string name = null;
             string defaultName = LocalResources.GetString("CSTW_DefaultPNLName");
@@ -1557,7 +1563,7 @@ namespace Autodesk.AutoCAD.Customization
                 number++;
             }
 
-            CUIRootRibbonPanelsNode root = GetRibbonPanelsNode() as CUIRootRibbonPanelsNode;
+            CUIRootRibbonPanelsNode root = parent as CUIRootRibbonPanelsNode;
             if (null == root)
             {
                 return null;
