@@ -167,7 +167,11 @@ namespace Autodesk.AutoCAD.Customization
 
       // This replaces this node in the parent workspace, so the returned node is looked up under
       // tbNode.Nodes rather than through this node.
+      TreeNode tbParent = tbNode.Parent;
+      int tbIndex = tbNode.Index;
       rePopulateChildNodes();
+      if (tbNode.TreeView == null && tbParent != null && tbIndex > -1 && tbIndex < tbParent.Nodes.Count)
+        tbNode = tbParent.Nodes[tbIndex];
 
       return tv.FindTreeNodeTag(rb, tbNode.Nodes);
     }
@@ -244,14 +248,18 @@ namespace Autodesk.AutoCAD.Customization
     }
 
     /// <summary>
-    /// Resolves the referenced toolbar by ToolbarId in this node's own customization file. Returns
-    /// null when the node has no workspace entry or the id is unknown.
+    /// Resolves the referenced toolbar by ToolbarId in the file of its menu group, else in this
+    /// node's own customization file. Returns null when the node has no workspace entry or the id
+    /// is unknown.
     /// </summary>
     public QuickAccessToolbar GetQATToolbar()
     {
       if (WorkspaceQuickAccessToolbar == null)
         return null;
-      QuickAccessToolbar qat = mCUIFile.getQuickAccessToolbar(WorkspaceQuickAccessToolbar.ToolbarId);
+      CustomizationSection cui = cuiFileFromGroup(WorkspaceQuickAccessToolbar.MenuGroup);
+      if (cui == null)
+        cui = mCUIFile;
+      QuickAccessToolbar qat = cui.getQuickAccessToolbar(WorkspaceQuickAccessToolbar.ToolbarId);
       return qat;
     }
     /// <summary>
@@ -299,6 +307,10 @@ namespace Autodesk.AutoCAD.Customization
       if (curIndex < 0)
         return;
 
+      CUIWSQuickAccessToolbarNode oldNode = ws.Nodes[curIndex] as CUIWSQuickAccessToolbarNode;
+      QuickAccessToolbar oldQat = oldNode.GetQATToolbar();
+      if (oldQat != null)
+        oldQat.Modified -= new EventHandler(oldNode.Toolbar_Modified);
       ws.Nodes.RemoveAt(curIndex);
       Workspace w = ws.Tag as Workspace;
       CUIWSQuickAccessToolbarNode wsQatNode = new CUIWSQuickAccessToolbarNode(w.WorkspaceQuickAccessToolbar, mCUIFile);
