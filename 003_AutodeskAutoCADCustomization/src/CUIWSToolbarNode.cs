@@ -41,9 +41,9 @@ namespace Autodesk.AutoCAD.Customization
 			CUIToolbarNode clonedTb = sourceNode as CUIToolbarNode;
 			CUIWSToolbarNode clonedCUIWSTb = sourceNode as CUIWSToolbarNode;
 
-			// The parent's Tag is read as a Workspace, so this node is expected to sit directly
-			// under a workspace node.
-			Workspace ws = Parent.Tag as Workspace;
+			// The grandparent's Tag is read as a Workspace, since the owning workspace sits two
+			// levels up from this node.
+			Workspace ws = Parent.Parent.Tag as Workspace;
 			Toolbar tb;
 
 			// A workspace toolbar source is resolved through its ToolbarId in the source file; if
