@@ -21,7 +21,7 @@ namespace Autodesk.AutoCAD.Customization
         {
             UpdateLabel();
             // The label follows every later change to the workspace, such as a rename or reorder
-            // that fires the Modified event.
+            // that fires the Modified event, until the node is found outside any tree view.
             Workspace.Modified += new EventHandler(Workspace_Modified);
         }
 
@@ -348,6 +348,11 @@ namespace Autodesk.AutoCAD.Customization
 
         void Workspace_Modified(object sender, EventArgs e)
         {
+            if (TreeView == null && Workspace != null)
+            {
+                Workspace.Modified -= new EventHandler(Workspace_Modified);
+                return;
+            }
             UpdateLabel();
         }
 
