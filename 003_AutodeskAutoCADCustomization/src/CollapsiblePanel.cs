@@ -157,6 +157,7 @@ namespace Autodesk.AutoCAD.Customization
 			{
 				path = Paths.RoundedRect(Text, 5, 1, Paths.Corner.None);
 				e.Graphics.FillPath(backgroundColor, path);
+				path.Dispose();
 			}
 
 			if (mExpanded)
@@ -172,7 +173,10 @@ namespace Autodesk.AutoCAD.Customization
 
 			Pen whitePen = new Pen(Color.White, 1);
 			if (mExpanded)
+			{
+				path.Dispose();
 				path = Paths.RoundedRect(Text, 5, 1, Paths.Corner.None);
+			}
 			else
 				e.Graphics.DrawPath(whitePen, path);
 
@@ -182,7 +186,8 @@ namespace Autodesk.AutoCAD.Customization
 			{
 				// The icon is drawn 32x32 at (4,8), so the header text starts at x 40 to clear it.
 				// Without an icon the text starts at x 8.
-				e.Graphics.DrawIcon(new Icon(mIcon, new Size(32, 32)), new System.Drawing.Rectangle(4, 8, 32, 32));
+				using (Icon sizedIcon = new Icon(mIcon, new Size(32, 32)))
+					e.Graphics.DrawIcon(sizedIcon, new System.Drawing.Rectangle(4, 8, 32, 32));
 				headerBounds = new RectangleF(40, 2, Width - 64, 24);
 			}
 			else
@@ -207,6 +212,10 @@ namespace Autodesk.AutoCAD.Customization
 			headerBrush.Dispose();
 			borderPen.Dispose();
 			whitePen.Dispose();
+			path.Dispose();
+			stringFormat.Dispose();
+			drawFont.Dispose();
+			drawBrush.Dispose();
 		}
 
 		public delegate void ExpandedEventHandler(object sender, EventArgs args);
