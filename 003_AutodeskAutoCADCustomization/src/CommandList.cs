@@ -22,7 +22,7 @@ namespace Autodesk.AutoCAD.Customization
         private const uint IDS_STR_NAMEDVIEWCONTROL_ON = 287;
         private const uint IDS_STR_VIEWCONTROL_ON = 288;
 
-        private const uint IDS_STR_COLORCONTROL_ON = 298;
+        private const uint IDS_STR_COLORCONTROL_ON = 289;
         private const uint IDS_STR_DIMSTYLECONTROL_ON = 290;
         private const uint IDS_STR_LAYERCONTROL_ON = 291;
         private const uint IDS_STR_LTYPECONTROL_ON = 292;
