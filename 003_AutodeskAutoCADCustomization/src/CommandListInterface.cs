@@ -57,6 +57,7 @@ namespace Autodesk.AutoCAD.Customization
                 }
             }
             // hook up events after adding all command list entries
+            grps.Owner.MacroNameChanged -= clc.updateEntry;
             grps.Owner.MacroNameChanged += clc.updateEntry;
         }
 
