@@ -609,6 +609,7 @@ namespace Autodesk.AutoCAD.Customization
 					charTimer_.Stop();
 					charTimer_.Start();
 					charTimer_.Interval = 1000;
+					charTimer_.Tick -= new EventHandler(charTimer__Tick);
 					charTimer_.Tick += new EventHandler(charTimer__Tick);
 					findChar = Char.ToLower(findChar);
 					int selFoundItemIndex = this.SelectedIndices[0];
@@ -937,7 +938,7 @@ namespace Autodesk.AutoCAD.Customization
             base.OnQueryContinueDrag(qcdevent);
             // Check if our drag motion should continue or cancel
             Rectangle rect = MainForm.mainTab.ClientRectangle;
-            rect = this.RectangleToScreen(rect);
+            rect = MainForm.mainTab.RectangleToScreen(rect);
             if (!rect.Contains(Control.MousePosition))
             {
                 Point mousePos = Control.MousePosition;
