@@ -55,7 +55,7 @@ namespace Autodesk.AutoCAD.Customization
                 {
                     return RibbonSplitButtonListStyle.Icon;
                 }
-                if ((string)value == LocalAPIResources.GetString("PROP_Value_IconText"))
+                if ((string)value == LocalAPIResources.GetString("PROP_Value_" + RibbonSplitButtonListStyle.IconAndText.ToString()))
                 {
                     return RibbonSplitButtonListStyle.IconAndText;
                 }
