@@ -136,8 +136,10 @@ namespace Autodesk.AutoCAD.Customization
 
 		public void ExitPopulateWorkspaceMode()
 		{
+			CUITreeNode wsNode = mWSNode;
+			mWSNode = null;
 			treeViewControl.SetCheckboxState(TreeViewControl.CheckedStatus.Unchecked);
-			TreeViewControl.SetTextColor(mWSNode, treeViewControl.ForeColor);
+			TreeViewControl.SetTextColor(wsNode, treeViewControl.ForeColor);
 			treeViewControl.TreeView.AfterSelect -= new TreeViewEventHandler(TreeView_AfterSelect);
 
 			foreach (CUIMainCUIFileNode node in treeViewControl.TreeView.Nodes)
@@ -169,7 +171,7 @@ namespace Autodesk.AutoCAD.Customization
 
 			// Selection is restored to the workspace node that was being edited, so the user
 			// returns to where they started.
-			treeViewControl.TreeView.SelectedNode = mWSNode;
+			treeViewControl.TreeView.SelectedNode = wsNode;
 		}
 
         // called the first time through - before the UI is displayed
@@ -499,8 +501,10 @@ namespace Autodesk.AutoCAD.Customization
 				return;
 			}
 
-			ImageManager imgForm = new ImageManager(doc);
-			imgForm.ShowDialog();
+			using (ImageManager imgForm = new ImageManager(doc))
+			{
+				imgForm.ShowDialog();
+			}
         }
 
 		internal void OnRepopulate()
