@@ -125,7 +125,8 @@ namespace Autodesk.AutoCAD.Customization
 			{
 				Rectangle rect = new Rectangle(Point.Empty,this.Size);
 
-				e.Graphics.DrawRectangle(new Pen(SystemColors.Highlight,4), rect);
+				using (Pen pen = new Pen(SystemColors.Highlight,4))
+					e.Graphics.DrawRectangle(pen, rect);
 			}
 		}
 	}
