@@ -199,7 +199,8 @@ namespace Autodesk.AutoCAD.Customization
             // The 4-pixel pen is centred on the rectangle edges, so only 2 pixels show on each
             // side; for a 250x24 control the right and bottom lines are centred at x=250 and y=24.
             // The 2-pixel Padding keeps the pictures out of that band.
-            e.Graphics.DrawRectangle(new System.Drawing.Pen(System.Drawing.SystemColors.Highlight, 4), rect);
+            using (System.Drawing.Pen pen = new System.Drawing.Pen(System.Drawing.SystemColors.Highlight, 4))
+                e.Graphics.DrawRectangle(pen, rect);
         }
 
     }
