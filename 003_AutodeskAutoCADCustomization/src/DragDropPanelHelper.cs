@@ -55,7 +55,8 @@ namespace Autodesk.AutoCAD.Customization
 
 				Rectangle rect = new Rectangle(Point.Empty,c.Size);
 
-				g.DrawRectangle(new Pen(SystemColors.Highlight,4), rect);
+				using (Pen pen = new Pen(SystemColors.Highlight,4))
+					g.DrawRectangle(pen, rect);
 				g.Dispose();
 			}
 		}
