@@ -914,7 +914,16 @@ namespace Autodesk.AutoCAD.Customization
 
 		private void clearControls()
 		{
+			Control[] oldControls = new Control[Controls.Count];
+			Controls.CopyTo(oldControls, 0);
 			Controls.Clear();
+			// Chrome controls are reused; only the tool item controls built by PreviewInit are released.
+			foreach (Control c in oldControls)
+			{
+				if (c is DragDropDshbdButton || c is DropDshbdButtonSeparator || c is DragDropDshbdControl ||
+					c is DropDshbdRowBreak || c is DropDshbdToolPanelEndBreak)
+					c.Dispose();
+			}
 		}
 
 		private System.Drawing.Bitmap getStandaloneOrCustomResourceDllBitmap(CustomizationSection custSection, string smallImageName, string largeImageName)
