@@ -256,6 +256,8 @@ namespace Autodesk.AutoCAD.Customization
                 return;
             }
             // Now open each file and copy it into a part stream in the Package
+            try
+            {
             foreach (string sFilePath in fileList.FileNames)
             {
                 // Both separator kinds are stripped so the part is named by the bare file name.
@@ -280,6 +282,8 @@ namespace Autodesk.AutoCAD.Customization
 
                 if (sPartStream != null)
                 {
+                    try
+                    {
                     // copy file to the new part stream
                     using (System.IO.FileStream fs = new System.IO.FileStream(sFilePath, System.IO.FileMode.Open,
                         System.IO.FileAccess.Read))
@@ -293,10 +297,18 @@ namespace Autodesk.AutoCAD.Customization
                             sPartStream.Write(data, 0, size);
                         }
                     }
-                    sPartStream.Close();
+                    }
+                    finally
+                    {
+                        sPartStream.Close();
+                    }
                 }
             }
-            pm.Dispose();
+            }
+            finally
+            {
+                pm.Dispose();
+            }
         }
 
         [System.Diagnostics.Conditional("DEBUG")]
@@ -404,6 +416,8 @@ namespace Autodesk.AutoCAD.Customization
             }
 
             // Now open each file and copy it into a part stream in the Package
+            try
+            {
             foreach (string sFilePath in packName.FileNames)
             {
                 string sFileName = sFilePath;
@@ -422,6 +436,8 @@ namespace Autodesk.AutoCAD.Customization
 
                 if (sPartStream != null)
                 {
+                    try
+                    {
                     // copy file to the new part stream
                     using (System.IO.FileStream fs = new System.IO.FileStream(sFilePath, System.IO.FileMode.Open,
                         System.IO.FileAccess.Read))
@@ -433,10 +449,18 @@ namespace Autodesk.AutoCAD.Customization
                             sPartStream.Write(data, 0, size);
                         }
                     }
-                    sPartStream.Close();
+                    }
+                    finally
+                    {
+                        sPartStream.Close();
+                    }
                 }
             }
-            pm.Dispose();
+            }
+            finally
+            {
+                pm.Dispose();
+            }
         }
 
         //*************************************************************************
