@@ -168,7 +168,7 @@ namespace Autodesk.AutoCAD.Customization
     {
       // If the dialog is disposed without a Closed event, this still unregisters it from its
       // owner. closedHandler clears m_instance, so a dispose after close skips this.
-      if (m_instance != null) {
+      if (m_instance == this) {
         closedHandler(this, null);
       }
 
@@ -938,10 +938,9 @@ namespace Autodesk.AutoCAD.Customization
       return IgnoreCase ? comboBoxFindR.Text.ToLower() != comboBoxReplace.Text.ToLower() : comboBoxFindR.Text != comboBoxReplace.Text;
     }
     private void enableReplaceButtons(bool enable) {
-      // Replace also requires the file not to be read-only. Replace All checks only the selection
-      // flag and the text.
+      // Replace and Replace All also require the file not to be read-only.
       btnReplace.Enabled    = enable && m_replaceAllowed && !m_cuiReadOnly;
-      btnReplaceAll.Enabled = enable && m_replaceAllowed;
+      btnReplaceAll.Enabled = enable && m_replaceAllowed && !m_cuiReadOnly;
     }
     private void enableFindReplaceButtons() {
       string find         = comboBoxFind.Text;
@@ -1009,9 +1008,9 @@ namespace Autodesk.AutoCAD.Customization
     /// Accessor about which CUI to search.
     /// </summary>
     public RestrictTo RestrictToCui {
-      // The restrict combo's selected index is cast straight to RestrictTo. Reordering the combo
+      // The restrict combo's selected index, offset past All, is cast to RestrictTo. Reordering the combo
       // items or the enum values changes which file type is searched.
-      get { return !chkRestrict.Checked ? RestrictTo.All : (RestrictTo)comboBoxRestrict.SelectedIndex; }
+      get { return !chkRestrict.Checked ? RestrictTo.All : (RestrictTo)(comboBoxRestrict.SelectedIndex + 1); }
     }
 
     /// <summary>
