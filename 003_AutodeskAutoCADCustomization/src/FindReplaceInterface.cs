@@ -89,9 +89,8 @@ namespace Autodesk.AutoCAD.Customization
           foreach(TreeNode treeNode in m_treeview.SelectedNodes)
           {
             CUITreeNode node = treeNode as CUITreeNode;
-            // Every selected node is assumed to be a CUITreeNode; any other node type would give a
-            // null reference here.
-            if (node.CUIFile.ReadOnly)
+            // Selected nodes that are not CUITreeNodes are skipped.
+            if (node != null && node.CUIFile.ReadOnly)
             {
               m_EnableExpert = true; break;
             }
@@ -246,10 +245,9 @@ namespace Autodesk.AutoCAD.Customization
           else 
           {
             // Entries outside the chosen files, or with no file, are still matched on command name
-            // alone. Only the name is lowered for Ignore Case, so the find text is used as it
-            // stands.
+            // alone. Both the name and the find text are lowered for Ignore Case.
             string clceCommandName = m_dlg.IgnoreCase ? clce.CommandName.ToLower() : clce.CommandName;
-            string dlgFindText     = m_dlg.FindText;
+            string dlgFindText     = m_dlg.IgnoreCase ? m_dlg.FindText.ToLower() : m_dlg.FindText;
             bool matches = 0 <= clceCommandName.IndexOf(dlgFindText);
             if(matches) 
             {
@@ -318,7 +316,7 @@ namespace Autodesk.AutoCAD.Customization
 
       // Past the last reference, the next call starts over at index 0 because m_restart is set
       // again.
-      if(m_totalHitCount <= m_iterationIndex) {
+      if(m_commandReferences == null || m_commandReferences.Count <= m_iterationIndex) {
         string endOfIteration = LocalResources.GetString("DLG_Find_End_of_iteration");
         string s = string.Format(
           endOfIteration,
@@ -327,8 +325,8 @@ namespace Autodesk.AutoCAD.Customization
         m_dlg.showInfo(s);
         m_restart= true;
       } else {
-        // Walks the references of the command chosen at construction; m_totalHitCount was set to
-        // their count there, so the index stays inside the list.
+        // Walks the references of the command chosen at construction; the index is bounded by
+        // their count, so it stays inside the list.
         TreeNode tn= m_treeview.FindTreeNodeTag(m_commandReferences[m_iterationIndex]);
         string s;
         if(null == tn) {
@@ -380,10 +378,11 @@ namespace Autodesk.AutoCAD.Customization
         ObjectHits objectHit= (ObjectHits) m_objectHitsList[m_iterationIndex];
         ArrayList propertyHits    = objectHit.PropertyHits;
         nTreeNodes               = m_objectHitsList.Count;
-        // Stays 1 when nothing is replaced or the entry has no property hits, so a plain Find step
-        // moves to the next property, or to the next object for a command matched only by name.
+        // Stays 1 when the entry has no property hits, so a step moves to the next object for a
+        // command matched only by name.
         int nHitsOfProperty= 1;
         if(null != propertyHits) {
+          nHitsOfProperty= ((ArrayList) propertyHits[m_propertyIndex+m_propertyIndex+1]).Count;
           // Replace
           if(replace) { // do nothing if only searching
             if(!objectHit.PropertyBag.UidResolver.ReadOnly) { 

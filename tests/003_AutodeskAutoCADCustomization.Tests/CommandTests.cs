@@ -414,4 +414,43 @@ public class CommandTests : IDisposable
         RibbonPanelSource saved = new CustomizationSection(MainFile).MenuGroup.RibbonRoot.RibbonPanelSources.Cast<RibbonPanelSource>().Single(p => p.Name == "Rows");
         Assert.Equal(2, ((RibbonRowPanel)((RibbonRow)saved.Items[0]).Items[0]).Items.Count);
     }
+
+    /// <summary>Find, pressed twice in the search dialog opened from the command list for a text the Line
+    /// command's macro holds twice, shows the second hit in that macro.</summary>
+    [Fact]
+    public void CuiFindShowsEachHitInACommandsMacro()
+    {
+        CustomizationSection main = new CustomizationSection(MainFile);
+        main.MenuGroup.MacroGroups[0].MenuMacros.Cast<MenuMacro>().Single(m => m.macro.Name == "Line").macro.Command = "^C^C_line;_line";
+        Assert.True(main.Save());
+        var shown = new System.Collections.Generic.List<string>();
+        bool opened = false;
+        Run("cui\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form != null && !opened)
+            {
+                opened = true;
+                form.CommandListControl.ListView.ScrollToSingleUid(form.CommandListControl.Entries.Cast<CommandListEntry>().First(e => e.CommandName == "Line").UidPair);
+                typeof(CommandListView).GetMethod("contextMenuFind", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form.CommandListControl.ListView, new object[] { null, EventArgs.Empty });
+            }
+            else if (f is FindReplace && shown.Count == 0)
+            {
+                TabPage page = All(f).OfType<TabControl>().Single().SelectedTab;
+                All(page).OfType<ComboBox>().OrderBy(c => c.Top).First().Text = "_line";
+                Label result = All(page).OfType<Label>().Single(l => l.Name.StartsWith("labelResult"));
+                for (int i = 0; i < 2; i++)
+                {
+                    All(page).OfType<Button>().Single(b => b.Text == "Find").PerformClick();
+                    shown.Add(result.Text);
+                }
+                All(page).OfType<Button>().Single(b => b.Text == "Close").PerformClick();
+            }
+            else if (form != null && shown.Count > 0 && FindReplace.Instance == null)
+                form.BeginInvoke((Action)form.Close);
+        });
+        // The macro's two hits (at 4 and 10), one after the other, of the 3 (the command's id holds the third).
+        Assert.Equal(new[] { "DLG_Find_Search_string_found DLG_Find_command 'Line' PROP_Name_Macro 4 1 3",
+            "DLG_Find_Search_string_found DLG_Find_command 'Line' PROP_Name_Macro 10 2 3" }, shown);
+    }
 }
