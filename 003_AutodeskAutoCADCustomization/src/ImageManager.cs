@@ -5,6 +5,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Drawing;
+using System.Drawing.Imaging;
 using System.IO;
 using System.Windows.Forms;
 using System.Windows.Threading;
@@ -292,6 +293,7 @@ namespace Autodesk.AutoCAD.Customization
             public ListItemComparer()
             {
                 SortTag = SortBy.Name;
+                Order = SortOrder.Ascending;
             }
             /// <summary>
             /// For Dimension, width decides first and height only breaks ties, so 16x32 sorts
@@ -781,7 +783,10 @@ namespace Autodesk.AutoCAD.Customization
                 }
             }
 
+            ImageList oldList = _imageListView.SmallImageList;
             _imageListView.SmallImageList = tempList;
+            if (oldList != null)
+                oldList.Dispose();
 
             foreach (MenuPackage.ImageInfo ii in imageList)
             {
@@ -850,7 +855,8 @@ namespace Autodesk.AutoCAD.Customization
             }
 
             // The preview shows a full-size copy, not the bitmap held by the ImageInfo.
-            _groupPreview.BackgroundImage = BitmapManipulator.MakeTransparentBitmapCopy(ii.Bitmap, ii.Bitmap.Size);
+            if (ii.Bitmap != null)
+                _groupPreview.BackgroundImage = BitmapManipulator.MakeTransparentBitmapCopy(ii.Bitmap, ii.Bitmap.Size);
             _buttonDelete.Enabled = !_activeDocument.ReadOnly;
             _buttonExport.Enabled = true;
         }
@@ -987,8 +993,10 @@ namespace Autodesk.AutoCAD.Customization
                             continue;
                         }
                         // Saves a copy of the bitmap rather than the one held by the list entry.
-                        Bitmap newBitmap = new Bitmap(((lvi.Tag as MenuPackage.ImageInfo).Bitmap));
-                        newBitmap.Save(fi.FullName);
+                        using (Bitmap newBitmap = new Bitmap(((lvi.Tag as MenuPackage.ImageInfo).Bitmap)))
+                        {
+                            newBitmap.Save(fi.FullName, ImageFormat.Bmp);
+                        }
                     }
                 }
                 catch(System.Runtime.InteropServices.ExternalException ex)
@@ -1065,7 +1073,7 @@ namespace Autodesk.AutoCAD.Customization
                 {
                     if (_activeDocument.LooseImagesSandbox.ContainsKey(ii.Name))
                     {
-                        ((CustWrap.CachedImage)_activeDocument.LooseImagesSandbox[ii.Name]).Action = CustWrap.CachedImage.ActionType.Delete;
+                        _activeDocument.LooseImagesSandbox[ii.Name] = new CustWrap.CachedImage(ii.Name, ii.Bitmap, CustWrap.CachedImage.ActionType.Delete);
                     }
                     else
                     {
