@@ -115,6 +115,8 @@ namespace Autodesk.AutoCAD.Customization {
         /// </summary>
         private void DelayedInit() 
         {
+            if (_Bitmap != null)
+                _Bitmap.Dispose();
             _Bitmap = new Bitmap(_nBitmapWidth, _nBitmapHeight);
             Graphics graphics = Graphics.FromImage(_Bitmap);
             // background
@@ -134,6 +136,7 @@ namespace Autodesk.AutoCAD.Customization {
                 for (int j = 0; j < _nRows; j++)
                     if (j * _nColumns + i < _imageList.Images.Count)
                         _imageList.Draw(graphics, i * _nItemWidth + _nHSpace / 2, j * _nItemHeight + _nVSpace / 2, _imageList.ImageSize.Width, _imageList.ImageSize.Height, j * _nColumns + i);
+            graphics.Dispose();
             // Cleared only after drawing finishes.
             needDelayedInit = false;
         }
@@ -147,7 +150,8 @@ namespace Autodesk.AutoCAD.Customization {
             // _nCoordY is an absolute row, so TopRow is subtracted to get screen positions.
             if (_nCoordX != -1 && _nCoordY != -1 && _nCoordY * _nColumns + _nCoordX < _imageList.Images.Count) {
                 // Cursor point rectangle with a background color
-                canvas.FillRectangle(new SolidBrush(BackgroundOverColor), _nCoordX * _nItemWidth + 1, (_nCoordY - TopRow) * _nItemHeight + 1, _nItemWidth - 1, _nItemHeight - 1);
+                using (SolidBrush overBrush = new SolidBrush(BackgroundOverColor))
+                    canvas.FillRectangle(overBrush, _nCoordX * _nItemWidth + 1, (_nCoordY - TopRow) * _nItemHeight + 1, _nItemWidth - 1, _nItemHeight - 1);
 
                 // Icon at a cursor point
                 if (_bIsMouseDown)
@@ -156,7 +160,8 @@ namespace Autodesk.AutoCAD.Customization {
                     _imageList.Draw(canvas, _nCoordX * _nItemWidth + _nHSpace / 2, _nCoordY * _nItemHeight + _nVSpace / 2 + scrollOffset, _imageList.ImageSize.Width, _imageList.ImageSize.Height, _nCoordY * _nColumns + _nCoordX);
 
                 // Cursor point rectangle
-                canvas.DrawRectangle(new Pen(BorderColor), _nCoordX * _nItemWidth, (_nCoordY - TopRow) * _nItemHeight, _nItemWidth, _nItemHeight);
+                using (Pen borderPen = new Pen(BorderColor))
+                    canvas.DrawRectangle(borderPen, _nCoordX * _nItemWidth, (_nCoordY - TopRow) * _nItemHeight, _nItemWidth, _nItemHeight);
             }
         }
 
@@ -239,11 +244,13 @@ namespace Autodesk.AutoCAD.Customization {
                         ItemClick(this, new ImageSelectorEventArgs(selected));
                         _nCoordX = -1;
                         _nCoordY = -1;
+                        Invalidate();
                     }
                     break;
                 case Keys.Escape:
                     _nCoordX = -1;
                     _nCoordY = -1;
+                    Invalidate();
                     break;
                 case Keys.PageDown:
                 case Keys.PageUp:
@@ -277,7 +284,7 @@ namespace Autodesk.AutoCAD.Customization {
                     toolTip1.Show();
                     // A drag starts on the first move with the button held and carries both the
                     // index as text and the bitmap.
-                    if (EnableDragDrop && _bIsMouseDown) {
+                    if (EnableDragDrop && _bIsMouseDown && imageNumber < _imageList.Images.Count) {
                         DataObject dataObject = new DataObject();
                         dataObject.SetData(DataFormats.Text, imageNumber.ToString());
                         dataObject.SetData(DataFormats.Bitmap, _imageList.Images[imageNumber]);
