@@ -101,6 +101,7 @@ namespace Autodesk.AutoCAD.Customization
                 if ((columns != imageSelector.ColumnCount) || (rows != imageSelector.RowCount))
                 {
                     imageSelector.TopRow = 0;
+                    vScrollBar1.Value = 0;
                     imageSelector.Init(imageList, kSpacing, kSpacing, columns, rows);
                 }
 
