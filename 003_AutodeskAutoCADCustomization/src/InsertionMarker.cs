@@ -28,9 +28,9 @@ namespace Autodesk.AutoCAD.Customization
 				new Point(0, margin)
 			};
 
-			g.FillPolygon(new SolidBrush(SystemColors.Highlight),pointsTop);
+			g.FillPolygon(SystemBrushes.Highlight,pointsTop);
 
-			g.DrawLine(new Pen(SystemColors.Highlight,2), this.Width/2,0,this.Width/2,this.Height);
+			using (Pen pen = new Pen(SystemColors.Highlight,2)) g.DrawLine(pen, this.Width/2,0,this.Width/2,this.Height);
 
 			int bottom = this.Height;
 
@@ -42,7 +42,7 @@ namespace Autodesk.AutoCAD.Customization
 				new Point(0, bottom - margin)
 			};
 
-			g.FillPolygon(new SolidBrush(SystemColors.Highlight),pointsBottom);
+			g.FillPolygon(SystemBrushes.Highlight,pointsBottom);
 		}
 	}
 }
