@@ -203,7 +203,7 @@ namespace Autodesk.AutoCAD.Customization
     /// </summary>
     private void OKButton_Click(object sender, System.EventArgs e)
     {
-      if (_cs != null)
+      if (_cs != null && _cs.MenuGroup != null)
       {
         MenuGroup menuGroup = _cs.MenuGroup;
         
