@@ -46,6 +46,8 @@ namespace Autodesk.AutoCAD.Customization
 		/// </summary>
 		protected override void Dispose( bool disposing )
 		{
+			if( disposing && pictureBox1 != null && pictureBox1.Image != null )
+				pictureBox1.Image.Dispose();
             base.Dispose(disposing);
 		}
 
@@ -153,7 +155,9 @@ namespace Autodesk.AutoCAD.Customization
 				Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog( Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle, dlg );
 			}
 
-			return dlg.DlgResult;
+			DialogResults result = dlg.DlgResult;
+			dlg.Dispose();
+			return result;
 		}
 
 		public static DialogResults ShowContainerConflictDialog( string name, string msgBody )
@@ -173,7 +177,9 @@ namespace Autodesk.AutoCAD.Customization
 				Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog( Autodesk.AutoCAD.ApplicationServices.Application.MainWindow.Handle, dlg );
 			}
 
-			return dlg.DlgResult;
+			DialogResults result = dlg.DlgResult;
+			dlg.Dispose();
+			return result;
 		}
 
 		/// <summary>
