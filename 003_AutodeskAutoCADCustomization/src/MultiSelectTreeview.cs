@@ -516,7 +516,7 @@ namespace Autodesk.AutoCAD.Customization
         }
 
         /// <summary>
-        /// The last entry becomes SelectedNode (the focused node), and the rest are added first.
+        /// The last entry becomes SelectedNode (the focused node), and the rest are placed before it.
         /// The list passed in is changed: its last element is removed.
         /// </summary>
         public void SelectNodes(ArrayList nodes)
@@ -535,10 +535,10 @@ namespace Autodesk.AutoCAD.Customization
 
                 nodes.RemoveAt(nodes.Count - 1);
 
-                // Bug fix: FB925154 - Copy and paste of Panel overrides the existing one
-                mSelectedNodes.AddRange(nodes);
-
                 SelectedNode = lastNode;
+
+                // Bug fix: FB925154 - Copy and paste of Panel overrides the existing one
+                mSelectedNodes.InsertRange(0, nodes);
                 SelectNodes();
             }
         }
@@ -712,7 +712,7 @@ namespace Autodesk.AutoCAD.Customization
                             // Duplicate, copy and paste act on the focused node, which is then
                             // responsible for the rest of the selection.
                             CUITreeNode tn = SelectedNode as CUITreeNode;
-                            if (tn.IsDuplicateAllowed())
+                            if (tn != null && tn.IsDuplicateAllowed())
                             {
                                 tn.cm_Duplicate_Click(null, null);
                             }
@@ -726,7 +726,7 @@ namespace Autodesk.AutoCAD.Customization
                         if (mSelectedNodes.Count >= 1)
                         {
                             CUITreeNode tn = SelectedNode as CUITreeNode;
-                            if (tn.IsCopyAllowed())
+                            if (tn != null && tn.IsCopyAllowed())
                             {
                                 tn.cm_Copy_Click(null, null);
                             }
@@ -740,7 +740,7 @@ namespace Autodesk.AutoCAD.Customization
                         if (mSelectedNodes.Count >= 1)
                         {
                             CUITreeNode tn = SelectedNode as CUITreeNode;
-                            if (tn.IsPasteAllowed())
+                            if (tn != null && tn.IsPasteAllowed())
                             {
                                 tn.cm_Paste_Click(null, null);
                             }
@@ -832,7 +832,7 @@ namespace Autodesk.AutoCAD.Customization
             {
                 CUITreeNode tn = SelectedNode as CUITreeNode;
 
-                if (tn.IsRenameable())
+                if (tn != null && tn.IsRenameable())
                     tn.cm_Rename_Click(null, null);
             }
 
@@ -1161,7 +1161,14 @@ namespace Autodesk.AutoCAD.Customization
 
             CUITreeNode CUIitem = e.Item as CUITreeNode;
             if (!CUIitem.IsStartDragAllowed())
+            {
+                if (mSupressAfterSelectEvent)
+                {
+                    FireSelectedItemEvent();
+                    mSupressAfterSelectEvent = false;
+                }
                 return;
+            }
             // DoDragDrop blocks until the drop finishes. OnDragDrop in this same control runs
             // inside this call.
             DragDropEffects dde = DoDragDrop(new DragDropNodes(GetOrderedSelection(), e.Item as TreeNode),
@@ -1596,7 +1603,7 @@ namespace Autodesk.AutoCAD.Customization
                             if (!al.Contains(o))
                                 al.Add(o);
                         }
-                        else if (nodeOver.Tag != null && !al.Contains(o))
+                        else if (nodeOver.Tag != null && !al.Contains(nodeOver.Tag))
                         {
                             //With interface elements this cropped up because indirect stuff with panels and panelrows.
                             al.Add(nodeOver.Tag);
@@ -3162,12 +3169,13 @@ namespace Autodesk.AutoCAD.Customization
 
         #region auto expand treenode
         /// <summary>
-        /// The Tick handler is added again on every start, so handlers build up.
+        /// The Tick handler is removed before it is added again, so only one stays attached.
         /// </summary>
         private void startEditorTimer(CUITreeNode tn, int interval)
         {
             mNodeToEdit = tn;
             treeNodeEditorTimer.Interval = interval;
+            treeNodeEditorTimer.Tick -= new EventHandler(treeNodeEditorTimer_Tick);
             treeNodeEditorTimer.Tick += new EventHandler(treeNodeEditorTimer_Tick);
             treeNodeEditorTimer.Start();
         }
@@ -3385,7 +3393,7 @@ namespace Autodesk.AutoCAD.Customization
 
             using (Graphics g = CreateGraphics())
             {
-                g.FillPolygon(new SolidBrush(SystemColors.Highlight), RightTriangle);
+                g.FillPolygon(SystemBrushes.Highlight, RightTriangle);
             }
         }
 
@@ -3396,10 +3404,13 @@ namespace Autodesk.AutoCAD.Customization
             Refresh();
             using (Graphics g = CreateGraphics())
             {
-                Brush b = new SolidBrush(SystemColors.Highlight);
+                Brush b = SystemBrushes.Highlight;
                 g.FillPolygon(b, LeftTriangle);
                 g.FillPolygon(b, RightTriangle);
-                g.DrawLine(new Pen(SystemColors.Highlight, 2f), new Point(LeftPos, y), new Point(RightPos, y));
+                using (Pen p = new Pen(SystemColors.Highlight, 2f))
+                {
+                    g.DrawLine(p, new Point(LeftPos, y), new Point(RightPos, y));
+                }
             }
         }
     }

@@ -453,4 +453,31 @@ public class CommandTests : IDisposable
         Assert.Equal(new[] { "DLG_Find_Search_string_found DLG_Find_command 'Line' PROP_Name_Macro 4 1 3",
             "DLG_Find_Search_string_found DLG_Find_command 'Line' PROP_Name_Macro 10 2 3" }, shown);
     }
+
+    /// <summary>Both buttons of a toolbar selected, copied (Ctrl+C) and pasted (Ctrl+V) on the toolbar: OK
+    /// saves it with both copied.</summary>
+    [Fact]
+    public void CuiCopiesAndPastesTwoSelectedToolbarButtons()
+    {
+        bool done = false;
+        Run("cui\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            MultiSelectTreeview tree = form.TreeViewControl.TreeView;
+            TreeNode draw = Child(Collection(tree, typeof(ToolbarCollection)), n => n.Tag is Toolbar);
+            draw.Expand();
+            tree.SelectNodes(new ArrayList(draw.Nodes));
+            tree.Focus();
+            TransferTests.CtrlKey(tree, Keys.C);
+            tree.SelectNodes(new ArrayList { draw });
+            TransferTests.CtrlKey(tree, Keys.V);
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.True(done);
+        Toolbar saved = new CustomizationSection(MainFile).MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.ElementID == "ID_TbDraw");
+        Assert.Equal(new[] { "^C^C_circle", "^C^C_circle", "^C^C_line", "^C^C_line" }, saved.ToolbarItems.Cast<ToolbarButton>().Select(b => b.MenuMacroReference.macro.Command).OrderBy(c => c));
+    }
 }
