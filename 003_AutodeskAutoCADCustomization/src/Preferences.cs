@@ -115,7 +115,10 @@ namespace Autodesk.AutoCAD.Customization
       foreach (PropertyInfo pit in pi)
       {
         object value = pit.GetValue(o, null);
-        WriteProperty(null, pit.Name, value);
+        if (value != null)
+        {
+          WriteProperty(null, pit.Name, value);
+        }
       }
     }
 
@@ -125,9 +128,8 @@ namespace Autodesk.AutoCAD.Customization
 
       foreach (PropertyInfo pit in pi)
       {
-        // Only needs the property type to have a parameterless constructor; the instance is
-        // replaced by the current value on the next line.
-        object curVal = Activator.CreateInstance(pit.PropertyType);
+        // Starts empty; it is replaced by the current value on the next line.
+        object curVal = null;
         curVal = pit.GetValue(o, null);
         curVal = ReadProperty(null, pit.Name, curVal);
         pit.SetValue(o, curVal, null);
