@@ -398,6 +398,7 @@ namespace Autodesk.AutoCAD.Customization
                 if (ctrl is LinkLabel) 
                 {
                     this.Controls.Remove(ctrl);
+                    ctrl.Dispose();
                     // Only the first LinkLabel is removed. Leaving the loop right away also avoids
                     // changing Controls while it is being enumerated, which would throw.
                     break;
@@ -590,29 +591,38 @@ namespace Autodesk.AutoCAD.Customization
             if (bag == null)
                 return;
 
+            bag.AfterGetInternalValue -= new PropertySpecEventHandler(CUI_AfterGetInternalValue);
             bag.AfterGetInternalValue += new PropertySpecEventHandler(CUI_AfterGetInternalValue);
+            bag.AfterSetInternalValue -= new PropertySpecEventHandler(CUI_AfterSetInternalValue);
             bag.AfterSetInternalValue += new PropertySpecEventHandler(CUI_AfterSetInternalValue);
             
             if (bag.BagContainsType(typeof(WorkspaceDockableWindow)))
             {
+                bag.AfterSetValue -= new PropertySpecEventHandler(WSESW_AfterSetValue);
                 bag.AfterSetValue += new PropertySpecEventHandler(WSESW_AfterSetValue);
+                bag.BeforeSetValue -= new PropertySpecEventHandler(WSESW_BeforeSetValue);
                 bag.BeforeSetValue += new PropertySpecEventHandler(WSESW_BeforeSetValue);
             }
             if (bag.BagContainsType(typeof(ScreenMenu)))
             {
+                bag.BeforeSetValue -= new PropertySpecEventHandler(ScreenMenuLines_BeforeSetValue);
                 bag.BeforeSetValue += new PropertySpecEventHandler(ScreenMenuLines_BeforeSetValue);
             }
             if (bag.BagContainsType(typeof(TabletMenu)))
             {
+                bag.BeforeSetValue -= new PropertySpecEventHandler(TabletMenuLines_BeforeSetValue);
                 bag.BeforeSetValue += new PropertySpecEventHandler(TabletMenuLines_BeforeSetValue);
             }
             if (bag.BagContainsType(typeof(Workspace)))
             {
+                bag.BeforeSetValue -= new PropertySpecEventHandler(Workspace_BeforeSetValue);
                 bag.BeforeSetValue += new PropertySpecEventHandler(Workspace_BeforeSetValue);
+                bag.SetValue -= new PropertySpecEventHandler(Workspace_SetValue);
                 bag.SetValue += new PropertySpecEventHandler(Workspace_SetValue);
             }
             if (bag.BagContainsType(typeof(ToolbarControl)))
             {
+                bag.AfterSetValue -= new PropertySpecEventHandler(ControlType_SetValue);
                 bag.AfterSetValue += new PropertySpecEventHandler(ControlType_SetValue);
             }
 
@@ -624,6 +634,7 @@ namespace Autodesk.AutoCAD.Customization
                 jj = bag.Properties.IndexOfMemberName(coord);
                 if (-1 < jj && !bag.Properties[jj].ReadOnly)
                 {
+                    bag.BeforeSetValue -= new PropertySpecEventHandler(this.positiveInteger_BeforeSetValue);
                     bag.BeforeSetValue += new PropertySpecEventHandler(this.positiveInteger_BeforeSetValue);
                     break;
                 }
@@ -633,12 +644,14 @@ namespace Autodesk.AutoCAD.Customization
             //Don't allow an id to be set to an existing one.
             if (jj >= 0 && !bag.Properties[jj].ReadOnly)
             {
+                bag.BeforeSetValue -= new PropertySpecEventHandler(this.UID_BeforeSetValue);
                 bag.BeforeSetValue += new PropertySpecEventHandler(this.UID_BeforeSetValue);
             }
             
             jj = bag.Properties.IndexOfMemberName("Name");
             if (jj >= 0 && !bag.Properties[jj].ReadOnly)
             {
+                bag.BeforeSetValue -= new PropertySpecEventHandler(Name_BeforeSetValue);
                 bag.BeforeSetValue += new PropertySpecEventHandler(Name_BeforeSetValue);
             }
         }
