@@ -337,8 +337,8 @@ namespace Autodesk.AutoCAD.Customization
 				}
 
 				// Matches do not overlap, because the next search starts at index plus searchLen.
-				// For "aaaa" searched for "aa" this gives 0 and 2. An empty search string never
-				// advances the index, so the loop does not end.
+				// For "aaaa" searched for "aa" this gives 0 and 2. An empty search string
+				// advances the index by one, so it matches at every position.
 				int index = 0;
 				int searchLen = searchString.Length;
 
@@ -356,7 +356,7 @@ namespace Autodesk.AutoCAD.Customization
 
 						occurrences.Add(index);
 
-						index += searchLen;
+						index += Math.Max(searchLen, 1);
 					}
 				}
 			}
