@@ -26,8 +26,8 @@ namespace Autodesk.AutoCAD.Customization {
         }
 
         public override object ConvertTo(ITypeDescriptorContext context, CultureInfo culture, object value, Type destinationType) {
-            if (destinationType == typeof(string) && value is RibbonSplitButtonListStyle) {
-                return LocalAPIResources.GetString("PROP_Value_" + ((RibbonSplitButtonListStyle)value).ToString());
+            if (destinationType == typeof(string) && value is RibbonImageSize) {
+                return LocalAPIResources.GetString("PROP_Value_" + ((RibbonImageSize)value).ToString());
             }
 
             return base.ConvertTo(context, culture, value, destinationType);
@@ -355,6 +355,7 @@ namespace Autodesk.AutoCAD.Customization {
 
         public override object EditValue(ITypeDescriptorContext context, IServiceProvider provider, object value) {
             Cursor prev = null;
+            System.Xml.XmlTextReader reader = null;
             // Any failure in picking, reading or parsing the file, or in showing the dialog, ends
             // in the empty catch. It then falls to the base call, which returns the value
             // unchanged.
@@ -380,7 +381,7 @@ namespace Autodesk.AutoCAD.Customization {
                     // Constructing a Uri throws for a path that is not a valid URI. The empty
                     // catch below then swallows it, so the property keeps its old value.
                     new Uri(s);
-                    System.Xml.XmlTextReader reader = new System.Xml.XmlTextReader(s);
+                    reader = new System.Xml.XmlTextReader(s);
                     // With no resolver, external references in the file, such as a DTD, are not
                     // fetched while the markup is parsed.
                     reader.XmlResolver = null;
@@ -411,6 +412,9 @@ namespace Autodesk.AutoCAD.Customization {
                 // Set the cursor back to what it was
                 if (prev != null) {
                     System.Windows.Forms.Cursor.Current = prev;
+                }
+                if (reader != null) {
+                    reader.Close();
                 }
             }
 
