@@ -257,6 +257,7 @@ namespace Autodesk.AutoCAD.Customization
                 if (unassignedItem != null)
                 {
                     unassignedItem.MacroID = menuMac.ElementID;
+                    unassignedItem.Name = menuMac.macro.Name;
                     CUITreeNode menuItemNode = MSTreeView.FindTreeNodeTag(unassignedItem, this.Nodes) as CUITreeNode;
                     menuItemNode.UpdateLabel();
                     return menuItemNode;
