@@ -882,14 +882,13 @@ namespace Autodesk.AutoCAD.Customization
             } // try
             catch (Autodesk.AutoCAD.Runtime.Exception ae)
             {
-                // Any AutoCAD runtime exception ends the build here. Rows added so far remain, and
-                // the non-entity and CUI-only types below are not added. Other exception types
+                // Any AutoCAD runtime exception ends the class walk here. Rows added so far remain,
+                // and the non-entity and CUI-only types below are still added. Other exception types
                 // propagate to the caller.
                 if (ae.ErrorStatus == Autodesk.AutoCAD.Runtime.ErrorStatus.OK)
-                    Autodesk.AutoCAD.Internal.DebugUtil.LogVerboseMessage("ptttp Verbose");
+                    Autodesk.AutoCAD.Internal.DebugUtil.LogVerboseMessage("ptttp Verbose: " + ae.Message);
                 else
-                    Autodesk.AutoCAD.Internal.DebugUtil.LogVerboseMessage("ptttp Verbose");
-                return;
+                    Autodesk.AutoCAD.Internal.DebugUtil.LogVerboseMessage("ptttp Verbose: " + ae.ErrorStatus.ToString() + " " + ae.Message);
             }
 
             // Add default objects
