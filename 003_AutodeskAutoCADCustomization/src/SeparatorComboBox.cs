@@ -86,17 +86,22 @@ namespace Autodesk.AutoCAD.Customization
 			if (!IsInEdit(e.State) || !VistaTheme)
 			{
 				//****  First, fill the background.
-				e.Graphics.FillRectangle(new SolidBrush(e.BackColor), bounds.Left, bounds.Top + 1, bounds.Width, bounds.Height-1);
+				using (Brush kBackBrush = new SolidBrush(e.BackColor))
+				{
+					e.Graphics.FillRectangle(kBackBrush, bounds.Left, bounds.Top + 1, bounds.Width, bounds.Height-1);
+				}
 			}
 
 			//**** Now, draw the text.
 			e.Graphics.DrawString(currString, e.Font, kStrokeBrush, bounds);
+			kStrokeBrush.Dispose();
 
 			//**** Now, draw a separator, if necessary.
 			if (!IsInEdit(e.State) && drawLineForIndex(index))
 			{
 				Pen pSeparator=new Pen(e.ForeColor,1.0f);
 				e.Graphics.DrawLine(pSeparator,bounds.Left + 2,bounds.Bottom,bounds.Right - 4,bounds.Bottom);
+				pSeparator.Dispose();
 			}
 		}
 	} // End of class
