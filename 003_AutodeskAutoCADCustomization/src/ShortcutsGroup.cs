@@ -400,9 +400,11 @@ namespace Autodesk.AutoCAD.Customization
 
             text += LocalResources.GetString("Print_Footer");
 
-            // GetTempFileName creates a zero-length .tmp file. Only the .htm path built from its
-            // name is written here, and only that .htm file is scheduled for removal below.
-            string tempPath = System.IO.Path.ChangeExtension(System.IO.Path.GetTempFileName(), ".htm");
+            // GetTempFileName creates a zero-length .tmp file, which is deleted at once. Only the
+            // .htm path built from its name is written here and scheduled for removal below.
+            string tempFile = System.IO.Path.GetTempFileName();
+            string tempPath = System.IO.Path.ChangeExtension(tempFile, ".htm");
+            File.Delete(tempFile);
             FileStream fs = new FileStream(tempPath, FileMode.Create);
             StreamWriter sw = new StreamWriter(fs, System.Text.Encoding.UTF8);
             sw.Write(text);
@@ -435,8 +437,10 @@ namespace Autodesk.AutoCAD.Customization
                 Process process = Process.Start(psi);
                 // The call waits for the printing process to exit before the file is handed to
                 // MoveFileEx. This blocks the UI thread for as long as printing takes.
-                process.WaitForExit();
-                process.Close();
+                if (null != process) {
+                    process.WaitForExit();
+                    process.Close();
+                }
             }
             else {
                 // With no print verb, the program falls back to rundll32 with the PrintHTML entry
@@ -694,7 +698,7 @@ namespace Autodesk.AutoCAD.Customization
         public string currentShortcutName() {
             ListViewItem item = currentItem();
             if (null != item) {
-                return item.SubItems[0].Text;
+                return item.SubItems[1].Text;
             }
 
             return null;
