@@ -41,7 +41,7 @@ namespace Autodesk.AutoCAD.Customization
         private int MAXTagLength = 256;
 
         /// <summary>
-        /// Millisecond field of the time of the last double click, or -1 when none is pending.
+        /// Tick count in milliseconds of the last double click, or -1 when none is pending.
         /// MouseDown reads it and then clears it.
         /// </summary>
         private int LastDClickTime = -1;
@@ -291,8 +291,8 @@ namespace Autodesk.AutoCAD.Customization
                     GETTEXTEX ex = new GETTEXTEX();
                     // The buffer size passed in cb is in bytes, while len counts UTF-16
                     // characters; the extra 2 bytes leave room for the terminating null. For
-                    // example, a 10-character text gives cb = 12.
-                    ex.cb = len + 2;
+                    // example, a 10-character text gives cb = 22.
+                    ex.cb = len * 2 + 2;
                     ex.flags = GT_DEFAULT;
                     ex.codepage = 1200; //CP_UTF16 (Unicode)
                     StringBuilder text = new StringBuilder(ex.cb);
@@ -2389,9 +2389,8 @@ namespace Autodesk.AutoCAD.Customization
                 // any word selection the control made.
                 if (LastDClickTime != -1 && LastDClickTime >= 0)
                 {
-                    DateTime cur_MouseClickTime = DateTime.Now;
-                    int MouseClickMillSenconds = cur_MouseClickTime.Millisecond;
-                    int ClickDistanceTime = MouseClickMillSenconds - LastDClickTime;
+                    int MouseClickMillSenconds = Environment.TickCount & int.MaxValue;
+                    int ClickDistanceTime = (MouseClickMillSenconds - LastDClickTime) & int.MaxValue;
                     if (ClickDistanceTime >= 0 && ClickDistanceTime <= SystemInformation.DoubleClickTime)
                     {
                         int pos = richTextBox1.GetCharIndexFromPosition(e.Location);
@@ -2409,8 +2408,7 @@ namespace Autodesk.AutoCAD.Customization
         /// </summary>
         private void richTextBox1_MouseDoubleClick(object sender, System.Windows.Forms.MouseEventArgs e)
         {
-            DateTime cur_MouseClickTime = DateTime.Now;
-            LastDClickTime = cur_MouseClickTime.Millisecond;
+            LastDClickTime = Environment.TickCount & int.MaxValue;
 
             int MouseTChar = richTextBox1.GetCharIndexFromPosition(e.Location);
 
@@ -3785,6 +3783,15 @@ namespace Autodesk.AutoCAD.Customization
             this.richTextBox1.Focus();
         }
         #endregion
+        protected override void Dispose(bool disposing)
+        {
+            base.Dispose(disposing);
+            if (disposing)
+            {
+                if (EditFont != null) EditFont.Dispose();
+                if (IntegerFont != null) IntegerFont.Dispose();
+            }
+        }
         private string GetRichText()
         {
             return this.richTextBox1.Text;
