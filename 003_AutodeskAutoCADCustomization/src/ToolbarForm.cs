@@ -47,6 +47,8 @@ namespace Autodesk.AutoCAD.Customization
         {
             if (disposing)
             {
+                if (Owner != null)
+                    Owner.LocationChanged -= new EventHandler(this.ToolbarPreview_LocationChanged);
                 if (components != null)
                 {
                     components.Dispose();
@@ -437,11 +439,21 @@ namespace Autodesk.AutoCAD.Customization
         /// </summary>
         private void clearControls()
         {
+            Control[] removed = new Control[Controls.Count];
+            Controls.CopyTo(removed, 0);
             foreach (Control ctrl in Controls)
             {
                 ctrl.Hide();
             }
             Controls.Clear();
+            foreach (Control ctrl in removed)
+            {
+                Button button = ctrl as Button;
+                Image image = (button != null) ? button.Image : null;
+                ctrl.Dispose();
+                if (image != null)
+                    image.Dispose();
+            }
         }
 
         /// <summary>
@@ -745,7 +757,8 @@ namespace Autodesk.AutoCAD.Customization
                 using (Graphics g = c.CreateGraphics())
                 {
                     Rectangle rect = new Rectangle(Point.Empty, c.Size);
-                    g.DrawRectangle(new Pen(SystemColors.Highlight, 4.0F), rect);
+                    using (Pen pen = new Pen(SystemColors.Highlight, 4.0F))
+                        g.DrawRectangle(pen, rect);
                 }
             }
         }
@@ -834,15 +847,17 @@ namespace Autodesk.AutoCAD.Customization
             if (left)
             {
                 using (Graphics g = c.CreateGraphics())
+                using (SolidBrush brush = new SolidBrush(SystemColors.Highlight))
+                using (Pen pen = new Pen(SystemColors.Highlight, 2))
                 {
                     // A small triangle at the top and at the bottom of the edge, joined by a
                     // 2-pixel line.
                     pts = new Point[] { new Point(0, -1), new Point(4, -1), new Point(0, 3), new Point(0, -1) };
-                    g.FillPolygon(new SolidBrush(SystemColors.Highlight), pts);
-                    g.DrawLine(new Pen(SystemColors.Highlight, 2), 0, 0, 0, c.Size.Height);
+                    g.FillPolygon(brush, pts);
+                    g.DrawLine(pen, 0, 0, 0, c.Size.Height);
                     int h = c.Size.Height;
                     pts = new Point[] { new Point(0, h), new Point(4, h), new Point(0, h - 4), new Point(0, h) };
-                    g.FillPolygon(new SolidBrush(SystemColors.Highlight), pts);
+                    g.FillPolygon(brush, pts);
                 }
             }
             else
@@ -850,13 +865,17 @@ namespace Autodesk.AutoCAD.Customization
                 Graphics g = c.CreateGraphics();
                 try
                 {
-                    int w = c.Size.Width;
-                    int h = c.Size.Height;
-                    pts = new Point[] { new Point(w, -1), new Point(w - 4, -1), new Point(w, 3), new Point(w, -1) };
-                    g.FillPolygon(new SolidBrush(SystemColors.Highlight), pts);
-                    g.DrawLine(new Pen(SystemColors.Highlight, 2), w, 0, w, c.Size.Height);
-                    pts = new Point[] { new Point(w, h), new Point(w - 4, h), new Point(w, h - 4), new Point(w, h) };
-                    g.FillPolygon(new SolidBrush(SystemColors.Highlight), pts);
+                    using (SolidBrush brush = new SolidBrush(SystemColors.Highlight))
+                    using (Pen pen = new Pen(SystemColors.Highlight, 2))
+                    {
+                        int w = c.Size.Width;
+                        int h = c.Size.Height;
+                        pts = new Point[] { new Point(w, -1), new Point(w - 4, -1), new Point(w, 3), new Point(w, -1) };
+                        g.FillPolygon(brush, pts);
+                        g.DrawLine(pen, w, 0, w, c.Size.Height);
+                        pts = new Point[] { new Point(w, h), new Point(w - 4, h), new Point(w, h - 4), new Point(w, h) };
+                        g.FillPolygon(brush, pts);
+                    }
                 }
                 finally
                 {
@@ -1112,8 +1131,9 @@ namespace Autodesk.AutoCAD.Customization
                             MenuMacro macro = toolbar.CustomizationSection.CloneMenuMacro(entry.MenuMacro, false);
                             if (macro == null)
                             {
-                                // One failed clone stops the rest of the drop, and entries already
-                                // added are not shown until the next preview update.
+                                // One failed clone stops the rest of the drop.
+                                if (fUpdated)
+                                    TBF.UpdatePreview(selected);
                                 return;
                             }
 
