@@ -95,6 +95,10 @@ namespace Autodesk.AutoCAD.Customization
     {
       // The toolbar is stored before the form exists so the checks in UpdatePreview and
       // SelectButton, which need both fields set, pass once this returns.
+      if (null != m_previewToolbar)
+      {
+        m_previewToolbar.ToolbarNameChanged -= new ToolbarNameChangedEventHandler(setTitle);
+      }
       m_previewToolbar = toolbar;
       if (null == m_preview)
       {
