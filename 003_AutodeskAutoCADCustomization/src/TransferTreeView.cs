@@ -410,14 +410,14 @@ namespace Autodesk.AutoCAD.Customization
       Document netDoc = Document.OpenFileForXferTab(filePath, mLeftToRight);
 
       // remove new file entries that's the result of first switching to transfer tab.
-      if (null == mDocument.CUIFile.CUIFileName)
+      if (mDocument != null && null == mDocument.CUIFile.CUIFileName)
       {
         MainForm.RemoveMRUEmptyDoc(this.FileNavList);
       }
 
       if (netDoc == null)
       {
-        MainForm.SelectMRU(this.FileNavList, mDocument.Filename);
+        MainForm.SelectMRU(this.FileNavList, mDocument != null ? mDocument.Filename : null);
         return;
       }
       
