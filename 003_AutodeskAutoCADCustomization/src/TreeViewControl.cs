@@ -378,14 +378,15 @@ namespace Autodesk.AutoCAD.Customization
     }
 
     /// <summary>
-    /// Tool panels are added here directly, and again inside PopulateTMElements when
-    /// EnableDashboard is set, so in that mode a stand-alone file shows the panels node twice.
+    /// Tool panels are added here directly unless EnableDashboard is set, in which case
+    /// PopulateTMElements adds them, so a stand-alone file shows the panels node once.
     /// </summary>
     private void PopulateAsStandAloneCUIFile(TreeNodeCollection nodes, bool showEntries, CustomizationSection cui)
     {
       PopulateWorkspaces(nodes, cui);
       PopulateTMElements(nodes, cui);
-      PopulateToolPanels(nodes, cui);
+      if (!EnableDashboard)
+        PopulateToolPanels(nodes, cui);
       PopulateSKMLLElements(nodes, showEntries, cui);
     }
 
