@@ -6,7 +6,6 @@ namespace Autodesk.Gis.Map.Platform
 	/// <summary>
 	/// Represents the base storage and of a measurement type.
 	/// </summary>
-	[System.Flags]
 	public enum MeasureUnit
 	{
 		/// <summary>
