@@ -46,6 +46,7 @@ internal class StringToUni : IDisposable
             // free this if called explicitly
             IntPtr ptr = new IntPtr(m_ptr);
             Marshal.FreeHGlobal(ptr);
+            m_ptr = null;
         }
         else
         {
@@ -106,6 +107,7 @@ internal class StringToAnsi : IDisposable
             // free this if called explicitly
             IntPtr ptr = new IntPtr(m_ptr);
             Marshal.FreeHGlobal(ptr);
+            m_ptr = null;
         }
         else
         {
