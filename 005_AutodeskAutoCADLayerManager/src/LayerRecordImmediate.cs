@@ -756,7 +756,7 @@ namespace Autodesk.AutoCAD.LayerManager {
           // Used, dependent, current, layer zero and Defpoints layers cannot be erased.
           if (layerRecord.IsUsed
               || layerRecord.IsDependent
-              || mgr_.CurrentLayer.RealLayer == layerRecord
+              || mgr_.CurrentLayer.ObjectId == layerRecord.ObjectId
               || SymbolUtilityServices.GetLayerZeroId(userRecordDb) == layerRecord.ObjectId
               || SymbolUtilityServices.GetLayerDefpointsId(userRecordDb) == layerRecord.ObjectId) {
             allowErase = false;
