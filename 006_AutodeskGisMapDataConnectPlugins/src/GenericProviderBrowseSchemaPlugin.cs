@@ -207,9 +207,9 @@ namespace Autodesk.Gis.Map.DataConnect.Plugins
                 }
                 catch (Exception e)
                 {
-                    // A creation failure is only written to the console and never reaches the
-                    // caller.
+                    // A creation failure is written to the console and passed on to the caller.
                     Console.WriteLine(e.ToString());
+                    throw;
                 }
 
                 if (conn != null)
