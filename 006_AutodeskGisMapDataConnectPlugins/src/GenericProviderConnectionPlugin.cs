@@ -317,7 +317,7 @@ namespace Autodesk.Gis.Map.DataConnect.Plugins
         /// </summary>
         protected void InitCredentialsSupport()
         {
-            _credUsernameParam = _credPasswordParam = _credPasswordParam = String.Empty;
+            _credUsernameParam = _credPasswordParam = _credRememberParam = String.Empty;
             foreach(string param in ConnectionParameterNames)
             {
                 if (0 == String.Compare(param, "username", true) ||
@@ -421,7 +421,11 @@ namespace Autodesk.Gis.Map.DataConnect.Plugins
             // rows or stale name lookups.
             _propNameToCtrl.Clear();
             _propNames = connPD.PropertyNames;
+            Control[] oldCtrls = new Control[tableLayoutPanel1.Controls.Count];
+            tableLayoutPanel1.Controls.CopyTo(oldCtrls, 0);
             tableLayoutPanel1.Controls.Clear();
+            foreach (Control oldCtrl in oldCtrls)
+                oldCtrl.Dispose();
             // One extra row holds the login button. For example, 3 parameters give 4 rows, with
             // the button in row 3.
             tableLayoutPanel1.RowCount = _propNames.Length + 1;
