@@ -31,6 +31,10 @@ namespace Autodesk.Gis.Map.UI.DataExtension
         private Button m_btnCancel;
         private Button m_btnHelp;
         private System.ComponentModel.Container components;
+        private bool m_bToolTipsSaved;
+        private string m_sNewToolTip;
+        private string m_sEditToolTip;
+        private string m_sDeleteToolTip;
 
         public bool ExtensionDeleted => m_bDeleteExtensionAfterDialog;
 
@@ -415,8 +419,18 @@ namespace Autodesk.Gis.Map.UI.DataExtension
                 m_toolbtnNew.Enabled = bClientConnected;
                 m_toolbtnEdit.Enabled = iSelectedItems == 1 && bClientConnected;
                 m_toolbtnDelete.Enabled = iSelectedItems > 0 && bClientConnected;
-                // Tooltips are only overwritten when the source is disconnected and are never
-                // restored here, so after a reconnect they keep the disconnected text.
+                // Tooltips are overwritten when the source is disconnected and the saved normal
+                // tooltips are put back when it is connected again.
+                if (!m_bToolTipsSaved)
+                {
+                    m_sNewToolTip = m_toolbtnNew.ToolTipText;
+                    m_sEditToolTip = m_toolbtnEdit.ToolTipText;
+                    m_sDeleteToolTip = m_toolbtnDelete.ToolTipText;
+                    m_bToolTipsSaved = true;
+                }
+                m_toolbtnNew.ToolTipText = m_sNewToolTip;
+                m_toolbtnEdit.ToolTipText = m_sEditToolTip;
+                m_toolbtnDelete.ToolTipText = m_sDeleteToolTip;
                 if (!bClientConnected)
                 {
                     string strDisconnect = ResX("DisconnectedToolTip");             //NOXLATE
