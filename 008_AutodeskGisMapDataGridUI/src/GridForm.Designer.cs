@@ -132,7 +132,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI
             dataGridViewCellStyle1.WrapMode = System.Windows.Forms.DataGridViewTriState.True;
             this.dataGridView.ColumnHeadersDefaultCellStyle = dataGridViewCellStyle1;
             this.dataGridView.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize;
-            this.dataGridView.EnableHeadersVisualStyles = true;
+            this.dataGridView.EnableHeadersVisualStyles = false;
             this.dataGridView.Name = "dataGridView";
             m_pToolTip = null;
 
