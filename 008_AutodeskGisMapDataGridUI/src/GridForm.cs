@@ -499,6 +499,10 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                 }
                 strClipboard = null;
                 strClipboard = Clipboard.GetText(textFormat);
+                if (strClipboard.EndsWith("\n"))
+                {
+                    strClipboard = strClipboard.Substring(0, strClipboard.Length - 1);
+                }
                 DataGridViewSelectedCellCollection cells = dataGridView.SelectedCells;
                 if (cells.Count < 1)
                 {
@@ -743,6 +747,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                             // This assumes a field containing a comma is wrapped in quotes, and
                             // drops the first and last characters. A quoted field without a comma
                             // keeps its quotes.
+                            strVar = strVar.TrimEnd(null);
                             if (TextDataFormat.CommaSeparatedValue == textFormat &&
                                 strVar.Contains(","))
                             {
@@ -2486,6 +2491,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                         iconSize
                     );
                     e.Graphics.DrawIcon(iconExclamation, iconRect);
+                    iconExclamation.Dispose();
                 }
                 else if (DataView.IsRowCheckedOut(e.RowIndex))
                 {
@@ -2501,6 +2507,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                     );
                     Icon iconCheckOut = new Icon(GetResIcon("ModifiedFeature"), 16, 16);
                     e.Graphics.DrawIcon(iconCheckOut, iconRect);
+                    iconCheckOut.Dispose();
                 }
             }
         } // dataGridView_RowPostPaint
@@ -2670,14 +2677,18 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                             (!string.IsNullOrEmpty(formattedCellValue) || string.IsNullOrEmpty(cellToolTipText)))
                         {
                             DataGridViewCell cell = dataGridView[e.ColumnIndex, e.RowIndex];
-                            int textWidth = DataGridViewCell.MeasureTextWidth
+                            int textWidth;
+                            using (Graphics measureGraphics = dataGridView.CreateGraphics())
+                            {
+                                textWidth = DataGridViewCell.MeasureTextWidth
                                                             (
-                                                                dataGridView.CreateGraphics(),
+                                                                measureGraphics,
                                                                 formattedCellValue,
                                                                 dataGridView.Font,
                                                                 (int)dataGridView.Font.GetHeight(),
                                                                 TextFormatFlags.Default
                                                             );
+                            }
                             if (DataView.GetPropertyValueReadOnly(e.RowIndex,
                                                                 dataGridView.Columns[e.ColumnIndex].Name))
                             {

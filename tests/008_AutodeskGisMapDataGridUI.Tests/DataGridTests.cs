@@ -523,6 +523,28 @@ public class DataGridTests
         });
     }
 
+    // A spreadsheet's copy ends its last line with a line break: pasted on the first row, that row takes the line and the
+    // row below keeps its name.
+    [Fact]
+    public void APastedLineEndingInALineBreakLeavesTheRowBelow()
+    {
+        Run(File.ReadAllText(Path.Combine(Samples, "MapDataGridPlus.txt")), form =>
+        {
+            DataGridViewEx grid = Grid(form);
+            string[] names = Column(form, "Name");
+            int first = Convert.ToInt32(grid["ID", 0].Value), second = Convert.ToInt32(grid["ID", 1].Value);
+            Clipboard.SetText("Elm Street\r\n");
+            grid.ClearSelection();
+            grid["Name", 0].Selected = true;
+            Call(form, "PasteClipboard");
+            Dictionary<int, string> stored = StoredNames();
+            form.DataView.SetPropertyValue(0, "Name", names[0], true);
+            form.DataView.SetPropertyValue(1, "Name", names[1], true);
+            Assert.Equal("Elm Street", stored[first]);
+            Assert.Equal(names[1], stored[second]);
+        });
+    }
+
     /// <summary>A key pressed and let go as the display sends it to the window with the keyboard focus (the window under an
     /// open menu): its messages wait in the queue for the message loop running then.</summary>
     static void Press(Keys key, Control window = null)
