@@ -186,6 +186,7 @@ namespace Autodesk.Gis.GeoSpatialPlatform.UI
 
 		public void DeleteRow(int i)
 		{
+			Control removed = Controls[i];
 			Controls.RemoveAt(i);
             
 			if (!batchAdding)
@@ -195,6 +196,7 @@ namespace Autodesk.Gis.GeoSpatialPlatform.UI
 			// The row is already gone, so the previous count is one more than the current one.
 			RowCountChangedArgs args = new RowCountChangedArgs(RowCount + 1, RowCount);
 			raise_RowCountChanged(this, args);
+			removed.Dispose();
 		}
 
 		/// <summary>
@@ -215,7 +217,11 @@ namespace Autodesk.Gis.GeoSpatialPlatform.UI
 		/// </summary>
 		public void Clear()
 		{
+			Control[] removed = new Control[this.Controls.Count];
+			this.Controls.CopyTo(removed, 0);
 			this.Controls.Clear();
+			foreach (Control c in removed)
+				c.Dispose();
 			if (!batchAdding)
 				this.Height = GridHeight;
 		}
