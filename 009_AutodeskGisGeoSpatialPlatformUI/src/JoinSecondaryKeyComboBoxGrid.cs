@@ -360,9 +360,9 @@ namespace Autodesk.Gis.GeoSpatialPlatform.UI
 					bool alreadySelected = false;
 					for (int k = 0 ; k < i ; k++)
 					{
-						// Every row above i needs a secondary selection here, or SelectedItem is
-						// null.
-						string prevSecAttribute = GetRow(k).ComboBoxSecondary.SelectedItem.ToString();
+						// A row above i without a secondary selection has a null SelectedItem
+						// and matches nothing.
+						string prevSecAttribute = (null != GetRow(k).ComboBoxSecondary.SelectedItem) ? GetRow(k).ComboBoxSecondary.SelectedItem.ToString() : null;
 						if (null != prevSecAttribute &&
 							prevSecAttribute.CompareTo(secondaryAttributes[j].Name) == 0)
 						{
@@ -626,10 +626,10 @@ namespace Autodesk.Gis.GeoSpatialPlatform.UI
 								
 
 								// prefix of second row must match (except in empty case)
-								if (GetRow(1).ComboBoxPrimary.SelectedIndex >= 0)
+								if (RowCount > 1 && GetRow(1).ComboBoxPrimary.SelectedIndex >= 0)
 								{
-									// Assumes a second row exists. A changed prefix on row 0
-									// clears every later row.
+									// Applies only when a second row exists. A changed prefix on
+									// row 0 clears every later row.
 									string nextAttrPrefix =
 										GetPrefix(GetRow(1).ComboBoxPrimary.SelectedItem.ToString());
 
@@ -717,16 +717,16 @@ namespace Autodesk.Gis.GeoSpatialPlatform.UI
 			object sender, System.EventArgs mouseEventArgs)
 		{
 			ComboBox comboBox = (ComboBox)sender;
-			Point p = Control.MousePosition;
+			Point p = comboBox.PointToClient(Control.MousePosition);
 			string s = null;
 			if (comboBox.DroppedDown)
 			{
 				float h = comboBox.DropDownHeight;
 				float elementh = h / (float)comboBox.Items.Count;
-				Point cp = ((Control)sender).Location;
+				Point cp = new Point(0, comboBox.Height);
 				// Estimates the hovered item by assuming equal item heights spread over
 				// DropDownHeight. Out-of-range results show no tooltip.
-				int index = (int)((h - (float)(p.Y - cp.Y)) / elementh);
+				int index = (int)Math.Floor((float)(p.Y - cp.Y) / elementh);
 				if (index >= 0 && index < comboBox.Items.Count)
 				{
 					s = comboBox.Items[index].ToString();
@@ -762,6 +762,8 @@ namespace Autodesk.Gis.GeoSpatialPlatform.UI
 			{
 				try
 				{
+					if (components != null)
+						components.Dispose();
 					
 				}
 				finally

@@ -50,20 +50,27 @@ public class JoinGridTests
 
     static void Pick(ComboBox box, string text) { box.SelectedIndex = Array.IndexOf(Items(box), text); }
 
+    /// <summary>A grid of three rows on the shown form, joining the data's Parcels to its Owners.</summary>
+    static JoinSecondaryKeyComboBoxGrid Grid(Form form)
+    {
+        var schema = MakeData();
+        var grid = new JoinSecondaryKeyComboBoxGrid { Width = 300 };
+        form.Controls.Add(grid);
+        form.Show();
+        grid.RowCount = 3;
+        var primary = new ClassDefinitionDictionary();
+        primary.Add("Parcels", schema.Classes["Parcels"]);
+        grid.PrimaryClasses = primary;
+        grid.SecondaryClass = schema.Classes["Owners"];
+        return grid;
+    }
+
     [Fact]
     public void PickingKeysOffersComparableAttributesAndGivesThePairs()
     {
-        var schema = MakeData();
         using (var form = new Form())
         {
-            var grid = new JoinSecondaryKeyComboBoxGrid { Width = 300 };
-            form.Controls.Add(grid);
-            form.Show();
-            grid.RowCount = 3;
-            var primary = new ClassDefinitionDictionary();
-            primary.Add("Parcels", schema.Classes["Parcels"]);
-            grid.PrimaryClasses = primary;
-            grid.SecondaryClass = schema.Classes["Owners"];
+            var grid = Grid(form);
             grid.Reset();
 
             Assert.Equal(new[] { "", "ID", "Name", "Area" }, Items(grid.GetRow(0).ComboBoxPrimary));
@@ -82,6 +89,18 @@ public class JoinGridTests
             Assert.Equal(2, pairs.Count);
             Assert.Equal(new[] { "ID", "Parcel" }, (string[])pairs[0]);
             Assert.Equal(new[] { "Name", "Name" }, (string[])pairs[1]);
+        }
+    }
+
+    // Saved pairs whose first secondary attribute the class no longer has: the later pairs are still shown.
+    [Fact]
+    public void SavedPairsWithAMissingSecondaryStillFillTheLaterRows()
+    {
+        using (var form = new Form())
+        {
+            var grid = Grid(form);
+            grid.SelectedAttributesPairs = new System.Collections.ArrayList { new[] { "ID", "Owner" }, new[] { "Name", "Name" } };
+            Assert.Equal("Name", grid.GetRow(1).ComboBoxSecondary.SelectedItem.ToString());
         }
     }
 }
