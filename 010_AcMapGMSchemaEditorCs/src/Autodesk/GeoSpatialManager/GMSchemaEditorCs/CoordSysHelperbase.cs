@@ -3,7 +3,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditorCs {
 
 	public partial class CoordSysHelperbase {
 		private static string[] _ogcCS =
-			{"COMPD_CS ", "FITTED_CS ", "GEOCCS", "GEOGCS", "LOCAL_CS ",  "PROJCS", "VERT_CS"};
+			{"COMPD_CS", "FITTED_CS", "GEOCCS", "GEOGCS", "LOCAL_CS",  "PROJCS", "VERT_CS"};
 
 		public static bool IsPossiblyWkt(string wkt) {
 			wkt = wkt.Trim();
