@@ -299,8 +299,8 @@ namespace AcMapGMSchemaEditorStarter
             // Connect a newly created data store
             try
             {
-                // An open failure is only written to the command line. The schema and spatial
-                // context steps still run afterwards on this connection.
+                // An open failure is only written to the command line. The schema step still
+                // runs afterwards on this connection.
                 fdoConn.Open();
             }
             catch (System.Exception fdoExc)
@@ -322,6 +322,9 @@ namespace AcMapGMSchemaEditorStarter
             association.Properties.Add(leftProperty);
             association.ReverseProperties.Add(rightProperty);
 
+            bool schemaApplied = false;
+            try
+            {
             // Apply Configuration.
             try
             {
@@ -338,6 +341,7 @@ namespace AcMapGMSchemaEditorStarter
                 fdoApply.FeatureSchema.Associations.Add(association);
         
                 fdoApply.Execute();
+                schemaApplied = true;
             }
             catch (FdoException fdoe) 
             {
@@ -349,8 +353,10 @@ namespace AcMapGMSchemaEditorStarter
             }
             finally
             {
-                // This runs in finally, so the spatial context is applied even when the schema
-                // apply above failed and only logged its message.
+                // This runs in finally, and the spatial context is applied only when the schema
+                // apply above succeeded.
+                if (schemaApplied)
+                {
                 SpatialContextInfo fdoSpatial = new SpatialContextInfo();
                 fdoSpatial.Name = datastoreName;
                 fdoSpatial.Description = "Default MapDT Spatial Context";
@@ -377,11 +383,18 @@ namespace AcMapGMSchemaEditorStarter
                 fdoApply.IsDefaultSpatialContext = (bool) true;
                 acDocEd.WriteMessage("Apply Spatial Context.\n");
                 fdoApply.ApplySpatialContext(fdoSpatial);
+                }
             }
+            }
+            finally
+            {
             
             acDocEd.WriteMessage("Disconnect from Data Store.\n");
             // Disconnect from data store
             fdoConn.Disconnect();
+            }
+            if (!schemaApplied)
+                return;
 
             acDocEd.WriteMessage("Open Data Store.\n");
             // The connection and project are activated only when the project already references
