@@ -49,8 +49,9 @@ namespace Autodesk.Map.InfoCenter.InfoToolBar
             try
             {
                 var regKey = HostApplicationServices.Current.RegistryProductRootKey;
-                var mRootReg = Registry.LocalMachine.OpenSubKey(regKey);
-                var helpReg = mRootReg.OpenSubKey("CadManagerControl\\Help");
+                using (var mRootReg = Registry.LocalMachine.OpenSubKey(regKey))
+                using (var helpReg = mRootReg.OpenSubKey("CadManagerControl\\Help"))
+                {
                 string url;
                 var localHelpBasePath = helpReg.GetValue("LocalHelpPath", null).ToString();
                 string localHelpFilePath = Path.Combine(localHelpBasePath, "quadator-search.html");
@@ -77,6 +78,7 @@ namespace Autodesk.Map.InfoCenter.InfoToolBar
                 // URL is online.
                 var path = GetBrowserFilePath(localHelpFilePath);
                 Process.Start(path, url);
+                }
             }
             catch (Exception) { }
         }
