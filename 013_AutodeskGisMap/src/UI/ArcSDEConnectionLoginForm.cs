@@ -324,9 +324,9 @@ namespace Autodesk.Gis.Map.UI
 			{
 				this.textBoxPassword.Text = value;
 			}
-			// Trimmed like UserName, so a password of only spaces counts as empty for
-			// EnableControls and validation.
-			get { return this.textBoxPassword.Text.Trim();}
+			// Returned as typed. EnableControls and validation trim their own copy, so a password
+			// of only spaces still counts as empty there.
+			get { return this.textBoxPassword.Text;}
 		}
 
 		//---------------------------------------------------------------------------	
@@ -504,7 +504,7 @@ namespace Autodesk.Gis.Map.UI
 			{
 				// bEnabled carries the user-name result forward, so either missing field disables
 				// OK.
-				bEnabled = Password != null && Password.Length >= 1 && bEnabled;
+				bEnabled = Password != null && Password.Trim().Length >= 1 && bEnabled;
 			}
 
 			this.buttonOK.Enabled = bEnabled;
@@ -533,6 +533,7 @@ namespace Autodesk.Gis.Map.UI
 			}
 			catch (NullReferenceException)
 			{
+				bSuccess = false;
 			}
 		
 			if (bSuccess)

@@ -307,9 +307,9 @@ namespace Autodesk.Gis.Map.UI
 
         public String Password
         {
-            // Leading and trailing spaces are removed from the password too, so it may differ from
-            // what was typed.
-            get { return textBoxPassword.Text.Trim(); }
+            // Returned as typed. EnableControls and validation trim their own copy, so a password
+            // of only spaces still counts as empty there.
+            get { return textBoxPassword.Text; }
             set { textBoxPassword.Text = value; }
         }
 
@@ -429,7 +429,7 @@ namespace Autodesk.Gis.Map.UI
 
             // If password is required, check that it has something entered in it
             if (RequirePassword)
-                bEnableOk &= !String.IsNullOrEmpty(Password);
+                bEnableOk &= !String.IsNullOrEmpty(Password.Trim());
 
             // Enable OK button
             buttonOK.Enabled = bEnableOk;

@@ -261,9 +261,9 @@ namespace Autodesk.Gis.Map.UI
         public String Password
         {
             set { textBoxPassword.Text = value; }
-            // Also trimmed: leading and trailing spaces are dropped from the password that callers
-            // read back.
-            get { return textBoxPassword.Text.Trim(); }
+            // Returned as typed. EnableControls and validation trim their own copy, so a password
+            // of only spaces still counts as empty there.
+            get { return textBoxPassword.Text; }
         }
         public bool RememberPassword
         {
@@ -386,7 +386,7 @@ namespace Autodesk.Gis.Map.UI
             }
             if (radioButtonSQLServerLogin.Checked && RequirePassword)
             {
-                bEnabled = String.IsNullOrEmpty(Password) ? false : bEnabled;
+                bEnabled = String.IsNullOrEmpty(Password.Trim()) ? false : bEnabled;
             }
             buttonOK.Enabled = bEnabled;
             textBoxPassword.Enabled = radioButtonSQLServerLogin.Checked;
