@@ -459,6 +459,7 @@ namespace Autodesk.Gis.Map.UI
             }
             catch (NullReferenceException)
             {
+                bValidated = false;
             }
 
             // DialogResult None stops the OK button's own DialogResult from closing the form, so
