@@ -90,9 +90,9 @@ namespace Autodesk.Gis.Map.UI
                     if (Ended)
                         break;
                     TimeSpan elapsedTime = currentTime - startTime;
-                    // Uses the Seconds part of the elapsed span. With m_delaySeconds of 2, the
+                    // Uses the total seconds of the elapsed span. With m_delaySeconds of 2, the
                     // loop exits once two whole seconds have passed.
-                    if (elapsedTime.Seconds >= m_delaySeconds)
+                    if (elapsedTime.TotalSeconds >= m_delaySeconds)
                         break;
                 }
             }
