@@ -44,7 +44,7 @@ namespace Autodesk.Gis.Map.UI
         public void Start(string title, string message, int delaySeconds, Control parent)
         {
             Point parentTL = parent.Location;
-            Point screenTL = parent.PointToScreen(parentTL);
+            Point screenTL = (parent.Parent != null) ? parent.Parent.PointToScreen(parentTL) : parentTL;
 
             // Half the parent's size is added to the converted corner. For example, an 800x600
             // parent adds (400,300).
@@ -118,9 +118,9 @@ namespace Autodesk.Gis.Map.UI
         /// <returns>Returns _true_ if if the dialog is running, _false_ if it is closed or has not been started</returns>
         public bool IsInProgress()
         {
-            // Stays true from Start until End or Dispose, even after the dialog thread has exited,
-            // because only End clears m_thread.
-            return (null != m_thread);
+            // True from Start while the dialog thread is still alive; false after End, Dispose,
+            // or once the dialog has been closed.
+            return (null != m_thread && m_thread.IsAlive);
         }
 
         /// <summary>
