@@ -512,7 +512,7 @@ namespace Autodesk.Gis.Map.UI
 			// and Password still return it.
 			this.textBoxPassword.Enabled = this.radioButtonArcSDELogin.Checked;
 			this.textBoxUserName.Enabled = this.radioButtonArcSDELogin.Checked;
-			this.checkBoxRememberPassword.Enabled = this.radioButtonArcSDELogin.Checked;
+			this.checkBoxRememberPassword.Enabled = this.radioButtonArcSDELogin.Checked && RememberPasswordEnabled;
 		}
 
 		//---------------------------------------------------------------------------	

@@ -391,7 +391,7 @@ namespace Autodesk.Gis.Map.UI
             buttonOK.Enabled = bEnabled;
             textBoxPassword.Enabled = radioButtonSQLServerLogin.Checked;
             textBoxUserName.Enabled = radioButtonSQLServerLogin.Checked;
-            checkBoxRememberPassword.Enabled = radioButtonSQLServerLogin.Checked;
+            checkBoxRememberPassword.Enabled = radioButtonSQLServerLogin.Checked && RememberPasswordEnabled;
         }
 
         /// <summary>
