@@ -253,6 +253,8 @@ namespace Autodesk.Map.Ribbon
         /// </summary>
         public void Initialize()
         {
+            WorkflowCmdStorage.CurrentWorkflowChanged -= WorkflowCmdStorage_CurrentWorkflowChanged;
+            WorkflowCmdStorage.CurrentWorkflowChanged += WorkflowCmdStorage_CurrentWorkflowChanged;
             // MRUList is newest first and AddItem inserts at 0, so walking it backwards keeps the
             // order. For example, [a, b, c] adds c, then b, then a, giving Items a, b, c. Entries
             // whose file no longer exists are dropped.
@@ -274,6 +276,7 @@ namespace Autodesk.Map.Ribbon
         /// </summary>
         public void Uninitialize()
         {
+            WorkflowCmdStorage.CurrentWorkflowChanged -= WorkflowCmdStorage_CurrentWorkflowChanged;
             FlushToRegistry();
         }
         #endregion
@@ -361,7 +364,7 @@ namespace Autodesk.Map.Ribbon
                 item = new WorkflowComboItem();
                 // The display text is the file name without its extension: "Roads.xml" gives
                 // "Roads".
-                item.Text = data.Name.Remove(data.Name.LastIndexOf(data.Extension));
+                item.Text = data.Name.Substring(0, data.Name.Length - data.Extension.Length);
                 item.FileName = data.FullName;
                 item.Description = data.FullName;
                 Items.Insert(0, item);
