@@ -265,6 +265,7 @@ namespace Autodesk.Gis.Map.RichTextEdit
             else
             {
                 // Nothing to edit; the dialog is never shown.
+                oDlg.Dispose();
                 return false;
             }
 
@@ -308,10 +309,12 @@ namespace Autodesk.Gis.Map.RichTextEdit
                     m_TextTokenVec[0].Token = oDlg.MText;
                 }
 
+                oDlg.Dispose();
                 return true;
             }
             else
             {
+                oDlg.Dispose();
                 return false;
             }
         }
