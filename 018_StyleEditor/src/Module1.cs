@@ -755,6 +755,10 @@ internal partial class Module1
     [MethodImpl(MethodImplOptions.Unmanaged)]
     public static extern uint GetLastError();
     [SuppressUnmanagedCodeSecurity]
+    [DllImport("kernel32.dll", SetLastError=true, CallingConvention=CallingConvention.Cdecl)]
+    [MethodImpl(MethodImplOptions.Unmanaged)]
+    public static extern unsafe int CloseHandle(void* p0);
+    [SuppressUnmanagedCodeSecurity]
     [DllImport("", EntryPoint="", CallingConvention=CallingConvention.Cdecl, SetLastError=true)]
     [MethodImpl(MethodImplOptions.Unmanaged)]
     public static extern unsafe int MultiByteToWideChar(uint p0, uint p1, sbyte* p2, int p3, char* p4, int p5);
@@ -1519,14 +1523,22 @@ internal partial class Module1
 
     /// <summary>
     /// Move assignment that transfers the raw handle from h to p and clears h, so only one CHandle
-    /// ever owns it. The old value in p is overwritten without being closed.
+    /// ever owns it. Any handle that p already owns is closed before it is replaced.
     /// </summary>
     [SpecialName]
     internal static unsafe ATL.CHandle* MoveHandle(ATL.CHandle* p, ATL.CHandle* h)
     {
-        void* x = (void*)(*(long*)h);
-        (*(long*)h) = 0L;
-        (*(long*)p) = (long)x;
+        if (p != h)
+        {
+            void* x = (void*)(*(long*)h);
+            (*(long*)h) = 0L;
+            void* old = (void*)(*(long*)p);
+            if (old != null)
+            {
+                CloseHandle(old);
+            }
+            (*(long*)p) = (long)x;
+        }
         return p;
     }
     internal static unsafe void AttachHandle(ATL.CHandle* p, void* h)
