@@ -82,8 +82,11 @@ internal partial class StyleUIStarter
         StyleRibbonInfoAccessor.IsChangeFromRibbon = true;
 
         LayerDefinition layerDef = StyleRibbonInfoAccessor.CurrentLayerDef;
-        Instance().Apply(layerDef, Instance().m_pCallbackForStyleRibbon);
-        if (null != Instance().m_stylEdit)
+        if (null != layerDef)
+        {
+            Instance().Apply(layerDef, Instance().m_pCallbackForStyleRibbon);
+        }
+        if (null != layerDef && null != Instance().m_stylEdit)
         {
             // The editor gets a clone so later edits in the dialog do not change the ribbon's
             // current definition.
