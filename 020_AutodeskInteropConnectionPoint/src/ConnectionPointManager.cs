@@ -178,6 +178,7 @@ namespace Autodesk.Interop.ConnectionPoint
             // Subtracting the cube leaves only the lower hemisphere, z from -0.5 to 0, as the base
             // of the marker; sol_01 itself is never added to the block.
             sol_02.BooleanOperation(BooleanOperationType.BoolSubtract, sol_01);
+            sol_01.Dispose();
 
             btr.AppendEntity(sol_02);
             tr.AddNewlyCreatedDBObject(sol_02, true);
