@@ -280,8 +280,9 @@ namespace Autodesk.Interop.ConnectionPoint
 
           tr.Commit ();
         }
-        catch
+        catch (System.Exception ex)
         {
+          ed.WriteMessage ("\n" + ex.Message + "\r\n");
           tr.Abort ();
         }
       }
@@ -328,8 +329,9 @@ namespace Autodesk.Interop.ConnectionPoint
 
           tr.Commit ();
         }
-        catch
+        catch (System.Exception ex)
         {
+          ed.WriteMessage ("\n" + ex.Message + "\r\n");
           tr.Abort ();
         }
       }
@@ -596,7 +598,8 @@ namespace Autodesk.Interop.ConnectionPoint
           {
             BlockTableRecord bt = (BlockTableRecord)tm.GetObject (id, OpenMode.ForRead, false);
             if (bt.Name == ConnectionPointManager.BlockName)
-              childrenids = bt.GetBlockReferenceIds (true, true);
+              foreach (ObjectId refId in bt.GetBlockReferenceIds (true, true))
+                childrenids.Add (refId);
 
             if (bt.IsFromExternalReference)
               ConnectorUtils.CheckXrefForABC (tm, bt, childrenids);
