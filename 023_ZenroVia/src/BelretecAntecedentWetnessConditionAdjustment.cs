@@ -42,9 +42,10 @@ namespace ZenroVia
 
         public override bool Equals(object obj)
         {
-            // A non-matching type throws InvalidCastException and null throws
-            // NullReferenceException, not false.
-            BelretecAntecedentWetnessConditionAdjustment other = (BelretecAntecedentWetnessConditionAdjustment)obj;
+            // A non-matching type or null returns false.
+            BelretecAntecedentWetnessConditionAdjustment other = obj as BelretecAntecedentWetnessConditionAdjustment;
+            if (other == null)
+                return false;
             
             if (m_Condition1.Equals(other.m_Condition1) == false)
                 return false;
