@@ -61,10 +61,10 @@ namespace ZenroVia
 
         public override bool Equals(object obj)
         {
-            // The direct cast throws InvalidCastException for any other type, and a null argument
-            // throws NullReferenceException on the first field read, so mixed-type collections
-            // cannot hold this class.
-            BelretecChannelFlowData other = (BelretecChannelFlowData)obj;
+            // A null argument or an object of any other type compares unequal.
+            BelretecChannelFlowData other = obj as BelretecChannelFlowData;
+            if (other == null)
+                return false;
 
             // Double.Equals is exact, so values differing by rounding compare unequal; unlike ==,
             // it treats NaN as equal to NaN.
