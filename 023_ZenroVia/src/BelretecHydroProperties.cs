@@ -101,9 +101,10 @@ namespace ZenroVia
 
         public override bool Equals(object obj)
         {
-            // The cast throws for a foreign type and null throws on the first member access, so
-            // Equals never returns false for those.
-            BelretecHydroProperties other = (BelretecHydroProperties)obj;
+            // A null or a foreign type is never equal to this instance.
+            BelretecHydroProperties other = obj as BelretecHydroProperties;
+            if (other == null)
+                return false;
 
             // Every field, the soil group included, must match exactly for equality; doubles
             // compare bit-exact apart from NaN equaling NaN.
