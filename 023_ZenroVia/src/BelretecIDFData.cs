@@ -327,7 +327,7 @@ namespace ZenroVia
                     localCount = 0;
                     foreach (KeyValuePair<double, double> localKvp in sortedRainfallData)
                     {
-                        if (!bM && localKvp.Key >= tm)
+                        if (!bM && localKvp.Key > t1 && localKvp.Key >= tm)
                         {
                             t2 = localKvp.Key;
                             break;

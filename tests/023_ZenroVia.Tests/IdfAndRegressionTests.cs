@@ -53,6 +53,19 @@ public class IdfAndRegressionTests
     }
 
     [Fact]
+    public void ARowWhoseShortestDurationIsHalfItsSpanIsFittedThroughAMiddleDuration()
+    {
+        var idf = new BelretecIDFData();
+        foreach (double t in new[] { 20.0, 30, 60 })
+            Assert.True(idf.SetRainfall(2, t, 100 / Math.Pow(t + 10, 0.8)));
+        Assert.True(idf.CalculateCoefficients());
+        double b, d, e;
+        Assert.True(idf.GetB(2, out b) & idf.GetD(2, out d) & idf.GetE(2, out e));
+        Assert.Equal(10, d, 0);
+        Assert.Equal(0.8, e, 2);
+    }
+
+    [Fact]
     public void SimpleLinearRegressionFitsALine()
     {
         var points = new List<DataPoint> { new DataPoint(1, 2), new DataPoint(2, 4), new DataPoint(3, 6) };
