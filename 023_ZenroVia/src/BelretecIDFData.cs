@@ -581,12 +581,13 @@ namespace ZenroVia
         /// <summary>
         /// Dictionary does not override Equals, so two objects are equal only when they share one
         /// rainfall dictionary, for example through the RainfallData setter. Coefficients are not
-        /// compared. obj must be a non-null BelretecIDFData, or the cast or the property access
-        /// throws.
+        /// compared. A null or an object of another type is unequal.
         /// </summary>
         public override bool Equals(object obj)
         {
-            BelretecIDFData rhs = (BelretecIDFData)obj;
+            BelretecIDFData rhs = obj as BelretecIDFData;
+            if (rhs == null)
+                return false;
 
             return m_RainfallData.Equals(rhs.RainfallData);
         }

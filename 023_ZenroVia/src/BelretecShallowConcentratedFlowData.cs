@@ -59,9 +59,10 @@ namespace ZenroVia
 
         public override bool Equals(object obj)
         {
-            // Any other type makes the cast throw, and null throws on the first field read rather
-            // than returning false.
-            BelretecShallowConcentratedFlowData other = (BelretecShallowConcentratedFlowData)obj;
+            // Null or any other type compares unequal.
+            BelretecShallowConcentratedFlowData other = obj as BelretecShallowConcentratedFlowData;
+            if (other == null)
+                return false;
             
             if (m_FlowLengthFeet.Equals(other.m_FlowLengthFeet) == false)
                 return false;
