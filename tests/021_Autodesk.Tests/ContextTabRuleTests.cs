@@ -45,8 +45,8 @@ public class ContextTabRuleTests
     [Fact]
     public void AlignmentRulesTellTheAlignmentTypeOfTheWholeSelection()
     {
-        Assert.Equal(new[] { "True", "True", "False", "True", "True", "True" }, Rules(
-            "100|HasActiveDocument", "100|IsCenterLineAlignment", "100 101|IsCenterLineAlignment",
+        Assert.Equal(new[] { "True", "True", "False", "False", "True", "True", "True" }, Rules(
+            "100|HasActiveDocument", "100|IsCenterLineAlignment", "100 101|IsCenterLineAlignment", "100 106|IsCenterLineAlignment",
             "101|IsOffsetAlignment", "102|IsCurbReturnAlignment", "103|IsMiscAlignment"));
     }
 

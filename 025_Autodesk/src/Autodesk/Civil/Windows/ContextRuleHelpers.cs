@@ -249,7 +249,7 @@ namespace Autodesk.Civil.Windows
     {
       bool bRet = false;
       // Returns false when the ribbon or the tab is not present, not only when the tab is hidden.
-      RibbonControl ribControl = RibbonServices.RibbonPaletteSet.RibbonControl;
+      RibbonControl ribControl = (RibbonServices.RibbonPaletteSet != null) ? RibbonServices.RibbonPaletteSet.RibbonControl : null;
       if (ribControl != null)
       {
         RibbonTab Tab = ribControl.FindTab(strTabId);
@@ -348,15 +348,15 @@ namespace Autodesk.Civil.Windows
       {
         foreach (object item in selection)
         {
-          // Every item must be an IDataItem that is an alignment; a non-alignment gives a null
-          // cast and throws on the type check. A null id gives false. An empty selection gives
+          // Every item must be an IDataItem that is an alignment; a non-alignment gives false.
+          // A null id gives false. An empty selection gives
           // true.
           ObjectId dbId = (item as IDataItem).ObjectId;
 
           if (dbId != ObjectId.Null)
           {
             Alignment align = tr.GetObject(dbId, OpenMode.ForRead) as Alignment;
-            if (align.AlignmentType != alignType)
+            if (align == null || align.AlignmentType != alignType)
             {
               bRet = false;
               break;
@@ -960,12 +960,11 @@ namespace Autodesk.Civil.Windows
 
       // Both passes run only when fewer than two view frame groups are selected; two or more
       // already set the result to false.
-      if (numVFG < 2)
+      if (numVFG < 2 && selection.Count > 0)
       {
         // This uses selection[0] as the reference group even when that item is not a view frame
         // group, frame or match line; then its id is Null and items that do belong to a group make
-        // the check fail. An empty selection throws here because the index is read without a count
-        // check.
+        // the check fail. An empty selection skips this pass and gives true.
         ObjectId vfgID = GetPlanProdVFGId((selection as Selection)[0]);
         foreach (System.ComponentModel.ICustomTypeDescriptor item in selection)
         {
