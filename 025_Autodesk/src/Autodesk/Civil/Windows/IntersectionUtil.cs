@@ -47,9 +47,9 @@ namespace Autodesk.Civil.Windows
 
             if (align != null)
             {
-                // The type test comes second, so OffsetAlignmentInfo is read for every non-null
-                // alignment, offset or not.
-                if ( align.OffsetAlignmentInfo.UpdateMode == AlignmentUpdateModeType.Dynamic && align.AlignmentType == AlignmentType.Offset)
+                // The type test comes first, so OffsetAlignmentInfo is read only for offset
+                // alignments.
+                if ( align.AlignmentType == AlignmentType.Offset && align.OffsetAlignmentInfo.UpdateMode == AlignmentUpdateModeType.Dynamic)
                 {
                     isDynamicOffset = true;
                 }
