@@ -254,12 +254,12 @@ namespace Autodesk.Aec
             Autodesk.AutoCAD.LayerManager.MenuItem saveFilterGroupsMenuItem = new Autodesk.AutoCAD.LayerManager.MenuItem();
             saveFilterGroupsMenuItem.Click += new EventHandler(saveFilterGroups_Click);
             saveFilterGroupsMenuItem.Visible = false;
-            saveFilterGroupsMenuItem.Text = LayerManagerStrings.GetString("strSaveFilterGroups");
+            saveFilterGroupsMenuItem.Text = LayerManagerStrings.GetString("strSaveFilterGroupsMenu");
             getLayerManagerControl().TreeContextMenu.MenuItems.Add(contextMenuIndex++, saveFilterGroupsMenuItem);
 
             Autodesk.AutoCAD.LayerManager.ToolBarButton saveFilterGroupsTb = new Autodesk.AutoCAD.LayerManager.ToolBarButton();
             saveFilterGroupsTb.ImageIndex = toolbarImageStripLength + 5;
-            saveFilterGroupsTb.ToolTipText = LayerManagerStrings.GetString("strSaveFilterGroupsMenu");
+            saveFilterGroupsTb.ToolTipText = LayerManagerStrings.GetString("strSaveFilterGroups");
             saveFilterGroupsTb.Update += new Autodesk.AutoCAD.LayerManager.UpdateUIHandler(saveFilterGroups_Update);
             saveFilterGroupsTb.Tag = saveFilterGroupsMenuItem;
             getLayerManagerControl().TreeToolBar.Buttons.Insert(tbIndex++, saveFilterGroupsTb);
@@ -411,9 +411,9 @@ namespace Autodesk.Aec
                     transTop.Abort();
                     return;
                 }
-                // The loop runs to nLayerStandards inclusive; a null pointer at any index ends the
+                // The loop runs over indexes 0 to nLayerStandards minus 1; a null pointer at any index ends the
                 // method and leaves only the entries built so far.
-                for (int i = 0; i <= nLayerStandards; i++)
+                for (int i = 0; i < nLayerStandards; i++)
                 {
                     String LayerStandardName;
                     int index = 0;

@@ -65,11 +65,11 @@ public class AecLayerManagerExTests
             listMenu = control.ListContextMenu.MenuItems.Cast<System.Windows.Forms.MenuItem>().Select(m => m.Text).ToArray();
             images = control.TreeToolBar.ImageList.Images.Count;
         });
-        Assert.Equal(new[] { "strLayerStandards:2", "strLayerKeyStyles:3", "strLayerKeyOverrides:4", "strLoadFilterGroups:6", "strSaveFilterGroupsMenu:7",
+        Assert.Equal(new[] { "strLayerStandards:2", "strLayerKeyStyles:3", "strLayerKeyOverrides:4", "strLoadFilterGroups:6", "strSaveFilterGroups:7",
             "strNewStandardFilter:8", ":-1", ":-1" }, treeButtons);
         Assert.Equal(11, images);
         Assert.Equal(new[] { "Visibility", "Lock", "-", "New Properties Filter...", "New Group Filter",
-            "(strLayerStandardsMenu)", "(strLayerKeyStylesMenu)", "(strLayerKeyOverridesMenu)", "(strLoadFilterGroupsMenu)", "(strSaveFilterGroups)",
+            "(strLayerStandardsMenu)", "(strLayerKeyStylesMenu)", "(strLayerKeyOverridesMenu)", "(strLoadFilterGroupsMenu)", "(strSaveFilterGroupsMenu)",
             "-", "Rename", "strNewStandardFilterMenu", "Delete", "-", "Select Layers" }, treeMenu);
         Assert.Equal(new[] { "New Layer", "strNewStandardLayer", "Set Current" }, listButtons);
         Assert.Equal(new[] { "Set Current", "New Layer", "-", "Select All", "-", "strNewStandardLayerMenu", "strChangeLayerStandardMenu" }, listMenu);
@@ -159,7 +159,7 @@ public class AecLayerManagerExTests
             Assembly forms = typeof(Control).Assembly;
             Type msg = forms.GetType("System.Windows.Forms.Msg");
             var post = forms.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.NonPublic | BindingFlags.Static, null, new[] { typeof(IntPtr), msg, typeof(IntPtr), typeof(IntPtr) }, null);
-            foreach (string[] click in new[] { new[] { "strLoadFilterGroups", "NoSuchFile.xml", "" }, new[] { "strSaveFilterGroupsMenu", Path.Combine("nodir", "f.xml") }, new[] { "New Layer" } })
+            foreach (string[] click in new[] { new[] { "strLoadFilterGroups", "NoSuchFile.xml", "" }, new[] { "strSaveFilterGroups", Path.Combine("nodir", "f.xml") }, new[] { "New Layer" } })
             {
                 click.Skip(1).ToList().ForEach(Typing.Typed.Enqueue);
                 ToolBar bar = new[] { control.TreeToolBar, control.ListToolBar }.Single(b => b.Buttons.Cast<System.Windows.Forms.ToolBarButton>().Any(x => x.ToolTipText == click[0]));
