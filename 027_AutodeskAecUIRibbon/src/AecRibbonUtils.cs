@@ -328,14 +328,15 @@ namespace Autodesk.Aec.UI.Ribbon
                 }
                 catch
                 {
-                    // Any exception is swallowed and the method still returns true, with the
+                    // Any exception aborts the transaction and the method returns false, with the
                     // outputs possibly only partly set.
                     if (trans != null)
                         trans.Abort();
+                    return false;
                 }
             }
 
-            // True means the parent was a wall or curtain wall, not that both outputs were
+            // True means the parent was a wall or curtain wall and both outputs were
             // written.
             return true;
         }
@@ -386,9 +387,10 @@ namespace Autodesk.Aec.UI.Ribbon
 
             foreach (var item in selection)
             {
-                // Despite the name, this is true when any item is a tag, since results are
-                // combined with OR; an empty selection gives false.
-                isTagObj = (isTagObj || IsTagObject(item));
+                // True only when every item is a tag; an empty selection gives false.
+                if (!IsTagObject(item))
+                    return false;
+                isTagObj = true;
             }
             
             return isTagObj;
