@@ -36,10 +36,9 @@ public class AutoComplete : System.Web.Services.WebService
                 connection.Open();
             }
 
-            string overLaySql = FormatSQLStatement(sqlStatement, prefix);
-
             try
             {
+                string overLaySql = FormatSQLStatement(sqlStatement, prefix);
                 using (Command command = new Command(overLaySql, connection))
                 using (DataReader reader = command.ExecuteReader())
                 {
@@ -65,6 +64,12 @@ public class AutoComplete : System.Web.Services.WebService
                     connection.Dispose();
                 }
             }
+        }
+
+        if (connection != null && connection.IsOpen)
+        {
+            connection.Close();
+            connection.Dispose();
         }
 
         return arrayList;
