@@ -267,6 +267,7 @@ public class TBLogin : BasePage, IRequiresSessionState
     {
         if (!ValidateLogin())
         {
+            CloseSysConnection(sysConnection);
             return;
         }
 
