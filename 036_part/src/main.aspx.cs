@@ -26,7 +26,7 @@ public partial class Main : BasePage
     {
         Response.CacheControl = "no-cache";
         Client client;
-        WorkspaceInfoGetter workspaceInfoGetter;
+        WorkspaceInfoGetter workspaceInfoGetter = null;
         string webLayout = "";
         string sessionId = "";
         string mapInterface = "";
@@ -78,6 +78,7 @@ public partial class Main : BasePage
                     if (sessionId.Contains("ErrorMessage"))
                     {
                         Response.Write(sessionId);
+                        site.Dispose();
                     }
                     else
                     {
@@ -101,6 +102,8 @@ public partial class Main : BasePage
                             }
                         }
 
+                        try
+                        {
                         workspaceInfoGetter = client.CreateInstance(typeof(WorkspaceInfoGetter)) as WorkspaceInfoGetter;               
                         workspaceInfoGetter.WorkspaceName = project;
 
@@ -170,9 +173,13 @@ public partial class Main : BasePage
                             ShowMsgAndKillSession(workspaceInfoGetter.InitErrors());
                         }
 
+                        }
+                        finally
+                        {
                         site.Dispose();
-                        workspaceInfoGetter.Dispose();
+                        if (workspaceInfoGetter != null) workspaceInfoGetter.Dispose();
                         client.Finish(this);
+                        }
                     }
                 }
             }
