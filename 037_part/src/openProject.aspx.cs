@@ -171,7 +171,7 @@ public partial class OpenProject : BasePage
 		// is the hidden field's starting value and means no workspace was picked, so no redirect
 		// happens.
 		workspace = this.Request.Form[ "selectedWorkspace" ];
-		if ( workspace != "null" )
+		if ( workspace != null && workspace != "null" )
 		{
 			// redirect the navigation to the corresponding workspace
 			Response.Redirect( "Main.aspx?Project=" + workspace, false );
