@@ -287,13 +287,15 @@ public partial class _Default : BasePage
             Renritor.Web.App.Client client = (Renritor.Web.App.Client)Session["TBWeb"];
             if (client == null)
                 throw new Exception(Resources.Resource.WebCtrlPositionFinderFlatRenritorWebClientIsNull); 
-            // Begin and Finish bracket the use of the client for this page; an exception between
-            // them skips Finish and Dispose.
+            // Begin and Finish bracket the use of the client for this page; Finish and Dispose
+            // also run when the search throws.
             client.Begin(Page);
-            Renritor.Web.App.Positionfinder.WebPageSearchLogic webPageSearchLogic = 
-                (Renritor.Web.App.Positionfinder.WebPageSearchLogic)client.CreateInstance(typeof(Renritor.Web.App.Positionfinder.WebPageSearchLogic));
-
+            Renritor.Web.App.Positionfinder.WebPageSearchLogic webPageSearchLogic = null;
             string msg = "";
+            try
+            {
+            webPageSearchLogic = 
+                (Renritor.Web.App.Positionfinder.WebPageSearchLogic)client.CreateInstance(typeof(Renritor.Web.App.Positionfinder.WebPageSearchLogic));
 
             if (type == Renritor.Data.PositionFinderEntry.GUITypeEnum.FLAT_FUNCTION)
             {
@@ -312,10 +314,14 @@ public partial class _Default : BasePage
                                                               keywords, ref keywordsFound, ref msg);
                 }
             }            
-
-            webPageSearchLogic.Dispose();
+            }
+            finally
+            {
+            if (webPageSearchLogic != null)
+                webPageSearchLogic.Dispose();
 
             client.Finish(Page);
+            }
 
             // A non-empty message from the search logic means failure: it is shown as an alert,
             // the pop-up closes, and any results are dropped.
@@ -345,8 +351,8 @@ public partial class _Default : BasePage
             int index;
             // The grid pages over the full result list, so the row index within the current page
             // plus the rows of earlier pages gives the position in _results; with no selection
-            // SelectedIndex is -1, which stays negative only on the first page.
-            index = GridViewResults.SelectedIndex + GridViewResults.PageSize * GridViewResults.PageIndex;
+            // SelectedIndex is -1 and the index is kept negative on every page.
+            index = GridViewResults.SelectedIndex < 0 ? -1 : GridViewResults.SelectedIndex + GridViewResults.PageSize * GridViewResults.PageIndex;
             if (index >= 0)
             {
                 ArrayList results = new ArrayList();

@@ -128,6 +128,24 @@ namespace Renritor.Web.Site.Tests
             page = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string>());
             Assert.Contains("value=\"5401234.63\"", page);
         }
+
+        [Fact]
+        public void OkOnALaterPageOfResultsWithNoRowChosenTakesNone()
+        {
+            Execute(site, "INSERT OR REPLACE INTO WW_MANHOLE (ID, NAME, DEPTH) VALUES (401, 'PG-401', 1), (402, 'PG-402', 1), (403, 'PG-403', 1),"
+                + " (404, 'PG-404', 1), (405, 'PG-405', 1), (406, 'PG-406', 1), (407, 'PG-407', 1), (408, 'PG-408', 1), (409, 'PG-409', 1),"
+                + " (410, 'PG-410', 1), (411, 'PG-411', 1);");
+            Browser browser = new Browser(site.BaseUrl);
+            LoginTests.OpenWorkspace(browser);
+            string page = ChooseEntry(browser, "2");
+            page = browser.Post("TBWebPositionFinder.aspx", page, new Dictionary<string, string> { { Field(page, "Input1"), "PG-4*" }, { Field(page, "butFind"), "WebCtrlPositionFinderFlatFind" } });
+            string address = Regex.Unescape(Regex.Match(page, @"window.open \('([^']*)'").Groups[1].Value);
+            string results = browser.Post(address, browser.Get(address), new Dictionary<string, string> { { "__EVENTTARGET", "GridViewResults" }, { "__EVENTARGUMENT", "Page$2" } });
+            Assert.Contains("<td>PG-411</td>", results);
+            string ok = browser.Post(address, results, new Dictionary<string, string> { { "ButtonOK", "OK" } });
+            Assert.Contains("PositionFinderDataResultPleaseSelectItem", ok);
+            Assert.DoesNotContain("window.opener", ok);
+        }
     }
 
     /// <summary>The plug-in search (044's plug-in control) with an entry naming this assembly's plug-in.</summary>
