@@ -25,14 +25,14 @@ public partial class TBWebPositionFinder : BasePage
     {
         try
         {	
+            Client client = (Client)Session["TBWeb"];
+            if (client == null)
+            {
+                Response.Write(Resources.Resource.ExecuteNotLogIn);
+                return;
+            }
             if (!Page.IsPostBack)
 			{
-                Client client = (Client)Session["TBWeb"];
-            	if (client == null)
-	            {	
-	                Response.Write(Resources.Resource.ExecuteNotLogIn);
-	                return;
-	            }
 				
 				if(client.WebViewerType == WebViewerType.FusionCustomized)
 				{
@@ -40,7 +40,7 @@ public partial class TBWebPositionFinder : BasePage
 		            // The session and map name come from the referring page's query, e.g.
 		            // "?SESSION=abc&MAPNAME=m1&seq=2" gives "abc" and "m1". With no referrer or no
 		            // match both are empty and the map is left unchanged.
-		            MatchCollection matches = new Regex("(?<=&SESSION=).+(?=&MAP)").Matches(q);
+		            MatchCollection matches = new Regex("(?<=[?&]SESSION=).+(?=&MAP)").Matches(q);
 		            string mgSession = matches.Count > 0 ? matches[0].Value : "";
 		            matches = new Regex("(?<=&MAPNAME=).+(?=&seq)").Matches(q);
 		            string mapName = matches.Count > 0 ? matches[0].Value : "";
