@@ -110,7 +110,7 @@ public class SwitchMap : System.Web.UI.Page, System.Web.SessionState.IRequiresSe
                 logger.Error("Error in switching map:", ex);
                 // The reply is an empty list followed by an alert call, so the caller gets no maps
                 // and sees the error text.
-                Response.Write(string.Format("[];alert('{0}')", ex.Message.Replace("'", "\\'")));
+                Response.Write(string.Format("[];alert('{0}')", ex.Message.Replace("\\", "\\\\").Replace("'", "\\'").Replace("\n", "\\n").Replace("\r", "\\r")));
             }
         } else {
             try {
@@ -131,7 +131,7 @@ public class SwitchMap : System.Web.UI.Page, System.Web.SessionState.IRequiresSe
                 Response.Write(string.Format("[{0}]", string.IsNullOrEmpty(list) ? string.Empty : list.Substring(1)));
             } catch (Exception ex) {
                 logger.Error("Error in getting map information:", ex);
-                Response.Write(string.Format("[];alert('{0}')", ex.Message.Replace("'", "\\'")));
+                Response.Write(string.Format("[];alert('{0}')", ex.Message.Replace("\\", "\\\\").Replace("'", "\\'").Replace("\n", "\\n").Replace("\r", "\\r")));
             }
         }
     }
