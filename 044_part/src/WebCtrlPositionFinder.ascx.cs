@@ -106,8 +106,8 @@ public partial class WebCtrlPositionFinder : System.Web.UI.UserControl, IWebGISC
                 ListQuery.Attributes.Add("style", "width:100%;");
                 // Shows the client-side wait element before the postback the list change triggers.
                 // The check keeps the script quiet when the element is absent.
-                ListDocument.Attributes.Add("onchange", "if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-                ListQuery.Attributes.Add("onchange", "if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
+                ListDocument.Attributes.Add("onchange", "if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+                ListQuery.Attributes.Add("onchange", "if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
 
                 // Every data access needs the client stored in the session. Without it the page
                 // writes an error message instead of an empty list.
@@ -321,7 +321,10 @@ public partial class WebCtrlPositionFinder : System.Web.UI.UserControl, IWebGISC
                 if (renritorWeb == null)
                     return;
                 renritorWeb.Begin(this.Page);
-                WebPageSearchLogic webPageSL = (WebPageSearchLogic)(renritorWeb.CreateInstance(typeof(WebPageSearchLogic)));
+                WebPageSearchLogic webPageSL = null;
+                try
+                {
+                webPageSL = (WebPageSearchLogic)(renritorWeb.CreateInstance(typeof(WebPageSearchLogic)));
                 //Evt. die Connectioninformationen setzen
                 string userName;
                 string password;
@@ -355,8 +358,13 @@ public partial class WebCtrlPositionFinder : System.Web.UI.UserControl, IWebGISC
                 {
                     ListQuery.Items.Add(new ListItem((string)ViewState["noValueCbx"], NOKEY));
                 }
-                webPageSL.Dispose();
-                renritorWeb.Finish(this.Page);
+                }
+                finally
+                {
+                    if (webPageSL != null)
+                        webPageSL.Dispose();
+                    renritorWeb.Finish(this.Page);
+                }
                 //Panel anzeigen
                 PanelQuery.Visible = true;
 
@@ -422,8 +430,12 @@ public partial class WebCtrlPositionFinder : System.Web.UI.UserControl, IWebGISC
                 if (renritorWeb == null)
                     return;
                 renritorWeb.Begin(this.Page);
-                WebPageSearchLogic webPageSL = (WebPageSearchLogic)(renritorWeb.CreateInstance(typeof(WebPageSearchLogic)));
-                TBPositionFinderMeta tbPfMeta = webPageSL.PositionFinderEntryMeta(strDocumentId, strPositionFinderEntryId);
+                WebPageSearchLogic webPageSL = null;
+                TBPositionFinderMeta tbPfMeta = null;
+                try
+                {
+                webPageSL = (WebPageSearchLogic)(renritorWeb.CreateInstance(typeof(WebPageSearchLogic)));
+                tbPfMeta = webPageSL.PositionFinderEntryMeta(strDocumentId, strPositionFinderEntryId);
                 // Save the Document ID and Position Finder ID to the ViewState
                 ViewState["TBDocumentID"] = strDocumentId;
                 ViewState["TBPfeFID"] = strPositionFinderEntryId;
@@ -431,7 +443,7 @@ public partial class WebCtrlPositionFinder : System.Web.UI.UserControl, IWebGISC
                 // selection replaces.
                 Session["TBPositionFinderMeta"] = tbPfMeta;
                 //GUI FLAT SEARCH
-                if (tbPfMeta.GUIType == PositionFinderEntry.GUITypeEnum.Flat)
+                if (tbPfMeta != null && tbPfMeta.GUIType == PositionFinderEntry.GUITypeEnum.Flat)
                 {
                     ViewState["PfeCtrl"] = CTRLNAMEPOSITIONFINDERFLAT;
                     // Every selection gets a new dash-free GUID as its control ID, so a newly
@@ -439,19 +451,24 @@ public partial class WebCtrlPositionFinder : System.Web.UI.UserControl, IWebGISC
                     ViewState["PfeID"] = System.Guid.NewGuid().ToString().Replace(@"-", "");
                 }
                 //GUI SEQUENTIAL SEARCH
-                if (tbPfMeta.GUIType == PositionFinderEntry.GUITypeEnum.Standard)
+                if (tbPfMeta != null && tbPfMeta.GUIType == PositionFinderEntry.GUITypeEnum.Standard)
                 {
                     ViewState["PfeCtrl"] = CTRLNAMEPOSITIONFINDERSTANDARD;
                     ViewState["PfeID"] = System.Guid.NewGuid().ToString().Replace(@"-", "");
                 }
                 //GUI PLUGIN SEARCH
-                if (tbPfMeta.GUIType == PositionFinderEntry.GUITypeEnum.Plugin)
+                if (tbPfMeta != null && tbPfMeta.GUIType == PositionFinderEntry.GUITypeEnum.Plugin)
                 {
                     ViewState["PfeCtrl"] = CTRLNAMEPOSITIONFINDERPLUGIN;
                     ViewState["PfeID"] = System.Guid.NewGuid().ToString().Replace(@"-", "");
                 }
-                webPageSL.Dispose();
-                renritorWeb.Finish(this.Page);
+                }
+                finally
+                {
+                    if (webPageSL != null)
+                        webPageSL.Dispose();
+                    renritorWeb.Finish(this.Page);
+                }
                 //validate meta
                 String strErrInfoNoEntry = String.Empty;
                 // The form is only loaded when the metadata passes the check for its GUI type.
@@ -466,7 +483,7 @@ public partial class WebCtrlPositionFinder : System.Web.UI.UserControl, IWebGISC
                     StringBuilder sbLabel = new StringBuilder();
                     Label l = new Label();
                     l.ForeColor = Color.Red;
-                    sbLabel.AppendLine(String.Format(Resources.Resource.WebCtrlPositionFinderInvalidQuery, tbPfMeta.PositionFinderEntryName));
+                    sbLabel.AppendLine(String.Format(Resources.Resource.WebCtrlPositionFinderInvalidQuery, tbPfMeta != null ? tbPfMeta.PositionFinderEntryName : ListQuery.SelectedItem.Text));
                     sbLabel.AppendLine(strErrInfoNoEntry);
                     l.Text = sbLabel.ToString();
                     //Anzeigen des Textes
@@ -623,6 +640,10 @@ public partial class WebCtrlPositionFinder : System.Web.UI.UserControl, IWebGISC
     bool validateTBPositionFinderMeta(TBPositionFinderMeta TBPfMeta, out String errorInfo)
     {
         errorInfo = String.Empty;
+        if (TBPfMeta == null)
+        {
+            return ValidateSequentialSearchMeta(TBPfMeta, out errorInfo);
+        }
        //FLAT SEARCH
         if (TBPfMeta.GUIType == PositionFinderEntry.GUITypeEnum.Flat)
         {

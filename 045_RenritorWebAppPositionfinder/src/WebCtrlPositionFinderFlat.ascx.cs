@@ -102,8 +102,8 @@ namespace Renritor.Web.App.Positionfinder
                     Input5.Attributes.Add("style", "width:100%;");
                     Input5.Attributes.Add("onFocus", InitializeJavaScriptMethod(Input5, 5));
 
-                    this.butFind.Attributes.Add("onClick", "if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-                    this.butClear.Attributes.Add("onClick", "if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
+                    this.butFind.Attributes.Add("onClick", "if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+                    this.butClear.Attributes.Add("onClick", "if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
 
                     LblTitle1.Text = HttpUtility.HtmlEncode(this.positionFinderMeta.StatementTitle1) + ":";
                     LblTitle2.Text = HttpUtility.HtmlEncode(this.positionFinderMeta.StatementTitle2) + ":";

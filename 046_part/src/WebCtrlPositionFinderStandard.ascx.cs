@@ -147,17 +147,17 @@ public partial class WebCtrlPositionFinderStandard : System.Web.UI.UserControl, 
 			
 
 				//Buttons
-					butOk.Attributes.Add("onClick","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					butClear.Attributes.Add("onClick","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					InputGo1.Attributes.Add("onClick","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					InputGo2.Attributes.Add("onClick","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					InputGo3.Attributes.Add("onClick","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					InputGo4.Attributes.Add("onClick","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					Dropdownlist1.Attributes.Add("onchange","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					Dropdownlist2.Attributes.Add("onchange","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					Dropdownlist3.Attributes.Add("onchange","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					Dropdownlist4.Attributes.Add("onchange","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
-					ListBoxChoice.Attributes.Add("onchange","if(typeof(document.getElementById('wait1'))!='undefined')document.getElementById('wait1').style.visibility = 'visible';");
+					butOk.Attributes.Add("onClick","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					butClear.Attributes.Add("onClick","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					InputGo1.Attributes.Add("onClick","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					InputGo2.Attributes.Add("onClick","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					InputGo3.Attributes.Add("onClick","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					InputGo4.Attributes.Add("onClick","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					Dropdownlist1.Attributes.Add("onchange","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					Dropdownlist2.Attributes.Add("onchange","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					Dropdownlist3.Attributes.Add("onchange","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					Dropdownlist4.Attributes.Add("onchange","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
+					ListBoxChoice.Attributes.Add("onchange","if(document.getElementById('wait1'))document.getElementById('wait1').style.visibility = 'visible';");
 
 
 				//Enter-Support
