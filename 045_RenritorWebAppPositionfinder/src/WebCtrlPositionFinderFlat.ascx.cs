@@ -126,7 +126,7 @@ namespace Renritor.Web.App.Positionfinder
                     LblTitle4.Font.Name = "Arial";
                     LblTitle4.Font.Size = FontUnit.Small;
 
-                    LblTitle5.Font.Bold = true;
+                    LblTitle4.Font.Bold = true;
 
                     LblTitle5.Font.Name = "Arial";
                     LblTitle5.Font.Size = FontUnit.Small;
@@ -297,7 +297,7 @@ namespace Renritor.Web.App.Positionfinder
                 myConnection = new Renritor.Data.Provider.Connection(ident, true);
             }
 
-            if (!myConnection.IsOpen)
+            if (myConnection != null && !myConnection.IsOpen)
             {
                 myConnection.Open();
             }
