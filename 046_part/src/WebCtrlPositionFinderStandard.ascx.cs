@@ -199,11 +199,6 @@ public partial class WebCtrlPositionFinderStandard : System.Web.UI.UserControl, 
 					this.ViewState["ShowObjectMsg"] = HttpUtility.HtmlEncode(Resources.Resource.WebCtrlPositionFinderStandardDisplay);
 					this.ViewState["NoData"] = HttpUtility.HtmlEncode(Resources.Resource.WebCtrlPositionFinderStandardNoMatch);
 
-					positionFinderMeta.NotFoundMsg1 = HttpUtility.HtmlEncode( positionFinderMeta.NotFoundMsg1 );
-					positionFinderMeta.NotFoundMsg2 = HttpUtility.HtmlEncode( positionFinderMeta.NotFoundMsg2 );
-					positionFinderMeta.NotFoundMsg3 = HttpUtility.HtmlEncode( positionFinderMeta.NotFoundMsg3 );
-					positionFinderMeta.NotFoundMsg4 = HttpUtility.HtmlEncode( positionFinderMeta.NotFoundMsg4 );
-
 					this.ViewState["noValueCbx"] = Resources.Resource.WebCtrlPositionFinderStandardNoData;
 					this.ViewState["chooseValue"] = Resources.Resource.WebCtrlPositionFinderStandardChoose;
 
@@ -1122,7 +1117,7 @@ public partial class WebCtrlPositionFinderStandard : System.Web.UI.UserControl, 
 
 	private void showOrSearchField(bool msgNoFound)
 	{
-		showOrSearchField(true);
+		showOrSearchField(msgNoFound, true);
 	}
 
 	private void showOrSearchField(bool msgNoFound, bool showTo) 
@@ -1472,7 +1467,7 @@ public partial class WebCtrlPositionFinderStandard : System.Web.UI.UserControl, 
 				parameters += param + '|';
 
 			parameters = parameters.Substring(0, parameters.Length - 1);
-			string setAttributes = "PositionFinderDataResult.aspx?PARA=" + parameters + "&ATTR=" + this.Attributes;
+			string setAttributes = "PositionFinderDataResult.aspx?PARA=" + HttpUtility.UrlEncode(parameters) + "&ATTR=" + this.Attributes;
 
 			Session["PositionFinderFieldNumber"] = fieldNumber.ToString(CultureInfo.InvariantCulture);
 						
@@ -1496,7 +1491,7 @@ public partial class WebCtrlPositionFinderStandard : System.Web.UI.UserControl, 
 				foreach(PositionFinderEntry.PFSeqResult entry in values)
 				{
 					i++;
-					if (i == MAXCHOOSE)
+					if (i > MAXCHOOSE)
 					{
 						break;
 					}
@@ -1537,24 +1532,31 @@ public partial class WebCtrlPositionFinderStandard : System.Web.UI.UserControl, 
 				return;
 			webGIS.Begin(this.Page);
 
-			Renritor.Web.App.Positionfinder.WebPageSearchLogic logic =
-				(Renritor.Web.App.Positionfinder.WebPageSearchLogic)(webGIS.CreateInstance(typeof(Renritor.Web.App.Positionfinder.WebPageSearchLogic)));
-
-			long[] fids = logic.GetSequentialFid(positionFinderMeta.DocumentID, positionFinderMeta.PositionFinderEntryID, fieldNumber, parameters, ref errorMessage);
-
-			if (errorMessage.Length > 0)
+			Renritor.Web.App.Positionfinder.WebPageSearchLogic logic = null;
+			try
 			{
-				MessageBox("ShowSqlMessage", errorMessage);
-				fids = null;
-			}
-			else
-			{
-				logic.MapHighlightFeatures(positionFinderMeta.DocumentID, fids, true);
-			}
+				logic =
+					(Renritor.Web.App.Positionfinder.WebPageSearchLogic)(webGIS.CreateInstance(typeof(Renritor.Web.App.Positionfinder.WebPageSearchLogic)));
 
-			logic.Dispose();
+				long[] fids = logic.GetSequentialFid(positionFinderMeta.DocumentID, positionFinderMeta.PositionFinderEntryID, fieldNumber, parameters, ref errorMessage);
+
+				if (errorMessage.Length > 0)
+				{
+					MessageBox("ShowSqlMessage", errorMessage);
+					fids = null;
+				}
+				else
+				{
+					logic.MapHighlightFeatures(positionFinderMeta.DocumentID, fids, true);
+				}
+			}
+			finally
+			{
+				if (logic != null)
+					logic.Dispose();
 			
-			webGIS.Finish(this.Page);
+				webGIS.Finish(this.Page);
+			}
 			TempShowObjectMessage(fieldNumber);
 		}
 		catch (Exception ex)
@@ -2022,7 +2024,7 @@ public partial class WebCtrlPositionFinderStandard : System.Web.UI.UserControl, 
 		if (this.ViewState["ShowObjectMsg"] != null)
 		{
 			string field = null;
-			string Value = getintFieldValue(fieldNumber);
+			string Value = HttpUtility.HtmlEncode(getintFieldValue(fieldNumber));
 
 			if (fieldNumber == 1) 
 				field = LblTitle1.Text;
@@ -2131,22 +2133,22 @@ public partial class WebCtrlPositionFinderStandard : System.Web.UI.UserControl, 
 			if (fieldNumber == 1)
 			{
 				field = LblTitle1.Text;
-				noDataText = positionFinderMeta.NotFoundMsg1;
+				noDataText = HttpUtility.HtmlEncode(positionFinderMeta.NotFoundMsg1);
 			}
 			if (fieldNumber == 2)
 			{
 				field = LblTitle2.Text;
-				noDataText = positionFinderMeta.NotFoundMsg2;
+				noDataText = HttpUtility.HtmlEncode(positionFinderMeta.NotFoundMsg2);
 			}
 			if (fieldNumber == 3)
 			{
 				field = LblTitle3.Text;
-				noDataText = positionFinderMeta.NotFoundMsg3;
+				noDataText = HttpUtility.HtmlEncode(positionFinderMeta.NotFoundMsg3);
 			}
 			if (fieldNumber == 4)
 			{
 				field = LblTitle4.Text;
-				noDataText = positionFinderMeta.NotFoundMsg4;
+				noDataText = HttpUtility.HtmlEncode(positionFinderMeta.NotFoundMsg4);
 			}
 
 			if (noDataText == null)
