@@ -113,19 +113,27 @@ namespace Autodesk.Gis.DwfToolkit
 
         public unsafe void Write(String pFilename)
 		{
-            // Exceptions from the write are printed to the console and not rethrown, so callers
-            // get no failure signal.
+            // Exceptions from the write are printed to the console and then rethrown, so callers
+            // get a failure signal.
+            char* szDwfFile = null;
             try 
             {
-				char* szDwfFile = Module1.agh(pFilename);
+				szDwfFile = Module1.agh(pFilename);
                 Module1.atl(m_pInner, szDwfFile);
-				// Not reached if atl throws, and the converted string is then not freed.
-				Module1.ati(szDwfFile);
 			} 
 			catch (Exception ex) 
 			{
 				Console.WriteLine(ex.Message);
-			}                        
+				throw;
+			}
+			finally
+			{
+				// The converted string is freed whether or not atl throws.
+				if (szDwfFile != null)
+				{
+					Module1.ati(szDwfFile);
+				}
+			}
 		}			
 
         //
