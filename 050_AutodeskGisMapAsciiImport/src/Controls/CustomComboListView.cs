@@ -148,7 +148,8 @@ namespace Autodesk.Gis.Map.AsciiImport.Controls
                     // Taking focus here pulls it away from an open pick-list. Its Leave handler
                     // then closes it before it can be left floating over a resized or scrolled
                     // cell.
-                    Focus();
+                    if (cboListBox.Visible)
+                        Focus();
 					break;
 				case WM_NOTIFY:
 					NMHDR nmhdr = (NMHDR)Marshal.PtrToStructure(msg.LParam, typeof(NMHDR));
@@ -277,7 +278,8 @@ namespace Autodesk.Gis.Map.AsciiImport.Controls
 
             string curText = lvwItem.SubItems[col].Text;
 
-            cboListBox.SelectedIndex = 0;
+            int curIndex = cboListBox.FindStringExact(curText);
+            cboListBox.SelectedIndex = curIndex >= 0 ? curIndex : 0;
             int controlheight = cboListBox.Items.Count;
             if (controlheight < 2)
                 controlheight = 2;
