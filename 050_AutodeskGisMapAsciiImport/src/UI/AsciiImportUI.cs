@@ -615,6 +615,10 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
                     foreach ( ObjectId id in blockTable )
                     {
                         BlockTableRecord block = db.TransactionManager.GetObject( id, OpenMode.ForRead ) as BlockTableRecord;
+                        if ( block.IsLayout )
+                        {
+                            continue;
+                        }
                         System.Collections.Hashtable attrs = null;
                         foreach ( ObjectId entId in block )
                         {
@@ -741,6 +745,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             }
             catch ( System.Exception )
             {
+                coordSysWkt = String.Empty;
             }
 
             selectedFormat = (ImportAsciiFormat)this.cboFormat.SelectedItem;
@@ -775,8 +780,6 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             {
                 fileName = txtFileLocation.Text;
                 coordSysName = name;
-                // The last-used name is written to the setup file only when the form closes.
-                coordSysNameLastUsed = name;
 
                 try
                 {
@@ -817,6 +820,9 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
                     MessageBox.Show( this, ex.Message, LocalizedStrings.GetString( "ErrorTitle" ), MessageBoxButtons.OK, MessageBoxIcon.Stop );
                     return;
                 }
+
+                // The last-used name is written to the setup file only when the form closes.
+                coordSysNameLastUsed = name;
 
                 progress.End();
                 progress = null;
