@@ -9,7 +9,7 @@ namespace Autodesk.Gis.Map.AsciiImport.Utils
     internal struct NMHDR
     {
         public IntPtr hwndFrom;
-        public int idFrom;
+        public IntPtr idFrom;
         public int code;
     };
 }
