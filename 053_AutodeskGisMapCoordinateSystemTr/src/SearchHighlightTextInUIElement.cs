@@ -92,9 +92,9 @@ namespace Autodesk.Gis.Map.CoordinateSystem.Tracker
                         contentHost = page.DocumentPage as IContentHost;
                         if (null != contentHost)
                         {
-                            // Rectangles from document pages are measured relative to the viewer
-                            // itself, not the page.
-                            DoSearch(docContentHost, contentHost);
+                            // Rectangles from document pages are measured relative to the page
+                            // view that displays them.
+                            DoSearch(page, contentHost);
                         }
                     }
                 }
