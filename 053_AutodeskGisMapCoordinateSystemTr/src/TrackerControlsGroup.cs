@@ -467,6 +467,7 @@ namespace Autodesk.Gis.Map.CoordinateSystem.Tracker
 
 				this.EmptyGrid();
 				this.BuildGridXYZ( 1, false, false );
+				m_groupCsType = ( "MGRS" == strCs ) ? TrackerGroupCsType.Mgrs : ( ( "MGRS-AA" == strCs ) ? TrackerGroupCsType.MgrsAA : TrackerGroupCsType.MgrsAL );
 				if ( null != m_controlCsDescription )
 				{
 					switch ( strCs )
@@ -879,9 +880,9 @@ namespace Autodesk.Gis.Map.CoordinateSystem.Tracker
 				if ( true == bEnterPressed )
 				{						
 					// The point is sent as "x,y " to the command line. The trailing space acts as
-					// Enter and answers the current point prompt. ToString uses the current
-					// culture, so the decimal separator follows it.
-					string sCommand = mgDwgPoint.X.ToString() + "," + mgDwgPoint.Y.ToString() + " ";
+					// Enter and answers the current point prompt. ToString uses the invariant
+					// culture, so the decimal separator is always a period.
+					string sCommand = mgDwgPoint.X.ToString( System.Globalization.CultureInfo.InvariantCulture ) + "," + mgDwgPoint.Y.ToString( System.Globalization.CultureInfo.InvariantCulture ) + " ";
 					Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.SendStringToExecute( sCommand, true, false, true );
 				}
 
@@ -1076,13 +1077,18 @@ namespace Autodesk.Gis.Map.CoordinateSystem.Tracker
 					// afterwards; otherwise a drawing's angle settings would shift or mirror the
 					// parsed degrees. Example: "45d0'0\"" gives 0.785398 rad, times 57.29578 gives
 					// 45.0.
-					dX = kdDegreesPerRadian * Autodesk.AutoCAD.Runtime.Converter.StringToAngle( sX, AngularUnitFormat.DegreesMinutesSeconds );
-					dY = kdDegreesPerRadian * Autodesk.AutoCAD.Runtime.Converter.StringToAngle( sY, AngularUnitFormat.DegreesMinutesSeconds );
-
-					// The restore runs only on the success path. If StringToAngle throws, the
-					// outer catch returns false and ANGBASE and ANGDIR stay at 0.
-					Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("ANGBASE", dANGBASE );
-					Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("ANGDIR", nANGDIR );
+					try
+					{
+						dX = kdDegreesPerRadian * Autodesk.AutoCAD.Runtime.Converter.StringToAngle( sX, AngularUnitFormat.DegreesMinutesSeconds );
+						dY = kdDegreesPerRadian * Autodesk.AutoCAD.Runtime.Converter.StringToAngle( sY, AngularUnitFormat.DegreesMinutesSeconds );
+					}
+					finally
+					{
+						// The restore runs on every path. If StringToAngle throws, the outer
+						// catch then returns false.
+						Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("ANGBASE", dANGBASE );
+						Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("ANGDIR", nANGDIR );
+					}
 
 					// Parsed angles can come back as a full turn from 0 to 360, so they are
 					// wrapped into the signed ranges. Example: 350 degrees of longitude becomes
