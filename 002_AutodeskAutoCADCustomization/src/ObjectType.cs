@@ -113,8 +113,13 @@ namespace Autodesk.AutoCAD.Customization
 
 		protected override void OnClear()
 		{
-			this.OnCollectionChanged(NotifyCollectionChangedAction.Reset);
 			base.OnClear();
+		}
+
+		protected override void OnClearComplete()
+		{
+			base.OnClearComplete();
+			this.OnCollectionChanged(NotifyCollectionChangedAction.Reset);
 		}
 
 		// Because this class encapsulates a list with many Items, you have to
@@ -126,7 +131,7 @@ namespace Autodesk.AutoCAD.Customization
 		public ObjectType this[int index]
 		{
 			get { return ((ObjectType)List[index]); }
-			set { List[index] = value; }
+			set { List[index] = value; this.OnCollectionChanged(NotifyCollectionChangedAction.Reset); }
 		}
 
 		public void Insert(int index, ObjectType value)

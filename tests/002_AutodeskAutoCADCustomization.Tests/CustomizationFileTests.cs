@@ -168,4 +168,52 @@ public class CustomizationFileTests : IDisposable
         Assert.Equal("JT_Key_Ctrl_Shift+NUMPAD7", accelerator.AcceleratorShortcutKey);
         Assert.Equal(accelerator.AcceleratorShortcutKey, new CustomizationSection(file).MenuGroup.Accelerators[0].AcceleratorShortcutKey);
     }
+
+    /// <summary>A menu group whose display name comes before its name keeps that display name.</summary>
+    [Fact]
+    public void AMenuGroupDisplayNameBeforeItsNameIsKept()
+    {
+        string file = Path.Combine(dir, "sample.cui");
+        File.WriteAllText(file, File.ReadAllText(Path.Combine(Samples, "sample.cui")).Replace(
+            "<MenuGroup Name=\"SAMPLE\">", "<MenuGroup DisplayName=\"Sample menus\" Name=\"SAMPLE\">"));
+        CustomizationSection cs = new CustomizationSection(file);
+        Assert.Equal("SAMPLE", cs.MenuGroup.Name);
+        Assert.Equal("Sample menus", cs.MenuGroup.DisplayName);
+    }
+
+    /// <summary>A legacy menu source's File pull-down gives its items the File type, and a "/"
+    /// mnemonic marks the label's first matching letter.</summary>
+    [Fact]
+    public void ALegacyFileMenuGivesItsTypeAndSlashMnemonicsToItsItems()
+    {
+        string file = Path.Combine(dir, "file.mnu");
+        File.WriteAllText(file, "***MENUGROUP=TYPED\n\n***POP1\n**FILE\nID_MnFile    [File]\nID_New       [/NNew]^C^C_new\n");
+        CustomizationSection cs = new CustomizationSection(file);
+        PopMenuItem item = (PopMenuItem)cs.MenuGroup.PopMenus[0].PopMenuItems[0];
+        Assert.Equal("&New", item.Name);
+        Assert.Equal(MacroType.File, item.MenuMacroReference.macro.type);
+    }
+
+    /// <summary>A menu copied over from another file, as a transfer does, replaces the menu whose name
+    /// differs from it only in case.</summary>
+    [Fact]
+    public void AMenuNamedInOtherCaseReplacesTheMenu()
+    {
+        CustomizationSection cs = new CustomizationSection(Copy("sample.cui"));
+        string other = Path.Combine(dir, "other.cui");
+        File.WriteAllText(other, File.ReadAllText(Path.Combine(Samples, "sample.cui")).Replace(">&amp;Draw<", ">&amp;DRAW<"));
+        ContainerCloneAction action = ContainerCloneAction.Replace;
+        PopMenu menu = cs.MenuGroup.PopMenus.Clone(new CustomizationSection(other).MenuGroup.PopMenus[0], null, ref action);
+        Assert.Same(cs.MenuGroup.PopMenus[0], menu);
+        Assert.Equal("&DRAW", menu.Name);
+    }
+
+    /// <summary>A toolbar button whose command is taken away becomes a separator.</summary>
+    [Fact]
+    public void AToolbarButtonIsMadeASeparator()
+    {
+        ToolbarButton button = (ToolbarButton)new CustomizationSection(Copy("sample.cui")).MenuGroup.Toolbars[0].ToolbarItems[0];
+        button.MacroID = null;
+        Assert.True(button.IsSeparator);
+    }
 }

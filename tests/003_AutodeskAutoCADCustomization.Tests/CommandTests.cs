@@ -375,4 +375,109 @@ public class CommandTests : IDisposable
     {
         Assert.Contains("INITIALSETUP_CommandNotIntalled", Run("INITIALSETUP\n"));
     }
+
+    /// <summary>A ribbon panel's sub-panel holds one row; that row copied (Ctrl+C) and pasted (Ctrl+V) on the
+    /// sub-panel gives it a second row, which OK saves.</summary>
+    [Fact]
+    public void CuiPastesACopiedRowOnARibbonSubPanelAndOkSavesIt()
+    {
+        CustomizationSection main = new CustomizationSection(MainFile);
+        RibbonPanelSource panel = new RibbonPanelSource(main.MenuGroup.RibbonRoot) { Name = "Rows", Text = "Rows" };
+        main.MenuGroup.RibbonRoot.RibbonPanelSources.Add(panel);
+        RibbonRow top = new RibbonRow(panel);
+        panel.Items.Add(top);
+        RibbonRowPanel sub = new RibbonRowPanel(top);
+        top.Items.Add(sub);
+        RibbonRow row = new RibbonRow(sub);
+        sub.Items.Add(row);
+        RibbonCommandButton button = new RibbonCommandButton(row);
+        button.CopyFrom(main.MenuGroup.MacroGroups[0].MenuMacros[0].macro);
+        row.Items.Add(button);
+        Assert.True(main.Save());
+        bool done = false;
+        Run("cui\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            MultiSelectTreeview tree = form.TreeViewControl.TreeView;
+            TreeNode subNode = Find(tree.Nodes, n => n.Tag is RibbonRowPanel);
+            tree.SelectNodes(new ArrayList { Child(subNode, n => n.Tag is RibbonRow) });
+            tree.Focus();
+            TransferTests.CtrlKey(tree, Keys.C);
+            tree.SelectNodes(new ArrayList { subNode });
+            TransferTests.CtrlKey(tree, Keys.V);
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.True(done);
+        RibbonPanelSource saved = new CustomizationSection(MainFile).MenuGroup.RibbonRoot.RibbonPanelSources.Cast<RibbonPanelSource>().Single(p => p.Name == "Rows");
+        Assert.Equal(2, ((RibbonRowPanel)((RibbonRow)saved.Items[0]).Items[0]).Items.Count);
+    }
+
+    /// <summary>Find, pressed twice in the search dialog opened from the command list for a text the Line
+    /// command's macro holds twice, shows the second hit in that macro.</summary>
+    [Fact]
+    public void CuiFindShowsEachHitInACommandsMacro()
+    {
+        CustomizationSection main = new CustomizationSection(MainFile);
+        main.MenuGroup.MacroGroups[0].MenuMacros.Cast<MenuMacro>().Single(m => m.macro.Name == "Line").macro.Command = "^C^C_line;_line";
+        Assert.True(main.Save());
+        var shown = new System.Collections.Generic.List<string>();
+        bool opened = false;
+        Run("cui\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form != null && !opened)
+            {
+                opened = true;
+                form.CommandListControl.ListView.ScrollToSingleUid(form.CommandListControl.Entries.Cast<CommandListEntry>().First(e => e.CommandName == "Line").UidPair);
+                typeof(CommandListView).GetMethod("contextMenuFind", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form.CommandListControl.ListView, new object[] { null, EventArgs.Empty });
+            }
+            else if (f is FindReplace && shown.Count == 0)
+            {
+                TabPage page = All(f).OfType<TabControl>().Single().SelectedTab;
+                All(page).OfType<ComboBox>().OrderBy(c => c.Top).First().Text = "_line";
+                Label result = All(page).OfType<Label>().Single(l => l.Name.StartsWith("labelResult"));
+                for (int i = 0; i < 2; i++)
+                {
+                    All(page).OfType<Button>().Single(b => b.Text == "Find").PerformClick();
+                    shown.Add(result.Text);
+                }
+                All(page).OfType<Button>().Single(b => b.Text == "Close").PerformClick();
+            }
+            else if (form != null && shown.Count > 0 && FindReplace.Instance == null)
+                form.BeginInvoke((Action)form.Close);
+        });
+        // The macro's two hits (at 4 and 10), one after the other, of the 3 (the command's id holds the third).
+        Assert.Equal(new[] { "DLG_Find_Search_string_found DLG_Find_command 'Line' PROP_Name_Macro 4 1 3",
+            "DLG_Find_Search_string_found DLG_Find_command 'Line' PROP_Name_Macro 10 2 3" }, shown);
+    }
+
+    /// <summary>Both buttons of a toolbar selected, copied (Ctrl+C) and pasted (Ctrl+V) on the toolbar: OK
+    /// saves it with both copied.</summary>
+    [Fact]
+    public void CuiCopiesAndPastesTwoSelectedToolbarButtons()
+    {
+        bool done = false;
+        Run("cui\n", f =>
+        {
+            MainForm form = f as MainForm;
+            if (form == null || done)
+                return;
+            done = true;
+            MultiSelectTreeview tree = form.TreeViewControl.TreeView;
+            TreeNode draw = Child(Collection(tree, typeof(ToolbarCollection)), n => n.Tag is Toolbar);
+            draw.Expand();
+            tree.SelectNodes(new ArrayList(draw.Nodes));
+            tree.Focus();
+            TransferTests.CtrlKey(tree, Keys.C);
+            tree.SelectNodes(new ArrayList { draw });
+            TransferTests.CtrlKey(tree, Keys.V);
+            ((Button)form.AcceptButton).PerformClick();
+        });
+        Assert.True(done);
+        Toolbar saved = new CustomizationSection(MainFile).MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.ElementID == "ID_TbDraw");
+        Assert.Equal(new[] { "^C^C_circle", "^C^C_circle", "^C^C_line", "^C^C_line" }, saved.ToolbarItems.Cast<ToolbarButton>().Select(b => b.MenuMacroReference.macro.Command).OrderBy(c => c));
+    }
 }
