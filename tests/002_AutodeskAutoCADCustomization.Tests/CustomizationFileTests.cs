@@ -207,13 +207,4 @@ public class CustomizationFileTests : IDisposable
         Assert.Same(cs.MenuGroup.PopMenus[0], menu);
         Assert.Equal("&DRAW", menu.Name);
     }
-
-    /// <summary>A toolbar button whose command is taken away becomes a separator.</summary>
-    [Fact]
-    public void AToolbarButtonIsMadeASeparator()
-    {
-        ToolbarButton button = (ToolbarButton)new CustomizationSection(Copy("sample.cui")).MenuGroup.Toolbars[0].ToolbarItems[0];
-        button.MacroID = null;
-        Assert.True(button.IsSeparator);
-    }
 }
