@@ -196,9 +196,17 @@ namespace Autodesk.Gis.Map.CoordinateSystem.Tracker
 
         public override int GetHashCode()
         {
-            // The hash is based on the reference, so two equal instances can give different
-            // hashes; do not use these as dictionary keys by value.
-            return base.GetHashCode();
+            // The hash is based on the five option values compared by equality.
+            unchecked
+            {
+                int hash = 17;
+                hash = hash * 31 + m_bDisplayCoordinateSystemDescription.GetHashCode();
+                hash = hash * 31 + m_bFormatLonLatAsDMS.GetHashCode();
+                hash = hash * 31 + m_bIncludeMgrsGridAndSquareID.GetHashCode();
+                hash = hash * 31 + m_digitizationPosition.GetHashCode();
+                hash = hash * 31 + m_mgrsPrecisionLevel.GetHashCode();
+                return hash;
+            }
         }
         #endregion
  
