@@ -112,15 +112,16 @@ namespace Autodesk.Gis.Map.Survey
                                                       dt.TableName, 
                                                       options);
 
-        bool isFullyLoadedField = false;
+      try
+      {
+        // FullyLoaded is written only when the table has that column.
+        bool isFullyLoadedField = dt.Columns.IndexOf(OBJECT_FULL_LOADED) != -1;
         // For a partial load the reader's class definition is used, so only the requested
         // properties are copied; other columns stay at their defaults.
         if (isPartialLoad == true && options != null && oldRow == null)
         {
             classDef = fr.GetClassDefinition();
             propDefCol = classDef.GetProperties();
-            // FullyLoaded is written only when the table has that column.
-            isFullyLoadedField = (dt.Columns.IndexOf(OBJECT_FULL_LOADED) == -1) ? false : true;
         }
 
       DataRow row = oldRow;
@@ -281,8 +282,11 @@ namespace Autodesk.Gis.Map.Survey
         row.AcceptChanges();
         row = null;
       }
-
-      fr.Close();
+      }
+      finally
+      {
+        fr.Close();
+      }
     }
 
     #endregion
