@@ -84,4 +84,28 @@ public class SurveyTests
         Assert.Equal(landXml.GetType().Namespace, point.GetType().Namespace);
         Assert.Equal(firstPoint, string.Join(" ", (double[])point.GetType().GetProperty("Points").GetValue(point)));
     }
+
+    [Fact]
+    public void LandXmlWrittenUnderACommaCultureReadsBackItsCoordinates()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "survey" + Guid.NewGuid().ToString("N") + ".xml");
+        var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        try
+        {
+            var version = LandXmlFormatType.None;
+            object landXml = Autodesk.Gis.Map.Survey.ImportExport.LandXml.SvLandXmlIo.LoadLandXML(Sample("site.xml"), ref version);
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+            Assert.True(Autodesk.Gis.Map.Survey.ImportExport.LandXml.SvLandXmlIo.SerializeLandXML(landXml, file));
+            landXml = Autodesk.Gis.Map.Survey.ImportExport.LandXml.SvLandXmlIo.LoadLandXML(file, ref version);
+            var items = (object[])landXml.GetType().GetProperty("Items").GetValue(landXml);
+            object points = items.Single(i => i.GetType().Name == "CgPoints");
+            object point = ((object[])points.GetType().GetProperty("CgPoint").GetValue(points)).Single();
+            Assert.Equal(new[] { 5000.25, 1000.5, 101.5 }, (double[])point.GetType().GetProperty("Points").GetValue(point));
+        }
+        finally
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            File.Delete(file);
+        }
+    }
 }

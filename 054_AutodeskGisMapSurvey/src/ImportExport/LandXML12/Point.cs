@@ -25,7 +25,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML12 {
 			    foreach(double point in points)
 			    {
 			       double num = (double) point;
-			       text.Append(num);
+			       text.Append(num.ToString(System.Globalization.CultureInfo.InvariantCulture));
 			       text.Append(' ');
 			    }
 			    return new string[] { text.ToString()};
