@@ -209,9 +209,15 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXml {
             {
                 object valDate = propDate.GetValue(obj);
                 object valTime = propTime.GetValue(obj);
-                if (valDate != null && valTime != null)
+                if (valDate is DateTime && valTime is DateTime)
                 {
-                    DateTime.TryParse(valDate.ToString()+" "+valTime.ToString(), DateTimeFormatInfo.InvariantInfo, DateTimeStyles.AssumeLocal, out dt);
+                    dt = ((DateTime)valDate).Date + ((DateTime)valTime).TimeOfDay;
+                }
+                else if (valDate != null && valTime != null)
+                {
+                    DateTime parsed;
+                    if (DateTime.TryParse(valDate.ToString()+" "+valTime.ToString(), DateTimeFormatInfo.InvariantInfo, DateTimeStyles.AssumeLocal, out parsed))
+                        dt = parsed;
                 }
             }
             return dt;
