@@ -16,7 +16,7 @@ using Xunit;
 // point group to the project (the tree shows them), the project is renamed in the tree and the data menu's
 // Import ASCII reads a point file into the store; the data menu's Import LandXML reads a file into a
 // new project, the project's Import ASCII adds a point file's points to it, the data menu's Export
-// writes that project to a LandXML file and its table button shows its points in 008's grid palette; the
+// writes that project (its survey's header with its head of power too) to a LandXML file and its table button shows its points in 008's grid palette; the
 // tree's right-clicks give each node its menu, and the project's Import ASCII through the file dialog leaves
 // no progress window; then, on the command line, a point is made in the first project (MAPSURVEYCREATEPOINT) and the view
 // zoomed to it (MAPSURVEYZOOMTOPROJECT); the first project's point group's menu makes a point (Create New Point, shown in
@@ -66,7 +66,8 @@ public class SurveyPanelTests
         File.WriteAllText(xml, "<?xml version=\"1.0\"?><LandXML xmlns=\"http://www.landxml.org/schema/LandXML-1.2\" version=\"1.2\" date=\"2026-12-15\" time=\"08:00:00\">"
             + "<Units><Metric linearUnit=\"meter\" areaUnit=\"squareMeter\" volumeUnit=\"cubicMeter\" angularUnit=\"decimal degrees\" /></Units>"
             + "<CoordinateSystem name=\"UTM84-32N\" epsgCode=\"32632\" /><Project name=\"Site\" />"
-            + "<CgPoints name=\"Control\"><CgPoint name=\"1\" code=\"CP\">5500130 500210 99</CgPoint></CgPoints></LandXML>");
+            + "<CgPoints name=\"Control\"><CgPoint name=\"1\" code=\"CP\">5500130 500210 99</CgPoint></CgPoints>"
+            + "<Survey><SurveyHeader name=\"Field\"><HeadOfPower name=\"Crown\" /></SurveyHeader><CgPoints name=\"Shots\" /></Survey></LandXML>");
         File.WriteAllText(csv, "1,5500140,500220,100,TREE\n2,5500150,500230,101,CP\n");
         File.WriteAllText(store, "11,5500160,500240,102,FENCE\n12,5500170,500250,103,FENCE\n");
         SurveyManagerPanel panel = null;
@@ -267,6 +268,8 @@ public class SurveyPanelTests
             Assert.Equal("UTM84-32N", (string)exported.Element(ns + "CoordinateSystem").Attribute("name"));
             Assert.Equal("meter", (string)exported.Element(ns + "Units").Element(ns + "Metric").Attribute("linearUnit"));
             Assert.Equal("decimal degrees", (string)exported.Element(ns + "Units").Element(ns + "Metric").Attribute("angularUnit"));
+            // The file's survey keeps its header's head of power.
+            Assert.Equal("Crown", (string)exported.Element(ns + "Survey").Element(ns + "SurveyHeader").Element(ns + "HeadOfPower").Attribute("name"));
             // The file's point stays in its group; the two ASCII points are the project's own.
             var groups = exported.Elements(ns + "CgPoints").ToList();
             Assert.Equal(new[] { "1 5500130 500210 99" }, groups.Single(g => (string)g.Attribute("name") == "Control").Elements(ns + "CgPoint").Select(p => (string)p.Attribute("name") + " " + p.Value.Trim()));

@@ -114,6 +114,10 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML10
     [XmlRoot(Namespace = "http://www.landxml.org/schema/LandXML-1.0", IsNullable = false)]
     public class SurveyHeader
     {
+        [XmlElement("Units", typeof(Units))]
+        [XmlElement("CoordinateSystem", typeof(CoordinateSystem))]
+        [XmlElement("FieldNote", typeof(FieldNote))]
+        public object[] Items { get; set; }
         [XmlAttribute("name")] public string name { get; set; }
         [XmlAttribute("desc")] public string desc { get; set; }
         [XmlAttribute("purpose")] public purposeType purpose { get; set; }

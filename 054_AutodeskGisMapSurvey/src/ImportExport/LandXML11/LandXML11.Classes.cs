@@ -118,6 +118,10 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML11
     [XmlRoot(Namespace = "http://www.landxml.org/schema/LandXML-1.1", IsNullable = false)]
     public class SurveyHeader
     {
+        [XmlElement("Units", typeof(Units))]
+        [XmlElement("CoordinateSystem", typeof(CoordinateSystem))]
+        [XmlElement("FieldNote", typeof(FieldNote))]
+        public object[] Items { get; set; }
         [XmlAttribute("name")] public string name { get; set; }
         [XmlAttribute("desc")] public string desc { get; set; }
         [XmlAttribute("purpose")] public purposeType purpose { get; set; }

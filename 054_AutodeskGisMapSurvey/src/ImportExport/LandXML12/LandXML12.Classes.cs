@@ -126,7 +126,11 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML12
     [XmlRoot(Namespace = "http://www.landxml.org/schema/LandXML-1.2", IsNullable = false)]
     public class SurveyHeader
     {
-        [XmlElement("HeadOfPower")] public HeadOfPower HeadOfPower { get; set; }
+        [XmlElement("Units", typeof(Units))]
+        [XmlElement("CoordinateSystem", typeof(CoordinateSystem))]
+        [XmlElement("FieldNote", typeof(FieldNote))]
+        [XmlElement("HeadOfPower", typeof(HeadOfPower))]
+        public object[] Items { get; set; }
         [XmlAttribute("name")] public string name { get; set; }
         [XmlAttribute("desc")] public string desc { get; set; }
         [XmlAttribute("purpose")] public purposeType purpose { get; set; }

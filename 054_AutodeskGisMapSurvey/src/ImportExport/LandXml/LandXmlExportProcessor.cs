@@ -559,14 +559,16 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXml
                 case LandXmlFormatType.LandXml100:
                     LandXML10.Equipment equipment10 = new LandXML10.Equipment();
                     LandXML10.InstrumentDetails instrumentDetails10 = new LandXML10.InstrumentDetails();
-                    corTarget = instrumentDetails10.Corrections = new LandXML10.Corrections();
+                    if (attExist)
+                        corTarget = instrumentDetails10.Corrections = new LandXML10.Corrections();
                     instTarget = equipment10.Item = instrumentDetails10;
                     target = equipment10;
                     break;
                 case LandXmlFormatType.LandXml110:
                     LandXML11.Equipment equipment11 = new LandXML11.Equipment();
                     LandXML11.InstrumentDetails instrumentDetails11 = new LandXML11.InstrumentDetails();
-                    corTarget = instrumentDetails11.Corrections = new LandXML11.Corrections();
+                    if (attExist)
+                        corTarget = instrumentDetails11.Corrections = new LandXML11.Corrections();
                     instTarget = equipment11.Item = instrumentDetails11;
                     target = equipment11;
                     break;
@@ -574,7 +576,8 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXml
                 case LandXmlFormatType.LandXml120:
                     LandXML12.Equipment equipment12 = new LandXML12.Equipment();
                     LandXML12.InstrumentDetails instrumentDetails12 = new LandXML12.InstrumentDetails();
-                    corTarget = instrumentDetails12.Corrections = new LandXML12.Corrections();
+                    if (attExist)
+                        corTarget = instrumentDetails12.Corrections = new LandXML12.Corrections();
                     instTarget = equipment12.Item = instrumentDetails12;
                     target = equipment12;
                     break;
@@ -875,11 +878,10 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXml
                                 // set on it later still show up in the project.
                                 topElem.MainElements.Add(target);
 
-                                // HeadOfPower is added to the Project's SubElements, not to the
-                                // survey. UpdateTopElement never writes a Project's SubElements,
-                                // so this node does not reach the output.
+                                // HeadOfPower is added to the survey's SubElements, which
+                                // UpdateTopElement writes into the SurveyHeader items.
                                 if (version == LandXmlFormatType.LandXml120)
-                                    topElem.SubElements.Add(CreateUpdateHeadOfPowerXml(dataObject));
+                                    newElemSurvey.SubElements.Add(CreateUpdateHeadOfPowerXml(dataObject));
 
                                 //Push the element in the tree
                                 treeElements.Push(newElemSurvey);
