@@ -110,7 +110,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
             foreach (Type type in types)
             {
                 if (type.IsPublic &&
-                    (type.Attributes | TypeAttributes.Abstract) != TypeAttributes.Abstract)
+                    (type.Attributes & TypeAttributes.Abstract) != TypeAttributes.Abstract)
                 {
                     // The interface is matched by its simple name, ignoring case, so a same-named
                     // interface from another namespace also qualifies.
