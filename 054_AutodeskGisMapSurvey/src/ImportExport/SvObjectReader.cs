@@ -340,10 +340,12 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
         }
         /// <summary>
         /// Wraps one list element for export. It uses the descriptor's converter, which the Ignore,
-        /// AddRef and None paths all need, so exportDescriptor must be non-null here.
+        /// AddRef and None paths all need; without a descriptor the plain wrapper is returned.
         /// </summary>
         private SurveyIoObject ProcessCollectionObject(object collObject, ObjectProcessType prType)
         {
+            if (exportDescriptor == null)
+                return SurveyObjectCreator.GenerateIoObject(collObject);
             SurveyBasePointIo newObj = null;
             switch(prType)
             {               
