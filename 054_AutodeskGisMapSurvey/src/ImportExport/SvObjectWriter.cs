@@ -479,8 +479,9 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
 
             try
             {
-                // Every started element must have been ended, leaving only the sentinel.
-                ISurveyIoObject obj = TopElement;
+                // Every started element must have been ended, leaving only the sentinel or the
+                // parent given to the constructor.
+                ISurveyIoObject obj = treeElements.Count > 1 ? TopElement : null;
                 if (obj != null)
                     throw new Exception(LocalizedStrings.GetString("ExcInvalidElement"));
 
@@ -491,9 +492,9 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
                     {
                         ISurveyIoObject parent = item.Value as ISurveyIoObject;
                         string pKey = item.Key.ToString();
-                        // The point name is the text after the last colon of the key, since the
+                        // The point name is the text after the first colon of the key, since the
                         // hash-code prefix is dropped.
-                        pKey = pKey.Substring(pKey.LastIndexOf(':') + 1);
+                        pKey = pKey.Substring(pKey.IndexOf(':') + 1);
                         SurveyPoint point = engine.Point(pKey, landXmlId);
                         if (point == null)
                         {
