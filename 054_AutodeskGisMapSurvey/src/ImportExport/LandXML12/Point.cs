@@ -50,7 +50,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML12 {
                 {
 					double num = 0;
 			        double.TryParse(str,
-			            System.Globalization.NumberStyles.Number,
+			            System.Globalization.NumberStyles.Number | System.Globalization.NumberStyles.AllowExponent,
                         System.Globalization.NumberFormatInfo.InvariantInfo,
                         out num );
                     points[i++] = num;

@@ -77,7 +77,8 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.Utils
                  {
                      // Uses the XmlEnum name when present so the written text matches the schema
                      // value.
-                     XmlEnumAttribute[] attrs = (XmlEnumAttribute[])value.GetType().GetField(value.ToString()).GetCustomAttributes(typeof(XmlEnumAttribute), true);
+                     FieldInfo field = value.GetType().GetField(value.ToString());
+                     XmlEnumAttribute[] attrs = (field == null) ? new XmlEnumAttribute[0] : (XmlEnumAttribute[])field.GetCustomAttributes(typeof(XmlEnumAttribute), true);
                      if (attrs.Length > 0)
                      {
                          return attrs[0].Name;
@@ -195,7 +196,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.Utils
                  {
                      return Convert.ToDouble(value, NumberFormatInfo.InvariantInfo);
                  }
-                 else if (Double.TryParse(value.ToString(), NumberStyles.Number, NumberFormatInfo.InvariantInfo, out tmpval))
+                 else if (Double.TryParse(value.ToString(), NumberStyles.Number | NumberStyles.AllowExponent, NumberFormatInfo.InvariantInfo, out tmpval))
                  {
                      return tmpval;
                  }
@@ -227,7 +228,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.Utils
                  {
                      return Convert.ToSingle(value, NumberFormatInfo.InvariantInfo);
                  }
-                 else if (Single.TryParse(value.ToString(), NumberStyles.Number, NumberFormatInfo.InvariantInfo, out tmpval))
+                 else if (Single.TryParse(value.ToString(), NumberStyles.Number | NumberStyles.AllowExponent, NumberFormatInfo.InvariantInfo, out tmpval))
                  {
                      return tmpval;
                  }
