@@ -479,7 +479,7 @@ namespace Autodesk.Gis.Map.Survey
                         {
                             group = project.UnclassifiedPointGroup;
                         }
-                        else if (project != null && survey != null)
+                        else if (survey != null)
                         {
                             group = survey.UnclassifiedPointGroup;
                         }
