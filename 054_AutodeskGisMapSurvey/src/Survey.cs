@@ -550,7 +550,7 @@ namespace Autodesk.Gis.Map.Survey
                 // post save actions.
                 DataRowState rowState = this._surveyRow.RowState;
                 _surveyRow.ExtendedProperties = value;
-                if (rowState != DataRowState.Unchanged)
+                if (rowState == DataRowState.Unchanged)
                 {
                     _surveyRow.AcceptChanges();
                 }

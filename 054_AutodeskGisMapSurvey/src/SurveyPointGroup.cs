@@ -84,11 +84,10 @@ namespace Autodesk.Gis.Map.Survey
 
         private object ExtendedProperties {
             get { return _pointGroupRow.ExtendedProperties;}
-            // Same pattern as Visible. An Unchanged row keeps this write pending, and a row with
-            // earlier pending edits has all of them accepted.
+            // An Unchanged row stays Unchanged; a row with pending edits keeps them for Save.
             set { DataRowState state = _pointGroupRow.RowState;
                 _pointGroupRow.ExtendedProperties = value;
-                if (state != DataRowState.Unchanged)
+                if (state == DataRowState.Unchanged)
                     _pointGroupRow.AcceptChanges();
             }
         }

@@ -172,10 +172,9 @@ namespace Autodesk.Gis.Map.Survey
         // had before this change.
         DataRowState drs = _projectRow.RowState;
         _projectRow.ExtendedProperties = value;
-        // If the row was already Added or Modified, AcceptChanges marks it Unchanged, and a later
-        // Save then returns early for it. If the row was Unchanged, the new value stays pending
-        // for Save to queue.
-        if (drs != DataRowState.Unchanged)
+        // An Unchanged row stays Unchanged; an Added or Modified row keeps its pending edits for
+        // Save.
+        if (drs == DataRowState.Unchanged)
           _projectRow.AcceptChanges();
       }
     }
