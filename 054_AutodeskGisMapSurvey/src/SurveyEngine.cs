@@ -410,12 +410,22 @@ namespace Autodesk.Gis.Map.Survey
         }
 
         /// <summary>
-        /// Matching is by feature source name, not reference. If several entries match, the last
-        /// one found is removed, and removal listeners are notified before it is taken out.
+        /// The list of the document that holds the engine is searched (the active document's when
+        /// none does). Matching is by feature source name, not reference. If several entries match,
+        /// the last one found is removed, and removal listeners are notified before it is taken out.
         /// </summary>
         static void RemoveEngine(SurveyEngine eng)
         {
             int hcode = QuadatorActiveDocument.GetHashCode();
+            foreach (DictionaryEntry entry in _surveyEngineList)
+            {
+                List<SurveyEngine> owner = entry.Value as List<SurveyEngine>;
+                if (owner != null && owner.Contains(eng))
+                {
+                    hcode = (int)entry.Key;
+                    break;
+                }
+            }
             if (_surveyEngineList.ContainsKey(hcode))
             {
                 SurveyEngine delEngine = null;
@@ -516,8 +526,14 @@ namespace Autodesk.Gis.Map.Survey
             // connecting the new feature source would call StartANewEngine and create a second
             // engine for the same source.
             acMapSvc.FeatureSourceConnected -= new FeatureSourceConnectedHandler(featureService_FeatureSourceConnected);
-            Initialize(true);
-            acMapSvc.FeatureSourceConnected += new FeatureSourceConnectedHandler(featureService_FeatureSourceConnected);
+            try
+            {
+                Initialize(true);
+            }
+            finally
+            {
+                acMapSvc.FeatureSourceConnected += new FeatureSourceConnectedHandler(featureService_FeatureSourceConnected);
+            }
         }
         #endregion
 
@@ -1173,7 +1189,7 @@ namespace Autodesk.Gis.Map.Survey
         private string GetFeatureSourceDefinition(string fileName)
         {
             string defFSTemplate = LocalizedStrings.GetString("FeatureSourceDefinition");
-            return String.Format(defFSTemplate, fileName, XmlConvert.ToString(IsReadOnlySurveyDataStore(fileName)));
+            return String.Format(defFSTemplate, System.Security.SecurityElement.Escape(fileName), XmlConvert.ToString(IsReadOnlySurveyDataStore(fileName)));
         }
 
         /// <summary>
@@ -1876,7 +1892,7 @@ namespace Autodesk.Gis.Map.Survey
             className = acMapFeature.GetClassDefinition().GetName();
             if (className.Contains("$"))
             {
-                className = className.Substring(className.LastIndexOf("$"));
+                className = className.Substring(className.LastIndexOf("$") + 1);
             }
 
             if (!_surveyDb.Tables.Contains(className))
@@ -1930,11 +1946,11 @@ namespace Autodesk.Gis.Map.Survey
 
 
                 // The table is read before the delete, so the removed-event type is still known
-                // afterwards. Whatever the class, the id is deleted from the point table.
+                // afterwards. Only for point features is the id deleted from the point table.
                 DataTable dbTable = _surveyDb.Tables[className];
-                this.DeletePointList(new System.Collections.Generic.List<long>(new long[] { objId }));
                 if (dbTable is SurveyDB.SurveyPointDataTable)
                 {
+                    this.DeletePointList(new System.Collections.Generic.List<long>(new long[] { objId }));
                     if (ObjectRemovedEvent != null)
                     {
                         ObjectRemovedEvent(this, SurveyEngineObjectType.Point, objId);
@@ -2147,7 +2163,7 @@ namespace Autodesk.Gis.Map.Survey
                 DataTable dbTable = _surveyDb.Tables[className];
                 _dataAccess.LoadObject(dbTable, objId);
 
-                SurveyPoint pt = Point(objId);
+                SurveyPoint pt = (dbTable is SurveyDB.SurveyPointDataTable) ? Point(objId) : null;
                 if (pt != null)
                 {
                     pt.EnsureFullyLoaded();
@@ -2279,6 +2295,7 @@ namespace Autodesk.Gis.Map.Survey
         public static void CreateDataStore(string fileName, string csName, string csWkt, string csDesc)
         {
             string tmpFile = null;
+            IConnection conn = null;
             if (File.Exists(fileName))
             {
                 throw new System.Exception(LocalizedStrings.GetString("EngDbExists"));
@@ -2286,7 +2303,7 @@ namespace Autodesk.Gis.Map.Survey
             try
             {
                 IConnectionManager conMgr = FeatureAccessManager.GetConnectionManager();
-                IConnection conn = conMgr.CreateConnection("OSGeo.SDF");
+                conn = conMgr.CreateConnection("OSGeo.SDF");
                 ICreateDataStore createDataStoreCmd = conn.CreateCommand(CommandType.CommandType_CreateDataStore) as ICreateDataStore;
                 createDataStoreCmd.DataStoreProperties.SetProperty("File", fileName);
                 createDataStoreCmd.Execute();
@@ -2307,9 +2324,11 @@ namespace Autodesk.Gis.Map.Survey
                 schemaFile.Flush();
                 schemaFile.Close();
 
-                IoTextReader schemaReader = new IoTextReader(tmpFile);
                 FeatureSchemaCollection schCollection = new FeatureSchemaCollection(null);
-                schCollection.ReadXml(schemaReader);
+                using (IoTextReader schemaReader = new IoTextReader(tmpFile))
+                {
+                    schCollection.ReadXml(schemaReader);
+                }
                 FeatureSchema schema = schCollection[0];
 
                 //Apply Schema Using Command
@@ -2378,9 +2397,24 @@ namespace Autodesk.Gis.Map.Survey
 
                 conn.Close();
                 conn.Dispose();
+                conn = null;
             }
             finally
             {
+                if (conn != null)
+                {
+                    try
+                    {
+                        if (conn.ConnectionState != ConnectionState.ConnectionState_Closed)
+                        {
+                            conn.Close();
+                        }
+                        conn.Dispose();
+                    }
+                    catch (System.Exception)
+                    {
+                    }
+                }
                 if (tmpFile != null)
                 {
                     if (File.Exists(tmpFile))
@@ -3017,8 +3051,8 @@ namespace Autodesk.Gis.Map.Survey
 
             if (src.IsNull(SurveyDataAccess.OBJECT_NAME_COL_NAME))
             {
-                // The survey's id is passed as a project id to this check.
-                if (IsUniquePointGroupNameInProject(null, dest.ObjectId))
+                // The survey's id is checked against the survey's unnamed groups.
+                if (IsUniquePointGroupNameInSurvey(null, dest.ObjectId))
                 {
                     ret = NewPointGroup();
                     SurveyObjectUpdater.UpdateFromTo(

@@ -108,4 +108,63 @@ public class SurveyTests
             File.Delete(file);
         }
     }
+
+    /// <summary>Runs each action as CadHost reads a command line, so it runs inside the host.</summary>
+    class Steps : TextReader
+    {
+        readonly System.Collections.Generic.Queue<Action> steps;
+        public Steps(params Action[] steps) { this.steps = new System.Collections.Generic.Queue<Action>(steps); }
+        public override string ReadLine() { if (steps.Count == 0) return null; steps.Dequeue()(); return ""; }
+    }
+
+    [Fact]
+    public void AProjectMadeAndDeletedInTheStoreLeavesThePointWithItsIdAlone()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "survey" + Guid.NewGuid().ToString("N") + ".sdf");
+        Exception error = null;
+        string role = null;
+        bool kept = false, latitude = false;
+        try
+        {
+            SurveyEngine.CreateDataStore(file, "LL84", "GEOGCS[\"LL84\"]", "lat/long");
+            Host.Run(new[] { Plugin }, new Steps(() =>
+            {
+                try
+                {
+                    var engine = new SurveyEngine(file);
+                    SurveyPoint point = engine.NewPoint();
+                    point.Name = "1"; point.X = 10; point.Y = 20; point.Z = 5; point.Latitude = 47.5; point.RoleType = "observed";
+                    engine.Add(point);
+                    point.Save();
+                    long id = point.ObjectId;
+
+                    var service = (Autodesk.Gis.Map.Platform.AcMapFeatureService)Autodesk.Gis.Map.Platform.AcMapServiceFactory.GetService(OSGeo.MapGuide.MgServiceType.FeatureService);
+                    var insert = new OSGeo.MapGuide.MgPropertyCollection();
+                    insert.Add(new OSGeo.MapGuide.MgStringProperty("Name", "Site"));
+                    var commands = new OSGeo.MapGuide.MgFeatureCommandCollection();
+                    commands.Add(new OSGeo.MapGuide.MgInsertFeatures("Project", insert));
+                    service.UpdateFeatures(engine.FeatureSourceId, commands, false);
+                    commands = new OSGeo.MapGuide.MgFeatureCommandCollection();
+                    commands.Add(new OSGeo.MapGuide.MgDeleteFeatures("Project", "ObjectId = " + id));
+                    service.UpdateFeatures(engine.FeatureSourceId, commands, false);
+
+                    SurveyPoint after = engine.Point(id);
+                    kept = after != null;
+                    if (kept)
+                    {
+                        after.UnloadFullObject();
+                        latitude = !after.IsNull("Latitude");
+                        role = after.RoleType;
+                    }
+                    engine.Close(false);
+                }
+                catch (Exception e) { error = e; }
+            }), new StringWriter());
+        }
+        finally { File.Delete(file); }
+        Assert.Null(error);
+        Assert.True(kept);
+        Assert.True(latitude);
+        Assert.Equal("observed", role);
+    }
 }
