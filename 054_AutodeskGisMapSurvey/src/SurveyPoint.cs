@@ -598,11 +598,19 @@ namespace Autodesk.Gis.Map.Survey
                 object updateManager = ds.ExtendedProperties[SurveyDataAccess.DS_KEY_NAME];
                 if (updateManager is SurveyUpdateManager)
                 {
+                    // Values edited before the load are set again over the refreshed ones.
+                    System.Collections.Generic.Dictionary<DataColumn, object> edits = new System.Collections.Generic.Dictionary<DataColumn, object>();
+                    if (_pointRow.RowState == DataRowState.Modified)
+                        foreach (DataColumn col in _pointRow.Table.Columns)
+                            if (!_pointRow[col, DataRowVersion.Original].Equals(_pointRow[col]))
+                                edits[col] = _pointRow[col];
                     ((SurveyUpdateManager)updateManager).RefreshRow(this._pointRow);
                     FullyLoaded = true;
                     // Marks the refreshed values and the FullyLoaded flag as unchanged, so loading
-                    // alone never makes Save write anything.
+                    // alone never makes Save write anything; the edits stay pending for Save.
                     _pointRow.AcceptChanges();
+                    foreach (System.Collections.Generic.KeyValuePair<DataColumn, object> edit in edits)
+                        _pointRow[edit.Key] = edit.Value;
                 }
             }
         }

@@ -167,4 +167,42 @@ public class SurveyTests
         Assert.True(latitude);
         Assert.Equal("observed", role);
     }
+
+    [Fact]
+    public void AnEditMadeBeforeAPointIsLoadedIsSaved()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "survey" + Guid.NewGuid().ToString("N") + ".sdf");
+        Exception error = null;
+        bool loadedName = false, savedLatitude = false;
+        object latitude = null;
+        try
+        {
+            SurveyEngine.CreateDataStore(file, "LL84", "GEOGCS[\"LL84\"]", "lat/long");
+            Host.Run(new[] { Plugin }, new Steps(() =>
+            {
+                try
+                {
+                    var engine = new SurveyEngine(file);
+                    SurveyPoint point = engine.NewPoint();
+                    point.Name = "1"; point.X = 10; point.Y = 20; point.Z = 5;
+                    engine.Add(point);
+                    point.Save();
+                    point.UnloadFullObject();
+                    point.Latitude = 47.5;
+                    loadedName = !point.IsNull("Name");
+                    point.Save();
+                    point.UnloadFullObject();
+                    savedLatitude = !point.IsNull("Latitude");
+                    latitude = savedLatitude ? (object)point.Latitude : null;
+                    engine.Close(false);
+                }
+                catch (Exception e) { error = e; }
+            }), new StringWriter());
+        }
+        finally { File.Delete(file); }
+        Assert.Null(error);
+        Assert.True(loadedName);
+        Assert.True(savedLatitude);
+        Assert.Equal(47.5, latitude);
+    }
 }
