@@ -515,7 +515,7 @@ namespace Autodesk.Gis.Map.Survey
                         property.SetNull(true);
                     }
                     else
-                        property = new MgSingleProperty(propName, (float)GetNumber(col, row));
+                        property = new MgSingleProperty(propName, Convert.ToSingle(GetNumber(col, row)));
                     break;
                 case 5: // double
                     if (isNull)
@@ -1098,6 +1098,7 @@ namespace Autodesk.Gis.Map.Survey
                    AcMapServiceFactory.GetService(MgServiceType.FeatureService) as
                    AcMapFeatureService;
             MgFeatureCommandCollection cmdCol = new MgFeatureCommandCollection();
+            List<MgInsertFeatures> batch = new List<MgInsertFeatures>();
             int count = 0;
             foreach (SurveyPoint point in points)
             {
@@ -1106,18 +1107,47 @@ namespace Autodesk.Gis.Map.Survey
                 MgInsertFeatures insert = new MgInsertFeatures(className,
                     BuildPropertyValueCollection(point.Data, hasElevation, propertyMap));
                 cmdCol.Add(insert);
+                batch.Add(insert);
                 if (count == 10)
                 {
                     // batch process it by 10
-                    ftSvc.UpdateFeatures(targetFsId, cmdCol, false);
+                    ReleaseResults(ftSvc.UpdateFeatures(targetFsId, cmdCol, false));
                     // The collection is reused after each batch. Clearing it keeps a command from
                     // being sent twice.
                     cmdCol.Clear();
+                    ReleaseCommands(batch);
                     count = 0;
                 }
             }
             if (count != 0)
-                ftSvc.UpdateFeatures(targetFsId, cmdCol, false);
+                ReleaseResults(ftSvc.UpdateFeatures(targetFsId, cmdCol, false));
+            cmdCol.Clear();
+            ReleaseCommands(batch);
+            cmdCol.Dispose();
+        }
+
+        private static void ReleaseResults(MgPropertyCollection results)
+        {
+            if (results == null)
+                return;
+            for (int i = 0; i < results.GetCount(); i++)
+            {
+                MgFeatureProperty p = results.GetItem(i) as MgFeatureProperty;
+                if (p != null)
+                {
+                    MgFeatureReader reader = p.GetValue();
+                    if (reader != null)
+                        reader.Close();
+                }
+            }
+            results.Dispose();
+        }
+
+        private static void ReleaseCommands(List<MgInsertFeatures> batch)
+        {
+            foreach (MgInsertFeatures cmd in batch)
+                cmd.Dispose();
+            batch.Clear();
         }
 
         /// <summary>
