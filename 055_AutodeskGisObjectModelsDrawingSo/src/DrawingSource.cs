@@ -182,9 +182,8 @@ namespace Autodesk.Gis.ObjectModels.DrawingSource
 			{
 				if (_Sheets != null) _Sheets.CollectionChanged -= new NotifyCollectionChangedEventHandler(OnCollectionChanged);
 				_Sheets = value;
-				// The notification name is Sheet, not Sheets, so bindings to Sheets do not see
-				// this change.
-				OnPropertyChanged("Sheet");
+				// Bindings to Sheets are notified of the new collection.
+				OnPropertyChanged("Sheets");
 				// Sheets already in the new collection are not subscribed to, so their own
 				// property changes are not forwarded.
 				if (_Sheets != null) _Sheets.CollectionChanged += new NotifyCollectionChangedEventHandler(OnCollectionChanged);
