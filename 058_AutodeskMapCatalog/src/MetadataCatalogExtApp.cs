@@ -184,8 +184,10 @@ namespace Autodesk.Map.Catalog
                 // error is pushed and no dialog is shown.
                 if (service.Initialize(false))
                 {
-                    Form options = service.CreateMetadataOptionsEditor();
-                    options.ShowDialog();
+                    using (Form options = service.CreateMetadataOptionsEditor())
+                    {
+                        options.ShowDialog();
+                    }
                 }
                 else
                 {
