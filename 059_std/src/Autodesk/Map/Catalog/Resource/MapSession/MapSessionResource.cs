@@ -60,13 +60,14 @@ namespace Autodesk.Map.Catalog.Resource.MapSession
                 ResourceURI featureresources = new ResourceURI(_identifer.Protocol, _identifer.Host, ConstantValue.FEATURERESOURCES, _identifer.LocalPath);
                 FeatureSourceResource featuresourceFolder = new FeatureSourceResource(_storage, featureresources);
                 featuresourceFolder.DisplayName = ConstantValue.FEATURERESOURCES;
-                // Only the feature source folder gets its display name and parent set here. The
+                // Only the feature source folder gets its display name set here. The
                 // class set folder supplies its own fixed name.
                 featuresourceFolder.Parent = this;
                 _items.Add(featuresourceFolder);
 
                 ResourceURI objectclasses = new ResourceURI(_identifer.Protocol, _identifer.Host, ConstantValue.OBJECTCLASSES, _identifer.LocalPath);
                 ClassificationSetResource classificationSetFolder = new ClassificationSetResource(_storage, objectclasses);
+                classificationSetFolder.Parent = this;
                 // A reference to the set is kept in a field as well as being added to the list.
                 _classificationSet = classificationSetFolder;
                 _items.Add(classificationSetFolder);
