@@ -82,15 +82,15 @@ namespace Autodesk.Map.Catalog.Resource.Utility
             // audio
             if (string.Compare(extension, ".mp3", true) == 0 ||
                 string.Compare(extension, ".mp2", true) == 0 ||
-                string.Compare(extension, "aac", true) == 0 ||
-                string.Compare(extension, "ac3", true) == 0 ||
-                string.Compare(extension, "aif", true) == 0 ||
-                string.Compare(extension, "aiff", true) == 0 ||
-                string.Compare(extension, "ogg", true) == 0 ||
-                string.Compare(extension, "ogm", true) == 0 ||
-                string.Compare(extension, "ram", true) == 0 ||
-                string.Compare(extension, "wav", true) == 0 ||
-                string.Compare(extension, "wma", true) == 0)
+                string.Compare(extension, ".aac", true) == 0 ||
+                string.Compare(extension, ".ac3", true) == 0 ||
+                string.Compare(extension, ".aif", true) == 0 ||
+                string.Compare(extension, ".aiff", true) == 0 ||
+                string.Compare(extension, ".ogg", true) == 0 ||
+                string.Compare(extension, ".ogm", true) == 0 ||
+                string.Compare(extension, ".ram", true) == 0 ||
+                string.Compare(extension, ".wav", true) == 0 ||
+                string.Compare(extension, ".wma", true) == 0)
             {
                 return "audio";
             }
@@ -132,29 +132,29 @@ namespace Autodesk.Map.Catalog.Resource.Utility
             }
 
             // video
-            if (string.Compare(extension, "asf", true) == 0 ||
-                string.Compare(extension, "avi", true) == 0 ||
-                string.Compare(extension, "divx", true) == 0 ||
-                string.Compare(extension, "dv", true) == 0 ||
-                string.Compare(extension, "m1v", true) == 0 ||
-                string.Compare(extension, "m2p", true) == 0 ||
-                string.Compare(extension, "m2v", true) == 0 ||
-                string.Compare(extension, "mov", true) == 0 ||
-                string.Compare(extension, "moov", true) == 0 ||
-                string.Compare(extension, "mpa", true) == 0 ||
-                string.Compare(extension, "mpg", true) == 0 ||
-                string.Compare(extension, "mpeg", true) == 0 ||
-                string.Compare(extension, "mp1", true) == 0 ||
-                string.Compare(extension, "mp2", true) == 0 ||
-                string.Compare(extension, "mp3", true) == 0 ||
-                string.Compare(extension, "mp4", true) == 0 ||
-                string.Compare(extension, "mpv", true) == 0 ||
-                string.Compare(extension, "omf", true) == 0 ||
-                string.Compare(extension, "qt", true) == 0 ||
-                string.Compare(extension, "rm", true) == 0 ||
-                string.Compare(extension, "swf", true) == 0 ||
-                string.Compare(extension, "vob", true) == 0 ||
-                string.Compare(extension, "wmv", true) == 0)
+            if (string.Compare(extension, ".asf", true) == 0 ||
+                string.Compare(extension, ".avi", true) == 0 ||
+                string.Compare(extension, ".divx", true) == 0 ||
+                string.Compare(extension, ".dv", true) == 0 ||
+                string.Compare(extension, ".m1v", true) == 0 ||
+                string.Compare(extension, ".m2p", true) == 0 ||
+                string.Compare(extension, ".m2v", true) == 0 ||
+                string.Compare(extension, ".mov", true) == 0 ||
+                string.Compare(extension, ".moov", true) == 0 ||
+                string.Compare(extension, ".mpa", true) == 0 ||
+                string.Compare(extension, ".mpg", true) == 0 ||
+                string.Compare(extension, ".mpeg", true) == 0 ||
+                string.Compare(extension, ".mp1", true) == 0 ||
+                string.Compare(extension, ".mp2", true) == 0 ||
+                string.Compare(extension, ".mp3", true) == 0 ||
+                string.Compare(extension, ".mp4", true) == 0 ||
+                string.Compare(extension, ".mpv", true) == 0 ||
+                string.Compare(extension, ".omf", true) == 0 ||
+                string.Compare(extension, ".qt", true) == 0 ||
+                string.Compare(extension, ".rm", true) == 0 ||
+                string.Compare(extension, ".swf", true) == 0 ||
+                string.Compare(extension, ".vob", true) == 0 ||
+                string.Compare(extension, ".wmv", true) == 0)
             {
                 return "video";
             }
@@ -566,9 +566,8 @@ namespace Autodesk.Map.Catalog.Resource.Utility
                     equicon.stdparll = new double[2];
                     equicon.stdparll[0] = Math.Round((cs->getPrjParam(MapPrj.MapPrjStdP1)), CommonUtility.PRECISION);
                     equicon.stdparll[1] = Math.Round((cs->getPrjParam(MapPrj.MapPrjStdP2)), CommonUtility.PRECISION);
-                    // longcm is read from StdP1 here, the same parameter used for the first
-                    // standard parallel.
-                    equicon.longcm = Math.Round((cs->getPrjParam(MapPrj.MapPrjStdP1)), CommonUtility.PRECISION);
+                    // longcm is read from the central meridian parameter.
+                    equicon.longcm = Math.Round((cs->getPrjParam(MapPrj.MapPrjCentM)), CommonUtility.PRECISION);
                     equicon.latprjo = Math.Round((cs->getPrjParam(MapPrj.MapPrjOriginLat)), CommonUtility.PRECISION);
                     equicon.feast = Math.Round((cs->getPrjParam(MapPrj.MapPrjFE)), CommonUtility.PRECISION);
                     equicon.fnorth = Math.Round((cs->getPrjParam(MapPrj.MapPrjFN)), CommonUtility.PRECISION);
@@ -581,10 +580,10 @@ namespace Autodesk.Map.Catalog.Resource.Utility
                     equirectType equirect = new equirectType();
                     mapproj.Item = equirect;
                     equirect.stdparll = Math.Round((cs->getPrjParam(MapPrj.MapPrjStdP1)), CommonUtility.PRECISION);
-                    equirect.longcm = Math.Round((cs->getPrjParam(MapPrj.MapPrjStdP1)), CommonUtility.PRECISION);
+                    equirect.longcm = Math.Round((cs->getPrjParam(MapPrj.MapPrjCentM)), CommonUtility.PRECISION);
                     equirect.feast = Math.Round((cs->getPrjParam(MapPrj.MapPrjFE)), CommonUtility.PRECISION);
-                    // The central meridian here is read from StdP1, the same value used for the
-                    // standard parallel.
+                    // The central meridian here is read from CentM, apart from the standard
+                    // parallel.
                     equirect.fnorth = Math.Round((cs->getPrjParam(MapPrj.MapPrjFN)), CommonUtility.PRECISION);
                 }
                 else if (19 == cmprjTypeEnum)/// Gnomonic
@@ -652,10 +651,9 @@ namespace Autodesk.Map.Catalog.Resource.Utility
                     mercatorType mercator = new mercatorType();
                     mapproj.Item = mercator;
                     // This Mercator variant writes a scale factor and a fixed central meridian of
-                    // 0. Round here has no digit count, so the factor is rounded to a whole
-                    // number.
+                    // 0. The factor is rounded to CommonUtility.PRECISION digits.
                     mercator.ItemElementName = ItemChoiceType.factor;
-                    mercator.Item = Math.Round((cs->getPrjParam(MapPrj.MapPrjScaleFactor)));
+                    mercator.Item = Math.Round((cs->getPrjParam(MapPrj.MapPrjScaleFactor)), CommonUtility.PRECISION);
                     // The central meridian is fixed at 0 here instead of being read from cs.
                     mercator.longcm = 0;
                     mercator.feast = Math.Round((cs->getPrjParam(MapPrj.MapPrjFE)), CommonUtility.PRECISION);
@@ -703,10 +701,9 @@ namespace Autodesk.Map.Catalog.Resource.Utility
                     mapproj.mapprojn = "Orthographic";
                     orthogrType orthogr = new orthogrType();
                     mapproj.Item = orthogr;
-                    // Orthographic center longitude and latitude are fixed at 0 rather than read
-                    // from cs.
-                    orthogr.longpc = 0;
-                    orthogr.latprjc = 0;
+                    // Orthographic center longitude and latitude are read from cs.
+                    orthogr.longpc = Math.Round((cs->getPrjParam(MapPrj.MapPrjCentM)), CommonUtility.PRECISION);
+                    orthogr.latprjc = Math.Round((cs->getPrjParam(MapPrj.MapPrjOriginLat)), CommonUtility.PRECISION);
                     orthogr.feast = Math.Round((cs->getPrjParam(MapPrj.MapPrjFE)), CommonUtility.PRECISION);
                     orthogr.fnorth = Math.Round((cs->getPrjParam(MapPrj.MapPrjFN)), CommonUtility.PRECISION);
                 }
@@ -717,11 +714,11 @@ namespace Autodesk.Map.Catalog.Resource.Utility
                     mapproj.mapprojn = "Polar Stereographic";
                     polarstType polarst = new polarstType();
                     mapproj.Item = polarst;
-                    // Both polar stereographic branches fix svlong at 0. This one writes a
-                    // standard parallel of 0. The branch below writes the scale factor instead,
+                    // Both polar stereographic branches fix svlong at 0. This one writes the
+                    // standard parallel from StdP1. The branch below writes the scale factor instead,
                     // and ItemElementName records which of the two was written.
                     polarst.svlong = 0;
-                    polarst.Item = 0;
+                    polarst.Item = Math.Round((cs->getPrjParam(MapPrj.MapPrjStdP1)), CommonUtility.PRECISION);
                     polarst.ItemElementName = ItemChoiceType1.stdparll;
                     polarst.feast = Math.Round((cs->getPrjParam(MapPrj.MapPrjFE)), CommonUtility.PRECISION);
                     polarst.fnorth = Math.Round((cs->getPrjParam(MapPrj.MapPrjFN)), CommonUtility.PRECISION);
@@ -854,11 +851,11 @@ namespace Autodesk.Map.Catalog.Resource.Utility
                     String unitStr = new String(cs->getUnitCode());
                     // "IF" must be tested before "F", because every code ending in "IF" also ends
                     // in "F".
-                    if (unitStr.EndsWith("IF"))
+                    if (unitStr.EndsWith("IF") || unitStr.ToUpper().Contains("IFOOT"))
                     {
                         unitFactor = InchFootUnitFactor;
                     }
-                    else if (unitStr.EndsWith("F"))
+                    else if (unitStr.EndsWith("F") || unitStr.ToUpper().Contains("FOOT"))
                     {
                         unitFactor = FootUnitFactor;
                     }
@@ -866,16 +863,16 @@ namespace Autodesk.Map.Catalog.Resource.Utility
                     // The easting is rounded to CommonUtility.PRECISION digits.
                     utm.transmer.feast = Math.Round(500000.0 / unitFactor, CommonUtility.PRECISION);
                     // StdP2 is used as the hemisphere sign. Zero or positive gives a false
-                    // northing of 0. Negative gives 10000000, the southern-hemisphere offset,
-                    // which is left in meters and not scaled by unitFactor.
+                    // northing of 0. Negative gives 10000000 m, the southern-hemisphere offset,
+                    // restated in the linear unit through unitFactor.
                     if (cs->getPrjParam(MapPrj.MapPrjStdP2) >= 0)
                     {
                         utm.transmer.fnorth = 0;
                     }
                     else
                     {
-                        // 10000000 is written in meters whatever the linear unit.
-                        utm.transmer.fnorth = 10000000;
+                        // 10000000 m is restated in the system's linear unit.
+                        utm.transmer.fnorth = Math.Round(10000000.0 / unitFactor, CommonUtility.PRECISION);
                     }
         
                 }
@@ -895,10 +892,10 @@ namespace Autodesk.Map.Catalog.Resource.Utility
             horizsys.geodetic.ellips = new string(cs->getSpheroidId());
             // The semi-major axis is written as returned by cs, rounded.
             horizsys.geodetic.semiaxis = Math.Round((cs->getSpheroidAxis()), CommonUtility.PRECISION);
-            // The value written as the flattening denominator is the reciprocal of
-            // getSpheroidEccentricSqr. If that value is zero, the division gives Infinity rather
+            // The flattening denominator is derived from getSpheroidEccentricSqr as
+            // 1 / (1 - sqrt(1 - e^2)). If that value is zero, the division gives Infinity rather
             // than throwing.
-            horizsys.geodetic.denflat = Math.Round((1 / cs->getSpheroidEccentricSqr()), CommonUtility.PRECISION);
+            horizsys.geodetic.denflat = Math.Round((1 / (1 - Math.Sqrt(1 - cs->getSpheroidEccentricSqr()))), CommonUtility.PRECISION);
 
             if (null != cs)
             {

@@ -46,6 +46,13 @@ public class AutoGenUtilTests
     }
 
     [Fact]
+    public void AudioAndVideoFilesGetTheirPresentationForm()
+    {
+        Assert.Equal("audio", AutoGenUtil.GetPresentationFormFromFile("interview.wav"));
+        Assert.Equal("video", AutoGenUtil.GetPresentationFormFromFile("flight.avi"));
+    }
+
+    [Fact]
     public void DataStoreSchemaGivesSpatialOrganizationAndEntities()
     {
         string file = Path.Combine(Path.GetTempPath(), "autogen-" + Guid.NewGuid().ToString("N") + ".sdf");
