@@ -12,6 +12,7 @@ namespace Autodesk.Map.Metadata.Dialog
     {
         MetadataTemplate _template;
         private string _selectedProfile = string.Empty;
+        private string _tempFileName = null;
 
         public MetadataTemplatePreviewDialog(MetadataTemplate template)
 	    {
@@ -96,9 +97,12 @@ namespace Autodesk.Map.Metadata.Dialog
                     doc.InsertBefore(PI, doc.DocumentElement);
 
                     // The ".xml" suffix makes the browser treat the file as XML and apply the XSL.
-                    string tempFileName = Path.GetTempFileName() + ".xml";
+                    string tempBaseName = Path.GetTempFileName();
+                    string tempFileName = tempBaseName + ".xml";
 
                     doc.Save(tempFileName);
+                    File.Delete(tempBaseName);
+                    _tempFileName = tempFileName;
 
                     _wbMetadataPreview.Url = new Uri(tempFileName);
                 }
@@ -115,6 +119,7 @@ namespace Autodesk.Map.Metadata.Dialog
                 {
                     XmlTextReader reader = new XmlTextReader(_template.Path);
                     reader.XmlResolver = null;
+                    reader.MoveToContent();
                     // Raw XML is shown without any stylesheet.
                     this._wbMetadataPreview.DocumentText = reader.ReadOuterXml();
                     reader.Close();
@@ -133,6 +138,20 @@ namespace Autodesk.Map.Metadata.Dialog
                 components.Dispose();
             }
             base.Dispose(disposing);
+            if (disposing && _tempFileName != null)
+            {
+                try
+                {
+                    File.Delete(_tempFileName);
+                }
+                catch (IOException)
+                {
+                }
+                catch (UnauthorizedAccessException)
+                {
+                }
+                _tempFileName = null;
+            }
         }
 
         #region Windows Form Designer generated code
