@@ -124,7 +124,7 @@ namespace Autodesk.Map.Metadata
                     System.Xml.Schema.XmlSchemaAttribute xsdAttr =
                         node.Data as System.Xml.Schema.XmlSchemaAttribute;
                     XmlAttribute valueAttr = _editingNode.EditElement.Attributes[
-                        xsdAttr.QualifiedName.Name];
+                        xsdAttr.QualifiedName.Name, xsdAttr.QualifiedName.Namespace];
                     if (valueAttr == null || !valueAttr.Value.Equals(node.Value))
                     {
                         return true;
