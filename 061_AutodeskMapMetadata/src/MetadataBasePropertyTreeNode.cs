@@ -109,7 +109,7 @@ namespace Autodesk.Map.Metadata
         internal void RecheckDescription()
         {
             // when the description is set, ignore it.
-            if (this._descriptor != null && !string.IsNullOrEmpty(this._descriptor.Description))
+            if (this._descriptor == null || !string.IsNullOrEmpty(this._descriptor.Description))
             {
                 return;
             }
@@ -726,9 +726,9 @@ namespace Autodesk.Map.Metadata
         /// <param name="generatedElementStack">The element stack which can be used to check recursive element.</param>
         protected virtual void GenerateSchemaGroupRef(XmlSchemaGroupRef groupRef, Stack<XmlSchemaElement> generatedElementStack)
         {
-            // This cast expects the group's particle to be a sequence. A group whose particle is a
-            // choice or an all would throw here.
-            this.GenerateSchemaSequence((XmlSchemaSequence)groupRef.Particle, generatedElementStack);
+            // The group's particle may be a sequence, a choice or an all, so it is dispatched by
+            // its type.
+            this.GenerateSchemaGroupBase(groupRef.Particle, generatedElementStack);
         }
 
         /// <summary>
