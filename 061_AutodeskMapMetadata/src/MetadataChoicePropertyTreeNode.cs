@@ -91,7 +91,7 @@ namespace Autodesk.Map.Metadata
 
                     // The element has no registered descriptor, so one is built that uses the raw
                     // element name as its display name.
-                    if ((_descriptor == null) || String.IsNullOrEmpty(_descriptor.Name))
+                    if ((_descriptor == null) || String.IsNullOrEmpty(_descriptor.Name) || !String.Equals(_descriptor.Name, nodeName))
                     {
                         _descriptor = new ElementDescriptor();
                         _descriptor.DisplayName = nodeName;
