@@ -675,6 +675,10 @@ namespace Autodesk.Map.Metadata
     private void _tsbMakeTemplate_Click(object sender, EventArgs e)
     {
       EndAllEditing();
+      if (_metadataService.CurrentProfile.MetadataTemplateSet == null)
+      {
+        _metadataService.CurrentProfile.MetadataTemplateSet = new MetadataTemplateSet();
+      }
       MetadataTemplateCreateDialog dlg = new MetadataTemplateCreateDialog(_metadataService.CurrentProfile.MetadataTemplateSet.MetadataTemplate);
       string templateName = _defaultTemplateName;
       int suffix = 1;
