@@ -58,6 +58,8 @@ namespace Autodesk.Map.Metadata
                 // "Foo" yields "Foo.Common.MetadataProvider", so each provider assembly must
                 // define that type with a parameterless constructor.
                 _provider = (MetadataProvider)prov.CreateInstance(prov.GetName().Name + ".Common" + ".MetadataProvider");
+                if (_provider == null)
+                    throw (new ArgumentException("No " + prov.GetName().Name + ".Common.MetadataProvider type found in assembly " + configuration["MetadataProvider"]));
                 // Configuration must be assigned before AttachConnection, which reads it to open
                 // the provider's connection.
                 _provider._configuration = configuration;
