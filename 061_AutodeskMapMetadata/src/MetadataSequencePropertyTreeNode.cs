@@ -112,6 +112,7 @@ namespace Autodesk.Map.Metadata {
                     if (newNdx != startNdx && !Nodes.Contains(node)) {
                         this.Nodes.Add(sequenceNode);
                     }
+                    startNdx = newNdx;
                 } else if (node is MetadataSequenceCollectionPropertyTreeNode) {
                     MetadataSequenceCollectionPropertyTreeNode sequenceCollectionNode = (MetadataSequenceCollectionPropertyTreeNode)node;
                     startNdx = sequenceCollectionNode.UpdateEditElement(childElements, startNdx);
