@@ -576,10 +576,20 @@ namespace Autodesk.Map.Metadata
                 {
                     this.SaveConfiguration();
                 }
-                catch (FileNotFoundException e)
+                catch (Exception e)
                 {
-                    // When the configuration cannot be saved, the newly written template file is
-                    // removed before the exception is passed on.
+                    // When the configuration cannot be saved, the new template is taken out of the
+                    // profiles and its file is removed before the exception is passed on.
+                    foreach (MetadataStandard metadataStandard in _metadataConfiguration.MetadataStandard)
+                    {
+                        foreach (MetadataProfile profile in metadataStandard.MetadataProfile)
+                        {
+                            if (profile.Name == this.Standard && profile.MetadataTemplateSet != null && profile.MetadataTemplateSet.MetadataTemplate != null)
+                            {
+                                profile.MetadataTemplateSet.MetadataTemplate.Remove(existingMetadataTemplate);
+                            }
+                        }
+                    }
                     if (File.Exists(existingMetadataTemplate.Path))
                     {
                         File.Delete(existingMetadataTemplate.Path);
@@ -956,7 +966,6 @@ namespace Autodesk.Map.Metadata
                 if (metadataConfigurationUser.Version == _metadataConfiguration.Version)
                 {
                     _metadataConfiguration = metadataConfigurationUser;
-                    return;
                 }
                 else
                 {
