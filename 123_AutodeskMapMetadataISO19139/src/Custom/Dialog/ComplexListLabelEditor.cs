@@ -174,6 +174,8 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
                 // with <x/> gives "Road A&&<x/>". Readers split at the first "&&", so display text
                 // must not contain it.
                 string history = _handler.ReturnValue.DisplayValue + "&&" + ((XmlElement)_editValue.EditValue).OuterXml;
+                _popupListLabel.Values.Items.Clear();
+                AddHistoryToListBox();
 
                 // If this display text is already listed, the entry at that list index is replaced
                 // instead of adding a duplicate. New entries are added with _historyCapacity (10)
@@ -361,7 +363,7 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
                         }
                         catch (Exception)
                         {
-                            newValue.EditValue = null;
+                            newValue = _editValue;
                         } 
                     
 

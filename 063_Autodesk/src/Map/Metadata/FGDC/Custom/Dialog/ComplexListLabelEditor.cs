@@ -212,6 +212,8 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
       if (!string.IsNullOrEmpty(_handler.DisplayValue))
       {
         string newLabelValue = _handler.DisplayValue + "&&" + (_editValue.EditValue as System.Xml.XmlElement).OuterXml;
+        _popupListLabel.Values.Items.Clear();
+        AddHistoryToListBox();
         // An entry with the same display text is replaced at its list position; a new entry is
         // added.
         if (_popupListLabel.Values.Items.Contains(_handler.DisplayValue))
@@ -402,7 +404,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
           }
           catch (Exception)
           {
-            result.EditValue = null;
+            result = _editValue;
           }
         }
       }
