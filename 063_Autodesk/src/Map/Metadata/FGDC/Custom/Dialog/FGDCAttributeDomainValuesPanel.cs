@@ -379,21 +379,26 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 
         private void BindEnumeratedDomain()
         {
-            // Binding is set up only once, on the first load. A row is seeded when the list is
-            // empty so the navigator has a current item for the text boxes to bind to.
+            // The bind mappings are added only once, on the first load; the data source is set on
+            // every load. A row is seeded when the list is empty so the navigator has a current
+            // item for the text boxes to bind to.
+            if (_enumeratedList == null || _enumeratedList.Count == 0)
+            {
+                _enumeratedList = new List<edomType>();
+                edomType edomtype = new edomType();
+                _enumeratedList.Add(edomtype);
+            }
+
             if (navigatorEnumerationDomain.BindingDataSource == null)
             {
-                if (_enumeratedList == null || _enumeratedList.Count == 0)
-                {
-                    _enumeratedList = new List<edomType>();
-                    edomType edomtype = new edomType();
-                    _enumeratedList.Add(edomtype);
-                }
-
                 navigatorEnumerationDomain.BindingDataSource = _enumeratedList;
                 navigatorEnumerationDomain.AddBindMapping(textBoxValue, "Text", "edomv");
                 navigatorEnumerationDomain.AddBindMapping(textBoxValueDefinition, "Text", "edomvd");
                 navigatorEnumerationDomain.AddBindMapping(textBoxValueDefinitionSource, "Text", "edomvds");
+            }
+            else
+            {
+                navigatorEnumerationDomain.BindingDataSource = _enumeratedList;
             }
         }
 
@@ -433,10 +438,14 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
                 textBoxUnitsofMeasure.Text = ((rdomType)_attrdomvType.Items[0]).attrunit;
                 double d;
                 // The resolution is shown only when attrmresSpecified is set and the text parses
-                // as a double in the current culture. Otherwise the box is not written.
+                // as a double in the current culture. Otherwise the box is cleared.
                 if (((rdomType)_attrdomvType.Items[0]).attrmresSpecified && double.TryParse(((rdomType)_attrdomvType.Items[0]).attrmres, out d))
                 {
                     textBoxMeasurementResolution.Text = ((rdomType)_attrdomvType.Items[0]).attrmres;
+                }
+                else
+                {
+                    textBoxMeasurementResolution.Text = "";
                 }
             }
         }
