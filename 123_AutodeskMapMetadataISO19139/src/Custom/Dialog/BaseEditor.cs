@@ -148,11 +148,10 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
             }
 
             this.StartPosition = FormStartPosition.CenterParent;
+            fireEditStart();
             // Blocks until the form closes. OnSave or OnCancel has already run by the time
             // ShowDialog returns.
             this.ShowDialog();
-
-            fireEditStart();
         }
         #endregion
 

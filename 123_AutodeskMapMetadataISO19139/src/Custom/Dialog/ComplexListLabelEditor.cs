@@ -88,6 +88,10 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
                     //Add histories to list box.
                     _popupListLabel.Values.Items.Clear();
                     AddHistoryToListBox();
+                    if (EditStart != null)
+                    {
+                        EditStart(this, new EventArgs());
+                    }
                     if (_popupListLabel != null && _popupListLabel.Values != null && _popupListLabel.Values.Items != null
                         && _popupListLabel.Values.Items.Count > 0)
                     {
@@ -104,11 +108,6 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
                         _handler.StartEdit(_editingControl, _editValue, ndx);
                     }
 
-                    if (EditStart != null)
-                    {
-                        EditStart(this, new EventArgs());
-                    }
-
                     break;
 
                 case 1:
@@ -116,11 +115,11 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
                     _editingControl = editingControl;
                     _handler = new BaseEditor(_editingElement); 
                     _handler.EditEnd += OnEditEnd;
-                    _handler.StartEdit(_editingControl, _editValue, ndx);
                     if (EditStart != null)
                     {
                         EditStart(this, new EventArgs());
                     }
+                    _handler.StartEdit(_editingControl, _editValue, ndx);
                     break;
 
                 default:

@@ -98,11 +98,11 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
                 // Subscribed before StartEdit, so an end raised while the editor is starting still
                 // reaches OnEditEnd.
                 this._handler.EditEnd += new EventHandler(OnEditEnd);
-                this._handler.StartEdit(editingControl, editValue, ndx);
 
-                // Raise start event
+                // Raise start event before the editor's dialog opens
                 if (EditStart != null)
                     EditStart(this, new EventArgs());
+                this._handler.StartEdit(editingControl, editValue, ndx);
             }
         }
         #endregion

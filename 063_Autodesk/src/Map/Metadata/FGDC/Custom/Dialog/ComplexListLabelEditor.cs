@@ -129,6 +129,10 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
           // show up.
           _popupListLabel.Values.Items.Clear();
           AddHistoryToListBox();
+          if (EditStart != null)
+          {
+            EditStart(this, new EventArgs());
+          }
           if (this._popupListLabel != null && this._popupListLabel.Values != null && 
               _popupListLabel.Values.Items != null && _popupListLabel.Values.Items.Count > 0)
           {
@@ -144,10 +148,6 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             // With no history there is nothing to pick, so the full editor opens at once.
             _handler.EditEnd += new EventHandler(OnEditEnd);
             _handler.StartEdit();
-          }
-          if (EditStart != null)
-          {
-            EditStart(this, new EventArgs());
           }
           break;
         case 1:
@@ -168,11 +168,11 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             _handler = new FGDCContactinfoEditor(_cntinfoType);
           }
           _handler.EditEnd += new EventHandler(OnEditEnd);
-          _handler.StartEdit();
           if (EditStart != null)
           {
             EditStart(this, new EventArgs());
           }
+          _handler.StartEdit();
           break;
       }
     }

@@ -68,12 +68,12 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 			}
 			_attributeDomainPanel.LoadAttributeDomainType(editValue);
 			this.StartPosition = FormStartPosition.CenterParent;
-			// ShowDialog blocks, so EditStart is raised only after the dialog has closed.
-			this.ShowDialog();
+			// EditStart is raised before ShowDialog, which blocks until the dialog closes.
 			if (EditStart != null)
 			{
 				EditStart(this, new EventArgs());
 			}
+			this.ShowDialog();
 		}
 
 		protected override bool IsChanged

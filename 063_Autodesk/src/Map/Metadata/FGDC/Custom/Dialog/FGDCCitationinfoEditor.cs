@@ -140,13 +140,13 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             // The panel must be loaded before ShowDialog, which blocks until the dialog closes.
             _citationInfoPanel.LoadCitationInfoType(_citeinfoType);
             this.StartPosition = FormStartPosition.CenterParent;
-            this.ShowDialog();
 
-            // This runs only after the dialog has closed.
+            // This runs before the dialog opens.
             if (EditStart != null)
             {
                 EditStart(this, new EventArgs());
             }
+            this.ShowDialog();
         }
 
         /// <summary>
@@ -157,15 +157,16 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
         {
             _citationInfoPanel.LoadCitationInfoType(_citeinfoType);
             // Places the dialog 20 pixels right of and 10 pixels below the given point;
-            // StartPosition is not changed here.
+            // StartPosition is set to manual so the location is kept.
+            this.StartPosition = FormStartPosition.Manual;
             this.Left = pt.X + 20;
             this.Top = pt.Y + 10;
-            this.ShowDialog();
 
             if (EditStart != null)
             {
                 EditStart(this, new EventArgs());
             }
+            this.ShowDialog();
         }
 
         /// <summary>

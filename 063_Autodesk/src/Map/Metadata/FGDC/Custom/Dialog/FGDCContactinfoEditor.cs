@@ -131,11 +131,10 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
         {
             _contactInfoPanel.LoadContactInfoType(_contactInfoType);
             this.StartPosition = FormStartPosition.CenterParent;
-            // ShowDialog blocks until the dialog closes, so EditStart is raised only after editing
-            // is over.
-            ShowDialog();
+            // EditStart is raised before ShowDialog, which blocks until the dialog closes.
             if (EditStart != null)
                 EditStart(this, new EventArgs());
+            ShowDialog();
         }
 
         /// <summary>

@@ -57,11 +57,11 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             }
             _horizontalPanel.LoadData(editValue);
             StartPosition = FormStartPosition.CenterParent;
-            ShowDialog();
             if (EditStart != null)
             {
                 EditStart(this, new EventArgs());
             }
+            ShowDialog();
         }
 
         protected override bool IsChanged

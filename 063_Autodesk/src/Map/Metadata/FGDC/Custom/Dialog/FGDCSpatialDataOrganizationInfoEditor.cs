@@ -84,13 +84,13 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 
             _spatialDataInfoPanel.LoadSpatialDataOrganizationInfoType(editValue);
             StartPosition = FormStartPosition.CenterParent;
-            // ShowDialog blocks until the dialog closes, so OnSave or OnCancel has already run and
-            // raised EditEnd before EditStart is raised here.
-            ShowDialog();
+            // EditStart is raised before ShowDialog, which blocks until OnSave or OnCancel has
+            // raised EditEnd.
             if (null != EditStart)
             {
                 EditStart(this, new EventArgs());
             }
+            ShowDialog();
         }
 
         /// <summary>

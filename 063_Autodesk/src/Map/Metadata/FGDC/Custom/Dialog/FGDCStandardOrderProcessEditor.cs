@@ -67,15 +67,13 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 
             _standardOrderProcessPanel.LoadStandardOrderProcessType(editValue);
             this.StartPosition = FormStartPosition.CenterParent;
-            // ShowDialog blocks until the dialog closes, so EditStart below is raised after OnSave
-            // or OnCancel has already raised EditEnd.
-            this.ShowDialog();
-
-            // fire the editstart event.
+            // fire the editstart event before ShowDialog, which blocks until OnSave or OnCancel
+            // has raised EditEnd.
             if (EditStart != null)
             {
                 EditStart(this, new EventArgs());
             }
+            this.ShowDialog();
         }
 
         /// <summary>

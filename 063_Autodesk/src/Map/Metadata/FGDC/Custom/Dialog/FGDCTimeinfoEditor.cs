@@ -75,14 +75,13 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 
             _timeInfoPanel.LoadTimeInfoType(editValue);
             this.StartPosition = FormStartPosition.CenterParent;
-            // ShowDialog blocks until the dialog closes, so OnSave or OnCancel, and with it
-            // EditEnd, has already run when EditStart is raised.
-            this.ShowDialog();
-
+            // EditStart is raised before ShowDialog, which blocks until OnSave or OnCancel, and
+            // with it EditEnd, has run.
             if(this.mOnEditStart != null)
             {
                 this.mOnEditStart(this, new EventArgs());
             }
+            this.ShowDialog();
         }
 
         public event System.EventHandler EditEnd
