@@ -291,9 +291,13 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 
 		void BindOrganization()
 		{
-            // Binding happens only on the first call. After that the navigator keeps the list it
-            // was first given, and save reads from that list.
-            if (navigatorOriginator.BindingDataSource == null)
+            // The current list is bound on every call; the text box mapping is added only on the
+            // first call. Save reads from the bound list.
+            if (_origin == null)
+            {
+                _origin = new List<FGDCString>();
+            }
+            bool firstBind = navigatorOriginator.BindingDataSource == null;
             {
                 //FGDC element origin is NonEmptyStringList, 
                 //so add a default empty FGDCString if there is no one.
@@ -303,14 +307,21 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
                     _origin.Add(FGDCStr);
                 }
                 navigatorOriginator.BindingDataSource = _origin;
-                navigatorOriginator.AddBindMapping(textBoxOriginator, "Text", "Content");
+                if (firstBind)
+                {
+                    navigatorOriginator.AddBindMapping(textBoxOriginator, "Text", "Content");
+                }
             }
 		}
 
 
 		void BindOnlineLink()
 		{
-            if (navigatorOnlineLink.BindingDataSource == null)
+            if (_onlink == null)
+            {
+                _onlink = new List<FGDCString>();
+            }
+            bool firstBind = navigatorOnlineLink.BindingDataSource == null;
             {
                 //FGDC element onlineResource is NonEmptyStringList, 
                 //so add a default empty FGDCString if there is no one.
@@ -320,7 +331,10 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
                     _onlink.Add(FGDCStr);
                 }
                 navigatorOnlineLink.BindingDataSource = _onlink;
-                navigatorOnlineLink.AddBindMapping(textBoxOnlineLink, "Text", "Content");
+                if (firstBind)
+                {
+                    navigatorOnlineLink.AddBindMapping(textBoxOnlineLink, "Text", "Content");
+                }
             }
 		}
 
@@ -345,8 +359,8 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 		private List<FGDCString> _origin;
 		private List<FGDCString> _onlink;
 		/// <summary>
-		/// With a null record nothing is cleared. Likewise, when the series, publication or larger
-		/// work part is absent, those controls keep whatever they held before.
+		/// With a null record nothing is cleared. When the series, publication or larger work
+		/// part is absent, those controls are cleared.
 		/// </summary>
 		public void LoadCitationInfoType(citeinfoType citeInfoType)
 		{
@@ -364,12 +378,16 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
                 _onlink = Helper.StringCollectionToList(_citeInfoType.onlink);
                 _origin = Helper.StringCollectionToList(_citeInfoType.origin);
 				//Series info
+				textBoxSeriesName.Text = string.Empty;
+				textBoxIssueIdentification.Text = string.Empty;
 				if (_citeInfoType.serinfo != null)
 				{
 					textBoxSeriesName.Text = _citeInfoType.serinfo.sername;
 					textBoxIssueIdentification.Text = _citeInfoType.serinfo.issue;
 				}
 				//Publication info
+				textBoxPubPlace.Text = string.Empty;
+				textBoxPublisher.Text = string.Empty;
 				if (_citeInfoType.pubinfo != null)
 				{
 					textBoxPubPlace.Text = _citeInfoType.pubinfo.pubplace;
@@ -380,6 +398,8 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 				_displayValue = _citeInfoType.title;
 
 				//Large Work Citation
+				textBoxLagerWorkCitation.Text = string.Empty;
+				_largerWorkType = null;
 				if (_citeInfoType.lworkcit != null)
 				{
                     if (_citeInfoType.lworkcit.citeinfo != null)
@@ -421,7 +441,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 
 			//General Information
 			_citeInfoType.title = Helper.ValidateString(textBoxTitle.Text);
-			_displayValue = textBoxTitle.Text;
+			_displayValue = textBoxTitle.Text == string.Empty ? null : textBoxTitle.Text;
 			_citeInfoType.pubdate = Helper.ValidateString(comboBoxPubDate.Text);
 			_citeInfoType.pubtime = Helper.ValidateString(comboBoxPubTime.Text);
 			_citeInfoType.edition = Helper.ValidateString(textBoxEdition.Text);
