@@ -108,6 +108,8 @@ namespace Autodesk.Map.Metadata.Common.UI
         public void RemovesCurrent() { _popup.RemovesCurrent(); }
         public void RefreshValue() { _popup.RefreshValue(); }
 
+        protected override void Dispose(bool disposing) { if (disposing) _popup.Dispose(); base.Dispose(disposing); }
+
         protected override void OnClick(EventArgs e)
         {
             base.OnClick(e);

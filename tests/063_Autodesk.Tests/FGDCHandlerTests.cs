@@ -160,6 +160,30 @@ public class FGDCHandlerTests
         }
     }
 
+    /// <summary>A person's name typed in the contact editor stays with the person while the user looks at the
+    /// organization choice and back, and is saved.</summary>
+    [Fact]
+    public void ContactNameTypedStaysWhenThePrimaryChoiceIsSwitchedAndBack()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+        string shown = null;
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            EditInDialog(Show(editor, 0), "cntinfo", "FGDCContactinfoEditor", form =>
+            {
+                Func<string, Control> named = name => MetadataTestSupport.All(form).Single(c => c.Name == name);
+                named("textBoxPerson").Text = "Ann Smith";
+                ((RadioButton)named("radioOrganizationPrimary")).Checked = true;
+                ((RadioButton)named("radioPersonPrimary")).Checked = true;
+                shown = named("textBoxPerson").Text;
+            });
+        }
+        Assert.Equal("Ann Smith", shown);
+        Assert.Equal("Ann Smith", Text(metadata, "idinfo/ptcontac/cntinfo/cntperp/cntper"));
+    }
+
     [Fact]
     public void HorizontalSystemEditorOpensFromTheSpatialReferenceTabAndTheDocumentSavedShowsItAgain()
     {

@@ -249,31 +249,16 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 
         private void textBoxPosition_Enter(object sender, EventArgs e)
         {
-            if (MetadataElementSelected != null)
-            {
-                MetadataElementSelected(this, new MetadataElementSelectedEventArgs("cntpos"));
-            }
-
             FireMetadataElementSelected("cntpos");
         }
 
         private void textBoxOrganization_Enter(object sender, EventArgs e)
         {
-            if (MetadataElementSelected != null)
-            {
-                MetadataElementSelected(this, new MetadataElementSelectedEventArgs("cntorg"));
-            }
-
             FireMetadataElementSelected("cntorg");
         }
 
         private void textBoxPerson_Enter(object sender, EventArgs e)
         {
-            if (MetadataElementSelected != null)
-            {
-                MetadataElementSelected(this, new MetadataElementSelectedEventArgs("cntper"));
-            }
-
             FireMetadataElementSelected("cntper");
         }
         #endregion
@@ -393,7 +378,12 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             // Both modes share the person and organization text boxes, while each mode keeps its
             // own record. The boxes are written into the record of the mode being left, and then
             // the other record is shown. This handler runs whenever the button's Checked value
-            // changes, in either direction.
+            // changes, in either direction, and does nothing when the button is being unchecked.
+            if (!radioPersonPrimary.Checked)
+            {
+                return;
+            }
+
             if (_contactPrimary == ContactPrimary.Organization)
             {
                 _organization.cntper = textBoxPerson.Text;
@@ -413,6 +403,11 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
         {
             // This is the same exchange as in radioPersonPrimary_CheckedChanged, with the two
             // records swapped.
+            if (!radioOrganizationPrimary.Checked)
+            {
+                return;
+            }
+
             if (_contactPrimary == ContactPrimary.Person)
             {
                 _person.cntper = textBoxPerson.Text;
@@ -869,6 +864,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             if (_contactInfoType == null)
             {
                 _contactInfoType = new cntinfoType();
+                _cntInfoBindType = CollectObjectToBindObject(_contactInfoType);
                 radioPersonPrimary.Checked = true;
                 BindFullAddress();
                 BindGeneral();
@@ -949,6 +945,10 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             if (disposing && (components != null))
             {
                 components.Dispose();
+            }
+            if (disposing && (navigatorFullAddress != null))
+            {
+                navigatorFullAddress.Dispose();
             }
             base.Dispose(disposing);
         }
