@@ -335,6 +335,12 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             {
                 components.Dispose();
             }
+            if (disposing)
+            {
+                if (ucGeographic != null) ucGeographic.Dispose();
+                if (ucPlanar != null) ucPlanar.Dispose();
+                if (ucLocal != null) ucLocal.Dispose();
+            }
             base.Dispose(disposing);
         }
 
