@@ -486,7 +486,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 			this.groupBoxInformation.Controls.Clear();
 			this.textBoxplandu.Text = string.Empty;
 			this.comboBoxEncodingType.SelectedIndex = -1;
-			this.panelParams.Controls.Clear();
+			this.ClearParamControls();
 		}
 
 		private void toolStripButtonRemove_Click(object sender, EventArgs e)
@@ -1232,6 +1232,35 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 		}
 
 		/// <summary>
+		/// Disposes every control in the parameter panel, together with any font set on it.
+		/// </summary>
+		private void ClearParamControls()
+		{
+			while (this.panelParams.Controls.Count > 0)
+			{
+				this.DisposeParamControl(this.panelParams.Controls[0]);
+			}
+		}
+
+		/// <summary>
+		/// Disposes one panel control, which also removes it from the panel, and any font set on it.
+		/// </summary>
+		private void DisposeParamControl(Control control)
+		{
+			if (null == control)
+			{
+				return;
+			}
+			System.Drawing.Font font = control.Font;
+			bool ownFont = !object.ReferenceEquals(font, this.panelParams.Font);
+			control.Dispose();
+			if (ownFont)
+			{
+				font.Dispose();
+			}
+		}
+
+		/// <summary>
 		/// Refills the encoding combo with this kind's types and clears the fields. The current
 		/// entry does not change until a type is picked.
 		/// </summary>
@@ -1252,7 +1281,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 				}
 				this.comboBoxEncodingType.EndUpdate();
 				this.comboBoxEncodingType.Text = string.Empty;
-				this.panelParams.Controls.Clear();
+				this.ClearParamControls();
 			}
 		}
 
@@ -1271,7 +1300,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 				}
 				this.comboBoxEncodingType.EndUpdate();
 				this.comboBoxEncodingType.Text = string.Empty;
-				this.panelParams.Controls.Clear();
+				this.ClearParamControls();
 			}
 		}
 
@@ -1290,7 +1319,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 				}
 				this.comboBoxEncodingType.EndUpdate();
 				this.comboBoxEncodingType.Text = string.Empty;
-				this.panelParams.Controls.Clear();
+				this.ClearParamControls();
 			}
 		}
 
@@ -1554,7 +1583,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 			// The parameter fields are rebuilt from scratch on every change. Field values come
 			// back from the entry through the restore calls in the choice handlers and through
 			// BindListToUI.
-			this.panelParams.Controls.Clear();
+			this.ClearParamControls();
 			ProjectionType project = this._projects.GetProjectByDisplayName(this.comboBoxEncodingType.Text);
 			// With no matching type, only a prompt is shown and the current entry is left
 			// untouched.
@@ -2295,7 +2324,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 			}
 			for (int i = 0; i < removeControlsKey.Count; i++)
 			{
-				this.panelParams.Controls.RemoveByKey(removeControlsKey[i]);
+				this.DisposeParamControl(this.panelParams.Controls[removeControlsKey[i]]);
 			}
 
 			ProjectionType project = this._projects.GetProjectByDisplayName(displayName);
@@ -2362,7 +2391,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 				}
 				for (int i = 0; i < removeControlsKey.Count; i++)
 				{
-					this.panelParams.Controls.RemoveByKey(removeControlsKey[i]);
+					this.DisposeParamControl(this.panelParams.Controls[removeControlsKey[i]]);
 				}
 
 				Label labelsfctrlin = new Label();
@@ -2582,7 +2611,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 				}
 				for (int i = 0; i < removeControlsKey.Count; i++)
 				{
-					this.panelParams.Controls.RemoveByKey(removeControlsKey[i]);
+					this.DisposeParamControl(this.panelParams.Controls[removeControlsKey[i]]);
 				}
 
 				Label labelsfctrlin = new Label();
@@ -2769,7 +2798,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 			}
 			for (int i = 0; i < removeControlsKey.Count; i++)
 			{
-				this.panelParams.Controls.RemoveByKey(removeControlsKey[i]);
+				this.DisposeParamControl(this.panelParams.Controls[removeControlsKey[i]]);
 			}
 
 			ProjectionType project = this._projects.GetProjectByDisplayName(displayName);
