@@ -861,6 +861,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
 
             else
             {
+                _spdoinfoType = new spdoinfoType( );
                 comboBoxDirectSpatialReferenceMethod.SelectedIndex = 0;
                 radioButtonSDTSTerms.Checked = true;
             }
