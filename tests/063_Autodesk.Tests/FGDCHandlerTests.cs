@@ -297,6 +297,27 @@ public class FGDCHandlerTests
         Assert.Equal("0.5", Text(metadata, "spref/horizsys/geograph/latres"));
     }
 
+    /// <summary>An offline option whose recording capacity has its units and no density list keeps its units when the
+    /// standard order dialog saves another edit.</summary>
+    [Fact]
+    public void StandardOrderSavedKeepsTheRecordingCapacityUnitsOfAnOfflineOption()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" }, { "AUTOSYNC_FORMAT_NAME", "SDF" } });
+        XmlNode digform = metadata.Content.SelectSingleNode("distinfo/stdorder/digform");
+        XmlDocumentFragment option = metadata.Content.OwnerDocument.CreateDocumentFragment();
+        option.InnerXml = "<digtopt><offoptn><offmedia>CD-ROM</offmedia><reccap><recdenu>megabytes</recdenu></reccap><recfmt>ISO 9660</recfmt></offoptn></digtopt>";
+        digform.AppendChild(option);
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            EditInDialog(Show(editor, 5), "stdorder", "FGDCStandardOrderProcessEditor",
+                form => MetadataTestSupport.All(form).Single(c => c.Name == "textBoxFees").Text = "none");
+        }
+        Assert.Equal("none", Text(metadata, "distinfo/stdorder/fees"));
+        Assert.Equal("megabytes", Text(metadata, "distinfo/stdorder/digform/digtopt/offoptn/reccap/recdenu"));
+    }
+
     /// <summary>No to the citation dialog's unsaved-changes question (on Cancel after an edit), asked once, keeps the dialog
     /// usable with its edits: Return in a box then saves them.</summary>
     [Fact]

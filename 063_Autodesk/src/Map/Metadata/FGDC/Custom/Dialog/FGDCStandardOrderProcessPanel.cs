@@ -173,6 +173,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             System.Drawing.Graphics graphics = groupBox.CreateGraphics();
             groupBox.Text = groupBox.Text + "            ";
             System.Drawing.SizeF sizef = graphics.MeasureString(groupBox.Text, groupBox.Font);
+            graphics.Dispose();
             navigator.Left = (int)sizef.Width + 6;
         }
 
@@ -484,7 +485,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
                 navigatorNetworkResourceName.RefreshValue();
                 navigatorOfflineTransfer.RefreshValue();
                 navigatorRecordingDensity.RefreshValue();
-                navigatorRecordingFormat.Refresh();
+                navigatorRecordingFormat.RefreshValue();
             }
         }
 
@@ -734,9 +735,9 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
                     item.recfmt = Helper.StringCollectionToList(((offoptnType)objs[i]).recfmt);
                    
                     List<FGDCString> list=new List<FGDCString>();
-                    // recdenu is read only inside this branch, so an entry whose reccap has units
-                    // but no density list loads with recdenu unset.
-                    if ((((offoptnType)objs[i]).reccap != null) && ((((offoptnType)objs[i]).reccap.recden)!=null))
+                    // recdenu is read whenever reccap is present, even when it has units but no
+                    // density list.
+                    if (((offoptnType)objs[i]).reccap != null)
                     {
 
                         if (((offoptnType)objs[i]).reccap.recden != null)
