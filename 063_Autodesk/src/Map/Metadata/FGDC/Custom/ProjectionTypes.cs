@@ -351,7 +351,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom
             _params.Add("landsat", ResourceMgr.Instance.GetString("LandsatNumber2"));
             _params.Add("pathnum", ResourceMgr.Instance.GetString("PathNumber2"));
             _params.Add("sfctrmer", ResourceMgr.Instance.GetString("ScaleFactoratCentralMeridian2"));
-            _params.Add("othdef", ResourceMgr.Instance.GetString("OtherProjectionDefinition2"));
+            _params.Add("otherprj", ResourceMgr.Instance.GetString("OtherProjectionDefinition2"));
             _params.Add("utmzone", ResourceMgr.Instance.GetString("UTMZoneNumber2"));
             _params.Add("upszone", ResourceMgr.Instance.GetString("UPSZoneIdentifier2"));
 
