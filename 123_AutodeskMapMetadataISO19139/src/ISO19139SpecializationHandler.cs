@@ -213,10 +213,10 @@ namespace Autodesk.Map.Metadata.ISO19139
             }
             FillElementWithVariable("MD_Metadata/identificationInfo/citation/CI_Citation/title", "AUTOSYNC_TITLE", content, variables, true);
 
-            // Bounding coordinates are written with the current thread culture's number format, so
-            // the decimal separator in the stored text depends on the user's locale;
-            // decimal.TryParse above also uses the current culture.
-            CultureInfo defaultCulture = new CultureInfo(Thread.CurrentThread.CurrentCulture.ToString());
+            // Bounding coordinates are written with the invariant culture's number format, so the
+            // decimal separator in the stored text is always a period; decimal.TryParse below
+            // uses the current culture.
+            CultureInfo defaultCulture = CultureInfo.InvariantCulture;
             if (variables.ContainsKey("AUTOSYNC_WEST_BOUNDING_COORDINATE")) {
                 decimal wbcvalue = 0;
                 // When parsing fails the value stays 0, so a non-numeric coordinate is still

@@ -46,6 +46,26 @@ public class FGDCHandlerTests
         }
     }
 
+    /// <summary>A bounding coordinate is written with a decimal point, as other readers of the standard take it, also
+    /// where the user's locale writes a comma.</summary>
+    [Fact]
+    public void BoundingCoordinateKeepsItsDecimalPointInACommaLocale()
+    {
+        MetadataService service = Start();
+        System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        Metadata metadata;
+        try
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+            metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_WEST_BOUNDING_COORDINATE", -71.5m } });
+        }
+        finally
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+        }
+        Assert.Equal("-71.500000", Text(metadata, "idinfo/spdom/bounding/westbc"));
+    }
+
     // Shows the editor on the tab; answers its property tree.
     static MetadataPropertyTreeView Show(MetadataEditor editor, int tab)
     {

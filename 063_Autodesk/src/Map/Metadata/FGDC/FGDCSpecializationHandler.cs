@@ -151,9 +151,9 @@ namespace Autodesk.Map.Metadata.FGDC
 			// removes the title element.
 			FillElementWithVariable("metadata/idinfo/citation/citeinfo/title", "AUTOSYNC_TITLE", rootElement, variables, true);
 
-			// Number formatting follows the current thread culture, so the decimal separator
-			// written into the bounding elements depends on the user's locale.
-			CultureInfo currentCulture = new CultureInfo(Thread.CurrentThread.CurrentCulture.ToString());
+			// Number formatting uses the invariant culture, so the decimal separator
+			// written into the bounding elements is always a period.
+			CultureInfo currentCulture = CultureInfo.InvariantCulture;
 
 			if (variables.ContainsKey("AUTOSYNC_WEST_BOUNDING_COORDINATE"))
 			{
@@ -2171,9 +2171,11 @@ namespace Autodesk.Map.Metadata.FGDC
 									}
 									else
 									{
-										// When vpftype is empty, this reads vpfcnt directly, so a
-										// vpfinfo element with neither child throws here.
-										value += "\t" + vpfcntNodes[0].InnerText + ";";
+										// When vpftype is empty, only vpfcnt is written, if present.
+										if (vpfcntNodes != null && vpfcntNodes.Count > 0)
+										{
+											value += "\t" + vpfcntNodes[0].InnerText + ";";
+										}
 									}
 								}
 							}
@@ -2905,9 +2907,11 @@ namespace Autodesk.Map.Metadata.FGDC
 						}
 						else
 						{
-							// When caldate is empty, this branch still reads caldateNodes[0], so a
-							// sngdate with no caldate child throws here.
-							value = caldateNodes[0].InnerText;
+							// When caldate is empty or missing, the value stays empty.
+							if (caldateNodes != null && caldateNodes.Count > 0)
+							{
+								value = caldateNodes[0].InnerText;
+							}
 						}
 						return value;
 					}
@@ -2942,7 +2946,7 @@ namespace Autodesk.Map.Metadata.FGDC
 									value += caldateNodes[0].InnerText;
 								}
 							}
-							else
+							else if (caldateNodes != null && caldateNodes.Count > 0)
 							{
 								value += caldateNodes[0].InnerText;
 							}
@@ -3143,10 +3147,9 @@ namespace Autodesk.Map.Metadata.FGDC
 						XmlSerializerNamespaces namespaces = new XmlSerializerNamespaces();
 						xmlSerializer.Serialize(stringWriter, obj, namespaces);
 						stringWriter.Close();
-						XmlDocument xmlDocument = rootElement.OwnerDocument;
-						// Reloads the serialized object into the metadata's own document so the
-						// new element belongs to that document. This replaces that document's root
-						// element, so rootElement may no longer be the document root afterwards.
+						XmlDocument xmlDocument = new XmlDocument();
+						// Loads the serialized object into a separate document. The element is
+						// imported into the metadata's own document before it is inserted.
 						xmlDocument.LoadXml(stringBuilder.ToString());
 						XmlElement tempElement = xmlDocument.DocumentElement;
 						// Strips the xmlns attributes the serializer writes on the root. The empty
@@ -3154,7 +3157,7 @@ namespace Autodesk.Map.Metadata.FGDC
 						tempElement.RemoveAllAttributes();
 						// The serialized element takes the place of the target, so its own root
 						// name becomes the element name in the metadata.
-						element.ParentNode.ReplaceChild(tempElement, element);
+						element.ParentNode.ReplaceChild(rootElement.OwnerDocument.ImportNode(tempElement, true), element);
 						return;
 					}
 				}
