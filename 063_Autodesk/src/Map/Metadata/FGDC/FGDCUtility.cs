@@ -86,7 +86,7 @@ namespace Autodesk.Map.Metadata.FGDC
                 }
                 else
                 {
-                    return new DateTime(Convert.ToInt32(str), 0, 0);
+                    return new DateTime(Convert.ToInt32(str), 1, 1);
                 }
                 #endregion
             }
