@@ -14,13 +14,25 @@ namespace Autodesk.Map.Metadata.FGDC {
 
         /// <remarks/>
         [System.Xml.Serialization.XmlElementAttribute("grngpoin", typeof(grngpoinBindType))]
-        [System.Xml.Serialization.XmlElementAttribute("gring", typeof(string))]
         public System.Collections.Generic.List<grngpoinBindType> grngpoin {
             get {
                 return this.grngpoinField;
             }
             set {
                 this.grngpoinField = value;
+            }
+        }
+
+        private System.Collections.Generic.List<string> gringField;
+
+        /// <remarks/>
+        [System.Xml.Serialization.XmlElementAttribute("gring", typeof(string))]
+        public System.Collections.Generic.List<string> gring {
+            get {
+                return this.gringField;
+            }
+            set {
+                this.gringField = value;
             }
         }
     }
