@@ -25,7 +25,6 @@ using System.Collections.Generic;
 		{
 			this.addrtypeField = string.Empty;
 			this.addressField = new List<FGDCString>();
-			this.addressField.Add (new FGDCString());
 			this.cityField=string.Empty;
 			this.stateField=string.Empty;
 			this.postalField=string.Empty;
