@@ -29,7 +29,7 @@ using System.Collections.Generic;
 	
 		public cntinfoBindType ()
 		{
-			this.ItemField = new object();
+			this.ItemField = null;
 			this.cntposField = string.Empty;
 			this.cntaddrField = new List<cntaddrBindType>();
 			this.cntvoiceField = new List<FGDCString>();
