@@ -14,8 +14,6 @@ using System.Collections.Generic;
 
 		private rngdatesBindType rngdatesField;
 
-		[System.Xml.Serialization.XmlElementAttribute("mdattim", typeof(List<sngdateBindType>))]
-		[System.Xml.Serialization.XmlElementAttribute("rngdates", typeof(rngdatesBindType))]
 		[System.Xml.Serialization.XmlElementAttribute("sngdate", typeof(sngdateBindType))]
 		public sngdateBindType sngdate {
 			get {
@@ -26,6 +24,8 @@ using System.Collections.Generic;
 			}
 		}
 
+		[System.Xml.Serialization.XmlArrayAttribute("mdattim")]
+		[System.Xml.Serialization.XmlArrayItemAttribute("sngdate", typeof(sngdateBindType))]
 		public List<sngdateBindType> mdattim {
 			get {
 				return this.mdattimField;
@@ -35,6 +35,7 @@ using System.Collections.Generic;
 			}
 		}
 
+		[System.Xml.Serialization.XmlElementAttribute("rngdates", typeof(rngdatesBindType))]
 		public rngdatesBindType rngdates {
 			get {
 				return this.rngdatesField;
