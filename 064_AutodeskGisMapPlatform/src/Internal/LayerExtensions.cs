@@ -62,6 +62,7 @@ namespace Autodesk.Gis.Map.Platform.Internal
             {
                 coordSysWKT = spatialContexts.CoordinateSystemWkt;
             }
+            spatialContexts.Close();
 
             // If the service factory returns something other than an AcMapFeatureService, the cast
             // yields null and the extension call below receives null.
