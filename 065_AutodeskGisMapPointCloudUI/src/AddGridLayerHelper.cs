@@ -330,7 +330,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             var resourceService = Util.ResourceService;
             //Create the feature source definition string
             var xmlDoc = CreateRasterFeatureSourceDefinition(fileInfo.FullName,
-                                                             fileInfo.Name);
+                                                             "config.xml");
             //Generate a unique feature source name based on the file being connected
             MgResourceIdentifier featureSourceId =
                 new MgResourceIdentifier(PopulateUniqueFeatureSourceName(
