@@ -69,9 +69,9 @@ namespace Autodesk.Gis.Map.PointCloud.UI
         private static WpfColor White = WpfColor.FromRgb(0xFF, 0xFF, 0xFF);
 
         public static readonly DependencyProperty SelectedIndexProperty = DependencyProperty.Register(
-            "SelectedIndex", typeof(int), typeof(ColorComboBox), new UIPropertyMetadata(null));
+            "SelectedIndex", typeof(int), typeof(ColorComboBox), new UIPropertyMetadata(0));
         public static readonly DependencyProperty ItemsCountProperty = DependencyProperty.Register(
-            "ItemsCount", typeof(int), typeof(ColorComboBox), new UIPropertyMetadata(null));
+            "ItemsCount", typeof(int), typeof(ColorComboBox), new UIPropertyMetadata(0));
 
         public ColorComboBox()
         {
@@ -248,8 +248,10 @@ namespace Autodesk.Gis.Map.PointCloud.UI
                 }
                 ComboBoxMain.SelectedIndex = existIndex;
                 this.SelectedIndex = existIndex;
+                return;
             }
 
+            this.SelectedIndex = ComboBoxMain.SelectedIndex;
             EventArgs sce = new EventArgs();
             OnSelectionChanged(sce);
         }
