@@ -705,11 +705,11 @@ namespace Autodesk.Gis.Map.PointCloud.UI
         private Stopwatch _watch;
         public void StartCIPWatch()
         {
-            // Stop followed by Start does not reset a Stopwatch, so a rerun of the same item adds
-            // to the earlier elapsed time.
+            // Reset clears any earlier elapsed time, so a rerun of the same item is timed from
+            // zero.
             if (_watch != null)
             {
-                _watch.Stop();
+                _watch.Reset();
             }
             else
             {
