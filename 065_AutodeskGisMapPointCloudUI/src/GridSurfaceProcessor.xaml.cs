@@ -85,8 +85,9 @@ namespace Autodesk.Gis.Map.PointCloud.UI
                 PCWayPoint.SetWayPoint(PCWayPoint.WPName_PCCatalog,
                         PCWayPoint.StateName_GridSurface, PCWayPoint.AttributeName_OperationName, "Add to map");
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                System.Windows.MessageBox.Show(ex.Message);
             }
         }
 
