@@ -271,9 +271,9 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             // one.
             viewList.Insert(GetTailIndex(viewList) + 1, inGroupImp._dataGridItem);
             MergeFiles.Add(inGroupImp);
-            // A new child inherits the group's visibility, so it stays hidden when the group is
-            // collapsed.
-            inGroupImp._dataGridItem.Visibility = _dataGridItem.Visibility;
+            // A new child follows the group's visibility and expand state, so it stays hidden when
+            // the group is collapsed.
+            inGroupImp._dataGridItem.Visibility = IsExpanded ? _dataGridItem.Visibility : Visibility.Collapsed;
         }
 
         private bool AppendChildItem_DataAndView(ItemImp_InGroup inGroupImp, DataGridItemList viewList)
