@@ -234,6 +234,9 @@ namespace Autodesk.Gis.Map.PointCloud.UI
                         tbSpatial.Text += strProximity + Environment.NewLine +
                                           strPoint + DoubleWithPrecision(pnt_x) + strComma + DoubleWithPrecision(pnt_y);
 
+                        // show proximity panel to locate such points
+                        panelProximity.Visibility = System.Windows.Visibility.Visible;
+
                         rbClosest.IsChecked = false;
                         rbRadius.IsChecked = true;
                         tbProximity.Text = DoubleWithPrecision(radius);
