@@ -132,7 +132,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             // width.
             if (ParentWindow.Dock != DockSides.None)
             {
-                if (ParentWindow.DockEnabled == DockSides.Top || ParentWindow.DockEnabled == DockSides.Bottom)
+                if (ParentWindow.Dock == DockSides.Top || ParentWindow.Dock == DockSides.Bottom)
                 {
                     this.Width -= 16d;
                 }
