@@ -90,8 +90,9 @@ namespace Autodesk.Gis.Map.PointCloud.UI
                         PCWayPoint.StateName_PointCloudManager, PCWayPoint.AttributeName_OperationName, "Add to map");
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                System.Windows.MessageBox.Show(ex.Message);
             }
         }
 
