@@ -360,6 +360,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             if (ElevationPage == active)
             {
                 InitElevationPage(defaultElevation);
+                _elevation = defaultElevation;
                 isElevationChanged = true;
             }
             else if (ClassificationPage == active)
@@ -370,6 +371,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             else if (IntensityPage == active)
             {
                 InitIntensityPage(defaultIntensity);
+                _intensity = defaultIntensity;
                 isIntensityChanged = true;
             }
         }
@@ -754,7 +756,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
         /// Truncates the text after the decimal point to iPrecision digits without rounding.
         /// Example: 1.23456789 with precision 6 gives "1.234567". A value of -1 keeps the text as
         /// is. A value of 0 also removes the trailing dot. Text in exponent form such as "1E-07"
-        /// contains no dot and is not changed.
+        /// or "1.5E-07" is not changed.
         /// </summary>
         string CroppedDouble(double dInput, int iPrecision)
         {
@@ -767,7 +769,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             if (-1 != iPrecision)
             {
                 int iDotLocation = strResult.IndexOf(DoubleDot);
-                if (-1 != iDotLocation)
+                if (-1 != iDotLocation && -1 == strResult.IndexOf('E'))
                 {
                     int iRemovedCharCount = strResult.Length - iDotLocation - iPrecision - 1;
 
