@@ -116,9 +116,11 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             this.cbFilterBy.DisplayMemberPath = "Name";
             this.cbFilterBy.SelectedValuePath = "Type";
 
-            // The type is chosen from the existing filter and then adjusted, so the loop finds a
-            // matching entry unless the fallback type was removed from the list.
+            // The type is chosen from the existing filter and then adjusted to an offered kind, so
+            // the loop always finds a matching entry.
             PointCloudFilterOptions fType = GetFilterType(c, i);
+            if (fType == PointCloudFilterOptions.Elevation && !e)
+                fType = PointCloudFilterOptions.Spatial;
             for (int idx = 0; idx < itemsSource.Count; ++idx)
             {
                 if (itemsSource[idx].Type == fType)
