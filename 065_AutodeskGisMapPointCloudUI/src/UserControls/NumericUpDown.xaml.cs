@@ -86,8 +86,8 @@ namespace Autodesk.Gis.Map.PointCloud.UI.UserControls
       }
       else
       {
-        // The cast truncates toward zero, so 2.7 steps to 3.7 and shows "3".
-        Text = FormatText(((int)d).ToString());
+        // Math.Truncate rounds toward zero, so 2.7 steps to 3.7 and shows "3".
+        Text = FormatText(Math.Truncate(d).ToString());
       }
     }
 
