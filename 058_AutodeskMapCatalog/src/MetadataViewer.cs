@@ -909,9 +909,11 @@ namespace Autodesk.Map.Catalog
                 int iIndex = this._tscbbStylesheet.Items.Count - 2;
                 if (_tscbbStylesheet.SelectedIndex == iIndex)
                 {// XMl information
-                    // GetTempFileName creates an empty file; the ".xml" suffix makes a second
-                    // file, so the browser treats it as XML.
-                    string myString = Path.GetTempFileName() + ".xml";
+                    // GetTempFileName creates an empty file, which is deleted again; the ".xml"
+                    // suffix makes a second name, so the browser treats it as XML.
+                    string myString = Path.GetTempFileName();
+                    File.Delete(myString);
+                    myString += ".xml";
                     StreamWriter myWrite = new StreamWriter(myString);
                     myWrite.Write(newMetadata.Content.OuterXml);
 
@@ -953,7 +955,9 @@ namespace Autodesk.Map.Catalog
                         XmlProcessingInstruction stylesheetInstruction = xmlDocument.CreateProcessingInstruction("xml-stylesheet", href);
                         xmlDocument.LoadXml(newMetadata.Content.OuterXml);
                         xmlDocument.InsertBefore(stylesheetInstruction, xmlDocument.DocumentElement);
-                        string tmpFileName = Path.GetTempFileName() + ".xml";
+                        string tmpFileName = Path.GetTempFileName();
+                        File.Delete(tmpFileName);
+                        tmpFileName += ".xml";
 
                         xmlDocument.Save(tmpFileName);
 

@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Globalization;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Media;
@@ -399,9 +400,11 @@ namespace Autodesk.Gis.Map.PointCloud.UI
                 return file;
             }
 
-            // Path.GetTempFileName creates an empty .tmp file on disk. The name returned here is
-            // that name plus the suffix, e.g. "tmp1A2.tmp.isd", which is a different file.
-            return Path.GetTempFileName() + suffix;
+            // Path.GetTempFileName creates an empty .tmp file on disk, which is deleted again. The
+            // name returned here is that name plus the suffix, e.g. "tmp1A2.tmp.isd".
+            string tempFile = Path.GetTempFileName();
+            File.Delete(tempFile);
+            return tempFile + suffix;
         }
 
         /// <summary>
@@ -519,7 +522,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
         /// Splits on '-', so a leading dash marks a negative number. "5" gives 5..5, "-5" gives
         /// -5..-5 and "-5-3" gives -5..3. "2--4" gives -4..2 after the swap, and "-5--3" gives
         /// -5..-3. Any other split fails, so "1e-5" is rejected because "1e" does not parse. A null
-        /// range throws and an empty one returns false. Numbers parse with the current culture.
+        /// range throws and an empty one returns false. Numbers parse with the invariant culture.
         /// </summary>
         public static bool TryParseRange(string range, out double min, out double max)
         {
@@ -529,7 +532,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             double dd;
             if (1 == arr.Length)
             {
-                if (Double.TryParse(arr[0], out dd))
+                if (TryParseNumber(arr[0], out dd))
                 {
                     ret = true;
                     min = max = dd;
@@ -539,7 +542,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             {
                 if (string.IsNullOrEmpty(arr[0]))
                 {
-                    if (Double.TryParse(arr[1], out dd))
+                    if (TryParseNumber(arr[1], out dd))
                     {
                         ret = true;
                         min = max = -dd;
@@ -547,7 +550,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
                 }
                 else
                 {
-                    if (Double.TryParse(arr[0], out min) && Double.TryParse(arr[1], out max))
+                    if (TryParseNumber(arr[0], out min) && TryParseNumber(arr[1], out max))
                     {
                         ret = true;
                     }
@@ -557,7 +560,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             {
                 if (string.IsNullOrEmpty(arr[0]))
                 {
-                    if (Double.TryParse(arr[1], out min) && Double.TryParse(arr[2], out max))
+                    if (TryParseNumber(arr[1], out min) && TryParseNumber(arr[2], out max))
                     {
                         ret = true;
                         min = -min;
@@ -565,7 +568,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
                 }
                 else if (string.IsNullOrEmpty(arr[1]))
                 {
-                    if (Double.TryParse(arr[0], out min) && Double.TryParse(arr[2], out max))
+                    if (TryParseNumber(arr[0], out min) && TryParseNumber(arr[2], out max))
                     {
                         ret = true;
                         max = -max;
@@ -576,7 +579,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             {
                 if (string.IsNullOrEmpty(arr[0]) && string.IsNullOrEmpty(arr[2]))
                 {
-                    if (Double.TryParse(arr[1], out min) && Double.TryParse(arr[3], out max))
+                    if (TryParseNumber(arr[1], out min) && TryParseNumber(arr[3], out max))
                     {
                         ret = true;
                         min = -min;
@@ -769,7 +772,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             }
             else
             {
-                txt = min.ToString(Precision) + '-' + max.ToString(Precision);
+                txt = min.ToString(Precision, CultureInfo.InvariantCulture) + '-' + max.ToString(Precision, CultureInfo.InvariantCulture);
             }
             return txt;
         }
@@ -817,7 +820,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
         /// <summary>
         /// Writes ranges back in the syntax ParseFilterRangeStatement reads, e.g. 1..1 and 3..5
         /// give "1,3-5", and the last comma is trimmed. A null list gives an empty string. Numbers
-        /// use StringBuilder's current-culture formatting.
+        /// are written with the invariant culture and without exponents.
         /// </summary>
         public static string GetCurrentFilterText(List<Range> ranges, SelType st)
         {
@@ -831,14 +834,14 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             {
                 if (r.min == r.max)
                 {
-                    sb.Append(r.min);
+                    sb.Append(FormatFilterNumber(r.min));
                     sb.Append(Comma);
                 }
                 else
                 {
-                    sb.Append(r.min);
+                    sb.Append(FormatFilterNumber(r.min));
                     sb.Append(Dash);
-                    sb.Append(r.max);
+                    sb.Append(FormatFilterNumber(r.max));
                     sb.Append(Comma);
                 }
             }
@@ -847,6 +850,17 @@ namespace Autodesk.Gis.Map.PointCloud.UI
                 sb.Remove(sb.Length - 1, 1);
             }
             return sb.ToString();
+        }
+
+        // Enough decimal places for the smallest double, so no exponent is written.
+        private static string FormatFilterNumber(double d)
+        {
+            return d.ToString("0." + new string('#', 324), CultureInfo.InvariantCulture);
+        }
+
+        private static bool TryParseNumber(string s, out double d)
+        {
+            return Double.TryParse(s, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out d);
         }
 
 
@@ -967,13 +981,15 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             {
                 string strRegistryName = HostApplicationServices.Current.RegistryProductRootKey;
                 strRegistryName += @"\Applications\AcMapPointCloud";
-                RegistryKey key = Registry.CurrentUser.OpenSubKey(strRegistryName);
-                if (null != key)
+                using (RegistryKey key = Registry.CurrentUser.OpenSubKey(strRegistryName))
                 {
-                    object o = key.GetValue(paletteName);
-                    if (null != o)
+                    if (null != key)
                     {
-                        return false;
+                        object o = key.GetValue(paletteName);
+                        if (null != o)
+                        {
+                            return false;
+                        }
                     }
                 }
             }
@@ -993,10 +1009,12 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             {
                 string strRegistryName = HostApplicationServices.Current.RegistryProductRootKey;
                 strRegistryName += @"\Applications\AcMapPointCloud";
-                RegistryKey key = Registry.CurrentUser.CreateSubKey(strRegistryName);
-                if (null != key)
+                using (RegistryKey key = Registry.CurrentUser.CreateSubKey(strRegistryName))
                 {
-                    key.SetValue(paletteName, 1);
+                    if (null != key)
+                    {
+                        key.SetValue(paletteName, 1);
+                    }
                 }
             }
             catch

@@ -71,7 +71,9 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                             var layerDefinitionTxt = Util.ResourceService.GetResourceContent(mapLayer.LayerDefinition).ToString();
                             _changedFeatureLayerInfo.Add(new ChangedFeatureLayerInfo() { Layer = mapLayer, LayerDefinition=layerDefinitionTxt });
 
-                            string temporaryLocation = Path.GetTempFileName() + ".sqlite";
+                            string temporaryLocation = Path.GetTempFileName();
+                            File.Delete(temporaryLocation);
+                            temporaryLocation += ".sqlite";
                             MgFeatureSchema mgSchema = new MgFeatureSchema("Default", "Default Schema");
 
                             string resIdFsName = "Library://" + "Annotation" + ".FeatureSource";
