@@ -176,8 +176,8 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 this.WriteTrace("Creating layer using feature class " + this.FeatureClass);
                 // FeatureClass is colon-separated. Items 0 and 1 go to every add call, and raster
                 // sources also read items 2 and 3. A raster string such as "a:b:c:d" gives file
-                // name "c:d". Fewer than four parts throws IndexOutOfRangeException, and fewer
-                // than two throws for any source.
+                // name "c:d", and "a:b:c" gives file name "c". Fewer than three parts throws
+                // IndexOutOfRangeException for raster sources, and fewer than two for any source.
                 string[] featClass = this.FeatureClass.Split(':');
                 // Split always returns at least one element, so this test is always true.
                 if (featClass.Length > 0)
@@ -190,7 +190,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                         OSGeo.MapGuide.MgResourceIdentifier resId = new OSGeo.MapGuide.MgResourceIdentifier(Id);
                         if (Util.IsRasterLayer(resId))
                         {
-                            string fileName = featClass[2] + ":" + featClass[3];
+                            string fileName = featClass.Length > 3 ? featClass[2] + ":" + featClass[3] : featClass[2];
                             layer = Util.AddRasterToMap(resId, featClass[0], featClass[1], fileName, groupName);
                         }
                         else if (Util.IsODBCLayer(resId))
