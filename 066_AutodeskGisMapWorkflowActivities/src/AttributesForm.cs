@@ -105,14 +105,18 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             {
                 FileStream fs = new FileStream(dialog.FileName, FileMode.Create);
                 TextWriter writer = new StreamWriter(fs);
+                try
+                {
                 // Export relies on the grid source being a Features table.
                 Features dt = dataGridViewFeatureAttributes.DataSource as Features;
                 int i = 0;
+                int last = dt.Columns.Count - 1;
+                if (last >= 0 && dt.Columns[last].ColumnName == "GwsId") --last;
                 foreach (DataColumn column in dt.Columns)
                 {
                     if (column.ColumnName != "GwsId")
                     {
-                        if (i != dt.Columns.Count - 1)
+                        if (i != last)
                         {
                             writer.Write(column.ColumnName + "\t\t, ");
                         }
@@ -133,7 +137,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                     {
                         if (column.ColumnName != "GwsId")
                         {
-                            if (i != dt.Columns.Count - 1)
+                            if (i != last)
                             {
                                 writer.Write(r[column].ToString() + "\t\t, ");
                             }
@@ -147,10 +151,14 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                     }
                     writer.WriteLine();
                 }
+                }
+                finally
+                {
                 // The writer is closed first so its buffer is flushed before the stream closes and
                 // the file is opened.
                 writer.Close();
                 fs.Close();
+                }
                 // Opens the saved file with the program Windows associates with its extension.
                 Process.Start(new ProcessStartInfo() { FileName = dialog.FileName, UseShellExecute = true });
             }
