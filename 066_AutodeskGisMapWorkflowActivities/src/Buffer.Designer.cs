@@ -246,7 +246,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             BufferFile = Environment.ExpandEnvironmentVariables(BufferFile);
 
             System.IO.FileInfo FileOut = new System.IO.FileInfo(BufferFile);
-            this.BufferLayerName = FileOut.Name.Substring(0, FileOut.Name.IndexOf(FileOut.Extension));
+            this.BufferLayerName = System.IO.Path.GetFileNameWithoutExtension(FileOut.Name);
             BufferMgd.CreateBuffer.PerformBuffer(this.Selection, this.Distance, this.DistanceUnit, this.BufferLayerName, this.BufferFile, this.MergeOption);
         }
 
