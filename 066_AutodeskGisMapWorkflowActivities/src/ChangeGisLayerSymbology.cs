@@ -316,10 +316,6 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 {
                     if (string.IsNullOrEmpty(symbolType) || symbolType == BLOCKSYMBOL)
                     {
-                        // These two values are read before the Contains checks below, so a block
-                        // symbol with no drawing name or symbol name throws here.
-                        string drawingName = this.DynamicProperties[Point_SymbolDrawingName].Value.ToString();
-                        string symbolName = this.DynamicProperties[Point_SymbolName].Value.ToString();
                         if (this.DynamicProperties.Contains(Point_SymbolDrawingName))
                             (symbol as BlockSymbol).DrawingName = this.DynamicProperties[Point_SymbolDrawingName].Value.ToString();
 
