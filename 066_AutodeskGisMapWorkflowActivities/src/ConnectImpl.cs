@@ -168,7 +168,6 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                     MgByteSource source = new MgByteSource(bytes, bytes.Length);
                     Util.ResourceService.SetResource(connection, source.GetReader(), null);
                     WriteTrace("Created feature source definition");
-                    Trace.Unindent();
                 }
             }
 
