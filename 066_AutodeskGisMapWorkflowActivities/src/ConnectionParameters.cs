@@ -171,7 +171,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             pluginInfoHash.Add("OSGeo.SQLServerSpatial.3.6", new ProviderPluginInfo("OSGeo.SQLServerSpatial.3.6", typeof(Autodesk.Gis.Map.DataConnect.UI.SqlServerSpatialConnectionPlugin)));
             pluginInfoHash.Add("OSGeo.WFS.3.6", new ProviderPluginInfo("OSGeo.WFS.3.6", typeof(Autodesk.Gis.Map.DataConnect.UI.WFSConnectionPlugin)));
             pluginInfoHash.Add("OSGeo.WMS.3.6", new ProviderPluginInfo("OSGeo.WMS.3.6", typeof(Autodesk.Gis.Map.DataConnect.UI.WMSConnectionPlugin)));
-            pluginInfoHash.Add("OSGeo.SQLite.3.6", new ProviderPluginInfo("OSGeo.WMS.3.6", typeof(Autodesk.Gis.Map.DataConnect.UI.SQLiteConnectionPlugin)));
+            pluginInfoHash.Add("OSGeo.SQLite.3.6", new ProviderPluginInfo("OSGeo.SQLite.3.6", typeof(Autodesk.Gis.Map.DataConnect.UI.SQLiteConnectionPlugin)));
             pluginInfoHash.Add("OSGeo.PostgreSQL.3.6", new ProviderPluginInfo("OSGeo.PostgreSQL.3.6", typeof(Autodesk.Gis.Map.DataConnect.UI.PostGISConnectionPlugin)));
 
             //Load external providers plugins
