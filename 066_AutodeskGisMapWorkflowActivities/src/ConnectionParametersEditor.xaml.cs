@@ -130,9 +130,9 @@ namespace Autodesk.Gis.Map.Workflow.Activities
 
             // The Clear empties the activity's current table. The activity then holds the plugin's
             // own Hashtable instance, so the plugin's parameters must be a Hashtable for the cast
-            // to succeed. When the plugin has none, the activity keeps the emptied table.
+            // to succeed. When there is no plugin or it has none, the activity keeps the emptied table.
             activity.ConnectionParameters.Clear();
-            if (attachedPlugin.ConnectionParameters != null)
+            if (attachedPlugin != null && attachedPlugin.ConnectionParameters != null)
             {
                 activity.ConnectionParameters = (Hashtable)attachedPlugin.ConnectionParameters;
 
