@@ -167,9 +167,8 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             }
             Files = fileStr.ToList();
 
-            // The same file filter applies to subfolders, so "*.shp" also returns only folders
-            // whose names match it.
-            string[] directoryStr = System.IO.Directory.GetDirectories(directory, this.SearchPattern);
+            // All subfolders are listed; the file filter does not apply to them.
+            string[] directoryStr = System.IO.Directory.GetDirectories(directory);
             Directories = directoryStr.ToList();
         }
 
