@@ -78,7 +78,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         /// </summary>
         public override string GetPropertyDisplayName(object propValue)
         {
-            if (this.propValueToDispName.ContainsKey(propValue as string))
+            if (propValue is string && this.propValueToDispName.ContainsKey(propValue as string))
             {
                 return this.propValueToDispName[propValue as string];
             }
@@ -144,11 +144,10 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                     {
                         this.Connections.Add(connection);
                         MgResourceIdentifier resId = new MgResourceIdentifier(connection);
-                        // Dictionary.Add throws on a duplicate key, so two feature sources with
-                        // the same short name in different folders make Evaluate fail part way
-                        // through.
-                        this.dispNameToPropValue.Add(resId.Name, connection);
-                        this.propValueToDispName.Add(connection, resId.Name);
+                        // When two feature sources share a short name in different folders, the
+                        // later one takes that short name's entry.
+                        this.dispNameToPropValue[resId.Name] = connection;
+                        this.propValueToDispName[connection] = resId.Name;
                     }
                 }
             }
