@@ -189,11 +189,15 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             // The outputs are only written once the layer has been found, so a failed lookup
             // leaves the earlier values as they were.
             this.FeatureClass = item.FeatureClassName;
-            // A layer outside any group leaves Group unchanged, so a bound value from an earlier
-            // run is not cleared.
+            // A layer outside any group sets Group to null, so a value from an earlier run is
+            // cleared.
             if (item.Group != null)
             {
                 this.Group = item.Group.Name;
+            }
+            else
+            {
+                this.Group = null;
             }
             this.Visible = item.Visible;
             this.Selectable = item.Selectable;
