@@ -138,9 +138,11 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                                     }
                                 }
 
-                                // An exception after Open skips Close, leaving this temporary
-                                // connection open.
+                                // The temporary connection is closed once the classes are read,
+                                // even when reading them throws.
                                 connection.Open();
+                                try
+                                {
                                 IDescribeSchema schemaCmd = connection.CreateCommand(CommandType.CommandType_DescribeSchema) as IDescribeSchema;
                                 FeatureSchemaCollection schemas = schemaCmd.Execute();
                                 foreach (FeatureSchema schema in schemas)
@@ -155,11 +157,24 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                                             ISelect selectCommand = connection.CreateCommand(CommandType.CommandType_Select) as ISelect;
                                             selectCommand.SetFeatureClassName(fc.QualifiedName);
 
-                                            IFeatureReader rasterReader = selectCommand.Execute();
+                                            IFeatureReader rasterReader = null;
+                                            try
+                                            {
+                                            rasterReader = selectCommand.Execute();
                                             while (rasterReader.ReadNext())
                                             {
                                                 string value = rasterReader.GetString("FeatId");
                                                 this.FeatureClassNames.Add(fc.QualifiedName + ":" + value);
+                                            }
+                                            }
+                                            finally
+                                            {
+                                                if (rasterReader != null)
+                                                {
+                                                    rasterReader.Close();
+                                                    rasterReader.Dispose();
+                                                }
+                                                selectCommand.Dispose();
                                             }
                                         }
                                         else
@@ -173,7 +188,11 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                                         }
                                     }
                                 }
-                                connection.Close();
+                                }
+                                finally
+                                {
+                                    connection.Close();
+                                }
                             }
                             #endregion
                         }
