@@ -201,8 +201,8 @@ namespace Autodesk.Gis.Map.Workflow.Activities
 
             //set the properties for this activity
             IterationVariable = enumerator.Current;
-            // A null item in the collection makes this ToString call throw.
-            IterationString = IterationVariable.ToString();
+            // A null item in the collection gives a null IterationString.
+            IterationString = IterationVariable == null ? null : IterationVariable.ToString();
             int tempInt = 0;
             // Text that is not a whole number leaves tempInt at 0, e.g. "12" gives 12 but "12.5"
             // or "abc" give 0, so 0 cannot tell a real zero from a failed parse.
