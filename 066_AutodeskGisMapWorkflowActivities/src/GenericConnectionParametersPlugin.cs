@@ -29,7 +29,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         #region Constructors
 
         /// <summary>
-        /// Any failure to find a data-connect plugin is ignored, leaving DataConnectPlugin null.
+        /// Any failure to find a data-connect plugin is traced, leaving DataConnectPlugin null.
         /// ConnectionParameters then throws on access.
         /// </summary>
         public GenericConnectionParametersPlugin(string providerName)
@@ -43,9 +43,9 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             }
             catch (Exception e)
             {
-                // The exception text is built and discarded, so construction never fails because
+                // The exception text is written to the trace output, so construction never fails because
                 // of the plugin lookup.
-                e.ToString();
+                System.Diagnostics.Trace.WriteLine(e.ToString());
             }
         }
 
