@@ -78,7 +78,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities.GeoProcessingActivities
                     geomType = "(Points)";
                     break;
                 case (int)MgFeatureGeometricType.mfgtCurve:
-                    geomType = "(Points)";
+                    geomType = "(Lines)";
                     break;
                 case (int)MgFeatureGeometricType.mfgtSurface:
                     geomType = "(Polygons)";
@@ -182,14 +182,21 @@ namespace Autodesk.Gis.Map.Workflow.Activities.GeoProcessingActivities
                 sourceFeatureSource = GeneratePlatformFSUri(sourceFeatureSource);
                 MgResourceIdentifier resId = new MgResourceIdentifier(sourceFeatureSource);
                 MgSpatialContextReader spatialContextReader = featureService.GetSpatialContexts(resId, true);
-                // Only the first spatial context is used.
-                if (spatialContextReader.ReadNext())
+                try
                 {
-                    MgCoordinateSystemFactory csFactory = new MgCoordinateSystemFactory();
-                    MgCoordinateSystem sourceCS = csFactory.Create(spatialContextReader.CoordinateSystemWkt);
-                    MgCoordinateSystemEllipsoid ellipsoid = sourceCS.GetEllipsoidDefinition();
-                    double equatorialRadius = ellipsoid.GetEquatorialRadius();
-                    result = (Math.PI / 180) * equatorialRadius;
+                    // Only the first spatial context is used.
+                    if (spatialContextReader.ReadNext())
+                    {
+                        MgCoordinateSystemFactory csFactory = new MgCoordinateSystemFactory();
+                        MgCoordinateSystem sourceCS = csFactory.Create(spatialContextReader.CoordinateSystemWkt);
+                        MgCoordinateSystemEllipsoid ellipsoid = sourceCS.GetEllipsoidDefinition();
+                        double equatorialRadius = ellipsoid.GetEquatorialRadius();
+                        result = (Math.PI / 180) * equatorialRadius;
+                    }
+                }
+                finally
+                {
+                    spatialContextReader.Close();
                 }
             }
             catch (Exception)
@@ -223,22 +230,29 @@ namespace Autodesk.Gis.Map.Workflow.Activities.GeoProcessingActivities
                 AcMapFeatureService featureService = AcMapServiceFactory.GetService(AcMapServiceType.FeatureService) as AcMapFeatureService;
                 MgResourceIdentifier resId = new MgResourceIdentifier(featureSource);
                 MgSpatialContextReader spatialContextReader = featureService.GetSpatialContexts(resId, true);
-                MgCoordinateSystemFactory csFactory = new MgCoordinateSystemFactory();
-                // Takes the first spatial context whose WKT parses. Contexts that fail to parse
-                // are skipped rather than aborting the scan.
-                while (spatialContextReader.ReadNext())
+                try
                 {
-                    try
+                    MgCoordinateSystemFactory csFactory = new MgCoordinateSystemFactory();
+                    // Takes the first spatial context whose WKT parses. Contexts that fail to parse
+                    // are skipped rather than aborting the scan.
+                    while (spatialContextReader.ReadNext())
                     {
-                        MgCoordinateSystem cs = csFactory.Create(spatialContextReader.CoordinateSystemWkt);
-                        unitCode = cs.GetUnitCode();
-                        unitLength = spatialContextReader.XYTolerance;
-                        break;
+                        try
+                        {
+                            MgCoordinateSystem cs = csFactory.Create(spatialContextReader.CoordinateSystemWkt);
+                            unitCode = cs.GetUnitCode();
+                            unitLength = spatialContextReader.XYTolerance;
+                            break;
+                        }
+                        catch (Exception)
+                        {
+                            // This exception is caused by passing in an invalid wkt string.
+                        }
                     }
-                    catch (Exception)
-                    {
-                        // This exception is caused by passing in an invalid wkt string.
-                    }
+                }
+                finally
+                {
+                    spatialContextReader.Close();
                 }
             }
             catch (Exception)
