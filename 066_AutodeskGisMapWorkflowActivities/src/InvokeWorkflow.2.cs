@@ -268,8 +268,8 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         protected override void SubExecute(ActivityExecutionContext executionContext)
         {
             base.SubExecute(executionContext);            
-            // A null Object throws NullReferenceException here.
-            this.StringObject = this.Object.ToString();
+            // A null Object gives a null string.
+            this.StringObject = this.Object == null ? null : this.Object.ToString();
         }
         #endregion
     }
