@@ -1097,9 +1097,9 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 {
                     if (outputFileName.EndsWith(keyVal.Value) && strOverlayType != keyVal.Value)
                     {
-                        // Replace changes every occurrence of the old type name in the file name,
-                        // not only the suffix.
-                        string theFileName = outputFileName.Replace(keyVal.Value, strOverlayType);
+                        // Only the trailing old type name is swapped. Any other occurrence in the
+                        // file name is kept.
+                        string theFileName = outputFileName.Substring(0, outputFileName.Length - keyVal.Value.Length) + strOverlayType;
                         string folder = System.IO.Path.GetDirectoryName(m_outputFile);
                         // GetDirectoryName drops the trailing separator, so one is added back
                         // before the file name is appended.
@@ -1167,11 +1167,11 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             }
             if (System.Windows.Forms.DialogResult.OK == saveFileDlg.ShowDialog())
             {
-                // Set before the name check, because the save dialog has already asked about
-                // overwriting an existing file. FinishButton_Click then skips its own prompt.
-                m_fileExistValidated = true; // we have validated file exist
                 if (OverlayUtils.ValidateOutputFileName(saveFileDlg.FileName, true))
                 {
+                    // Set only for an accepted name, because the save dialog has already asked about
+                    // overwriting an existing file. FinishButton_Click then skips its own prompt.
+                    m_fileExistValidated = true; // we have validated file exist
 
                     // save the output file name string to Edit
                     OutputFileTextBox.Text = saveFileDlg.FileName;
