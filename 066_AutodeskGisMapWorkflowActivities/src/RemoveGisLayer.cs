@@ -146,14 +146,16 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         /// <param name="executionContext"></param>
         protected override void SubExecute(ActivityExecutionContext executionContext)
         {
-            // Inside a replicator, the first item of its InitialChildData overrides LayerName; a
+            // Inside a replicator, the running child's own data item overrides LayerName; a
             // non-string item sets it to null.
             if (this.Parent is ReplicatorActivity)
             {
                 ReplicatorActivity replicator = this.Parent as ReplicatorActivity;
                 if (replicator.InitialChildData.Count > 0)
                 {
-                    LayerName = replicator.InitialChildData[0] as string;
+                    int index = replicator.ExecutionType == ExecutionType.Parallel ? new List<Activity>(replicator.DynamicActivities).IndexOf(this) : replicator.CurrentIndex;
+                    if (index >= 0 && index < replicator.CurrentChildData.Count)
+                        LayerName = replicator.CurrentChildData[index] as string;
                 }
             }
 

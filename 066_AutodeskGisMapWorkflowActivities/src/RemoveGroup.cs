@@ -72,7 +72,10 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 replicatorActivity = Parent as ReplicatorActivity;
                 if (replicatorActivity.InitialChildData.Count > 0)
                 {
-                    Group = replicatorActivity.InitialChildData[0] as string;
+                    // The item matching the running child instance is read.
+                    int index = replicatorActivity.ExecutionType == ExecutionType.Parallel ? new List<Activity>(replicatorActivity.DynamicActivities).IndexOf(this) : replicatorActivity.CurrentIndex;
+                    if (index >= 0 && index < replicatorActivity.CurrentChildData.Count)
+                        Group = replicatorActivity.CurrentChildData[index] as string;
                 }
             }
 

@@ -66,7 +66,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         }
 
         /// <summary>
-        /// Inside a ReplicatorActivity, the first InitialChildData item overrides Map before the
+        /// Inside a ReplicatorActivity, the running child's own data item overrides Map before the
         /// check below. A non-string item makes Map null and fails that check.
         /// </summary>
         protected override void SubExecute(ActivityExecutionContext executionContext)
@@ -79,8 +79,10 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 replicatorActivity = Parent as ReplicatorActivity;
                 if (replicatorActivity.InitialChildData.Count > 0)
                 {
-                    // Index 0 is read whichever child instance is running.
-                    Map = replicatorActivity.InitialChildData[0] as string;
+                    // The item matching the running child instance is read.
+                    int index = replicatorActivity.ExecutionType == ExecutionType.Parallel ? new System.Collections.Generic.List<Activity>(replicatorActivity.DynamicActivities).IndexOf(this) : replicatorActivity.CurrentIndex;
+                    if (index >= 0 && index < replicatorActivity.CurrentChildData.Count)
+                        Map = replicatorActivity.CurrentChildData[index] as string;
                 }
             }
 
