@@ -157,7 +157,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             this.asyncCommandActivity.UseSendCommand = true;
             // This local hides the field of the same name; the field is set only by the open/new
             // condition.
-            string globalCommandName = ExecQuadatorCommandHelper.GetGlobalCommandName(this.Command);
+            string globalCommandName = ExecQuadatorCommandHelper.GetGlobalCommandName(this.Command).ToUpper();
 
             // when command name is "QUIT", "CLOSE" or "EXIT"
             if (specialCommands.Contains(globalCommandName))
