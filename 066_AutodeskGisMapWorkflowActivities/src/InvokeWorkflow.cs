@@ -322,7 +322,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         {
             // A name that expands to empty is rejected before the existence check, so the user
             // gets the specific empty-name message.
-            string filename = Environment.ExpandEnvironmentVariables(FileName);
+            string filename = Environment.ExpandEnvironmentVariables(FileName ?? string.Empty);
 
             // check if it's an empty filename
             if (String.IsNullOrEmpty(filename))

@@ -80,7 +80,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         /// </summary>
         public override void Execute()
         {
-            string fileName = Environment.ExpandEnvironmentVariables(activity.FileName);
+            string fileName = Environment.ExpandEnvironmentVariables(activity.FileName ?? string.Empty);
             if (string.IsNullOrEmpty(fileName))
             {
                 throw new ApplicationException(LocalizedStrings.GetString("SDFSourceNotSet"));

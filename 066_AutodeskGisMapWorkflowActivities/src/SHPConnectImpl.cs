@@ -89,7 +89,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         /// </summary>
         public override void Execute()
         {
-            string filePath = Environment.ExpandEnvironmentVariables(activity.FileName);
+            string filePath = Environment.ExpandEnvironmentVariables(activity.FileName ?? string.Empty);
             if (string.IsNullOrEmpty(filePath))
             {
                 throw new ApplicationException(LocalizedStrings.GetString("SourceFileAndFolderNameEmpty"));
