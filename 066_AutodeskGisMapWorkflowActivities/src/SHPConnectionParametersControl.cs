@@ -171,10 +171,10 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 {
                     FileInfo fi = new FileInfo(fileName);
 
-                    // Equality rather than a flag test: a folder with any extra attribute, such as
-                    // ReadOnly or Hidden, is treated as a file. A missing path is also treated as
-                    // a file, which then fails the File.Exists check.
-                    if (fi.Attributes == FileAttributes.Directory)
+                    // A flag test, so a folder with any extra attribute, such as ReadOnly or
+                    // Hidden, is still treated as a folder. A missing path (attributes -1) is
+                    // treated as a file, which then fails the File.Exists check.
+                    if ((int)fi.Attributes != -1 && (fi.Attributes & FileAttributes.Directory) == FileAttributes.Directory)
                     {
                         if (!Directory.Exists(fileName))
                         {
