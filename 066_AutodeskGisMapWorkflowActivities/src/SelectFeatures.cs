@@ -297,6 +297,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             // The count argument is 0 here, whereas the by-location path passes the number of
             // matches.
             SelectedFeatures.AddFeatures(layerBase, featsReader, 0);
+            featsReader.Close();
             SetImpliedSelection();
         }
 
@@ -363,11 +364,11 @@ namespace Autodesk.Gis.Map.Workflow.Activities
 
             // Query the source layers based on the location of the feature in the target layer.
             MgFeatureQueryOptions sfeaturesQuery = new MgFeatureQueryOptions();
-            // if mode is contains, query using the contains operation
+            // if mode is contains, query for source features lying within the target extents
             int mode = (int)MgFeatureSpatialOperations.Intersects;
             if (SelectMode == SelectModeEnum.Contains)
             {
-                mode = (int)MgFeatureSpatialOperations.Contains;
+                mode = (int)MgFeatureSpatialOperations.Within;
             }
 
             // The filter uses only the target layer's bounding rectangle. It is a coarse
@@ -437,6 +438,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                     // The count passed here is the number of matches. With no matches the
                     // selection is created empty but is still assigned.
                     SelectedFeatures.AddFeatures(sourceLayerBase, featureReader, selectFeatures.Count);
+                    featureReader.Close();
                     SetImpliedSelection();
                 }
             }
@@ -676,9 +678,9 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                         
                         break;
 
-                    // The prompt type needs no layer input. The required properties are left as
-                    // they were.
+                    // The prompt type needs no layer input. The required properties are cleared.
                     case SelectTypeEnum.SelectByPrompt:
+                        this.validationInfo.RequiredProperties.Clear();
                         break;
                 }
 
