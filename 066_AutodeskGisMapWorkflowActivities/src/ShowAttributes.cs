@@ -313,7 +313,6 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                         item.Items.Add(new ActivityValidationItem("Id", typeof(string), LocalizedStrings.GetString("ConnectionIdNotSet")));
                         item.Items.Add(new ActivityValidationItem("FeatureClass", typeof(string), LocalizedStrings.GetString("FeatureClassPropertyNotSet")));
                         validationInfo.RequiredProperties.Add(item);
-                        validationInfo.RequiredProperties.Add(item);
 
                         break;
                 }
