@@ -112,10 +112,15 @@ namespace Autodesk.Gis.Map.Workflow.Activities
 
             // Clone the DynamicProperties
             tempDynamicProperties = new WorkflowParameterBindingCollection(this.activity);
-            // The bindings are added to the new collection as they are, not copied one by one.
+            // Each binding is copied one by one, so edits stay in the new collection.
             foreach (WorkflowParameterBinding binding in this.activity.DynamicProperties)
             {
-                tempDynamicProperties.Add(binding);
+                WorkflowParameterBinding copy = new WorkflowParameterBinding(binding.ParameterName);
+                if (binding.IsBindingSet(WorkflowParameterBinding.ValueProperty))
+                    copy.SetBinding(WorkflowParameterBinding.ValueProperty, binding.GetBinding(WorkflowParameterBinding.ValueProperty));
+                else
+                    copy.Value = binding.Value;
+                tempDynamicProperties.Add(copy);
             }
 
             // Layer and DynamicProperties are edited by this panel, so the host is told to leave
@@ -283,6 +288,10 @@ namespace Autodesk.Gis.Map.Workflow.Activities
 
         public void SetHost(MapInputEditor inputEditor)
         {
+            if (parentWindow != null)
+            {
+                parentWindow.KeyDown -= parentWindow_KeyDown;
+            }
             parentWindow = inputEditor;
             // The handler goes on the host window, so Alt+I, Alt+N and Alt+Y toggle the point,
             // line and polygon sections while focus is anywhere in the dialog.
@@ -796,9 +805,8 @@ namespace Autodesk.Gis.Map.Workflow.Activities
 			if (combo != null)
 			{
 				// A double never turns into an empty string, so this handler always stores a
-				// value, 0 included; the text follows the current culture, while loading parses
-				// with InvariantInfo.
-				string strValue = combo.LineWeight.ToString();
+				// value, 0 included; the text uses InvariantInfo, as loading does.
+				string strValue = combo.LineWeight.ToString(NumberFormatInfo.InvariantInfo);
 
 				if (string.IsNullOrEmpty(strValue))
 				{
@@ -848,8 +856,8 @@ namespace Autodesk.Gis.Map.Workflow.Activities
 			if (slider != null)
 			{
 				// Transparency is always stored, and never removed, once the slider changes; the
-				// text follows the current culture.
-				string strValue = slider.Transparency.ToString();
+				// text uses InvariantInfo, as loading does.
+				string strValue = slider.Transparency.ToString(NumberFormatInfo.InvariantInfo);
 
 				SetDynamicProperty(slider.Tag.ToString(), strValue);
 			}
