@@ -105,7 +105,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 string productKeyName = HostApplicationServices.Current.RegistryProductRootKey;
 
                 productKeyName = productKeyName + @"\Applications\AcMapWorkflow";
-                RegistryKey key = Registry.CurrentUser.OpenSubKey(productKeyName);
+                using (RegistryKey key = Registry.CurrentUser.OpenSubKey(productKeyName))
 
                 if (key != null)
                 {
@@ -135,7 +135,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 string productKeyName = HostApplicationServices.Current.RegistryProductRootKey;
 
                 productKeyName = productKeyName + @"\Applications\AcMapWorkflow";
-                RegistryKey key = Registry.CurrentUser.CreateSubKey(productKeyName);
+                using (RegistryKey key = Registry.CurrentUser.CreateSubKey(productKeyName))
                 if (key != null)
                 {
                     key.SetValue(valueName, value);
@@ -156,7 +156,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             {
                 string productKeyName = HostApplicationServices.Current.RegistryProductRootKey;
                 productKeyName = productKeyName + @"\Applications\AcMapWorkflow";
-                RegistryKey key = Registry.CurrentUser.OpenSubKey(productKeyName, true);
+                using (RegistryKey key = Registry.CurrentUser.OpenSubKey(productKeyName, true))
 
                 if ((key != null) && (key.GetValue(valueName) != null))
                 {
