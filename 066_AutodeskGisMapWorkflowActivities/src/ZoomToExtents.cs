@@ -252,6 +252,8 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                         
                         // Geometry is read from the property the layer names, so every feature on
                         // one layer is read through the same geometry property.
+                        try
+                        {
                         string geomName = layer.GetFeatureGeometryName();
 
                         while (fr.ReadNext())
@@ -269,10 +271,15 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                             maxX = (bbox.UpperRightCoordinate.X > maxX) ? bbox.UpperRightCoordinate.X : maxX;
                             maxY = (bbox.UpperRightCoordinate.Y > maxY) ? bbox.UpperRightCoordinate.Y : maxY;
                         }
+                        }
+                        finally
+                        {
+                            fr.Close();
+                        }
                     }
-                    // With an empty selection this envelope is built from the untouched seeds; the
-                    // IsNull check below decides whether it is zoomed to.
-                    extents = new MgEnvelope(minX, minY, maxX, maxY);
+                    // With an empty selection the envelope is left null-flagged, so the IsNull
+                    // check below skips the zoom.
+                    extents = (agfRW == null) ? new MgEnvelope() : new MgEnvelope(minX, minY, maxX, maxY);
                     break;
                 case ExtentTargets.Extent:
                     if (Extent == null)
