@@ -634,7 +634,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 // its own value later.
                 optionalDataEditor.LengthToleranceTextBox.Text = unitLength.ToString();
 
-                currentSliverUnitType = (AreaUnitType)optionalDataEditor.OrdinateUnitComboBox.SelectedIndex;
+                currentSliverUnitType = (AreaUnitType)optionalDataEditor.SilverUnitComboBox.SelectedIndex;
                 optionalDataEditor.FloorToleranceTextBox.Text = Activities.GeoProcessingActivities.OverlayUtils.UnitConversion(floor, sliverUnitType, currentSliverUnitType, sourceFeatureSource).ToString();
                 optionalDataEditor.CeilingToleranceTextBox.Text = Activities.GeoProcessingActivities.OverlayUtils.UnitConversion(ceiling, sliverUnitType, currentSliverUnitType, sourceFeatureSource).ToString();
             }
@@ -889,14 +889,14 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 editor.GeomFilter = Activities.GeoProcessingActivities.OverlayUtils.GenerateGeomFilter(m_sourceGeomType);
             }
 
-            // The overlay layer editor is pointed at the source feature class and feature source
+            // The overlay layer editor is pointed at the overlay feature class and feature source
             // properties. The overlay class editor is pointed at the overlay ones and also enables
             // its feature source box.
             if (PropName.Equals(overlayLayerName))
             {                
                 editor.LayerPropertyName = overlayLayerName;
-                editor.FeatureClassPropertyName = sourceFeatureClassName;
-                editor.FeatureSourcePropertyName = sourceFeatureSourceName;
+                editor.FeatureClassPropertyName = overlayFeatureClassName;
+                editor.FeatureSourcePropertyName = overlayFeatureSourceName;
             }
             else
             {
@@ -1019,10 +1019,11 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             }
             else if (FeatureClasses.IsChecked.Value)
             {
-                // In feature-class mode the button depends on the source class and the overlay
-                // feature source. The overlay class editor is not checked.
+                // In feature-class mode the button depends on the source class, the overlay
+                // feature source and the overlay class.
                 if (sourceFeatureClassEditor.PropertyValue != null && !(sourceFeatureClassEditor.PropertyValue is ActivityBind)
-                    && overlayFeatureSourceEditor.PropertyValue != null && !(overlayFeatureSourceEditor.PropertyValue is ActivityBind))
+                    && overlayFeatureSourceEditor.PropertyValue != null && !(overlayFeatureSourceEditor.PropertyValue is ActivityBind)
+                    && overlayFeatureClassEditor.PropertyValue != null && !(overlayFeatureClassEditor.PropertyValue is ActivityBind))
                 {
                     optionalDataEditor.suggestButton.IsEnabled = true;
                 }
