@@ -404,7 +404,8 @@ namespace Autodesk.Gis.Map.Workflow.Designer
                 }
                 catch (Exception ex)
                 {
-                    System.Diagnostics.Debugger.Break();
+                    if (System.Diagnostics.Debugger.IsAttached)
+                        System.Diagnostics.Debugger.Break();
                     System.Diagnostics.Trace.WriteLine("Designer.SaveWorkflow: " + ex.Message);
 
                     // Restores the previous file name so that a failed save does not leave the
@@ -802,6 +803,8 @@ namespace Autodesk.Gis.Map.Workflow.Designer
                 this.designSurface.Dispose();
                 this.designSurface = null;
             }
+
+            this.mRootDesigner = null;
 
             if (null != this.workflowView)
             {
