@@ -264,14 +264,14 @@ namespace Autodesk.Gis.Map.Workflow.Designer
                             isActivityCountAndMapSequenceCount1 = false;
                             break;
                         }
-                        if (isActivityCountAndMapSequenceCount1)
+                        if (isActivityCountAndMapSequenceCount1 && activity is MapSequence)
                         {
-                            // The variable ends up holding the last selected item cast to
-                            // MapSequence, which is null when that item is not a MapSequence.
+                            // The variable ends up holding the last selected MapSequence, or null
+                            // when no MapSequence is selected.
                             selectedActivity = activity as MapSequence;
                         }
                     }
-                    if (isActivityCountAndMapSequenceCount1)
+                    if (isActivityCountAndMapSequenceCount1 && selectedActivity != null)
                     {
                         // If selected more than 1 activities, but one of them is mapSequence, use 
                         // activity menu
