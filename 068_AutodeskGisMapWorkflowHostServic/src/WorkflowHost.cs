@@ -711,6 +711,7 @@ namespace Autodesk.Gis.Map.Workflow.HostService
                 // The toolbar is disabled around the run so that file and edit commands cannot
                 // change the designer while the runtime executes it.
                 disableToolbar();
+                UnregisterAllHandlers();
                 RegisterAllHandlers();
                 _runtimeService.RunWorkflow(markupFileName, parameters, false);
                 enableToolbar();
