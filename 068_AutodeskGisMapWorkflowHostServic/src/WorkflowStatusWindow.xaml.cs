@@ -74,7 +74,7 @@ namespace Autodesk.Gis.Map.Workflow.HostService
         private void GridViewColumnHeaderClickedHandler(object sender, RoutedEventArgs e)
         {
             GridViewColumnHeader headerClicked = e.OriginalSource as GridViewColumnHeader;
-            if (headerClicked != null)
+            if (headerClicked != null && headerClicked.Column != null)
             {
                 if (_lastHeaderClicked != null)
                 {
@@ -144,9 +144,9 @@ namespace Autodesk.Gis.Map.Workflow.HostService
         private void saveWorkflowButtonClicked(object sender, RoutedEventArgs e)
         {
             SaveFileDialog saveDialog = new SaveFileDialog();
-            // CheckFileExists means the dialog only accepts a file that already exists, so a new
-            // log file cannot be created here.
-            saveDialog.CheckFileExists = true;
+            // CheckFileExists is off so the dialog also accepts a file that does not exist yet,
+            // letting a new log file be created here.
+            saveDialog.CheckFileExists = false;
             saveDialog.DefaultExt = "*.xml";
             saveDialog.Filter = LocalizedStrings.GetString("WorkflowLogFilter");
             saveDialog.AddExtension = true;
