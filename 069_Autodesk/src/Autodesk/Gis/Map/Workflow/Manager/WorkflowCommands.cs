@@ -753,9 +753,11 @@ namespace Autodesk.Gis.Map.Workflow.Manager
                     // Add the activity that loads the overlay result as a layer
                     m_overlay.AddOverlayLayerActivity(workflow);
 
-                    // GetTempFileName creates an empty .tmp file; adding ".xoml" makes a second
-                    // name, so the empty .tmp file stays on disk.
-                    string workflowFile = Path.GetTempFileName() + ".xoml";
+                    // GetTempFileName creates an empty .tmp file, which is deleted again; adding
+                    // ".xoml" makes a second name.
+                    string tempFile = Path.GetTempFileName();
+                    File.Delete(tempFile);
+                    string workflowFile = tempFile + ".xoml";
                     // Remove empty file created by GetTempFileName
                     if (File.Exists(workflowFile))
                     {

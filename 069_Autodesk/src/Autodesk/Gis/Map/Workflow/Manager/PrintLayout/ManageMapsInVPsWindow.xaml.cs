@@ -99,7 +99,9 @@ namespace Autodesk.Gis.Map.Workflow.Manager.PrintLayout
         /// <param name="e"></param>
         private void okButton_Click(object sender, RoutedEventArgs e)
         {
-            // SelectedItem is null when the drawing has no maps, so this line throws in that case.
+            // SelectedItem is null when the drawing has no maps, so nothing is done in that case.
+            if (mapsList.SelectedItem == null)
+                return;
             String mapName = mapsList.SelectedItem.ToString();
             if (associateMap.IsChecked == true)
             {
@@ -144,7 +146,9 @@ namespace Autodesk.Gis.Map.Workflow.Manager.PrintLayout
             mainWorkflow.Activities.Add(mainActivity);
 
             // serialize the workflow and pass to AutoCAD part
-            workflowFile = Path.GetTempFileName() + ".xoml";
+            String tempFile = Path.GetTempFileName();
+            File.Delete(tempFile);
+            workflowFile = tempFile + ".xoml";
             if( File.Exists(workflowFile))
             {
                 File.Delete(workflowFile);
