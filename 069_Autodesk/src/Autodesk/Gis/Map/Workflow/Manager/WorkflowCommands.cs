@@ -802,6 +802,7 @@ namespace Autodesk.Gis.Map.Workflow.Manager
                                         taskDialog.AllowDialogCancellation = true;
                                         taskDialog.Show();
                                     }
+                                    featureReader.Close();
                                 }
                             }
                         }
@@ -871,6 +872,10 @@ namespace Autodesk.Gis.Map.Workflow.Manager
                             string testName = fileNameOnly + ".RunResult.log";
                             string testPath = Path.GetDirectoryName(workflowFile) + "\\" + testName;
 
+                            if (logStream != null)
+                            {
+                                FlushLogAndUnregisterHandlers();
+                            }
                             logStream = new FileStream(testPath, FileMode.Create);
                             traceListener = new TextWriterTraceListener(logStream, "WorkflowListener");
                             traceListener.TraceOutputOptions = TraceOptions.Callstack;
@@ -882,14 +887,22 @@ namespace Autodesk.Gis.Map.Workflow.Manager
 
                             
                             MapWorkflowRuntimeService runtimeService = MapWorkflowRuntimeService.GetInstance();
-                            // These logging handlers are added on each batch run and removed only
-                            // when the running count reaches zero, so the log closes after the
-                            // last workflow ends.
+                            // These logging handlers are added on each batch run and removed when
+                            // the running count reaches zero or a new batch log starts, so the log
+                            // closes after the last workflow ends.
                             runtimeService.WorkflowCompleted += new EventHandler<WorkflowCompletedEventArgs>(WorkflowCompletedHandlerForLogging);
                             runtimeService.WorkflowTerminated += new EventHandler<WorkflowTerminatedEventArgs>(WorkflowTerminatedHandlerForlogging);
                             runtimeService.WorkflowAborted += new EventHandler<WorkflowEventArgs>(WorkflowAbortedHandlerForLogging);
 
-                            RunLoadedWorkflow();
+                            try
+                            {
+                                RunLoadedWorkflow();
+                            }
+                            catch
+                            {
+                                FlushLogAndUnregisterHandlers();
+                                throw;
+                            }
                         }
                     }
                 }
