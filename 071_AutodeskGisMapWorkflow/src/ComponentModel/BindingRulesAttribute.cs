@@ -108,8 +108,8 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
             {
                 foreach ( Object var in (IEnumerable)propertyValue )
                 {
-                    // A null element would throw here, because GetType is called on each element.
-                    if ( var.GetType() == this._type || var.GetType().IsSubclassOf(this._type) )
+                    // A null element is skipped, because GetType is called on each element.
+                    if ( var != null && ( var.GetType() == this._type || var.GetType().IsSubclassOf(this._type) ) )
                     {
                         return true ;
                     }
