@@ -760,6 +760,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
             /// Draw title text
             string title = trimStringWithOmit(mapSequence != null ? mapSequence.DisplayName : "", graphics, boldTextFont, MaxTextWidth);
             graphics.DrawString(title, boldTextFont, Brushes.Black, TitleRect);
+            boldTextFont.Dispose();
 
             /// Draw title icon
             Image image = ImageResourceHelper.GetDrawingImage(mapSequence.GetType());
@@ -871,11 +872,13 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
                 Image displayImage = mapSequence.DisplayImage;
                 if (displayImage != null)
                 {
-                    // The image adds its height capped at MaxImageHeight plus a margin. A 50 px
-                    // tall image on 3 parameters gives 65 + 30 + 5 = 100. This must agree with
-                    // DrawDisplayImage, which draws at the same capped height below the text.
+                    // The image goes below a text area of at least MinTextAreaHeight, as DrawText
+                    // returns it, and adds its height capped at MaxImageHeight plus a margin. A 50 px
+                    // tall image on 3 parameters gives 65 + 30 + 5 = 100, on none 52 + 30 + 5 = 87.
+                    // This must agree with DrawDisplayImage, which draws at the same capped height
+                    // below the text.
                     int imageHeight = Math.Min(displayImage.Height, MaxImageHeight);
-                    height = height + imageHeight + FrameMargin;
+                    height = 2 * FrameMargin + TitleTextHeight + Math.Max(TextHeight * paramCount, MinTextAreaHeight) + imageHeight + FrameMargin;
                 }
                 return height;
             }
@@ -1001,12 +1004,16 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
                         {
                             Assembly myAssembly = Assembly.GetAssembly(typeof(DefaultMapActivityDesigner));
                             string iconPath = "Autodesk.Gis.Map.Workflow.Services.Resources.Designer_bind_parameter_14x14.png";
-                            Stream iconStream = myAssembly.GetManifestResourceStream(iconPath);
-                            if (iconStream != null)
+                            using (Stream iconStream = myAssembly.GetManifestResourceStream(iconPath))
                             {
-                                Bitmap iconImage = new Bitmap(iconStream);
-                                graphics.DrawImage(iconImage, binderIconRect.X, binderIconRect.Y, 
-                                    binderIconRect.Width, binderIconRect.Height);
+                                if (iconStream != null)
+                                {
+                                    using (Bitmap iconImage = new Bitmap(iconStream))
+                                    {
+                                        graphics.DrawImage(iconImage, binderIconRect.X, binderIconRect.Y, 
+                                            binderIconRect.Width, binderIconRect.Height);
+                                    }
+                                }
                             }
                         }
                     }
@@ -1019,6 +1026,9 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
                 // MinTextAreaHeight (26).
                 textRect.Height = Math.Max(displayInfos.Count * TextHeight, MinTextAreaHeight);
             }
+            annotationBrush.Dispose();
+            paramNameFont.Dispose();
+            boldTextFont.Dispose();
             return textRect;
         }
 
@@ -1066,6 +1076,8 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
 
             /// Draw rect border
             outputGraphics.DrawPath(Pens.Gray, path);
+            brush.Dispose();
+            path.Dispose();
 
             /// return the drawing rect path
             return frameRect;
@@ -1094,10 +1106,13 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
             }
 
             /// Draw rectangle
+            fill.Dispose();
             fill = new SolidBrush(GlyphBackgroundColor);
             // The strip ends with a gray border and a solid fill in the glyph background color.
             DrawRectanglePath(shadowRect, outputGraphics, Color.Gray);
             FillRectanglePath(shadowRect, outputGraphics, GlyphBackgroundColor);
+            fill.Dispose();
+            pen.Dispose();
 
             /// Return the shadow rect path
             return shadowRect;
@@ -1119,6 +1134,8 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
            
             Pen pen = new Pen(color);
             outputGraphics.DrawPath(pen, path);
+            pen.Dispose();
+            path.Dispose();
 
             return rect;
         }
@@ -1136,6 +1153,8 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
 
             Brush brush = new SolidBrush(color);
             outputGraphics.FillPath(brush, path);
+            brush.Dispose();
+            path.Dispose();
 
             return rect;
         }
