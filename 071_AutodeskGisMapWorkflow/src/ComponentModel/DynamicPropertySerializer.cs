@@ -80,8 +80,8 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
     /// <returns></returns>
         protected override string SerializeToString(WorkflowMarkupSerializationManager serializationManager, object value)
     {
-      // Output is "name:value" pairs joined by commas, for example "A:1,B:2". A name or value that
-      // contains a comma cannot be read back correctly.
+      // Output is "name:value" pairs joined by commas, for example "A:1,B:2". A name that contains
+      // a comma, or a value whose text after a comma holds a colon, cannot be read back correctly.
       WorkflowParameterBindingCollection parameterBindings = (WorkflowParameterBindingCollection)value;
       
       StringBuilder writeBinds = new StringBuilder();
@@ -118,6 +118,14 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
         for (var i = 0; i < m.Length;i++ )
         {
           string[] pv = m[i].Split(':');
+
+          // A piece without a colon is the rest of the previous value, which contained a comma.
+          if (pv.Length == 1)
+          {
+            if (parameterBindings.Count > 0)
+              parameterBindings[parameterBindings.Count - 1].Value += "," + m[i];
+            continue;
+          }
 
           // With more than one colon, only the first colon splits the pair. For example
           // "File:c:\x.dwg" gives the name "File" and the value "c:\x.dwg".
