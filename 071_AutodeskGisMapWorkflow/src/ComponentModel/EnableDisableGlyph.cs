@@ -59,7 +59,8 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
             // this change lets the designer host record the edit.
             ActivityHelper.RaiseComponentChanged(serviceProvider, activity, "Enabled", !this.activity.Enabled, this.activity.Enabled);
 
-            (designer as DefaultMapActivityDesigner).ActivityStatus = ActivityExecutionStatus.Initialized;
+            if (mapDesigner != null)
+                mapDesigner.ActivityStatus = ActivityExecutionStatus.Initialized;
         }
     }
 }
