@@ -652,6 +652,10 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
                 animate.AccelerationRatio = 0.7;
                 animate.AutoReverse = true;
                 animate.Completed += new EventHandler(animate_Completed);
+                if (waitHandle != null)
+                {
+                    waitHandle.Close();
+                }
                 waitHandle = new AutoResetEvent(true);
                 selectedItem.BeginAnimation(WidthProperty, animate);
 
