@@ -219,7 +219,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
             {
                 IInputEditor editor = this.parentActivity.GetInputEditor();
                 editor.GetInputControl().UpdateLayout();
-                if (Double.IsNaN(editor.GetInputControl().ActualWidth))
+                if (Double.IsNaN(editor.GetInputControl().Width))
                     editor.GetInputControl().Width = this.ActualWidth;
 
                 this.AddActivityInputEditor(editor);
@@ -1297,12 +1297,12 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
             try
             {
                 // CommitPropertyChanges also runs from the Closed handler once DialogResult is
-                // true, so with pending changes the commit pass runs twice: each accepted change
-                // is applied, recorded and raised for undo a second time, and vetoes are shown
-                // again.
+                // true, so the pending changes are cleared here after the commit and the Closed
+                // handler finds nothing left to apply.
                 close = this.CommitPropertyChanges();
                 if (close)
                 {
+                    this.ClearPropertyValues();
                     this.DialogResult = true;
                 }
             }
