@@ -408,11 +408,17 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
                                        new List<Activity>(new Activity[] { mapSeq }).AsReadOnly(),
                                        displayName);
 
-                    // Scrolls to the last contained designer, which is the new one only when it
-                    // was appended at the end.
+                    // Scrolls to the contained designer of the newly inserted activity.
                     if (parentDesigner.ContainedDesigners.Count > designerCount && parentDesigner.ContainedDesigners.Count > 0)
                     {
-                        parentDesigner.ContainedDesigners[parentDesigner.ContainedDesigners.Count - 1].EnsureVisible();
+                        foreach (ActivityDesigner containedDesigner in parentDesigner.ContainedDesigners)
+                        {
+                            if (containedDesigner.Activity == mapSeq)
+                            {
+                                containedDesigner.EnsureVisible();
+                                break;
+                            }
+                        }
                     }
                     RefreshDesigner();
                 }
