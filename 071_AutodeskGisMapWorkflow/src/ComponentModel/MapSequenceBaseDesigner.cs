@@ -91,7 +91,9 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
                 
             }
             Image i = ImageResourceHelper.GetDrawingImage(System.Reflection.Assembly.GetAssembly(this.GetType()), this.GetImageResourceName());
-            graphics.DrawImage(i, boundsToUse, new Rectangle(System.Drawing.Point.Empty, i.Size), GraphicsUnit.Pixel);
+            graphics.DrawImage(i, boundsToUse, 0, 0, i.Width, i.Height, GraphicsUnit.Pixel, imAttrs);
+            if (imAttrs != null)
+                imAttrs.Dispose();
         }
         /// <summary>
         /// Returns null for any designer that is not a DefaultMapActivityDesigner, so callers must
