@@ -295,6 +295,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
 
             // reset the transform
             graphics.Transform = transform;
+            transform.Dispose();
         }
 
         /// <summary>
