@@ -63,7 +63,8 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
             // because the change is a plain boolean toggle.
             ActivityHelper.RaiseComponentChanged(serviceProvider, activity, "PromptAtRuntime", !sequence.PromptAtRuntime, sequence.PromptAtRuntime);
 
-            (designer as DefaultMapActivityDesigner).ActivityStatus = ActivityExecutionStatus.Initialized;
+            if (mapDesigner != null)
+                mapDesigner.ActivityStatus = ActivityExecutionStatus.Initialized;
         }
     }
 }
