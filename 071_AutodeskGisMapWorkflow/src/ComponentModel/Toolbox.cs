@@ -24,10 +24,16 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
         public Toolbox(string toolboxFilePath)
         {
             // This constructor opens the file for read only and closes the stream itself once
-            // addToolboxItems returns.
+            // addToolboxItems returns or throws.
             Stream s = new FileStream(toolboxFilePath, FileMode.Open, FileAccess.Read);
-            addToolboxItems(s);
-            s.Close();
+            try
+            {
+                addToolboxItems(s);
+            }
+            finally
+            {
+                s.Close();
+            }
 
         }
         /// <summary>
