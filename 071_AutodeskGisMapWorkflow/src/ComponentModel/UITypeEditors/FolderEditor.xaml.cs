@@ -134,7 +134,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel.UITypeEditors
             // maintain the result folder
             if (!string.IsNullOrEmpty(theOldPath) && !string.IsNullOrEmpty(theNewPath) && theOldPath != theNewPath)
             {
-                if (Directory.Exists(theNewPath) && !string.IsNullOrEmpty(theNewPath) 
+                if (!string.IsNullOrEmpty(theNewPath) 
                     && !Directory.Exists(theNewPath))
                 {
                     System.Windows.Forms.MessageBox.Show(string.Format(LocalizedStrings.GetString("FolderDoesntExistText"), theNewPath),
