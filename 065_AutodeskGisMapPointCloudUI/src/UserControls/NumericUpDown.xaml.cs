@@ -96,10 +96,10 @@ namespace Autodesk.Gis.Map.PointCloud.UI.UserControls
       string text = input;
       if (input.Length > MaxLength)
       {
-        // When a dot falls inside the limit, plain truncation keeps a readable value, e.g.
-        // "1234567.891234" becomes "1234567.8912".
+        // When a dot falls inside the limit and the text has no exponent, plain truncation keeps
+        // a readable value, e.g. "1234567.891234" becomes "1234567.8912".
         int pos = input.IndexOf(Dot);
-        if (pos != -1 && pos < MaxLength)
+        if (pos != -1 && pos < MaxLength && -1 == input.IndexOfAny(new char[] { 'E', 'e' }))
         {
           try
           {

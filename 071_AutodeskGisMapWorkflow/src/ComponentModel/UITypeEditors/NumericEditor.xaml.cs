@@ -98,7 +98,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel.UITypeEditors
         }
 
         /// <summary>
-        /// When a dot falls within the first 12 characters the text is simply cut to 12 characters.
+        /// When a dot falls within the first 12 characters and the text has no exponent, it is simply cut to 12 characters.
         /// Otherwise it is parsed and written in E03 form. Unparsable text becomes "0.000E+000".
         /// </summary>
         private static string FormatText(string input)
@@ -108,7 +108,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel.UITypeEditors
             {
                 int dotPos = input.IndexOf(Dot);
 
-                if ((-1 != dotPos) && (dotPos < MaxLen))
+                if ((-1 != dotPos) && (dotPos < MaxLen) && (-1 == input.IndexOfAny(new char[] { 'E', 'e' })))
                 {
                     try
                     {
@@ -139,7 +139,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel.UITypeEditors
         }
 
         /// <summary>
-        /// Text that cannot be parsed counts as 0. A result below -1 is discarded, so stepping down
+        /// Text that cannot be parsed counts as 0. A decreased result below -1 is discarded, so stepping down
         /// stops at -1.
         /// </summary>
         private void IncreaseNum(bool increase)
@@ -147,7 +147,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel.UITypeEditors
             double temp = 0;
             double.TryParse(this.numberTextBox.Text, out temp);
             temp += (increase) ? 1 : -1;
-            if (temp >= -1)
+            if (temp >= -1 || increase)
             this.numberTextBox.Text = FormatText(temp.ToString());
         }
 
