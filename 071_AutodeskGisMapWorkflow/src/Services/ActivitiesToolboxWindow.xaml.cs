@@ -476,7 +476,8 @@ namespace Autodesk.Gis.Map.Workflow.Services
                                              e.Bounds.Y + 1,
                                              e.Bounds.Width - 2,
                                              e.Bounds.Height - 2);
-        g.DrawRectangle(new Pen(System.Drawing.Color.FromArgb(255, 2, 97, 191), 1), borderRect);
+        using (Pen borderPen = new Pen(System.Drawing.Color.FromArgb(255, 2, 97, 191), 1))
+          g.DrawRectangle(borderPen, borderRect);
         LinearGradientBrush gradBrush = new LinearGradientBrush(borderRect,
                                                                 Color.FromArgb(255, 195, 220, 224),
                                                                 Color.FromArgb(255, 174, 209, 241),
@@ -491,7 +492,8 @@ namespace Autodesk.Gis.Map.Workflow.Services
                                              e.Bounds.Y + 1,
                                              e.Bounds.Width - 2,
                                              e.Bounds.Height - 2);
-        g.DrawRectangle(new Pen(System.Drawing.Color.FromArgb(255, 2, 97, 191), 1), borderRect);
+        using (Pen borderPen = new Pen(System.Drawing.Color.FromArgb(255, 2, 97, 191), 1))
+          g.DrawRectangle(borderPen, borderRect);
         LinearGradientBrush gradBrush = new LinearGradientBrush(borderRect,
                                                           Color.FromArgb(255, 208, 235, 250),
                                                           Color.FromArgb(255, 199, 232, 247),
