@@ -74,9 +74,9 @@ namespace Autodesk.Gis.Map.Workflow.Services
 
         public static int ConvertDIPixelsToPixels(double pixels)
         {
-            // The cast applies before multiplying, so the fraction is dropped first; at 144 DPI,
-            // 20.9 gives 20 * 144 / 96 = 30.
-            return (int)pixels * ActivityHelper.DPI / 96;
+            // The cast applies after scaling, so the fraction is dropped last; at 144 DPI,
+            // 20.9 gives 20.9 * 144 / 96 = 31.35, truncated to 31.
+            return (int)(pixels * ActivityHelper.DPI / 96);
         }
         /// <summary>
         /// Substring match without regard to case against the localized names, so any type name
