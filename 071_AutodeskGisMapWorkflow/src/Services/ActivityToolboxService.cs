@@ -143,7 +143,7 @@ namespace Autodesk.Gis.Map.Workflow.Services
             get
             {
                 // The getter always returns this fixed name.
-                return "WindowsWorkflow";
+                return "WindowWorkflow";
             }
             // Assigned values are discarded, so setting a category has no effect on later reads.
             set
