@@ -87,6 +87,12 @@ namespace Autodesk.Gis.Map.Workflow.Services
                 // Hooked only after Initialize, so text changes made while loading the current
                 // value never reach cb_OnTextChanged or raise OnPropertyValueChanged.
                 EditableTextChangedDescriptor.AddValueChanged(cb, cb_OnTextChanged);
+                this.Loaded += (s, args) =>
+                {
+                    EditableTextChangedDescriptor.RemoveValueChanged(cb, cb_OnTextChanged);
+                    EditableTextChangedDescriptor.AddValueChanged(cb, cb_OnTextChanged);
+                };
+                this.Unloaded += (s, args) => EditableTextChangedDescriptor.RemoveValueChanged(cb, cb_OnTextChanged);
 
             }
             catch (Exception ex)
@@ -253,7 +259,10 @@ namespace Autodesk.Gis.Map.Workflow.Services
                 ReflectionUtils.GetFeatureClass(propValue.ToString(), out featureSource, out schema, out featureClass);
                 this.cbSelectedItem.Content = ReflectionUtils.GetPropertyValueDisplayName(propValue);
             }
+            this.cbSelectedItem.Tag = propValue;
             this.cbSelectedItem.IsSelected = true;
+            if (OnPropertyValueChanged != null)
+                OnPropertyValueChanged(this, new PropertyEventArgs(propInfo, propValue));
         }
 
         private void browseBtn_Click(object sender, RoutedEventArgs e)
@@ -290,8 +299,12 @@ namespace Autodesk.Gis.Map.Workflow.Services
             fd.Title = settings.Title;
             if (System.Windows.Forms.DialogResult.OK == fd.ShowDialog())
             {
+                this.propValue = fd.FileName;
                 this.cbSelectedItem.Content = fd.FileName;
+                this.cbSelectedItem.Tag = propValue;
                 this.cbSelectedItem.IsSelected = true;
+                if (OnPropertyValueChanged != null)
+                    OnPropertyValueChanged(this, new PropertyEventArgs(propInfo, propValue));
             }
         }
 
