@@ -219,7 +219,7 @@ namespace Autodesk.Gis.Map.Workflow.Services
                     {
                         WorkflowMarkupSerializer xomlSerializer = new WorkflowMarkupSerializer();
                         RuleDefinitions ruleDefinitions = xomlSerializer.Deserialize(serializationManager as IDesignerSerializationManager, xmlReader) as RuleDefinitions;
-                        if (null != ruleDefinitions)
+                        if (null != ruleDefinitions && null != ret)
                         {
                             // Rule definitions are attached to the loaded root so that conditions
                             // and rule sets resolve at design time.
