@@ -3,6 +3,7 @@ using System.Drawing.Design;
 using System.Reflection;
 using System.IO;
 using System.Windows.Interop;
+using System.Runtime.InteropServices;
 using System.Drawing;
 using Autodesk.Gis.Map.Workflow.ComponentModel;
 using System.Windows.Controls;
@@ -15,6 +16,21 @@ namespace Autodesk.Gis.Map.Workflow.Services
     /// </summary>
     public class ImageResourceHelper
     {
+        [DllImport("gdi32.dll")]
+        private static extern bool DeleteObject(IntPtr hObject);
+
+        private static System.Windows.Media.Imaging.BitmapSource CreateSource(Bitmap bitmap)
+        {
+            IntPtr hBitmap = bitmap.GetHbitmap();
+            try
+            {
+                return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions());
+            }
+            finally
+            {
+                DeleteObject(hBitmap);
+            }
+        }
         /// <summary>
         /// Returns null when the type has no ToolboxBitmapAttribute.
         /// </summary>
@@ -55,7 +71,7 @@ namespace Autodesk.Gis.Map.Workflow.Services
             Bitmap bitmap = image as Bitmap;
             if (bitmap != null)
             {
-                System.Windows.Media.Imaging.BitmapSource source = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(bitmap.GetHbitmap(), IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions());
+                System.Windows.Media.Imaging.BitmapSource source = CreateSource(bitmap);
                 wpfImage.Source = source;
             }
 
@@ -68,10 +84,11 @@ namespace Autodesk.Gis.Map.Workflow.Services
             Stream stream = assem.GetManifestResourceStream(resName);
             if (stream != null)
             {
-                Bitmap bitmap = new System.Drawing.Bitmap(stream);
+                using (stream)
+                using (Bitmap bitmap = new System.Drawing.Bitmap(stream))
                 if (bitmap != null)
                 {
-                    System.Windows.Media.Imaging.BitmapSource source = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(bitmap.GetHbitmap(), IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions());
+                    System.Windows.Media.Imaging.BitmapSource source = CreateSource(bitmap);
                     wpfImage.Source = source;
                 }
             }
@@ -107,7 +124,7 @@ namespace Autodesk.Gis.Map.Workflow.Services
 
             if (bitmap != null)
             {
-                System.Windows.Media.Imaging.BitmapSource source = System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(bitmap.GetHbitmap(), IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions());
+                System.Windows.Media.Imaging.BitmapSource source = CreateSource(bitmap);
                 wpfImage = new System.Windows.Controls.Image();
                 wpfImage.Source = source;
                 wpfImage.Width = 24;
