@@ -49,8 +49,7 @@ namespace Autodesk.Gis.Map.Workflow.Services
         }
 
         /// <summary>
-        /// Setting a different array clears BrowsableProperties and leaves hiddenProperties
-        /// unchanged.
+        /// Setting a different array stores it and clears BrowsableProperties.
         /// </summary>
         public string[] HiddenProperties
         {
@@ -59,6 +58,7 @@ namespace Autodesk.Gis.Map.Workflow.Services
             {
                 if (value != this.hiddenProperties)
                 {
+                    this.hiddenProperties = value;
                     this.browsableProperties = null;
                 }
             }
@@ -104,9 +104,9 @@ namespace Autodesk.Gis.Map.Workflow.Services
                     if (null == this.wrapper)
                     {
                         // After the first assignment InternalObject already equals value, so the
-                        // next check skips RefreshProperties. A first selection therefore shows an
-                        // empty descriptor list until a different object is selected.
+                        // next check skips RefreshProperties; the descriptor list is built here.
                         this.wrapper = new MapFilteredPropertyGridObjectWrapper(value);
+                        this.RefreshProperties();
                     }
 
                     if (this.wrapper.InternalObject != value)
@@ -243,7 +243,10 @@ namespace Autodesk.Gis.Map.Workflow.Services
                     try
                     {
                         var pd = allPds[current];
-                        this.ShowProperty(pd);
+                        if (null != pd)
+                        {
+                            this.ShowProperty(pd);
+                        }
                     }
                     catch (Exception)
                     {
