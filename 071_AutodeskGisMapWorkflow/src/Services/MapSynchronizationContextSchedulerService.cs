@@ -82,27 +82,36 @@ namespace Autodesk.Gis.Map.Workflow.Services
 
             // Add throws if timerId is already registered. A fired timer stays in the dictionary;
             // only Cancel and OnStopped remove entries.
-            this.timers.Add(timerId, timer);
+            lock (this.timers)
+            {
+                this.timers.Add(timerId, timer);
+            }
         }
 
         protected override void Cancel(Guid timerGuid)
         {
             // The indexer throws KeyNotFoundException for an id that was never scheduled or was
             // already cancelled.
-            this.timers[timerGuid].Dispose();
-            this.timers.Remove(timerGuid);
+            lock (this.timers)
+            {
+                this.timers[timerGuid].Dispose();
+                this.timers.Remove(timerGuid);
+            }
         }
 
         protected override void OnStopped()
         {
             // Each timer is disposed first and the dictionary cleared afterwards, since it cannot
             // be changed while it is being enumerated.
-            foreach (Timer t in this.timers.Values)
+            lock (this.timers)
             {
-                using (t) { }
+                foreach (Timer t in this.timers.Values)
+                {
+                    using (t) { }
+                }
+                
+                this.timers.Clear();
             }
-            
-            this.timers.Clear();
 
             base.OnStopped();
         }
