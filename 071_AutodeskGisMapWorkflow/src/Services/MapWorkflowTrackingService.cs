@@ -180,14 +180,19 @@ namespace Autodesk.Gis.Map.Workflow.Services
             return logFilePath;
         }
 
+        private static string EscapeXml(object value)
+        {
+            return value == null ? null : System.Security.SecurityElement.Escape(value.ToString());
+        }
+
         private string ToXml(ActivityExecutionType activity)
         {
-            // Values are joined in as raw text. The output only stays well-formed if the names and
-            // descriptions hold no XML special characters.
-            string xml = "  <ActivityExecution> <WorkflowFileName>" + activity.WorkflowFileName + "</WorkflowFileName> <Name>" + activity.Name + "</Name> <ID>" + activity.ID + "</ID> <Result>" + activity.Result + "</Result> ";
+            // Text values are escaped before they are joined in, so names and descriptions may
+            // hold XML special characters.
+            string xml = "  <ActivityExecution> <WorkflowFileName>" + EscapeXml(activity.WorkflowFileName) + "</WorkflowFileName> <Name>" + EscapeXml(activity.Name) + "</Name> <ID>" + activity.ID + "</ID> <Result>" + EscapeXml(activity.Result) + "</Result> ";
             if (!String.IsNullOrEmpty(activity.Description))
             {
-                xml += "<Description>" + activity.Description + "</Description> ";
+                xml += "<Description>" + EscapeXml(activity.Description) + "</Description> ";
             }
             xml += "<Duration>" + activity.Duration + "</Duration> </ActivityExecution>";
             return xml;
