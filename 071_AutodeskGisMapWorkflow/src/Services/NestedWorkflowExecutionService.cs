@@ -91,13 +91,22 @@ namespace Autodesk.Gis.Map.Workflow.Services
 				Delegate lastHandler;
 				lastHandler = service.GetLastHandler(workflowCompletedEventName);
 				if (lastHandler != null)
+				{
+					MapWorkflowRuntimeService.GetInstance().WorkflowCompleted -= lastHandler as EventHandler<WorkflowCompletedEventArgs>;
 					MapWorkflowRuntimeService.GetInstance().WorkflowCompleted += lastHandler as EventHandler<WorkflowCompletedEventArgs>;
+				}
 				lastHandler = service.GetLastHandler(workflowTerminatedEventName);
 				if (lastHandler != null)
+				{
+					MapWorkflowRuntimeService.GetInstance().WorkflowTerminated -= lastHandler as EventHandler<WorkflowTerminatedEventArgs>;
 					MapWorkflowRuntimeService.GetInstance().WorkflowTerminated += lastHandler as EventHandler<WorkflowTerminatedEventArgs>;
+				}
 				lastHandler = service.GetLastHandler(workflowAbortedEventName);
 				if (lastHandler != null)
+				{
+					MapWorkflowRuntimeService.GetInstance().WorkflowAborted -= lastHandler as EventHandler<WorkflowEventArgs>;
 					MapWorkflowRuntimeService.GetInstance().WorkflowAborted += lastHandler as EventHandler<WorkflowEventArgs>;
+				}
 			}
 			#endregion
 		}
