@@ -81,14 +81,27 @@ namespace Autodesk.Gis.Map.Workflow.Services
 
         private static int showDialog(TaskDialog taskDialog)
         {
-            System.Drawing.Icon icon = new System.Drawing.Icon(System.Windows.Application.GetResourceStream(new Uri(@"/Autodesk.Map.Workflow.Services;component/Resources/adskmap.ico", UriKind.RelativeOrAbsolute)).Stream, new System.Drawing.Size(16, 16));
+            System.Drawing.Icon icon;
+            using (System.IO.Stream iconStream = System.Windows.Application.GetResourceStream(new Uri(@"/Autodesk.Map.Workflow.Services;component/Resources/adskmap.ico", UriKind.RelativeOrAbsolute)).Stream)
+            {
+                icon = new System.Drawing.Icon(iconStream, new System.Drawing.Size(16, 16));
+            }
             taskDialog.WindowIcon = icon;
 
             // unroll palette set
             bool rollUpState = MapWorkflowCallback.InvokePaletteSetAutoRollUpCallback(MapWorkflowCallback.OriginalPaletteSetAutoRollUp);
             MapWorkflowCallback.InvokePaletteSetCallback(MapWorkflowCallback.UnRollPaletteSet);
 
-            int result = taskDialog.Show();
+            int result;
+            try
+            {
+                result = taskDialog.Show();
+            }
+            finally
+            {
+                taskDialog.WindowIcon = null;
+                icon.Dispose();
+            }
 
             MapWorkflowCallback.InvokeRestorePaletteSetAutoRollUpCallback(MapWorkflowCallback.RestorePaletteSetAutoRollUp, rollUpState);
             return result;
