@@ -86,6 +86,7 @@ namespace Autodesk.Gis.Map.Workflow.Services
 
             this.DescriptionColumn.Width = width;
 
+            this.logListView.EndInit();
             this.logListView.UpdateLayout();
         }
 
