@@ -125,7 +125,10 @@ namespace Autodesk.Gis.Map.GeospatialManager
 
         public void Connect()
         {
-            session = new IGWSFeatureSourceSession(connection);
+            if (session == null)
+                session = new IGWSFeatureSourceSession(connection);
+            else
+                session.StartTransaction();
             isConnected = true;
         }
 
