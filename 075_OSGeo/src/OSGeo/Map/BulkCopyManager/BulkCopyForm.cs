@@ -338,7 +338,7 @@ namespace OSGeo.Map.BulkCopyManager
                     // opaque, so no selection highlight appears.
                     e.DrawDefault = false;
                     Color oriforecolor = e.Node.ForeColor;
-                    SolidBrush itemBrushColor = new SolidBrush(Color.FromArgb(oriforecolor.R, e.Node.ForeColor.G, e.Node.ForeColor.B));
+                    using (SolidBrush itemBrushColor = new SolidBrush(Color.FromArgb(oriforecolor.R, e.Node.ForeColor.G, e.Node.ForeColor.B)))
                     e.Graphics.DrawString(e.Node.Text, e.Node.TreeView.Font, itemBrushColor, new Point(e.Node.Bounds.X, e.Node.Bounds.Y));
                 }
             }
@@ -2178,6 +2178,7 @@ namespace OSGeo.Map.BulkCopyManager
             {
                 combo.Items.Add(versionReader.GetName());
             }
+            versionReader.Dispose();
         }
 
         private void sourceVersion_SelectedIndexChanged(object sender, EventArgs e)
