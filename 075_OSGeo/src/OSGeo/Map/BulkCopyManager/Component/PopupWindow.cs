@@ -152,6 +152,7 @@ public partial class PopupWindow : Form
                                             new Point(0, this.Height - ShadeLength)                                            
                                         });
             this.Region = new Region(path);
+            path.Dispose();
             this.Invalidate();
         }
 
