@@ -1019,6 +1019,7 @@ target
 
             foreach (Join join in joins)
             {
+                type = NodeType.Join;
                 CheckBoxTreeNode joinNode = new CheckBoxTreeNode(join.Name, type);
                 classNode.Nodes.Add(joinNode);
 
