@@ -75,6 +75,12 @@ namespace OSGeo.Map.BulkCopyManager.Dialog
         /// <param name="disposing">是否释放</param>
         protected override void Dispose(bool disposing)
         {
+            if (disposing && currentlyAnimating)
+            {
+                ImageAnimator.StopAnimate(this.animatedImage, new EventHandler(this.OnFrameChanged));
+                currentlyAnimating = false;
+            }
+
             if (disposing && components != null)
             {
                 components.Dispose();
