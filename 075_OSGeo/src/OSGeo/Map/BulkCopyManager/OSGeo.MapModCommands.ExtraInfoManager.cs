@@ -94,11 +94,12 @@ namespace OSGeo.Map.BulkCopyManager
             {
                 if (nodeMap[key].SourceName == sourceName)
                 {
-                    // This is a plain string prefix test, so a parent path "a/b" also matches the
-                    // key "a/bc/x". An empty parent path accepts any key.
-                    if ((parentPath == "") ||
+                    // The key must equal the parent path or continue it after a backslash, so a
+                    // parent path "0\1" does not match the key "0\10\2". An empty parent path
+                    // accepts any key.
+                    if ((parentPath == "") || (key == parentPath) ||
 
-                        (key.StartsWith(parentPath)))
+                        (key.StartsWith(parentPath + "\\")))
                     {
                         return nodeMap[key];
                     }
@@ -127,9 +128,9 @@ namespace OSGeo.Map.BulkCopyManager
             {
                 if (nodeMap[key].TargetName == targetName)
                 {
-                    if ((parentPath == "") ||
+                    if ((parentPath == "") || (key == parentPath) ||
 
-                        (key.StartsWith(parentPath)))
+                        (key.StartsWith(parentPath + "\\")))
                     {
                         return nodeMap[key];
                     }
