@@ -84,7 +84,19 @@ namespace OSGeo.Map.BulkCopyManager
             //Get all properties
             FillFdoClassProperties(fdoPropDefCol, propDefCol, fdoClassCol);
             //Get identity properties
-            FillFdoClassProperties(fdoIdentPropDefCol, identPropDefCol);
+            if (identPropDefCol != null)
+            {
+                int identCount = identPropDefCol.GetCount();
+                for (int i = 0; i < identCount; i++)
+                {
+                    string identName = identPropDefCol.GetItem(i).GetName();
+                    DataPropertyDefinition identProp = fdoPropDefCol[identName] as DataPropertyDefinition;
+                    if (identProp != null)
+                    {
+                        fdoIdentPropDefCol.Add(identProp);
+                    }
+                }
+            }
 
             //Fill default geometry property of feature class:
             if ((defaultGeometryName != "") &&
