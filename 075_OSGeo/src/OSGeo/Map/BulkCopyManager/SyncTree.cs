@@ -547,6 +547,7 @@ namespace OSGeo.Map.BulkCopyManager
                     break;
                 }
             }
+            spatialReader.Close();
             return sourceCS;
         }
 
@@ -595,13 +596,12 @@ namespace OSGeo.Map.BulkCopyManager
                         FeatureClass fClass = classDef as FeatureClass;
                         GeometricPropertyDefinition geometryProperty = fClass.GeometryProperty;
                         if(geometryProperty == null){
-                            // Only the first feature class in each schema is looked at: both exits
-                            // leave the class loop, so a schema whose first feature class has no
-                            // geometry adds nothing.
-                            break;
+                            // A feature class with no geometry adds nothing, and the loop goes
+                            // on to the next class.
+                            continue;
                         }
                         spatialContexts.Add(geometryProperty.SpatialContextAssociation);
-                        break;
+                        continue;
                     }
                 }
             }
@@ -632,6 +632,7 @@ namespace OSGeo.Map.BulkCopyManager
                         }
                     }
                 }
+                spatialReader.Close();
             }
             else if (connection != null)
             {
@@ -647,6 +648,7 @@ namespace OSGeo.Map.BulkCopyManager
                         sourceCS = LocalizedStrings.GetString("BulkCopyForm.MultipleCoordinateSystems");
                     }
                 }
+                readerContext.Dispose();
             }
             return sourceCS;
         }
