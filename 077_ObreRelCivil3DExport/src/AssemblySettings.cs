@@ -70,10 +70,12 @@ public class AssemblySettings
             string configPath = asm.CodeBase + ".config";
 
             XmlDocument doc = new XmlDocument();
-            XmlTextReader reader = new XmlTextReader(configPath);
-            // With a null resolver, external entities and DTDs in the file are not fetched.
-            reader.XmlResolver = null;
-            doc.Load(reader);
+            using (XmlTextReader reader = new XmlTextReader(configPath))
+            {
+                // With a null resolver, external entities and DTDs in the file are not fetched.
+                reader.XmlResolver = null;
+                doc.Load(reader);
+            }
 
             XmlNodeList nodes = doc.GetElementsByTagName("assemblySettings");
 
