@@ -81,6 +81,7 @@ namespace ObreRel.Civil3D.Export
             if (Gio.DebugDiggerModal)
             {
                 debugForm.ShowDialog();
+                debugForm.Dispose();
             }
             else
             {
