@@ -305,6 +305,7 @@ namespace ObreRel.Civil3D.Export
             // These are the commands that need a loaded container. The File menu and its Load item
             // are never disabled, so a container can always be loaded.
             tsmiSaveExportContainer.Enabled = flag;
+            tsmiViewExportContainer.Enabled = flag;
             tsddbVesper.Enabled = flag;
             tsddbAnalysis.Enabled = flag;
             tstbTopCode.Enabled = flag;
@@ -1285,7 +1286,7 @@ namespace ObreRel.Civil3D.Export
         private void cmiElementsGenerateCorridorStrips_Click(object sender, EventArgs e)
         {
             // Collection nodes and the drawing node carry no Tag, so there is nothing to act on.
-            if (tvElements.SelectedNode.Tag == null)
+            if (tvElements.SelectedNode == null || tvElements.SelectedNode.Tag == null)
             {
                 return;
             }
@@ -2119,12 +2120,11 @@ namespace ObreRel.Civil3D.Export
                             {
                                 sb.AppendFormat("    Station : {0} (at {1})\n", kLoop, corridor.Strips[jLoop].Stations[kLoop].Station);
                                 // We have two stations, station kLoop and station nextLoop...
-                                for (int lLoop = 0; lLoop < corridor.Strips[jLoop].Stations[kLoop].Sections.Count; lLoop++)
+                                for (int lLoop = 0; lLoop < corridor.Strips[jLoop].Stations[kLoop].Sections.Count && lLoop < corridor.Strips[jLoop].Stations[kLoop + 1].Sections.Count; lLoop++)
                                 {
                                     ExportAppliedSubAssembly c = corridor.Strips[jLoop].Stations[kLoop].Sections[lLoop];
                                     // The next station is indexed with this station's section
-                                    // index. It must have at least as many sections as the current
-                                    // one.
+                                    // index, so the loop stops at the fewer of the two counts.
                                     ExportAppliedSubAssembly n = corridor.Strips[jLoop].Stations[kLoop + 1].Sections[lLoop];
 
                                     // A section with no links cannot be compared with its
@@ -2506,6 +2506,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Baselines...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenBaselines(vesper, topCode);
@@ -2519,6 +2520,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Offset Baselines...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenOffsetBaselines(vesper, topCode);
@@ -2533,6 +2535,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Featurelines...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenFeaturelines(vesper, topCode, materialMatcher);
@@ -2548,6 +2551,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Corridor Meshes...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 // Corridor meshes are passed the same top code and matcher as the strips, so a
@@ -2563,6 +2567,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Links Region via Shapes...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 // The last argument selects the shape path when it is true and the link path when
@@ -2578,6 +2583,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Links Region via Links...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenLinksRegion(vesper, topCode, false);
@@ -2591,6 +2597,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Links Applied Assembly via Shapes...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenLinksAppliedAssembly(vesper, topCode, true);
@@ -2604,6 +2611,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Links Applied Assembly via Links...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenLinksAppliedAssembly(vesper, topCode, false);
@@ -2617,6 +2625,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Links Applied Subassembly via Shapes...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenLinksAppliedSubAssembly(vesper, topCode, true);
@@ -2630,6 +2639,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Links Applied Subassembly via Links...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenLinksAppliedSubAssembly(vesper, topCode, false);
@@ -2646,6 +2656,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Strip Links (ASA and Dupe Exclusion)...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 // The two strip link stages and the unconnected links stage all take the material
@@ -2662,6 +2673,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Strip Links (ASA and Dupe Exclusion, Individual)...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenStripLinksAppliedSubAssemblyIndividualExcludeDuplicatePoints(vesper, topCode, materialMatcher);
@@ -2675,6 +2687,7 @@ namespace ObreRel.Civil3D.Export
                 toolStripStatusLabel.Text = "Generating Unconnected Links in Corridor Meshes by Link Strips...";
                 Application.DoEvents();
 
+                stopwatch.Reset();
                 stopwatch.Start();
 
                 amount = exportContainer.VesperGenUnconnectedLinksInCorridorMeshes(vesper, topCode, materialMatcher);
@@ -2876,6 +2889,7 @@ namespace ObreRel.Civil3D.Export
             this.tsmiViewExportContainer.Name = "tsmiViewExportContainer";
             this.tsmiViewExportContainer.Size = new Size(261, 22);
             this.tsmiViewExportContainer.Text = "View Export Container (refresh tree)";
+            this.tsmiViewExportContainer.Click += new EventHandler(this.tsmiViewExportContainer_Click);
             // 
             // toolStripSeparator3
             // 
