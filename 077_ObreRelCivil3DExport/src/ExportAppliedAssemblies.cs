@@ -74,9 +74,8 @@ namespace ObreRel.Civil3D.Export
             if (hasStations)
             {
                 int count = br.ReadInt32();
-                // A present but empty array still comes back as null, since no array is created
-                // for count 0.
-                if (count > 0)
+                // A present but empty array comes back as an empty array, not as null.
+                if (count >= 0)
                 {
                     Stations = new double[count];
                     for (int i = 0; i < count; i++)
