@@ -167,9 +167,10 @@ namespace ObreRel.Civil3D.Export
                 link.CalculatedPoints[0].IsFirstSequencePoint = false;
                 link.CalculatedPoints[1].IsFirstSequencePoint = false;
 
-                // NoFace is only ever set, never cleared, here, so a link excluded by an earlier
-                // call stays excluded even if the code now matches.
+                // NoFace is cleared and then set again from the given code, so a link excluded by
+                // an earlier call takes part again when the code now matches.
                 link.HasGeneratedFace = false;
+                link.NoFace = false;
                 // Links outside the code, or with duplicate points, take no part in the sequence
                 // search or the meshing.
                 if (!link.HasCorridorCode(code) || link.HasDuplicatePoints)
@@ -428,6 +429,7 @@ namespace ObreRel.Civil3D.Export
             // Marking the first link as Skip stops the collection loop once a cyclic chain returns
             // to its start.
             firstLink.Skip = true;
+            linkSequence.Clear();
             searchNode = firstLink;
             while (true)
             {
