@@ -95,10 +95,10 @@ namespace ObreRel.Civil3D.Export
             bw.Write(StartStation);
             bw.Write(EndStation);
             bw.Write(UniqueId);
-            // SortedStations must be set before writing; Read leaves it null when the stored count
-            // is 0, so writing an element read that way fails here.
-            bw.Write(SortedStations.Length);
-            for (int i = 0; i < SortedStations.Length; i++)
+            // Read leaves SortedStations null when the stored count is 0, so a null array is
+            // written as a count of 0.
+            bw.Write(SortedStations == null ? 0 : SortedStations.Length);
+            for (int i = 0; SortedStations != null && i < SortedStations.Length; i++)
             {
                 bw.Write(SortedStations[i]);
             }
@@ -264,8 +264,8 @@ namespace ObreRel.Civil3D.Export
             bw.Write(StartStation);
             bw.Write(EndStation);
             bw.Write(UniqueId);
-            bw.Write(SortedStations.Length);
-            for (int i = 0; i < SortedStations.Length; i++)
+            bw.Write(SortedStations == null ? 0 : SortedStations.Length);
+            for (int i = 0; SortedStations != null && i < SortedStations.Length; i++)
             {
                 bw.Write(SortedStations[i]);
             }
@@ -424,8 +424,8 @@ namespace ObreRel.Civil3D.Export
             bw.Write(StartStation);
             bw.Write(EndStation);
             bw.Write(UniqueId);
-            bw.Write(SortedStations.Length);
-            for (int i = 0; i < SortedStations.Length; i++)
+            bw.Write(SortedStations == null ? 0 : SortedStations.Length);
+            for (int i = 0; SortedStations != null && i < SortedStations.Length; i++)
             {
                 bw.Write(SortedStations[i]);
             }
