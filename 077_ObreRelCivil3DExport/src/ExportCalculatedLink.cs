@@ -204,8 +204,8 @@ namespace ObreRel.Civil3D.Export
         }
 
         /// <summary>
-        /// Upper-cased copies are built once on first use and never refreshed. Codes added after
-        /// that call are ignored by later comparisons.
+        /// Upper-cased copies are built on first use and rebuilt whenever the number of codes
+        /// differs from the cached number.
         /// </summary>
         private List<string> corridorCodesCache;
         /// <summary>
@@ -217,7 +217,7 @@ namespace ObreRel.Civil3D.Export
             if (corridorCodes.Count != codes.Count)
             { return false; }
 
-            if (this.corridorCodesCache == null)
+            if (this.corridorCodesCache == null || this.corridorCodesCache.Count != corridorCodes.Count)
             {
                 this.corridorCodesCache = new List<string>(corridorCodes.Count);
 
