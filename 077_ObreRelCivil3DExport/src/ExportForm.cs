@@ -148,6 +148,7 @@ namespace ObreRel.Civil3D.Export
 			if (reg != null)
 			{
 				this.lastKnownConfigurationFile = (string) reg.GetValue(RegistryKeyMatConfigFile);
+				reg.Close();
 			}
 
 			if ((reg == null) || (string.IsNullOrEmpty(this.lastKnownConfigurationFile)))
@@ -157,6 +158,7 @@ namespace ObreRel.Civil3D.Export
 				if (reg != null)
 				{
 					this.lastKnownConfigurationFile = (string) reg.GetValue(RegistryKeyMatConfigFile);
+					reg.Close();
 				}
 			}
 
@@ -392,6 +394,7 @@ namespace ObreRel.Civil3D.Export
 
 			// CreateSubKey opens or creates the key, so the first write also creates the user key.
 			reg.SetValue(RegistryKeyMatConfigFile, this.exportOptions.MaterialMatcher.ConfigurationFile);
+			reg.Close();
 		}
 
 		private void FillSelector()
@@ -804,16 +807,16 @@ namespace ObreRel.Civil3D.Export
 
 		/// <summary>
 		/// Only state image 0 counts as selected; unchecked (1) and intermediate (2) nodes do not.
-		/// Tags of type NodeParent never get IsSelected. This only sets the flag and never clears
-		/// it.
+		/// Tags of type NodeParent never get IsSelected. The flag is set or cleared to match the
+		/// current check state.
 		/// </summary>
 		private static void SelectorNodeToSelection(TreeNode node)
 		{
 			ExportElement exportElement = node.Tag as ExportElement;
 
-			if (exportElement != null && node.StateImageIndex == 0 && exportElement.ElementType != ExportElementType.NodeParent)
+			if (exportElement != null && exportElement.ElementType != ExportElementType.NodeParent)
 			{
-				exportElement.IsSelected = true;
+				exportElement.IsSelected = node.StateImageIndex == 0;
 			}
 
 			// Run through the child nodes.
@@ -3006,7 +3009,7 @@ namespace ObreRel.Civil3D.Export
 
 			for (int j = 0; j < count; j++)
 			{
-				codes.Add(link.CorridorCodes.Item(j).Trim().ToUpperInvariant(), true);
+				codes[link.CorridorCodes.Item(j).Trim().ToUpperInvariant()] = true;
 			}
 
 			string topCode = this.exportOptions.TopCorridorCode.ToUpperInvariant();

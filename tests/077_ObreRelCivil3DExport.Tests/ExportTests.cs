@@ -112,6 +112,57 @@ public class ExportTests
         finally { File.Delete(File3D); }
     }
 
+    static TreeNode Node(TreeNodeCollection nodes, string text)
+    {
+        foreach (TreeNode node in nodes)
+        {
+            TreeNode found = node.Text == text ? node : Node(node.Nodes, text);
+            if (found != null)
+                return found;
+        }
+        return null;
+    }
+
+    [Fact]
+    public void AnElementUncheckedAfterTheSaveDialogWasCancelledIsNotExported()
+    {
+        File.Delete(File3D);
+        List<string> messages = new List<string>();
+        // The second Export unchecks the point group first, as a click on its box does.
+        Action<Form> export = Exporter(new List<string>(), form => Node(Find<TreeView>(form, "tvSelector").Nodes, "Trees").StateImageIndex = 1, messages);
+        int step = 0;
+        try
+        {
+            Run(Sample("VSP3DExport.txt"), form =>
+            {
+                if (form is ExportForm && step == 0)
+                {
+                    step = 1;
+                    Click(Find<Button>(form, "btnExport"));
+                }
+                else if (form.Text == "OFDExportFile" && step == 1)
+                {
+                    step = 2;
+                    Click(form.Controls.OfType<Button>().Single(b => b.Text == "Cancel"));
+                }
+                else if (step == 3 || (step == 2 && !System.Windows.Forms.Application.OpenForms.Cast<Form>().Any(f => f.Text == "OFDExportFile")))
+                {
+                    step = 3;
+                    export(form);
+                }
+            });
+            Assert.Equal(3, step);
+            Assert.Empty(messages);
+
+            VesperData data = new VesperData();
+            data.Scan(File3D);
+            data.ReadSelected();
+            Assert.Single(data.Elements.OfType<VesperTriangleMesh>(), m => m.Name == "Ground");
+            Assert.Empty(data.Elements.OfType<VesperCivil3DPointGroup>());
+        }
+        finally { File.Delete(File3D); }
+    }
+
     [Fact]
     public void ExportWithoutALinkCodeFilterWarnsAndWritesNothing()
     {
