@@ -86,9 +86,10 @@ namespace ObreRel.Civil3D.Export
             if (!File.Exists(fileName))
                 return false;
 
+            TextReader tr = null;
             try
             {
-                TextReader tr = new StreamReader(ConfigurationFile, Encoding.ASCII, true, 128);
+                tr = new StreamReader(ConfigurationFile, Encoding.ASCII, true, 128);
 
                 char[] delimiter = new char[1] { ';' };
 
@@ -135,6 +136,11 @@ namespace ObreRel.Civil3D.Export
             catch
             {
                 return false;
+            }
+            finally
+            {
+                if (tr != null)
+                    tr.Close();
             }
 
             return true;
