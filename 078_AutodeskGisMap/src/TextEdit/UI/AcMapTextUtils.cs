@@ -128,9 +128,10 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                     var text = new StringBuilder();
                     for (int i = 1; i < count; i++)
                     {
-                        // Splitting removed the ';' that ends a colour code, so it is put back
-                        // before the following text. In the example above, text becomes "\c1;Hi".
-                        if (content.Contains(ColorFormat) && !tokens[i].Contains(ColorFormat))
+                        // Splitting removed the ';' that ends a colour code and those inside the
+                        // text, so each is put back before the following piece. In the example
+                        // above, text becomes "\c1;Hi".
+                        if (i > 1 || (content.Contains(ColorFormat) && !tokens[i].Contains(ColorFormat)))
                             text.Append(ContentSeparator);
                         text.Append(tokens[i]);
                     }
@@ -344,7 +345,7 @@ namespace Autodesk.Gis.Map.TextEdit.UI
             // Only the last non-empty piece, which is the text, changes case, so the format codes
             // keep their case. If there are no pieces, Last throws InvalidOperationException.
             var last = newChars.Last();
-            var convertedValue = _toUpper ? last.ToUpper() : last.ToLower();
+            var convertedValue = _toUpper ? last.ToUpper() : string.Join(Paragraph, last.Split(new[] { Paragraph }, StringSplitOptions.None).Select(p => p.ToLower()));
 
             content.Clear();
             content.Append(string.Join(string.Empty, newChars.Take(newChars.Count() - 1)) + convertedValue);
