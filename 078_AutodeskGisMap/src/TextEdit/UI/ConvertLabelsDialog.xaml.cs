@@ -131,8 +131,15 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                 // If the reader has no rows, coordSysWKT stays empty. The map SRS is used only
                 // when reading throws.
                 var reader = acMapLayer.GetSpatialContext();
-                if (reader.ReadNext())
-                    coordSysWKT = reader.CoordinateSystemWkt;
+                try
+                {
+                    if (reader.ReadNext())
+                        coordSysWKT = reader.CoordinateSystemWkt;
+                }
+                finally
+                {
+                    reader.Close();
+                }
             }
             catch(Exception)
             {
