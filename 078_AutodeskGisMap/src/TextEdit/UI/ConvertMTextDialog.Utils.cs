@@ -90,11 +90,11 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                 {
                     var record = (LayerTableRecord)trans.GetObject(layerId, OpenMode.ForRead);
 
-                    // The match runs before the lock test, so a locked selected layer still sets
-                    // the flag even though it is never added.
+                    // The match runs before the lock test, so it checks the lock itself and a
+                    // locked selected layer does not set the flag.
                     if (!selLayerNotLocked)
                     {
-                        if (!string.IsNullOrEmpty(selectedLayer) && selectedLayer == record.Name)
+                        if (!string.IsNullOrEmpty(selectedLayer) && selectedLayer == record.Name && !record.IsLocked)
                             selLayerNotLocked = true;
                     }
 
