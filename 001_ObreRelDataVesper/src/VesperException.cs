@@ -1,4 +1,5 @@
 using System;
+using System.Diagnostics;
 using System.Reflection;
 using System.Runtime.Serialization;
 using System.Security;
@@ -35,7 +36,7 @@ namespace ObreRel.Data.Vesper
 		protected VesperException(SerializationInfo info, StreamingContext context)
 			: base(info, context)
 		{
-			// The saved "callingAssembly" value is never read back. Initialize recomputes it.
+			// The saved "callingAssembly" value is read back.
 			// Reason is read back when present; otherwise it stays Unknown.
 			Reason = VesperExceptionReason.Unknown;
 			if (info == null)
@@ -43,7 +44,7 @@ namespace ObreRel.Data.Vesper
 			foreach (SerializationEntry entry in info)
 				if (entry.Name == "reason")
 					Reason = (VesperExceptionReason)info.GetInt32("reason");
-			Initialize();
+			CallingAssembly = info.GetString("callingAssembly");
 		}
 
 		public VesperException(VesperExceptionReason reason)
@@ -73,7 +74,7 @@ namespace ObreRel.Data.Vesper
 			if (info == null)
 				throw new ArgumentNullException(Localizer.Get("ExceptionErrorArgumentInfoNull"), Localizer.Get("ExceptionErrorSerializationInfoNull"));
 			Reason = reason;
-			Initialize();
+			CallingAssembly = info.GetString("callingAssembly");
 		}
 
 		#endregion
@@ -89,15 +90,19 @@ namespace ObreRel.Data.Vesper
 		#region METHODS
 
 		/// <summary>
-		/// GetCallingAssembly reports the assembly of the method that called Initialize. That is a
-		/// constructor here, so this records this type's own assembly, not the code that threw. If
-		/// the lookup fails, localized text is stored instead.
+		/// Records the assembly of the first stack frame outside this class, that is of the code
+		/// that created the exception. If the lookup fails, localized text is stored instead.
 		/// </summary>
 		private void Initialize()
 		{
 			try
 			{
-				CallingAssembly = Assembly.GetCallingAssembly().FullName;
+				foreach (StackFrame frame in new StackTrace().GetFrames())
+					if (frame.GetMethod().DeclaringType != typeof(VesperException))
+					{
+						CallingAssembly = frame.GetMethod().DeclaringType.Assembly.FullName;
+						break;
+					}
 			}
 			catch (SecurityException)
 			{

@@ -1,4 +1,5 @@
 using System;
+using System.Diagnostics;
 using System.Reflection;
 using System.Runtime.Serialization;
 using System.Security.Permissions;
@@ -27,7 +28,8 @@ namespace ObreRel.Civil3D.Export
         /// </summary>
         public ExportException() : base()
         {
-            // Every constructor ends with Initialize so that CallingAssembly is always filled in.
+            // Every constructor ends with Initialize, or with reading the stored value back, so that
+            // CallingAssembly is always filled in.
             ErrorReason = ExportErrorReason.Unknown;
             Initialize();
         }
@@ -60,7 +62,8 @@ namespace ObreRel.Civil3D.Export
         /// <param name="context">information about the serialized object being thrown</param>
         protected ExportException(SerializationInfo info, StreamingContext context) : base(info, context)
         {
-            // The reason is read back when present; otherwise it stays Unknown.
+            // The reason is read back when present; otherwise it stays Unknown. The stored calling
+            // assembly is read back.
             ErrorReason = ExportErrorReason.Unknown;
 
             if (info == null)
@@ -69,7 +72,7 @@ namespace ObreRel.Civil3D.Export
             foreach (SerializationEntry entry in info)
                 if (entry.Name == "errorReason")
                     ErrorReason = (ExportErrorReason)info.GetInt32("errorReason");
-            Initialize();
+            CallingAssembly = info.GetString("callingAssembly");
         }
 
         /// <summary>
@@ -120,7 +123,7 @@ namespace ObreRel.Civil3D.Export
                 throw new ArgumentNullException(Localizer.Get("ExceptionErrorArgumentInfoNull"), Localizer.Get("ExceptionErrorSerializationInfoNull"));
 
             ErrorReason = errorReason;
-            Initialize();
+            CallingAssembly = info.GetString("callingAssembly");
         }
 
         /// <summary>
@@ -130,9 +133,13 @@ namespace ObreRel.Civil3D.Export
         {
             try
             {
-                // GetCallingAssembly is called from this private method, so it reports the
-                // assembly that called Initialize, not the one that threw.
-                CallingAssembly = Assembly.GetCallingAssembly().FullName;
+                // The first frame outside this class is the code that created the exception.
+                foreach (StackFrame frame in new StackTrace().GetFrames())
+                    if (frame.GetMethod().DeclaringType != typeof(ExportException))
+                    {
+                        CallingAssembly = frame.GetMethod().DeclaringType.Assembly.FullName;
+                        break;
+                    }
             }
             catch (System.Security.SecurityException)
             {   //  not authorized to access the calling assembly information
