@@ -46,6 +46,26 @@ public class FGDCHandlerTests
         }
     }
 
+    /// <summary>A bounding coordinate is written with a decimal point, as other readers of the standard take it, also
+    /// where the user's locale writes a comma.</summary>
+    [Fact]
+    public void BoundingCoordinateKeepsItsDecimalPointInACommaLocale()
+    {
+        MetadataService service = Start();
+        System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        Metadata metadata;
+        try
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+            metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_WEST_BOUNDING_COORDINATE", -71.5m } });
+        }
+        finally
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+        }
+        Assert.Equal("-71.500000", Text(metadata, "idinfo/spdom/bounding/westbc"));
+    }
+
     // Shows the editor on the tab; answers its property tree.
     static MetadataPropertyTreeView Show(MetadataEditor editor, int tab)
     {
@@ -160,6 +180,30 @@ public class FGDCHandlerTests
         }
     }
 
+    /// <summary>A person's name typed in the contact editor stays with the person while the user looks at the
+    /// organization choice and back, and is saved.</summary>
+    [Fact]
+    public void ContactNameTypedStaysWhenThePrimaryChoiceIsSwitchedAndBack()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" } });
+        string shown = null;
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            EditInDialog(Show(editor, 0), "cntinfo", "FGDCContactinfoEditor", form =>
+            {
+                Func<string, Control> named = name => MetadataTestSupport.All(form).Single(c => c.Name == name);
+                named("textBoxPerson").Text = "Ann Smith";
+                ((RadioButton)named("radioOrganizationPrimary")).Checked = true;
+                ((RadioButton)named("radioPersonPrimary")).Checked = true;
+                shown = named("textBoxPerson").Text;
+            });
+        }
+        Assert.Equal("Ann Smith", shown);
+        Assert.Equal("Ann Smith", Text(metadata, "idinfo/ptcontac/cntinfo/cntperp/cntper"));
+    }
+
     [Fact]
     public void HorizontalSystemEditorOpensFromTheSpatialReferenceTabAndTheDocumentSavedShowsItAgain()
     {
@@ -271,6 +315,27 @@ public class FGDCHandlerTests
             "idinfo/ptcontac/cntinfo/cntaddr/addrtype", "distinfo/stdorder/digform/digtinfo/formname" }.Select(path => Text(metadata, path)));
         Assert.Empty(unsaved);
         Assert.Equal("0.5", Text(metadata, "spref/horizsys/geograph/latres"));
+    }
+
+    /// <summary>An offline option whose recording capacity has its units and no density list keeps its units when the
+    /// standard order dialog saves another edit.</summary>
+    [Fact]
+    public void StandardOrderSavedKeepsTheRecordingCapacityUnitsOfAnOfflineOption()
+    {
+        MetadataService service = Start();
+        Metadata metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_TITLE", "Parcels" }, { "AUTOSYNC_FORMAT_NAME", "SDF" } });
+        XmlNode digform = metadata.Content.SelectSingleNode("distinfo/stdorder/digform");
+        XmlDocumentFragment option = metadata.Content.OwnerDocument.CreateDocumentFragment();
+        option.InnerXml = "<digtopt><offoptn><offmedia>CD-ROM</offmedia><reccap><recdenu>megabytes</recdenu></reccap><recfmt>ISO 9660</recfmt></offoptn></digtopt>";
+        digform.AppendChild(option);
+        using (MetadataEditor editor = service.CreateMetadataEditor())
+        {
+            editor.Metadata = metadata;
+            EditInDialog(Show(editor, 5), "stdorder", "FGDCStandardOrderProcessEditor",
+                form => MetadataTestSupport.All(form).Single(c => c.Name == "textBoxFees").Text = "none");
+        }
+        Assert.Equal("none", Text(metadata, "distinfo/stdorder/fees"));
+        Assert.Equal("megabytes", Text(metadata, "distinfo/stdorder/digform/digtopt/offoptn/reccap/recdenu"));
     }
 
     /// <summary>No to the citation dialog's unsaved-changes question (on Cancel after an edit), asked once, keeps the dialog

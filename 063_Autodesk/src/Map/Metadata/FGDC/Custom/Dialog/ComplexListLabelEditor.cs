@@ -129,6 +129,10 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
           // show up.
           _popupListLabel.Values.Items.Clear();
           AddHistoryToListBox();
+          if (EditStart != null)
+          {
+            EditStart(this, new EventArgs());
+          }
           if (this._popupListLabel != null && this._popupListLabel.Values != null && 
               _popupListLabel.Values.Items != null && _popupListLabel.Values.Items.Count > 0)
           {
@@ -144,10 +148,6 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             // With no history there is nothing to pick, so the full editor opens at once.
             _handler.EditEnd += new EventHandler(OnEditEnd);
             _handler.StartEdit();
-          }
-          if (EditStart != null)
-          {
-            EditStart(this, new EventArgs());
           }
           break;
         case 1:
@@ -168,11 +168,11 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
             _handler = new FGDCContactinfoEditor(_cntinfoType);
           }
           _handler.EditEnd += new EventHandler(OnEditEnd);
-          _handler.StartEdit();
           if (EditStart != null)
           {
             EditStart(this, new EventArgs());
           }
+          _handler.StartEdit();
           break;
       }
     }
@@ -212,6 +212,8 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
       if (!string.IsNullOrEmpty(_handler.DisplayValue))
       {
         string newLabelValue = _handler.DisplayValue + "&&" + (_editValue.EditValue as System.Xml.XmlElement).OuterXml;
+        _popupListLabel.Values.Items.Clear();
+        AddHistoryToListBox();
         // An entry with the same display text is replaced at its list position; a new entry is
         // added.
         if (_popupListLabel.Values.Items.Contains(_handler.DisplayValue))
@@ -402,7 +404,7 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
           }
           catch (Exception)
           {
-            result.EditValue = null;
+            result = _editValue;
           }
         }
       }
