@@ -150,6 +150,9 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                 mt.Visible = false;
             }
 
+            if (!isEnd)
+                jig.JiggedEntity.Dispose();
+
             return isEnd;
         }
 
@@ -200,6 +203,7 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                 _leader.AddFirstVertex(_leaderLineIndex, mt.Location);
                 _leader.AddLastVertex(_leaderLineIndex, mt.Location);
                 _tempPoint = mt.Location;
+                _lastVertex = mt.Location;
             }
 
             protected override SamplerStatus Sampler(JigPrompts prompts)
@@ -208,7 +212,7 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                 jig.UserInputControls =
                     (UserInputControls.Accept3dCoordinates | UserInputControls.NounValueSeparatorAllowed |
                     UserInputControls.NoNegativeResponseAccepted);
-                // _lastVertex starts as the default point until the first vertex is added, so the
+                // _lastVertex starts at the label location until the first vertex is added, so the
                 // first rubber band is based there.
                 jig.BasePoint = _lastVertex;
                 jig.UseBasePoint = true;
