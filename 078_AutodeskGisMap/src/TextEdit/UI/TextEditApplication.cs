@@ -78,8 +78,8 @@ namespace Autodesk.Gis.Map.TextEdit.UI
             }
 
             int Esc = 0x1b;
-            // Any message whose wParam equals 0x1b closes the editor, not only key messages.
-            if (Esc == (int)msg.wParam.ToInt64() && labelEditor != null && labelEditor.IsOpen)
+            // A key-down message whose wParam equals 0x1b closes the editor.
+            if (msg.message == 0x0100 && Esc == (int)msg.wParam.ToInt64() && labelEditor != null && labelEditor.IsOpen) //0x0100 - WM_KEYDOWN
             {
                 labelEditor.IsOpen = false;
                 MouseUps = 0;
