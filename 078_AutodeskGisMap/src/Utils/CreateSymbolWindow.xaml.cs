@@ -145,10 +145,18 @@ namespace Autodesk.Gis.Map.Utils
 
         private void ConvertImageButton_Click(object sender, RoutedEventArgs e)
         {
-            // Any failure here (missing image, bad path, empty name) is not caught, unlike the
-            // block conversion below, so the success message only shows when Convert returns
+            // Any failure here (missing image, bad path, empty name) is shown as its message, like
+            // the block conversion below, so the success message only shows when Convert returns
             // normally.
-            ImageConverter.Convert(ImageFileName, SymbolFileName);
+            try
+            {
+                ImageConverter.Convert(ImageFileName, SymbolFileName);
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message);
+                return;
+            }
             MessageBox.Show("Symbol definition file successfully created!");
         }
 
