@@ -16,8 +16,7 @@ namespace Autodesk.Gis.Map.Utils
         /// </summary>
         public static void Convert(string ImageFileName, string SymbolFileName)
         {
-            // The bitmap is never disposed here, so the image file can stay open until the object
-            // is finalized.
+            // The bitmap is disposed once its content has been read, releasing the image file.
             Bitmap b = new Bitmap(ImageFileName);
             string base64 = "";
             int width = 0;
@@ -34,11 +33,11 @@ namespace Autodesk.Gis.Map.Utils
                 byte[] bytes = memory.ToArray();
                 base64 = System.Convert.ToBase64String(bytes);
             }
+            b.Dispose();
 
             FileInfo f = new FileInfo(ImageFileName);
-            // Assumes a four-character extension such as ".png"; a name shorter than four
-            // characters throws.
-            string filename = f.Name.Substring(0, f.Name.Length - 4);
+            // The symbol name is the file name without its extension, whatever its length.
+            string filename = Path.GetFileNameWithoutExtension(f.Name);
 
             XElement el = new XElement("SimpleSymbolDefinition");
             el.Add(new XElement("Name", filename));
