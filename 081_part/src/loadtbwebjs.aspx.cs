@@ -18,6 +18,11 @@ public class LoadTBWebJS : Page, IRequiresSessionState
     protected void Page_Load(object sender, EventArgs e)
     {
         Renritor.Web.App.Client tbClient = (Renritor.Web.App.Client)Session["TBWeb"];
+        if (tbClient == null)
+        {
+            ShowMsgAndKillSession(string.Empty);
+            return;
+        }
         string layout = tbClient.GetSharedValue("MgWebLayout");
         // we decide based on the Web Layout properties
         // if it is Ajax or OpenLayers based we load different scripts
