@@ -31,6 +31,9 @@ namespace Autodesk.UUDM.RealDWGEmbedded {
 			}
 
 			catch (Autodesk.AutoCAD.Runtime.Exception exception) {
+				database.Dispose();
+				database = null;
+
 				// A drawing that is open in another program raises a sharing error. It is rethrown
 				// as UnauthorizedAccessException so callers get a standard .NET exception.
 				if (exception.ErrorStatus == ErrorStatus.FileSharingViolation || (int) exception.ErrorStatus == 0x1b1) { //File is open in another program.
