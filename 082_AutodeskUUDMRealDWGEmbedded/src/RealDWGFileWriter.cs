@@ -34,7 +34,14 @@ namespace Autodesk.UUDM.RealDWGEmbedded {
 
 			database = new Autodesk.AutoCAD.DatabaseServices.Database(false, true);
 			// FileShare.None keeps the file locked until Dispose releases the database.
-			database.ReadDwgFile(dwgFile, FileShare.None, false, null);
+			try {
+				database.ReadDwgFile(dwgFile, FileShare.None, false, null);
+			}
+			catch {
+				database.Dispose();
+				database = null;
+				throw;
+			}
 			
 			//After this RealDWG will use the specified database as current database.
 			Autodesk.AutoCAD.DatabaseServices.HostApplicationServices.WorkingDatabase = database;
