@@ -262,6 +262,7 @@ namespace ExportForConstruction
                                                             ListOFPolylines.Add(plyLinID);
                                                             pl3D = new Autodesk.AutoCAD.DatabaseServices.Polyline3d();
                                                             pl3D.SetDatabaseDefaults();
+                                                            pl3D.Dispose();
                                                             // make pline3d
                                                             var blkTblRecP  = (Polyline3d)tr.GetObject(plyLinID, OpenMode.ForWrite);
                                                             if (CHK_ExistingLayer.Checked)
@@ -318,6 +319,7 @@ namespace ExportForConstruction
                                                         polyPlineCollection.Add(plyLinID);
                                                         ListOFPolylines.Add(plyLinID);
                                                         pl3D = new Polyline3d();
+                                                        pl3D.Dispose();
                                                         // This branch opens through the id's ambient top
                                                         // transaction, which is the same as tr, and resets
                                                         // database defaults before the layer is set.
@@ -351,13 +353,14 @@ namespace ExportForConstruction
                     }
 
                     // Any exception before this point skips the commit, so the export is undone
-                    // when tr is disposed, and the join and copy steps then work on ids that no
-                    // longer exist.
+                    // when tr is disposed, and the join and copy steps are skipped.
                     tr.Commit();
                 }
                 catch (Exception ex)
                 {
                     Interaction.MsgBox(ex.Message, MsgBoxStyle.OkOnly);
+                    LBL_Exporting.Visible = false;
+                    return;
                 }
 
                 // Joining runs only after the export is committed, so it can open the new
@@ -367,11 +370,14 @@ namespace ExportForConstruction
                     ListOFPolylines.Clear();
                     try
                     {
-                        // The outer loop walks polyPlineCollection while its end is trimmed, so an
-                        // id erased by an earlier pass can still come up here; opening it then
-                        // throws, and the outer catch ends the whole join step.
-                        foreach (ObjectId id in polyPlineCollection)
+                        // The outer loop walks a copy of polyPlineCollection and skips ids that an
+                        // earlier pass has already joined and removed.
+                        var joinIds = new ObjectId[polyPlineCollection.Count];
+                        polyPlineCollection.CopyTo(joinIds, 0);
+                        foreach (ObjectId id in joinIds)
                         {
+                            if (!polyPlineCollection.Contains(id))
+                                continue;
                             using var docLock = C3DFunctions.QuadatorDoc.LockDocument();
                             using var tr = Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction();
                             Editor ed = Application.DocumentManager.MdiActiveDocument.Editor;
@@ -453,13 +459,20 @@ namespace ExportForConstruction
                         try
                         {
                             // After the copy, the source polylines are erased from the current
-                            // drawing, so they exist only in the new file. Any failure stops the
-                            // loop silently, leaving the rest in place.
+                            // drawing, so they exist only in the new file. A line that fails is
+                            // skipped and counted, and the count is reported.
+                            int failedErase = 0;
                             foreach (ObjectId item in polyPlineCollection)
                             {
-                                var pl = (Autodesk.AutoCAD.DatabaseServices.Polyline3d)tr.GetObject(item, OpenMode.ForWrite);
-                                pl.Erase();
+                                try
+                                {
+                                    var pl = (Autodesk.AutoCAD.DatabaseServices.Polyline3d)tr.GetObject(item, OpenMode.ForWrite);
+                                    pl.Erase();
+                                }
+                                catch (Exception) { failedErase++; }
                             }
+                            if (failedErase > 0)
+                                Interaction.MsgBox(failedErase + " polyline(s) could not be removed from the current drawing.", MsgBoxStyle.Exclamation);
                         }
                         catch (Exception ex) { }
 
