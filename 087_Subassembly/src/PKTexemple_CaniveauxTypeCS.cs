@@ -56,7 +56,7 @@ namespace Subassembly
             else
             {
                 // With a dll present but no template, there is no way to check freshness, so the
-                // constructor returns before loading anything.
+                // existing dll is loaded as is.
                 if (File.Exists(proxyDLLTemplate))
                 {
                     DateTime lastDLLWriteTime = File.GetLastWriteTime(proxyDLLPath);
@@ -71,7 +71,8 @@ namespace Subassembly
                 }
                 else
                 {
-                    // Nothing else we can do further
+                    // Load the existing dll as is
+                    InitializeMethods(proxyDLLPath);
                     return;
                 }
             }
@@ -137,6 +138,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
@@ -162,7 +164,10 @@ namespace Subassembly
                     // Thrown from inside the static constructor, this surfaces as a
                     // TypeInitializationException, and the type stays unusable for the rest of the
                     // AppDomain.
-                    throw new ApplicationException("Failed to compile assembly from source!" + compilerResults.Errors.ToString());
+                    string errors = "";
+                    foreach (CompilerError error in compilerResults.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
 

@@ -88,6 +88,18 @@ public class ProxyTests
     }
 
     [Fact]
+    public void AProxyBuiltBeforeIsLoadedWithoutTheTemplateBesideTheHostProgram()
+    {
+        // The first run (beside out/'s template) builds the proxy; in-process there is no template.
+        string plugin = Copy("PKTexemple_CaniveauxTypeCS");
+        RunCadHost(plugin, "PKTexemple_CaniveauxTypeCS");
+        StringWriter output = new StringWriter();
+        CadHost.Host.Run(new[] { plugin }, new StringReader(Script + "Subassembly.PKTexemple_CaniveauxTypeCS\n\n"), output);
+        Assert.Contains("PKTexemple_CaniveauxTypeCS.Draw: the design 7d67667cd3284d3db5348c6e4fcafea3", output.ToString());
+        Directory.Delete(Path.GetDirectoryName(plugin), true);
+    }
+
+    [Fact]
     public void WithoutTheTemplateBesideTheHostProgramTheProxyTypeFailsToInitialize()
     {
         // In-process the host program is the test runner, which has no ProxyDllTemplate.tpl beside it.
