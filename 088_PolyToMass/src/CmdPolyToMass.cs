@@ -62,6 +62,8 @@ namespace PolyToMass
             {
                 // Get existing surface to project to:
                 AeccSurface surf = SelectSingleSurface(ed, docLand);
+                if (surf is null)
+                    return;
 
                 // Get mass element style to use:
                 ObjectId idStyle = SelectMassElemStyle(ed, db);
@@ -233,6 +235,8 @@ namespace PolyToMass
                 Interaction.MsgBox("Erreur de projection sur la MNT! Masse élémentaire non crée", Constants.vbOKOnly, null);
                 // Returning before AppendEntity means a skipped outline adds nothing to the
                 // drawing.
+                me.Dispose();
+                profElem.Dispose();
                 me = null;
                 return null;
             }
@@ -244,6 +248,8 @@ namespace PolyToMass
             {
                 // If drawn polyline is under the surface, then the Mass Ele height is zero or negative:
                 Interaction.MsgBox("Polyligne sous le MNT! Masse élémentaire non crée", Constants.vbOKOnly, null);
+                me.Dispose();
+                profElem.Dispose();
                 me = null;
                 return null;
             }

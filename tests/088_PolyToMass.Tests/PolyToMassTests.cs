@@ -70,4 +70,11 @@ public class PolyToMassTests
         Assert.Equal(1, Run(Sample.Replace("P2M\n100\n", "P2M\n101\n100\n")));
         Assert.Single(MassElements());
     }
+
+    [Fact]
+    public void CancellingTheSurfacePickEndsTheCommand()
+    {
+        Assert.Equal(0, Run(Sample.Replace("P2M\n100\n\n101", "P2M\n\nStandard\n101")));
+        Assert.Empty(MassElements());
+    }
 }

@@ -41,5 +41,10 @@ namespace Autodesk.Aec.Geometry
             centered.vertices.AddRange(vertices.Select(v => new Point2d(v.X - (min.X + max.X) / 2, v.Y - (min.Y + max.Y) / 2)));
             return centered;
         }
+
+        /// <summary>A profile here holds no native object: nothing to release.</summary>
+        public void Dispose()
+        {
+        }
     }
 }
