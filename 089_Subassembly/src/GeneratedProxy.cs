@@ -43,7 +43,7 @@ namespace Subassembly
 
                 }
                 else
-                    return; // can't find the dll template
+                    genNeeded = false; // can't find the dll template, keep the existing dll
             }
 
             if (genNeeded)
@@ -78,8 +78,7 @@ namespace Subassembly
                 // LoadFrom locks the file for the process lifetime, so a later rebuild in the same
                 // process cannot delete it.
                 Assembly proxyAssembly = Assembly.LoadFrom(dllFile);
-                // Passing true makes a missing type throw, which the empty catch swallows, leaving
-                // all MethodInfo fields null.
+                // Passing true makes a missing type throw, which the catch passes on to the caller.
                 Type proxyClassType = proxyAssembly.GetType("Autodesk.SubassemblyComposer.CivilRuntime.단선_철도", true);
 
                 _DrawMethod = proxyClassType.GetMethod("Draw");
@@ -92,6 +91,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
@@ -111,7 +111,10 @@ namespace Subassembly
                 {
                     // Thrown from the static constructor, this surfaces as
                     // TypeInitializationException and the type stays unusable for the process.
-                    throw new ApplicationException("Failed to compile assembly from source!" + results.Errors.ToString());
+                    string errors = "";
+                    foreach (CompilerError error in results.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
