@@ -32,7 +32,7 @@ public partial class ErrorLog : System.Web.UI.Page
         {
             ErrorChars[i] = Convert.ToChar(DataBytes[i]);
         }
-        Error = new string(ErrorChars);
+        Error = System.Text.Encoding.UTF8.GetString(DataBytes, 0, DataCount);
         str.AppendLine("");
         str.AppendLine("////////////////////////////////////////////////////////////////////////////////////////////////////////////////");
         str.AppendLine(Tm);
