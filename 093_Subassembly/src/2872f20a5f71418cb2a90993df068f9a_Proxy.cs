@@ -47,10 +47,8 @@ namespace Subassembly
                 }
                 else
                 {
-                    // An existing DLL with no template beside the host executable is never loaded:
-                    // the static constructor returns early, the method fields stay null and every
-                    // public call throws.
-                    return;
+                    // An existing DLL with no template beside the host executable is loaded as is.
+                    needReGenerateDLL = false;
                 }
             }
 
@@ -85,7 +83,7 @@ namespace Subassembly
             {
                 var asm = Assembly.LoadFrom(dllFile);
                 // The type name must match the class name substituted into the template; a
-                // mismatch throws, which the catch below swallows.
+                // mismatch throws, which the catch below passes on.
                 var subassemblyType = asm.GetType("Autodesk.SubassemblyComposer.CivilRuntime.주행차로_콘크리트", true);
                 _DrawMethod = subassemblyType.GetMethod("Draw");
                 _GetLogicalNamesMethod = subassemblyType.GetMethod("GetLogicalNames");
@@ -95,6 +93,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
         
@@ -109,7 +108,10 @@ namespace Subassembly
                 var result = provider.CompileAssemblyFromSource(param, sourceCodes);
                 if (result.Errors.HasErrors)
                 {
-                    throw new ApplicationException("Failed to compile assembly from source!" + result.Errors.ToString());
+                    var message = "Failed to compile assembly from source!";
+                    foreach (CompilerError error in result.Errors)
+                        message += Environment.NewLine + error.ToString();
+                    throw new ApplicationException(message);
                 }
             }
         }
