@@ -58,9 +58,8 @@ namespace Subassembly
 				}
 				else
 				{
-					// Without a template the proxy is never loaded, so every forwarding method
-					// below fails on a null MethodInfo.
-					return;     // proxy template file doesnt exist (Autocad/Map3d/non-console applications). Just skip it.
+					// Without a template the existing proxy is loaded as is.
+					requireUpdating = false;     // proxy template file doesnt exist (Autocad/Map3d/non-console applications). Just skip it.
 				}
 			}
 			// This block only works when requireUpdating = true.
@@ -88,8 +87,8 @@ namespace Subassembly
 		}
 
 		/// <summary>
-		/// Any load or lookup failure is swallowed, leaving the proxy and method fields null, so
-		/// callers fail later at Invoke rather than here.
+		/// Any load or lookup failure is rethrown, so the type fails to initialize with its cause
+		/// rather than callers failing later at Invoke.
 		/// </summary>
 		private static void InitializeMethods(string dllFile)
 		{
@@ -98,7 +97,7 @@ namespace Subassembly
 				// This can be a litle slow, but only happens once.
 				var asm = Assembly.LoadFrom(dllFile);
 				// The type name must match the namespace and class produced from the template;
-				// true makes a mismatch throw, which the catch below swallows.
+				// true makes a mismatch throw, which the catch below rethrows.
 				var subType = asm.GetType("Autodesk.SubassemblyComposer.CivilRuntime.길어깨5_보차도경계석", true);
 				_DrawMethod = subType.GetMethod("Draw");
 				_GetLogicalNamesMethod = subType.GetMethod("GetLogicalNames");
@@ -110,7 +109,7 @@ namespace Subassembly
 			}
 			catch (Exception)
 			{
-				// No matter what happens, eat up the exception so that IsNotNull(_subassemblyProxy)
+				throw;
 			}
 		}
 
@@ -127,7 +126,10 @@ namespace Subassembly
 				{
 					// A compile error escapes the static constructor, so every later use of this
 					// class throws TypeInitializationException.
-					throw new ApplicationException("Failed to compile assembly from source!" + ret.Errors);
+					string errors = "";
+					foreach (CompilerError error in ret.Errors)
+						errors += Environment.NewLine + error.ToString();
+					throw new ApplicationException("Failed to compile assembly from source!" + errors);
 				}
 			}
 		}
