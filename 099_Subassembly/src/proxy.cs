@@ -50,10 +50,9 @@ namespace Subassembly
                 }
                 else
                 {
-                    // When the library exists but no template is found, nothing is loaded and
-                    // every method reference stays null, so each public call on this class will
-                    // fail.
-                    return;
+                    // When the library exists but no template is found, the existing library is
+                    // loaded as is.
+                    shouldCompilingSource = false;
                 }
             }
 
@@ -80,8 +79,6 @@ namespace Subassembly
                 CompileCodes(classSource, refAssembliesReferenced, dllPath);
             }
 
-            // This runs even after a failed build, and the empty catch then leaves all references
-            // null.
             InitializeMethods(dllPath);
         }
 
@@ -90,8 +87,8 @@ namespace Subassembly
             try
             {
                 Assembly proxyDLL = Assembly.LoadFrom(dllFile);
-                // Passing true makes GetType throw when the type is missing; the empty catch below
-                // turns that into a silently unloaded state.
+                // Passing true makes GetType throw when the type is missing; the catch below
+                // rethrows it.
                 Type proxySubassemblyType = proxyDLL.GetType(@"Autodesk.SubassemblyComposer.CivilRuntime.길어깨7_보차도경계석_보도2", true);
                 _DrawMethod = proxySubassemblyType.GetMethod("Draw");
                 _GetLogicalNamesMethod = proxySubassemblyType.GetMethod("GetLogicalNames");
@@ -101,6 +98,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
@@ -122,7 +120,10 @@ namespace Subassembly
                 {
                     // Compile errors surface as an exception from the static constructor, so this
                     // class becomes unusable for the rest of the process.
-                    throw new ApplicationException("Failed to compile assembly from source!" + cr.Errors.ToString());
+                    string errors = "";
+                    foreach (System.CodeDom.Compiler.CompilerError error in cr.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
             finally
