@@ -45,9 +45,8 @@ namespace Subassembly
                 {
 
                     // With a proxy already present but no template beside the host executable,
-                    // nothing is loaded, so the method fields stay null and every forwarding call
-                    // fails.
-                    return;
+                    // the existing proxy is kept and loaded as is.
+                    needToRecompile = false;
                 }
             }
             if (needToRecompile)
@@ -77,8 +76,8 @@ namespace Subassembly
 
         private static void InitializeMethods(string dllFile)
         {
-            // Any load or lookup failure is swallowed, leaving the proxy and methods null; callers
-            // see the error only when a forwarding method is invoked.
+            // Any load or lookup failure propagates from the static constructor and surfaces as a
+            // type initialization error carrying the original cause.
             try
             {
                 System.Reflection.Assembly newAssembly = System.Reflection.Assembly.LoadFrom(dllFile);
@@ -95,6 +94,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
@@ -111,7 +111,10 @@ namespace Subassembly
                 {
                     // Thrown from the static constructor, this surfaces as a type initialization
                     // error on first use of the class.
-                    throw new ApplicationException("Failed to compile assembly from source!" + compilerResults.Errors.ToString());
+                    string errors = "";
+                    foreach (System.CodeDom.Compiler.CompilerError error in compilerResults.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
