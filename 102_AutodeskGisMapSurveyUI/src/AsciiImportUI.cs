@@ -222,10 +222,11 @@ namespace Autodesk.Gis.Map.Survey.UI
                                  Autodesk.Gis.Map.Survey.Resources.LocalizedStrings.GetString("SetupCoordSysMessage"), 0);
 
             // Check for unsupported coordinate systems...
+            coordSysWkt = string.Empty;
             try
             {
-                // If the check throws, coordSysWkt keeps whatever an earlier click left there,
-                // which starts empty, and the test below judges that value.
+                // If the check throws, coordSysWkt stays empty, and the test below judges that
+                // value.
                 coordSysWkt = Autodesk.Gis.Map.DataConnect.UI.CoordSysUtils.CheckForSupportedWktBasedCoordsys(csSysName);
             }
             catch (Exception)
