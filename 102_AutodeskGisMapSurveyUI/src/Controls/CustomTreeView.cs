@@ -647,7 +647,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             {
                 //only process the event if the node can have a checkbox
                 CheckTreeNode node = check_node as CheckTreeNode;
-                if (node.CheckboxVisible)
+                if (node != null && node.CheckboxVisible)
                 {
                     ToggleNodeState(node);
                 }
