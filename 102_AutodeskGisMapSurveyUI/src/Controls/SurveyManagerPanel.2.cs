@@ -71,6 +71,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
         {
             delayShowTimer.Enabled = false;
             using (delayShowTimer) { }
+            base.Dispose(disposing);
         }
 
         private string GetDataStoreTooltip()
@@ -574,7 +575,11 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             surveyIo.Remove(eng);
 
             if (eng == ActiveSurveyEngine)
+            {
+                UnhookUpTheEngineEvents();
                 ActiveSurveyEngine = surveyIo.Count == 0 ? null : surveyIo[0];
+                HookUpTheEngineEvents();
+            }
 
             RefreshUI();
         }
