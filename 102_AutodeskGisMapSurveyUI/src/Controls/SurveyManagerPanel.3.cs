@@ -912,9 +912,16 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                         // is reattached straight after.
                         SurveyEngine.NewSurveyEngineAdded -= this.SurveyEngine_NewSurveyEngineAdded;
 
-                        SurveyEngine surveyEngine = new SurveyEngine(newFileUI.FileName);
+                        SurveyEngine surveyEngine;
+                        try
+                        {
+                            surveyEngine = new SurveyEngine(newFileUI.FileName);
+                        }
+                        finally
+                        {
                         
-                        SurveyEngine.NewSurveyEngineAdded += this.SurveyEngine_NewSurveyEngineAdded;
+                            SurveyEngine.NewSurveyEngineAdded += this.SurveyEngine_NewSurveyEngineAdded;
+                        }
 
                         if (surveyEngine != null)
                         {
