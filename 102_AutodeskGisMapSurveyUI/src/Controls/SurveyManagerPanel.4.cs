@@ -55,10 +55,16 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                         // of an engine when schema upgrade happens during connection.
                         SurveyEngine.NewSurveyEngineAdded -= new NewSurveyEngineAddedHandler(SurveyEngine_NewSurveyEngineAdded);
 
-                        SurveyEngine engine = new SurveyEngine(dialog.FileName);
-
-                        // Restore our events handlers 
-                        SurveyEngine.NewSurveyEngineAdded += new NewSurveyEngineAddedHandler(SurveyEngine_NewSurveyEngineAdded);
+                        SurveyEngine engine = null;
+                        try
+                        {
+                            engine = new SurveyEngine(dialog.FileName);
+                        }
+                        finally
+                        {
+                            // Restore our events handlers 
+                            SurveyEngine.NewSurveyEngineAdded += new NewSurveyEngineAddedHandler(SurveyEngine_NewSurveyEngineAdded);
+                        }
 
                         if (engine != null)
                         {
@@ -663,7 +669,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
 
             if (!bCancelEdit)
             {
-                e.Node.Text = e.Label;
+                // the node text is set here, so keep the tree from applying the raw label
+                e.CancelEdit = true;
+                e.Node.Text = e.Label.Trim();
                 this.RefreshOrderInTree();
                 this.trSurvey.SelectedNode = e.Node;
 
