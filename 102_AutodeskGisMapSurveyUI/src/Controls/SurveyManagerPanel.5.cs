@@ -201,6 +201,11 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             // Any open tooltip is closed before the menu is reconfigured.
             CloseToolTip(true);
 
+            tsmrNewObject.Enabled = true;
+            tsmrImportLandXML.Enabled = true;
+            tsmrImportAscii.Enabled = true;
+            tsmrRenameObject.Enabled = true;
+
             SurveyTreeElement ste = selectedNode.Tag as SurveyTreeElement;
             // The switch assumes every tree node's Tag is a SurveyTreeElement. Any other Tag gives
             // a null here and this line throws.
