@@ -626,10 +626,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
             var tv = sender as CustomTreeView;
             if (tv != null)
             {
-                // Cancels the drag once the cursor leaves this panel's bounds, measured relative
-                // to the working-area origin. This keeps drops inside the tree.
-                Point cp1 = PointToScreen(Location);
-                Point cp2 = SystemInformation.WorkingArea.Location;
+                // Cancels the drag once the cursor leaves this panel's bounds, measured in
+                // screen coordinates. This keeps drops inside the tree.
+                Point cp1 = PointToScreen(Point.Empty);
+                Point cp2 = Point.Empty;
                 if (Control.MousePosition.X - cp2.X < cp1.X
                     || Control.MousePosition.X - cp2.X > cp1.X + Width
                     || Control.MousePosition.Y - cp2.Y < cp1.Y
