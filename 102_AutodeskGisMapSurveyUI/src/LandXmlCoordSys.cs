@@ -191,6 +191,7 @@ namespace Autodesk.Gis.Map.Survey.UI
       }
       catch (Exception)
       {
+        coordSysWkt = null;
       }
 
       // Any exception from the support check is swallowed, so this emptiness test alone decides
@@ -218,8 +219,6 @@ namespace Autodesk.Gis.Map.Survey.UI
       else // coordsys is supported
       {
         coordSysName = cs;
-        //To save in Dictionary
-        coordSysNameLastUsed = cs;
 
         try
         {
@@ -231,6 +230,7 @@ namespace Autodesk.Gis.Map.Survey.UI
         }
         catch (System.Exception ex)
         {
+          coordSysName = null;
           if(progressIndicator != null)
           {
             progressIndicator.End();
@@ -256,6 +256,9 @@ namespace Autodesk.Gis.Map.Survey.UI
 
           return; // the user needs to get back to the dialog and change the coordsys
         }
+
+        //To save in Dictionary
+        coordSysNameLastUsed = cs;
 
         // Closing here raises FormClosing, which stores the window bounds and the last used name.
         DialogResult = DialogResult.OK;
