@@ -188,7 +188,7 @@ namespace Autodesk.Gis.Map.Survey.UI
         private void btnOk_Click(object sender, EventArgs e)
         {
             string CoordinateSysName;
-            // A failed WKT lookup is only logged; the empty-WKT test after the path checks decides
+            // A failed WKT lookup is logged and leaves the WKT empty; the empty-WKT test after the path checks decides
             // whether OK is accepted.
             this.Cursor = Cursors.WaitCursor;
 
@@ -208,6 +208,7 @@ namespace Autodesk.Gis.Map.Survey.UI
             }
             catch (Exception except)
             {
+                this.coordSysWkt = string.Empty;
                 Debug.Print(except.Message);
             }
             this.Cursor = Cursors.Default;
