@@ -324,7 +324,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils
 
             object retVal = null;
 
-            if (retVal != null)
+            if (value != null)
             {
                 if (destinationType.Equals(typeof(String)))
                     retVal = value.ToString();
