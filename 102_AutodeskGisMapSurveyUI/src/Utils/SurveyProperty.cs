@@ -216,12 +216,12 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils
           ICollection coll = res as ICollection;
 
           // single object creation
-          if(coll == null && !retAsType.IsEnum)
+          if(coll == null)
           {
             // For a single object, retAsType needs a constructor taking object; without one the
             // cached result is null.
             ConstructorInfo constr = retAsType.GetConstructor(new Type[] { typeof(object) });
-            retVal = constr == null ? null : constr.Invoke(new object[] { res });
+            retVal = retAsType.IsEnum ? res : (constr == null ? null : constr.Invoke(new object[] { res }));
           }
           else
           {
