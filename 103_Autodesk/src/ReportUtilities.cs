@@ -100,7 +100,7 @@ internal static class ReportUtilities
     private static double getAngle(double x, double y)
     {
         double angle = Math.Atan(y / x);
-        if (x > 0 && y < 0)
+        if (x >= 0 && y < 0)
         {
             angle += 2 * Math.PI;
         }
@@ -203,7 +203,12 @@ internal static class ReportUtilities
         stat = Math.Abs(stat);
         string retVal = "";
         int cnt = (int)stat / 1000;
-        double rem = stat - cnt * 1000;
+        double rem = ReportUtilities.Round(stat - cnt * 1000, precision);
+        if (rem >= 1000)
+        {
+            cnt++;
+            rem -= 1000;
+        }
         string roundedRem = ReportUtilities.RoundStr(rem, precision);
         retVal = (negative ? "-" : "") + cnt.ToString() + "+" +
             (rem < 100 ? "0" : "") + (rem < 10 ? "0" : "") + roundedRem;
