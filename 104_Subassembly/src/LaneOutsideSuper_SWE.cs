@@ -5,7 +5,7 @@ namespace Subassembly
 	internal class LaneOutsideSuper_SWE
 	{
 		/// <summary>
-		/// Shared by all instances; set once by the static constructor and stays null if loading or
+		/// Shared by all instances; set once by the static constructor, which fails if loading or
 		/// reflection fails.
 		/// </summary>
 		private static object _subassemblyProxy;
@@ -49,9 +49,8 @@ namespace Subassembly
 				else
 				{
 					// With a proxy present but no template there is nothing to compare against, so
-					// methods are never initialized and every public call will fail on a null
-					// MethodInfo.
-					return;
+					// the existing proxy is used as it is.
+					compileProxyDll = false;
 				}
 			}
 			
@@ -83,8 +82,8 @@ namespace Subassembly
 		
 		private static void InitializeMethods(string dllFile)
 		{
-			// Any load, type lookup or construction failure is swallowed, leaving the fields null
-			// instead of failing the type.
+			// Any load, type lookup or construction failure is rethrown, so the type fails to
+			// initialize with its cause.
 			try
 			{
 				// LoadFrom keeps the file loaded for the process lifetime, so it cannot be deleted
@@ -99,6 +98,7 @@ namespace Subassembly
 			}
 			catch (Exception)
 			{
+				throw;
 			}
 		}
 		
@@ -114,7 +114,13 @@ namespace Subassembly
 				System.CodeDom.Compiler.CompilerResults compileResult = provider.CompileAssemblyFromSource(ccp, new String[]{sourceCodes});
 				// Any compile error aborts the static constructor, so the type fails to
 				// initialize.
-				if (compileResult.Errors.HasErrors)	throw new System.ApplicationException("Failed to compile assembly from source!" + compileResult.Errors.ToString());
+				if (compileResult.Errors.HasErrors)
+				{
+					string errors = "";
+					foreach (System.CodeDom.Compiler.CompilerError error in compileResult.Errors)
+						errors += Environment.NewLine + error.ToString();
+					throw new System.ApplicationException("Failed to compile assembly from source!" + errors);
+				}
 			}
 		}
 		
