@@ -45,9 +45,9 @@ namespace Subassembly
             }
             else
             {
-                // With the cached library present but no template, nothing is loaded, so every
-                // method field stays null and each forwarding call fails.
-                return;
+                // With the cached library present but no template, the cached library is loaded
+                // as it is.
+                createDLLFile = false;
             }
             
             if (createDLLFile)
@@ -81,8 +81,8 @@ namespace Subassembly
 
         static private void InitializeMethods(string dllFile)
         {
-            // Any load, lookup or construction failure is swallowed, leaving whatever fields were
-            // already set; later calls then fail at invocation rather than here.
+            // Any load, lookup or construction failure is rethrown, so the type fails to
+            // initialize with the original cause rather than at a later invocation.
             try
             {
                 Assembly assembly = Assembly.LoadFrom(dllFile);
@@ -101,6 +101,7 @@ namespace Subassembly
             }
             catch (System.Exception)
             {
+                throw;
             }
         }
         static private void CompileCodes(string sourceCodes, string[] assembliesReferenced, string outputDLLPath)
@@ -121,7 +122,10 @@ namespace Subassembly
                 {
                     // This exception escapes the static constructor, so the type becomes unusable
                     // for the rest of the process.
-                    throw new ApplicationException("Failed to compile assembly from source!" + compilerResults.Errors.ToString());
+                    string errors = "";
+                    foreach (CompilerError error in compilerResults.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
