@@ -26,12 +26,11 @@ namespace Subassembly
 
 			bool bRunCompiling = false;
 			// The proxy is rebuilt when it is missing or older than the template. With an existing
-			// proxy but no template, the constructor returns before InitializeMethods, so the
-			// method references stay null and every forwarding call below fails.
+			// proxy but no template, the existing proxy is loaded as it is.
 			if(!File.Exists(subassemblyProxy))
 				bRunCompiling = true;
 			else if(!File.Exists(proxyDLLTemplateFilePath))
-				return;
+				bRunCompiling = false;
 			else
 			{
 				DateTime dateTimeProxyDll = File.GetLastWriteTime(subassemblyProxy);
@@ -70,8 +69,8 @@ namespace Subassembly
 
 		private static void InitializeMethods(string dllFile)
 		{
-			// Any load or reflection failure is swallowed here, leaving the fields null; the type
-			// cannot fail to load, it only fails later at the first Invoke.
+			// Any load or reflection failure is rethrown here with its cause, so the type fails to
+			// initialize instead of failing later at the first Invoke.
 			try
 			{
 				// the DLL shoud have been created
@@ -90,6 +89,7 @@ namespace Subassembly
 			}
 			catch(Exception)
 			{
+				throw;
 			}
 		}
 
@@ -110,7 +110,10 @@ namespace Subassembly
 				{
 					// This exception escapes the static constructor, so the type fails to
 					// initialize and every later use of it throws.
-					throw new ApplicationException("Failed to compile assembly from source!" + result.Errors.ToString());
+					string errors = "";
+					foreach (System.CodeDom.Compiler.CompilerError error in result.Errors)
+						errors += Environment.NewLine + error.ToString();
+					throw new ApplicationException("Failed to compile assembly from source!" + errors);
 				}
 			}
 		}
