@@ -33,8 +33,6 @@ namespace Subassembly
         static U형측구()
         {
 
-           // Fields remain null when the constructor returns early because the template is
-           // missing.
            _subassemblyProxy = null;
            _DrawMethod = null;
            _GetLogicalNamesMethod = null;
@@ -65,8 +63,8 @@ namespace Subassembly
                }
               else
                       {
-                         //stop, if the templet file is not found
-                         return;
+                         //use the existing DLL, if the templet file is not found
+                         buildCode = false;
                       }
     
                    }
@@ -115,8 +113,8 @@ string winformsDll = "System.Windows.Forms.dll";
         /// <param name="dllFile"></param>
         private static void InitializeMethods(string dllFile)
         {
-            // Any load, lookup or construction failure is swallowed. Fields assigned before the
-            // failure keep their values, and the rest stay null.
+            // Any load, lookup or construction failure is rethrown with the original exception as
+            // its cause.
             try
             {
                 //Load Assembly
@@ -139,6 +137,7 @@ string winformsDll = "System.Windows.Forms.dll";
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
@@ -166,7 +165,10 @@ string winformsDll = "System.Windows.Forms.dll";
                     {
                      // This propagates out of the static constructor, so a template that fails to
                      // compile disables the type.
-                     throw new System.ApplicationException("Failed to compile assembly from source!" + results.Errors.ToString());
+                     string errors = "";
+                     foreach (CompilerError error in results.Errors)
+                         errors += Environment.NewLine + error.ToString();
+                     throw new System.ApplicationException("Failed to compile assembly from source!" + errors);
                      }
 
         } 
