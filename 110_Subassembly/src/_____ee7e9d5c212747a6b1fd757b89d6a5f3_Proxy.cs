@@ -52,7 +52,7 @@ namespace Subassembly
                 else
                 {
                     // No template file. Use the existing proxy DLL.
-                    return;
+                    needCompile = false;
                 }
             }
 
@@ -100,7 +100,7 @@ namespace Subassembly
             }
             catch(Exception)
             {
-                return;
+                throw;
             }
         }
 
@@ -117,7 +117,10 @@ namespace Subassembly
                 {
                     // Thrown from the static constructor, this surfaces as a
                     // TypeInitializationException and the class stays unusable for the process.
-                    throw new ApplicationException("Failed to compile assembly from source!" + results.Errors.ToString());
+                    string errors = "";
+                    foreach (CompilerError error in results.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
