@@ -55,7 +55,8 @@ namespace MELDERIA.Toolkit.WPF.Controls
 			{
 				_isUpdatingValue = true;
 
-				UpdateTextFromValue();
+				if (!(_isUpdatingText && Double.IsNaN(Value)))
+					UpdateTextFromValue();
 				// OldValue is always default(double), 0, so handlers can rely only on NewValue.
 				RaiseEvent(new RoutedPropertyChangedEventArgs<double>(default, Value, ValueChangedEvent));
 
