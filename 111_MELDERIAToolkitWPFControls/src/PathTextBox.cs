@@ -41,7 +41,7 @@ namespace MELDERIA.Toolkit.WPF.Controls
         /// A filter alternates label and pattern. "Text (*.txt)|*.txt|Alle Dateien (*.*)|*.*"
         /// yields "*.txt" and "*.*".
         /// </summary>
-        public IEnumerable<string> AllowedExtensions => FileDialogFilter.Split('|').Where((ext, i) => i % 2 == 1);
+        public IEnumerable<string> AllowedExtensions => FileDialogFilter.Split('|').Where((ext, i) => i % 2 == 1).SelectMany(ext => ext.Split(';')).Select(ext => ext.Trim());
 
         /// <summary>
         /// Label of the Browse Button
@@ -172,9 +172,9 @@ namespace MELDERIA.Toolkit.WPF.Controls
 
         public bool checkExtension(string filepath)
         {
-            // "*.txt" becomes the case-insensitive regex ".*\.txt". "*.*" accepts any path that
+            // "*.txt" becomes the case-insensitive regex "^.*\.txt$". "*.*" accepts any path that
             // contains a dot.
-            return AllowedExtensions.Any(ext => Regex.Match(filepath, ext.Replace(".", "\\.").Replace("*", ".*"), RegexOptions.IgnoreCase).Success);
+            return AllowedExtensions.Any(ext => Regex.Match(filepath, "^" + ext.Replace(".", "\\.").Replace("*", ".*") + "$", RegexOptions.IgnoreCase).Success);
         }
     }
 
