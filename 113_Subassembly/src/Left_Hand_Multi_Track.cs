@@ -80,12 +80,12 @@ namespace Subassembly
 
         private static void InitializeMethods(string dllFile)
         {            
-            // Load or reflection failures are swallowed. The method fields and proxy then stay
-            // null, and every forwarding call below throws at invoke time.
+            // Load or reflection failures are rethrown, so the original cause reaches the caller
+            // instead of a later null reference.
             try
             {
                 System.Reflection.Assembly _assem1= System.Reflection.Assembly.LoadFrom(dllFile);
-                // The true argument makes a missing type throw here, which the catch then absorbs.
+                // The true argument makes a missing type throw here, which the catch then rethrows.
                 Type _subassemType     = _assem1.GetType("Autodesk.SubassemblyComposer.CivilRuntime.Left_Hand_Multi_Track", true);
 
                 // Init methods
@@ -99,6 +99,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
@@ -116,7 +117,10 @@ namespace Subassembly
                 {
                     // A compile error escapes the static constructor. The class then throws
                     // TypeInitializationException on every later use in this AppDomain.
-                    throw new ApplicationException("Failed to compile assembly from source!" + _results.Errors.ToString());    
+                    string errors = "";
+                    foreach (CompilerError error in _results.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }    
             }
         }
