@@ -51,8 +51,8 @@ namespace Subassembly
             }
             else
             {
-                // No template file found?  Do nothing.
-                return;
+                // No template file found?  Use the existing proxy dll.
+                generateDllFile = false;
             }
 
             if (generateDllFile)
@@ -93,8 +93,7 @@ namespace Subassembly
                 // Once loaded, the assembly stays in the AppDomain. A rebuilt dll is picked up
                 // only by a new process.
                 Assembly asm = Assembly.LoadFrom(dllFile);
-                // Passing true makes a missing type throw into the catch below, leaving all method
-                // fields null.
+                // Passing true makes a missing type throw into the catch below, which rethrows it.
                 Type t = asm.GetType("Autodesk.SubassemblyComposer.CivilRuntime.PereuRau", true);
 
                 _DrawMethod = t.GetMethod("Draw");
@@ -108,7 +107,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
-                // No version exists.
+                throw;
             }
         }
 
@@ -125,7 +124,10 @@ namespace Subassembly
                 System.CodeDom.Compiler.CompilerResults cr = provider.CompileAssemblyFromSource(cp, sourceCodes);
                 if (cr.Errors.HasErrors)
                 {
-                    throw new System.ApplicationException("Failed to compile assembly from source!" + cr.Errors.ToString());
+                    string errors = "";
+                    foreach (System.CodeDom.Compiler.CompilerError error in cr.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new System.ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
