@@ -50,9 +50,8 @@ namespace Subassembly
                 }
                 else
                 {
-                    // With the library present but no template, nothing is loaded here and every
-                    // method field stays null.
-                    return;
+                    // With the library present but no template, the existing library is loaded as is.
+                    needsBuild = false;
                 }
             }
 
@@ -85,8 +84,7 @@ namespace Subassembly
 
         private static void InitializeMethods(string dllFile)
         {
-            // Any load, lookup or instantiation failure is swallowed, leaving the remaining fields
-            // null.
+            // Any load, lookup or instantiation failure is passed on with its original cause.
             try
             {
                 Assembly proxyAssembly = Assembly.LoadFrom(dllFile);
@@ -101,6 +99,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
