@@ -3,6 +3,7 @@ namespace Subassembly
   using System;
   using System.IO;
   using System.Reflection;
+  using System.Linq;
   using System.Windows.Forms;
   using Microsoft.CSharp;
   using System.CodeDom.Compiler;
@@ -51,7 +52,10 @@ namespace Subassembly
             bUpdate = true;
         }
         else
+        {
+          InitializeMethods(dllFile);
           return;
+        }
       }
 
       if (bUpdate)
@@ -100,6 +104,7 @@ namespace Subassembly
       }
       catch (Exception)
       {
+        throw;
       }
     }
 
@@ -116,7 +121,7 @@ namespace Subassembly
 
         if (results.Errors.HasErrors)
         {
-          throw new ApplicationException("Failed to compile assembly from source!" + results.Errors.ToString());
+          throw new ApplicationException("Failed to compile assembly from source!" + Environment.NewLine + string.Join(Environment.NewLine, results.Errors.Cast<CompilerError>().Select(e => e.ToString())));
         }
       }
     }
