@@ -5,7 +5,7 @@ using Autodesk.Belretec;
 
 // Assembly general info -
 
-[assembly: AssemblyInformationalVersion(AssemblyInformation.CopyrightNotice)]
+[assembly: AssemblyInformationalVersion(AssemblyInformation.ProductVersion)]
 [assembly: AssemblyCopyright(AssemblyInformation.CopyrightNotice)]
 [assembly: AssemblyDescription(AssemblyInformation.Comments)]
 [assembly: AssemblyProduct(AssemblyInformation.ProductName)]
