@@ -48,8 +48,8 @@ namespace Subassembly
             }
             else // *.tpl file not exist
             {
-                // With a proxy present but no template, returning here skips InitializeMethods, so
-                // the proxy is never loaded and every forwarding call meets a null MethodInfo.
+                // With a proxy present but no template, the existing proxy is loaded as it is.
+                InitializeMethods(subassemblyDllFile);
                 return;
             }
 
@@ -84,8 +84,7 @@ namespace Subassembly
 
         private static void InitializeMethods(string dllFile)
         {
-            // Any load or binding failure is swallowed; the fields then stay null and the later
-            // Invoke calls throw NullReferenceException.
+            // Any load or binding failure is rethrown, so it surfaces from the static constructor.
             try
             {
                 Assembly proxDll = Assembly.LoadFrom(dllFile);
@@ -99,6 +98,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
@@ -113,7 +113,10 @@ namespace Subassembly
                 CompilerResults compResults = codeProvider.CompileAssemblyFromSource(compilerParams, sourceCodes);
                 if (compResults.Errors.HasErrors)
                 {
-                    throw new ApplicationException("Failed to compile assembly from source!" + compResults.Errors.ToString());
+                    string errors = "";
+                    foreach (CompilerError error in compResults.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
