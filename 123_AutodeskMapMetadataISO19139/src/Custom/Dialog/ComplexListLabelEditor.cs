@@ -167,7 +167,7 @@ namespace Autodesk.Map.Metadata.ISO19139.Custom.Dialog
             }
 
 
-            if (!String.IsNullOrEmpty(_handler.ReturnValue.DisplayValue))
+            if (_handler.ReturnValue != null && !String.IsNullOrEmpty(_handler.ReturnValue.DisplayValue))
             {
                 // History entries are stored as "display&&outerXml". For example, display "Road A"
                 // with <x/> gives "Road A&&<x/>". Readers split at the first "&&", so display text
