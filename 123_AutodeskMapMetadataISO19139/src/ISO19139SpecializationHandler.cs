@@ -197,6 +197,7 @@ namespace Autodesk.Map.Metadata.ISO19139
                     // standard and coordinate entries below.
                     variables["AUTOSYNC_GEOSPATIAL_DATA_PRESENTATION_FORM"] = graphicType;
                 }
+                FillElementWithVariable("MD_Metadata/identificationInfo/citation/CI_Citation/presentationForm", "AUTOSYNC_GEOSPATIAL_DATA_PRESENTATION_FORM", content, variables, true);
                 FillElementWithVariable("MD_Metadata/distributionInfo/transferOptions/onLine/linkage/URL", "AUTOSYNC_ONLINE_LINKAGE", content, variables, true);
                 FillElementWithVariable("MD_Metadata/identificationInfo/abstract", "AUTOSYNC_ABSTRACT", content, variables, true);
                 FillElementWithVariable("MD_Metadata/distributionInfo/distributionFormat/name", "AUTOSYNC_FORMAT_NAME", content, variables, true);
