@@ -179,7 +179,7 @@ namespace Report
 					oData.Station = oAlignment.GetStationStringWithEquations(dStation);
 					oData.Easting = FormatCoordSettings(x);
 					oData.Northing = FormatCoordSettings(y);
-					oData.Elevation = FormatDistSettings(elev);
+					oData.Elevation = FormatElevSettings(elev);
 					// Distance is measured from the requested start station, not from the start of
 					// the alignment; a station of 150.0 with a start of 100.0 gives 50.0.
 					oData.Distance = FormatDistSettings(dStation - stationStart);
