@@ -33,7 +33,7 @@ namespace Subassembly
 
 			// The helper is rebuilt when it is missing, or when it is older than the template. If
 			// the helper exists but the template does not, the existing helper is left in place
-			// and never loaded.
+			// and loaded as it is.
 			bool mustRegenerateProxy = false;
 			if (!File.Exists(proxyDLL))
 				mustRegenerateProxy = true;
@@ -46,7 +46,8 @@ namespace Subassembly
 			}
 			else
 			{
-				// No template file: the proxy is neither regenerated nor loaded
+				// No template file: the proxy is not regenerated, the existing one is loaded
+				InitializeMethods(proxyDLL);
 				return;
 			}
 
@@ -75,8 +76,7 @@ namespace Subassembly
 
 		private static void InitializeMethods(string dllFile)
 		{
-			// Any load or lookup failure is swallowed. The fields set before the failure keep
-			// their values, and the forwarding methods then invoke null members.
+			// Any load or lookup failure is passed on to the caller with its original cause.
 			try
 			{
 				Assembly assembly = Assembly.LoadFrom(dllFile);
@@ -91,6 +91,7 @@ namespace Subassembly
 			}
 			catch (Exception)
 			{
+				throw;
 			}
 		}
 
@@ -106,7 +107,10 @@ namespace Subassembly
 				var r = provider.CompileAssemblyFromSource(compilerParameters, new string[] { sourceCodes });
 				if (r.Errors.HasErrors)
 				{
-					throw new System.ApplicationException("Failed to compile assembly from source!" + r.Errors.ToString());
+					string errors = "";
+					foreach (CompilerError error in r.Errors)
+						errors += Environment.NewLine + error.ToString();
+					throw new System.ApplicationException("Failed to compile assembly from source!" + errors);
 				}
 			}
 		}
