@@ -65,7 +65,7 @@ namespace Subassembly
                         toUpdateProxyDLL = true;
                 }
                 else
-                    return;
+                    toUpdateProxyDLL = false;
             }
 
             // Reaching here with the flag set while the DLL is missing needs the template file to
@@ -123,6 +123,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
 
@@ -141,7 +142,10 @@ namespace Subassembly
                 // constructor passes that throw on.
                 if (result.Errors.HasErrors)
                 {
-                    throw new ApplicationException("Failed to compile assembly from source!" + result.Errors.ToString());
+                    string errors = "";
+                    foreach (CompilerError error in result.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
