@@ -67,13 +67,13 @@ namespace Subassembly
         /// </summary>
         private static void InitializeMethods(string dllFile)
         {
-            // Any load or lookup failure is swallowed, leaving the fields null, so the public
-            // calls below then throw NullReferenceException.
+            // Any load or lookup failure is rethrown, so the static constructor fails and the
+            // type fails to initialize.
             try
             {
                 Assembly proxyAssembly = Assembly.LoadFrom(dllFile);
                 // The type name must match the namespace and class name that the template produces
-                // after tag replacement; with throwOnError true a mismatch throws and is swallowed
+                // after tag replacement; with throwOnError true a mismatch throws and is rethrown
                 // below.
                 Type proxyType = proxyAssembly.GetType("Autodesk.SubassemblyComposer.CivilRuntime.PereuPortuar", true);
                 
@@ -90,6 +90,7 @@ namespace Subassembly
             }
             catch (Exception)
             {
+                throw;
             }
         }
         
@@ -109,7 +110,10 @@ namespace Subassembly
                 {
                     // This throws out of the static constructor, so the type fails to initialize
                     // and every later use of PereuPortuar throws TypeInitializationException.
-                    throw new ApplicationException("Failed to compile assembly from source!" + results.Errors.ToString());
+                    string errors = "";
+                    foreach (CompilerError error in results.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
