@@ -10,8 +10,7 @@ namespace Subassembly
 
         /// <summary>
         /// Runs once per process, on first use of this type. It ends with the proxy either loaded
-        /// or, when the proxy file exists but no template is found beside the host executable, left
-        /// null so every call fails.
+        /// or, when loading fails, the type failing to initialize.
         /// </summary>
         static V형측구()
         {
@@ -32,9 +31,9 @@ namespace Subassembly
                 if (dllFileTime < templateFileTime)
                     regenerateProxyDll = true;
             }
-            // If we don't have a template file, we can't regenerate the proxy dll.
+            // If we don't have a template file, we can't regenerate the proxy dll; load the existing one.
             else
-                return; // Leave the method with _subassemblyProxy as null.
+                regenerateProxyDll = false;
 
             // Compilation runs only when the proxy file is missing or older than the template;
             // otherwise the file already on disk is loaded as it stands.
@@ -61,13 +60,12 @@ namespace Subassembly
 
         static void InitializeMethods(string dllFile)
         {
-            // Any load failure is swallowed, leaving the proxy and method fields null; later calls
-            // then fail when invoked rather than here.
+            // Any load failure is rethrown, so the type fails to initialize here rather than
+            // later calls failing when invoked.
             try
             {
                 var assembly = System.Reflection.Assembly.LoadFrom(dllFile);
-                // Passing true makes a missing type throw, which the catch below turns into the
-                // null state.
+                // Passing true makes a missing type throw, which the catch below rethrows.
                 var classType = assembly.GetType("Autodesk.SubassemblyComposer.CivilRuntime.V형측구", true);
 
                 _DrawMethod = classType.GetMethod("Draw");
@@ -78,6 +76,7 @@ namespace Subassembly
             }
             catch (System.Exception)
             {
+                throw;
             }
         }
 
@@ -100,7 +99,10 @@ namespace Subassembly
                 // Check for compilation errors
                 if (compileResult.Errors.HasErrors)
                 {
-                    throw new System.ApplicationException("Failed to compile assembly from source!" + compileResult.Errors.ToString());
+                    string errors = "";
+                    foreach (System.CodeDom.Compiler.CompilerError error in compileResult.Errors)
+                        errors += System.Environment.NewLine + error.ToString();
+                    throw new System.ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
