@@ -74,6 +74,22 @@ public class AsciiParserTests
     }
 
     [Fact]
+    public void AReadFileCanBeWrittenAgain()
+    {
+        var parser = Open(',', "1,1,1,1,A\n", false);
+        Assert.True(parser.ReadNext());
+        Assert.False(parser.ReadNext());
+        // The file read to its end is no longer held open: it can be saved again, then opened anew (twice) and read.
+        File.WriteAllText(parser.FileName, "2,2,2,2,B\n");
+        parser.FileName = parser.FileName;
+        parser.FileName = parser.FileName;
+        Assert.True(parser.ReadNext());
+        Assert.Equal("2", parser.GetRow()[0]);
+        Assert.False(parser.ReadNext());
+        File.WriteAllText(parser.FileName, "3,3,3,3,C\n");
+    }
+
+    [Fact]
     public void MissingFieldWithoutDefaultDropsTheRow()
     {
         Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture;

@@ -101,6 +101,7 @@ namespace Autodesk.Gis.Map.Shared.AsciiImport
                 mLine++;
                 if (line == null)
                 {
+                    mReader.Dispose();
                     mReader = null;
                     mObjects = null;
                     return false;
@@ -282,6 +283,11 @@ namespace Autodesk.Gis.Map.Shared.AsciiImport
         }
         protected void Reset()
         {
+            if (mReader != null)
+            {
+                mReader.Dispose();
+                mReader = null;
+            }
             if (mFileName != null)
             {
                 mReader = new StreamReader(mFileName);
