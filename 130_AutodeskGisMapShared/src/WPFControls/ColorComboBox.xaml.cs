@@ -221,10 +221,10 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
         }
 
         public static readonly DependencyProperty SelectedIndexProperty =
-            DependencyProperty.Register("SelectedIndex", typeof(int), typeof(ColorComboBox), new UIPropertyMetadata(null));
+            DependencyProperty.Register("SelectedIndex", typeof(int), typeof(ColorComboBox), new UIPropertyMetadata(-1));
 
         public static readonly DependencyProperty ItemsCountProperty =
-            DependencyProperty.Register("ItemsCount", typeof(int), typeof(ColorComboBox), new UIPropertyMetadata(null));
+            DependencyProperty.Register("ItemsCount", typeof(int), typeof(ColorComboBox), new UIPropertyMetadata(0));
 
         public System.Drawing.Color SelectedDrawingColor
         {
@@ -263,7 +263,7 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
             {
                 // The colour comes from the label text, so its alpha is always 255.
                 StackPanel stackPanel = (StackPanel)ComboBoxMain.SelectedValue;
-                string strRGB = GetColorStringFromStackPanel(stackPanel);
+                string strRGB = stackPanel == null ? string.Empty : GetColorStringFromStackPanel(stackPanel);
 
                 return RGBStringtoARGB(strRGB);
             }
