@@ -92,6 +92,7 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
         private FeatureSchemaViewModel _selectedViewModel;
         private FeatureSource _selectedFeatureSource;
         private MgFeatureSchema _featureSchema;
+        private MgFeatureSchema _seededFeatureSchema;
         private DesiredFSInfo _desiredFeatureSourceInfo = DesiredFSInfo.FeatureClass;
 
         #endregion
@@ -199,6 +200,7 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
                 FeatureSchema = new MgFeatureSchema();
                 FeatureSchema.Name = "Annotation";
                 FeatureSchema.Description = "Default feature schema";
+                _seededFeatureSchema = FeatureSchema;
             }
         }
 
@@ -397,8 +399,9 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
                     SelectItem(fsoVM, schemaVM);
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message);
             }
 
             // Marking the event handled stops the Selected event from bubbling to the ComboBoxItem
@@ -450,9 +453,9 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
                     // 2.1 check if given file name matches
                     string fullFileName = Util.FeatureService.GetFileName(Util.ResourceService, source.ResourceId);
 
-                    // This is a case-sensitive exact path compare, so the same file given with
-                    // different casing counts as a new file.
-                    if (fullFileName == destFileName)
+                    // This is a case-insensitive path compare, so the same file given with
+                    // different casing counts as the same file.
+                    if (string.Equals(fullFileName, destFileName, StringComparison.OrdinalIgnoreCase))
                     {
                         resId = source.ResourceId;
                         bResourceExists = true;
@@ -465,19 +468,20 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
                 // existing file with same name, even if you specify bOverwrite = true.
                 try
                 {
-                    // A failure to delete because of an IOException is ignored, and creation is
-                    // still attempted. Other exceptions reach the outer handler.
+                    // A failure to delete stops creation, and the exception reaches the outer
+                    // handler.
                     if (!bResourceExists && System.IO.File.Exists(destFileName))
                     {
                         System.IO.File.Delete(destFileName);
                     }
                 }
                 catch (System.IO.IOException)
-                {}
+                { throw; }
 
-                // The constructor has already set a schema, so this fallback only matters after a
-                // caller assigns null.
-                if (FeatureSchema == null)
+                // A configured default schema name replaces the constructor's seeded schema, and a
+                // null schema always falls back to it.
+                if (FeatureSchema == null ||
+                    (object.ReferenceEquals(FeatureSchema, _seededFeatureSchema) && !string.IsNullOrEmpty(DefaultFeatureSchemaName)))
                 {
                     FeatureSchema = new MgFeatureSchema()
                     {
