@@ -184,7 +184,7 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
             {
                 // InitItems adds the items in enum order, so index 0 is None. It is reported as an
                 // empty string rather than "None".
-                if (ComboBoxMain.SelectedIndex == 0)
+                if (ComboBoxMain.SelectedIndex <= 0)
                     return string.Empty;
 
                 // Maps the localized display text back to its member, so callers get the
