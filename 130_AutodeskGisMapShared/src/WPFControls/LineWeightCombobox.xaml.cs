@@ -27,6 +27,10 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
             set
             {
                 unit = value;
+                while (ComboBoxMain.Items.Count > 2)
+                {
+                    ComboBoxMain.Items.RemoveAt(1);
+                }
                 InitItem();
             }
         }
