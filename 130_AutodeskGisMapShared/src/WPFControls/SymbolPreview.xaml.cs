@@ -81,11 +81,12 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
                 _showSymbols);
 
             // GetHbitmap makes a GDI handle that WPF copies. It must be deleted right away or each
-            // resize leaks a handle. The Bitmap itself is not disposed here.
+            // resize leaks a handle. The Bitmap itself is disposed once the copy is made.
             IntPtr hbmp = bmp.GetHbitmap();
             BitmapSource source = Imaging.CreateBitmapSourceFromHBitmap(hbmp, IntPtr.Zero, System.Windows.Int32Rect.Empty,
                                                                             BitmapSizeOptions.FromEmptyOptions());
             DeleteObject(hbmp);
+            bmp.Dispose();
             symbolImage.Source = source;
         }
 
@@ -102,9 +103,10 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
                 if (_mdfObject != value)
                 {
                     _mdfObject = value;
-                    // CreatePreview clears _firstLoad when the object is not null, so this check
-                    // sees the state after rendering. Setting null renders the default symbol and
+                    // CreatePreview clears _firstLoad when the object is not null, so the state
+                    // before rendering is kept for this check. Setting null renders the default symbol and
                     // suppresses the event.
+                    bool wasFirstLoad = _firstLoad;
                     CreatePreview();
 
                     EventArgs e = new EventArgs();
@@ -112,7 +114,7 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
                     // OnSymbolPreviewChanged is called as part of performing the "JumpTo" functionality.
                     // This results in unwanted changes in the UI before it is optimally organized and can set the correct section
                     // so defer the call until after initialization completes.
-                    if (!_firstLoad)
+                    if (!wasFirstLoad && !_firstLoad)
                     {
                         OnSymbolPreviewChanged(e);
                     }
