@@ -62,8 +62,7 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
             double val;
             // Parsing uses the current culture. NumberStyles.Float allows a sign, a decimal point,
             // an exponent and surrounding spaces, but no group separators. If parsing fails,
-            // weight keeps its prior value (0.0 for a new dialog) and the dialog still closes with
-            // true.
+            // weight keeps its prior value and the dialog stays open.
             if (double.TryParse(this.editWeight.Text, NumberStyles.Float, NumberFormatInfo.CurrentInfo, out val))
             {
                 weight = val;
@@ -72,6 +71,10 @@ namespace Autodesk.Gis.Map.Shared.WPFControls
                 {
                     weight = 1.0;
                 }
+            }
+            else
+            {
+                return;
             }
             DialogResult = true;
         }
