@@ -48,9 +48,9 @@ namespace Subassembly {
                 }
             }
             else {
-                // When the proxy DLL exists but the template is missing, the static constructor
-                // returns before InitializeMethods, so every MethodInfo and the proxy stay null
-                // and each public call below throws.
+                // When the proxy DLL exists but the template is missing, the existing DLL is
+                // loaded as it is, without recompiling.
+                InitializeMethods(dllFile);
                 return;
             }
             if (needCompile) {
@@ -81,8 +81,8 @@ namespace Subassembly {
                 // LoadFrom locks the file while the process runs, so the delete-and-recompile step
                 // can only succeed in a later session.
                 Assembly asm = Assembly.LoadFrom(dllFile);
-                // Passing true makes a missing type throw here, and the empty catch then leaves
-                // all members null instead of failing loudly.
+                // Passing true makes a missing type throw here, and the catch then passes the
+                // error on out of the static constructor.
                 System.Type subassemblyProxyType = asm.GetType("Autodesk.SubassemblyComposer.CivilRuntime.CaniveauTypeCC1", true);
                 _DrawMethod = subassemblyProxyType.GetMethod("Draw");
                 _GetLogicalNamesMethod = subassemblyProxyType.GetMethod("GetLogicalNames");
@@ -92,6 +92,7 @@ namespace Subassembly {
                 _subassemblyProxy = Activator.CreateInstance(subassemblyProxyType);
             }
             catch (System.Exception ) {
+                throw;
             }
         }
         
@@ -105,7 +106,10 @@ namespace Subassembly {
                 if (result.Errors.HasErrors) {
                     // This exception escapes the static constructor, so the type becomes unusable
                     // for the rest of the process.
-                    throw new System.ApplicationException(("Failed to compile assembly from source!" + result.Errors.ToString()));
+                    string errors = "";
+                    foreach (CompilerError error in result.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new System.ApplicationException(("Failed to compile assembly from source!" + errors));
                 }
             }
         }
