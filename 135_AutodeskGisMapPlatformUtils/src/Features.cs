@@ -59,7 +59,7 @@ namespace Autodesk.Gis.Map.Platform.Utils
                 //
                 // Create the Columns with each property type
                 // First create the columns of the table by iterating over the MgPropertyDefinitionCollection
-                // The Unique field is set if the property is part of the class identity
+                // The Unique field is set if the property is the sole class identity
                 //
                 foreach (MgPropertyDefinition propDef in propsDef)
                 {
@@ -74,9 +74,9 @@ namespace Autodesk.Gis.Map.Platform.Utils
                         // framework default.
                         col.DataType = Type.GetType(PropUtil.GetSystemType(pDef.GetDataType()));
                         col.ColumnName = propDef.Name;
-                        // Identity properties are matched by name and marked unique, so duplicate
+                        // A sole identity property is matched by name and marked unique, so duplicate
                         // identity values make Rows.Add throw.
-                        col.Unique = PropertyDefExists(identityProps, propDef);
+                        col.Unique = identityProps.Count == 1 && PropertyDefExists(identityProps, propDef);
                         Columns.Add(col);
                     }
                 }
@@ -204,16 +204,21 @@ namespace Autodesk.Gis.Map.Platform.Utils
             //Iterate the reader and fetch the properties into the collection
             {
                 MgBatchPropertyCollection batchPropCol = new MgBatchPropertyCollection();
-                //Loop through all features in reader
-                while (reader.ReadNext())
+                try
                 {
-                    // All class properties are read by name for every feature, so the whole result
-                    // set is held in memory.
-                    batchPropCol.Add(Util.ReadFeature(reader, propertyNames));
+                    //Loop through all features in reader
+                    while (reader.ReadNext())
+                    {
+                        // All class properties are read by name for every feature, so the whole result
+                        // set is held in memory.
+                        batchPropCol.Add(Util.ReadFeature(reader, propertyNames));
+                    }
                 }
-                // The reader is closed only after a full read; an exception in ReadFeature leaves
-                // it open.
-                reader.Close();
+                finally
+                {
+                    // The reader is closed whether or not the read completes.
+                    reader.Close();
+                }
                 return batchPropCol;
             }
         }
