@@ -40,8 +40,8 @@ namespace Autodesk.Gis.Map.Platform.Utils
             OvPropertyDefinitionCollection ovProps = ovClassDef.Properties;
             
             //reamining normal properites 
-            PropertyDefinitionCollection propertiesColl = oldClassDef.Properties;
-            DataPropertyDefinitionCollection idProps = oldClassDef.IdentityProperties;
+            ReadOnlyPropertyDefinitionCollection propertiesColl = GetAllProperties(oldClassDef);
+            ReadOnlyDataPropertyDefinitionCollection idProps = GetAllIdentityProperties(oldClassDef);
 
             // Only data properties are carried over; object, association and other property types
             // in the source class are dropped.
@@ -121,6 +121,11 @@ namespace Autodesk.Gis.Map.Platform.Utils
 
             ovClassDef.Table = ovTable;
             
+            if (String.IsNullOrEmpty(schemaName))
+            {
+                schemaName = (0 == Schemas.Count) ? defaultSchemaNameField : Schemas[0].Name;
+            }
+
             //create schema mapping collection if not exist
             OvClassCollection schemaMappingColl = null;
             // Has no break, so with duplicate names the last matching schema mapping wins.
