@@ -137,7 +137,8 @@ namespace Autodesk.Gis.Map.Platform.Utils
                                             value = ((MgByteProperty)mgProp).GetValue();
                                             break;
                                         case MgPropertyType.DateTime:
-                                            value = ((MgDateTimeProperty)mgProp).GetValue();
+                                            MgDateTime date = ((MgDateTimeProperty)mgProp).GetValue();
+                                            value = new DateTime(date.Year, date.Month, date.Day, date.Hour, date.Minute, date.Second);
                                             break;
                                         case MgPropertyType.Double:
                                             value = ((MgDoubleProperty)mgProp).GetValue();

@@ -17,9 +17,9 @@ namespace Autodesk.Gis.Map.Platform.Utils
                     ret = "System.Byte";
                     break; //MgByte
                 case 3:
-                    // Date and time codes also map to Int32, so a column built from this type
-                    // cannot hold a DateTime value.
-                    ret = "System.Int32";
+                    // Date and time codes map to DateTime, so a column built from this type
+                    // can hold a DateTime value.
+                    ret = "System.DateTime";
                     break; //MgDateTime
                 case 4:
                     ret = "System.Single";

@@ -52,6 +52,33 @@ public class UtilTests
         Assert.Equal(MgFeatureGeometricType.Surface, ((MgGeometricPropertyDefinition)cls.GetProperties()["geometry"]).GeometryTypes);
     }
 
+    // A results file with a date attribute: every feature comes into the feature table, its dates as dates.
+    [Fact]
+    public void DateAttributesAreReadIntoTheFeatureTable()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "util135-dates.sdf");
+        Util.CreateSdfFile(file, Util.CreateResultsFdoSchema("Results", "Buffers", MgFeatureGeometricType.Surface, "Surveyed", DataType.DataType_DateTime), LL84);
+        IConnection connection = FeatureAccessManager.GetConnectionManager().CreateConnection(Util.SDFProviderName);
+        connection.ConnectionString = "File=" + file;
+        connection.Open();
+        foreach (int day in new[] { 3, 4 })
+        {
+            var insert = (IInsert)connection.CreateCommand(CommandType.CommandType_Insert);
+            insert.SetFeatureClassName("Results:Buffers");
+            insert.PropertyValues.Add(new PropertyValue("Surveyed", new DateTimeValue(new System.DateTime(2024, 5, day))));
+            insert.Execute().Close();
+        }
+        connection.Close();
+        var id = new MgResourceIdentifier("Library://Util135Dates/Results.FeatureSource");
+        Util.ResourceService.SetResource(id, new MgByteReader(Util.CreateSdfFeatureSourceDefinition(file, true), MgMimeType.Xml), null);
+
+        MgClassDefinition cls = Util.FeatureService.GetClassDefinition(id, "Results", "Buffers");
+        var table = new Features(cls, Features.GetFeatures(cls, Util.FeatureService.SelectFeatures(id, "Results:Buffers", new MgFeatureQueryOptions())), null);
+
+        Assert.Equal(2, table.Rows.Count);
+        Assert.Equal(new System.DateTime(2024, 5, 4), table.Rows.Find(2)["Surveyed"]);
+    }
+
     // All classes of a feature source added to the current map (in a drawing): its class and its extension (a
     // calculated property, as 007 stores it) each a layer definition in the feature source's folder (styled by the
     // enhanced-mode converter), at the top of the map, named after the class, in the source's group; each layer
