@@ -109,8 +109,8 @@ namespace Autodesk.Gis.Map.Platform.Utils
 
             RasterBandDefinition aBandDefinition = new RasterBandDefinition();
             aBandDefinition.Name = "RGB";
-            // The band number is 1-based: the third file in a combined list gets band 3, and a
-            // file on its own always gets band 1.
+            // The band number is 1-based: each file in a combined list, like a file on its own,
+            // gets band 1.
             aBandDefinition.BandNumber = bandNumber + 1;
 
             aBandDefinition.Image = aImageDefinition;
@@ -165,7 +165,7 @@ namespace Autodesk.Gis.Map.Platform.Utils
                 {
                     RasterFileItem rasterFileItem = rasters[i];
 
-                    AddRasterFileItem(rasterFileItem, i, rasterCollection);
+                    AddRasterFileItem(rasterFileItem, 0, rasterCollection);
                 }
             }
             else // not combined
