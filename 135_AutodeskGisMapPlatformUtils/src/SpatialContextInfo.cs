@@ -98,8 +98,8 @@ namespace Autodesk.Gis.Map.Platform.Utils
         }
 
         /// <summary>
-        /// Unlike the MgSpatialContextReader overload, extent bytes are parsed as FGF without a
-        /// null check.
+        /// Extent bytes are parsed as FGF; as in the MgSpatialContextReader overload, Extent is
+        /// null when the reader gives no extent bytes.
         /// </summary>
         public SpatialContextInfo(ISpatialContextReader reader) : this()
         {
@@ -109,10 +109,17 @@ namespace Autodesk.Gis.Map.Platform.Utils
             coordinateSystemWktField = reader.GetCoordinateSystemWkt();
             ExtentType = (int)reader.GetExtentType();
             byte[] extentBytes = reader.GetExtent();
-            OSGeo.FDO.Geometry.FgfGeometryFactory gf = new OSGeo.FDO.Geometry.FgfGeometryFactory();
-            OSGeo.FDO.Geometry.IGeometry geom = gf.CreateGeometryFromFgf(extentBytes);
-            OSGeo.FDO.Geometry.IEnvelope env = geom.Envelope;
-            Extent = new MgEnvelope(env.MinX, env.MinY, env.MaxX, env.MaxY);
+            Extent = null;
+            if (null != extentBytes && extentBytes.Length > 0)
+            {
+                OSGeo.FDO.Geometry.FgfGeometryFactory gf = new OSGeo.FDO.Geometry.FgfGeometryFactory();
+                OSGeo.FDO.Geometry.IGeometry geom = gf.CreateGeometryFromFgf(extentBytes);
+                if (null != geom)
+                {
+                    OSGeo.FDO.Geometry.IEnvelope env = geom.Envelope;
+                    Extent = new MgEnvelope(env.MinX, env.MinY, env.MaxX, env.MaxY);
+                }
+            }
         }
 
         /// <summary>
