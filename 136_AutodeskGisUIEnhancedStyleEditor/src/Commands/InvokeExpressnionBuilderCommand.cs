@@ -46,6 +46,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.Commands
                 // previous expression.
                 ov.Value = expr.ExpressionValue;
             }
+
+            expr.Dispose();
         }
 
         private ExpectedResultType DataType(ParameterOverrideViewModel ov)

@@ -374,6 +374,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             editor.SetExpressionEditorEvaluatorContext(_dataType);
             if (editor.ShowDialog() == DialogResult.OK)
                 ValueWithScaleAndUnit = editor.ExpressionValue;
+            editor.Dispose();
         }
     }
 }
