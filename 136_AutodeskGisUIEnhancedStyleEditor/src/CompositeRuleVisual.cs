@@ -124,9 +124,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
         /// </summary>
         private void SymbolVisual_Loaded(object sender, RoutedEventArgs e)
         {
-            symbolVisual = CreateSymbolVisual();
-            AddVisualChild(symbolVisual);
-            this.AddLogicalChild(this.symbolVisual);
+            UpdateVisual();
         }
         #endregion
 
@@ -158,6 +156,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
             IntPtr hBitmap = bitmap.GetHbitmap();
             BitmapSource bitmapSource = Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions());
             DeleteObject(hBitmap);
+            bitmap.Dispose();
 
             MW.DrawingContext context = dv.RenderOpen();
             try

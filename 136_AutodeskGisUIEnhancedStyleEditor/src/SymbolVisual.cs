@@ -172,9 +172,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
         /// </summary>
         private void SymbolVisual_Loaded(object sender, RoutedEventArgs e)
         {
-            this.symbolVisual = this.CreateSymbolVisual();
-            this.AddVisualChild(this.symbolVisual);
-            this.AddLogicalChild(this.symbolVisual);
+            this.UpdateVisual();
         }
 
         #endregion
