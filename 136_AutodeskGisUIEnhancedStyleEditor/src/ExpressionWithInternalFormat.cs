@@ -57,9 +57,9 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
         /// </summary>
         private void Parse(string inputExpression)
         {
-            // The pattern is anchored at the end only, so anything before the parenthesised user
-            // expression is swallowed into group 1 by the greedy match.
-            string pattern = String.Format(@"{0}$", PatternForInternalFormat);
+            // The pattern is anchored at both ends, so text before the parenthesised user
+            // expression means the input is not internal format.
+            string pattern = String.Format(@"^{0}$", PatternForInternalFormat);
             Regex regerrex = new Regex(pattern, RegexOptions.IgnoreCase | RegexOptions.Singleline);
             MatchCollection mc = regerrex.Matches(inputExpression);
             if (1 == mc.Count)
@@ -347,7 +347,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
         }
 
         // Regex pattern to match MagicSentinel.
-        static string PatternForMultiplyMagicSentinel = String.Format(@"\*\s*\({0}\s*\+\s*(\d+(?:[\.,']\d+)*)\s*-\s*{0}\)", MagicSentinelForRegex);
+        static string PatternForMultiplyMagicSentinel = String.Format(@"\*\s*\({0}\s*\+\s*(-?\d+(?:[\.,']\d+)*(?:[eE][-+]?\d+)?)\s*-\s*{0}\)", MagicSentinelForRegex);
 
         // match pattern ' ( ederw ) * (5.4321 + 3 - 5.4321)'
         static string PatternForInternalFormat = string.Format(@"\s*\((.+)\)\s*{0}", PatternForMultiplyMagicSentinel);
