@@ -269,8 +269,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
                     expressionEditor.EvaluatorContext.UIOptions = OptionsInterfaceType.eOptions_Math;
                     break;
                 case DataType.Content:
-                    // Content is mapped to the DATETIME result type.
-                    expressionEditor.EvaluatorContext.ExpectedResultType = ExpectedResultType.DATETIME;
+                    // Content is mapped to the STRING result type.
+                    expressionEditor.EvaluatorContext.ExpectedResultType = ExpectedResultType.STRING;
                     expressionEditor.EvaluatorContext.UIOptions = OptionsInterfaceType.eOptions_Math;
                     break;
 
