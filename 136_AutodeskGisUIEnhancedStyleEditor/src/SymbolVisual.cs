@@ -303,6 +303,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
             BitmapSource bitmapSource = Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions());
             
             DeleteObject(hBitmap);
+            bitmap.Dispose();
 
             MW.DrawingContext context = dv.RenderOpen();
             try
