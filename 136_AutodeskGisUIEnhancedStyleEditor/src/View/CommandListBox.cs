@@ -302,10 +302,12 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View
                     }
                 }
             }
-            // Reselects the moved instance and calls the command directly, which throws if
-            // SelectionChangedCommand is unset.
+            // Reselects the moved instance and calls the command when one is set.
             this.SelectedItem = source;
-            this.SelectionChangedCommand.Execute(source);
+            if (this.SelectionChangedCommand != null)
+            {
+                this.SelectionChangedCommand.Execute(source);
+            }
         }
 
         void CommandListBox_MouseLeftButtonDown(object sender, MouseButtonEventArgs e)
@@ -497,7 +499,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View
        private void CompoundSymbolListControl_Click(object sender, RoutedEventArgs e)
         {
             //adjust the selected index since the service does not select the pointing item in listbox now
-            this.SelectedItem = sender;
+            this.SelectedItem = GetElementFromPoint(Mouse.GetPosition(this));
         }
 
         private object GetElementFromPoint(Point point)
