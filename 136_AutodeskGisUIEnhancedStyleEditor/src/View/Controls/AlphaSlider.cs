@@ -88,7 +88,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         {
             get
             {
-                return this.GetValue(AlphaSlider.ColorProperty).ToString();
+                return (string)this.GetValue(AlphaSlider.ColorProperty);
             }
             set
             {
