@@ -198,6 +198,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                 }
                 SelectedColor = colorStr;
             }
+            expression.Dispose();
         }
 
         void RaiseToolTipChangedEvent(FrameworkElement toolTip)

@@ -221,24 +221,26 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
 
         private System.Windows.Forms.DialogResult ShowExpressionBuilder()
         {
-            Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI expression = new Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedFont);
-            expression.EvaluatorContext.ExpectedResultType = ExpectedResultType.String;
-
-            if (expression.ShowDialog() == System.Windows.Forms.DialogResult.OK)
+            using (Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI expression = new Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedFont))
             {
-                // A blank result counts as cancel, so an empty expression is never stored.
-                if (string.IsNullOrEmpty(expression.ExpressionValue.Trim()))
+                expression.EvaluatorContext.ExpectedResultType = ExpectedResultType.String;
+
+                if (expression.ShowDialog() == System.Windows.Forms.DialogResult.OK)
                 {
-                    return System.Windows.Forms.DialogResult.Cancel;
+                    // A blank result counts as cancel, so an empty expression is never stored.
+                    if (string.IsNullOrEmpty(expression.ExpressionValue.Trim()))
+                    {
+                        return System.Windows.Forms.DialogResult.Cancel;
+                    }
+
+                    _fontExpr.ExpressionString = expression.ExpressionValue;
+                    this.SelectedFont = _fontExpr.ExpressionString;
+
+                    return System.Windows.Forms.DialogResult.OK;
                 }
 
-                _fontExpr.ExpressionString = expression.ExpressionValue;
-                this.SelectedFont = _fontExpr.ExpressionString;
-
-                return System.Windows.Forms.DialogResult.OK;
+                return System.Windows.Forms.DialogResult.Cancel;
             }
-
-            return System.Windows.Forms.DialogResult.Cancel;
         }
 
         #endregion

@@ -300,7 +300,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         #region Methods
         private System.Windows.Forms.DialogResult ShowExpressionBuilder()
         {
-            Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI editor = new Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedTextValue);
+            using (Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI editor = new Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedTextValue))
+            {
             // The builder is limited to expressions yielding text, as labels need.
             editor.EvaluatorContext.ExpectedResultType = Autodesk.Gis.UI.ExpressionEditor.ExpectedResultType.TEXT;
             if (editor.ShowDialog() == System.Windows.Forms.DialogResult.OK)
@@ -316,6 +317,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
             else
             {
                 return System.Windows.Forms.DialogResult.Cancel;
+            }
             }
         }
         #endregion

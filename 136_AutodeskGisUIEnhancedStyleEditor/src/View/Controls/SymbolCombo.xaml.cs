@@ -463,7 +463,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                 type = GeometryContextType.Polygon;
             }
 
-            SymbolPicker symPicker = new SymbolPicker();
+            using (SymbolPicker symPicker = new SymbolPicker())
+            {
             symPicker.SetContents(SymbolInstance.StyleEditorContext, type, SymbolInstance.IsLabel);
 
             // The picker opens on the instance's current resource, when it has one.
@@ -493,6 +494,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
             }
 
             return false;
+            }
         }
 
         protected void UpdateItems()
