@@ -87,8 +87,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         public static void OnParameterNameChanged(DependencyObject obj, DependencyPropertyChangedEventArgs args)
         {
             HorizontalAlignmentControl control = obj as HorizontalAlignmentControl;
-            control.OnSelectedValueChanged(control.EnumToIndexValues(control.SelectedValue),
-                                          control.EnumToIndexValues(control.SelectedValue));
+            control.OnSelectedValueChanged(control.EnumToIndexValues(Convert.ToString(control.SelectedValue)),
+                                          control.EnumToIndexValues(Convert.ToString(control.SelectedValue)));
         }
 
         /// <summary>
@@ -121,9 +121,9 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         {
             HorizontalAlignmentControl control = sender as HorizontalAlignmentControl;
             // The default value is string.Empty, so OldValue is never null on the first change.
-            // Setting SelectedValue to null would throw here.
-            control.OnSelectedValueChanged(control.EnumToIndexValues(args.OldValue.ToString()),
-                                           control.EnumToIndexValues(args.NewValue.ToString()));
+            // A null SelectedValue is treated as empty.
+            control.OnSelectedValueChanged(control.EnumToIndexValues(Convert.ToString(args.OldValue)),
+                                           control.EnumToIndexValues(Convert.ToString(args.NewValue)));
         }
 
         /// <summary>
@@ -233,7 +233,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                         this.Check1.Visibility = System.Windows.Visibility.Visible;
                         this.ControlImage.Source = horizontalAlignCenter;
                     }
-                    else if (value.Equals("'Left'", StringComparison.OrdinalIgnoreCase))
+                    else if (value.Equals("'Left'", StringComparison.OrdinalIgnoreCase) || value == string.Empty)
                     {
                         SetToolTip(null);
                         this.Check0.Visibility = System.Windows.Visibility.Visible;

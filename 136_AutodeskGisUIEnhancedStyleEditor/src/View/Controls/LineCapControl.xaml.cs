@@ -50,7 +50,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
             LineCapControl theButton = sender as LineCapControl;
             // Both values are mapped to a menu index from 0 to 4. Only the new index is used to
             // refresh the picker.
-            theButton.OnSelectedValueChanged(theButton.EnumToIndexValues(args.OldValue.ToString()), theButton.EnumToIndexValues(args.NewValue.ToString()));
+            theButton.OnSelectedValueChanged(theButton.EnumToIndexValues(Convert.ToString(args.OldValue)), theButton.EnumToIndexValues(Convert.ToString(args.NewValue)));
         }
 
         /// <summary>

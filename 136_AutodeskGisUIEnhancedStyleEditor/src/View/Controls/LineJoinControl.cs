@@ -49,10 +49,10 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         {
             LineJoinControl c = sender as LineJoinControl;
 
-            // Both values go through ToString, so a null SelectedValue here would throw.
+            // A null SelectedValue is treated as empty.
             c.OnSelectedValueChanged(
-                c.EnumToIndexValues(args.OldValue.ToString()),
-                c.EnumToIndexValues(args.NewValue.ToString()));
+                c.EnumToIndexValues(Convert.ToString(args.OldValue)),
+                c.EnumToIndexValues(Convert.ToString(args.NewValue)));
         }
 
         /// <summary>
