@@ -260,7 +260,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
 
         private DialogResult ShowExpressionBuilder()
         {
-            ExpressionEditorUI expressionEditor = new ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedValue);
+            using (ExpressionEditorUI expressionEditor = new ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedValue))
+            {
             // Labels need a text result, so the builder is asked for Text.
             expressionEditor.EvaluatorContext.ExpectedResultType = ExpectedResultType.Text;
             if (expressionEditor.ShowDialog() == DialogResult.OK)
@@ -275,6 +276,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                 return DialogResult.OK;
             }
             return DialogResult.Cancel;
+            }
         }
 
         private void Item_MouseLeftButtonUp(object sender, MouseButtonEventArgs e)

@@ -199,10 +199,9 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                         }
                         else
                         {
-                            // Any other value is shown as an expression, with ValueExpression as
-                            // the tooltip. When the value arrives from outside through the
-                            // property, ValueExpression may not have been set by the builder yet.
-                            this.ToolTip = this.ValueExpression;
+                            // Any other value is shown as an expression, with that value as
+                            // the tooltip.
+                            this.ToolTip = valueAttribute;
                             Check4.Visibility = Visibility.Visible;
                             ControlImage.Source = this.FindResource("ExpressionImage") as ImageSource;
                             break;
@@ -240,7 +239,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         /// </summary>
         private System.Windows.Forms.DialogResult ShowExpressionBuilder()
         {
-            ExpressionEditorUI  expressionEditor = new ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedValue);
+            using (ExpressionEditorUI  expressionEditor = new ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedValue))
+            {
             // The builder is told to expect a string result, since the cap kinds are the quoted
             // string literals.
             expressionEditor.EvaluatorContext.ExpectedResultType = ExpectedResultType.StringExpression;
@@ -253,6 +253,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                 return System.Windows.Forms.DialogResult.OK;
             }
             return System.Windows.Forms.DialogResult.Cancel;
+            }
         }
         #endregion
 

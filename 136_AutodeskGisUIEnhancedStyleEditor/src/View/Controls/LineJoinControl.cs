@@ -256,9 +256,10 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         /// </summary>
         private System.Windows.Forms.DialogResult ShowExpressionBuilder()
         {
-            Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI expressionEditor =
+            using (Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI expressionEditor =
                 new Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI(
-                this.StyleContext.ExpressionEditorContext, this.SelectedValue);
+                this.StyleContext.ExpressionEditorContext, this.SelectedValue))
+            {
 
             expressionEditor.EvaluatorContext.ExpectedResultType =
                 Autodesk.Gis.UI.ExpressionEditor.ExpectedResultType.String;
@@ -279,6 +280,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
             else
             {
                 return System.Windows.Forms.DialogResult.Cancel;
+            }
             }
         }
 
