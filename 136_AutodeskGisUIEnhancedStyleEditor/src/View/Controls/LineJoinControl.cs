@@ -231,10 +231,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                     }
                     else
                     {
-                        // The tooltip shows ValueExpression, which is only filled by the builder;
-                        // when the change came from the property it may hold an older expression
-                        // or null.
-                        ToolTip = ValueExpression;
+                        // The tooltip shows the expression text that is being applied.
+                        ToolTip = value;
                         Check4.Visibility = Visibility.Visible;
                         ControlImage.Source = FindResource("ExpressionImage") as ImageSource; 
                     }
