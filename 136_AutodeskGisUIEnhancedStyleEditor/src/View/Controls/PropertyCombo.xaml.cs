@@ -129,9 +129,9 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                     }
                     else
                     {
-                        // The field name is inserted into the pattern unescaped, so regex
-                        // characters in a name change what it matches.
-                        Regex reg1 = new Regex(@"^\s*tostring\s*\(\s*\""?\s*" + me.Items[i].ToString().ToLower() + @"\s*\""?\s*\)\s*$");
+                        // The field name is escaped before it is inserted into the pattern, so it
+                        // matches literally.
+                        Regex reg1 = new Regex(@"^\s*tostring\s*\(\s*\""?\s*" + Regex.Escape(me.Items[i].ToString().ToLower()) + @"\s*\""?\s*\)\s*$");
                         if (reg1.IsMatch(_selectedText)) 
                         {
                             me.SelectedIndex = i;
