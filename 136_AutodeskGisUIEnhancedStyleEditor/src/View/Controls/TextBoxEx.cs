@@ -100,8 +100,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
 
         bool isKeyShiftPressed()
         {
-            return Keyboard.GetKeyStates(Key.RightShift) == KeyStates.Down
-                || Keyboard.GetKeyStates(Key.LeftShift) == KeyStates.Down;
+            return (Keyboard.GetKeyStates(Key.RightShift) & KeyStates.Down) == KeyStates.Down
+                || (Keyboard.GetKeyStates(Key.LeftShift) & KeyStates.Down) == KeyStates.Down;
         }
 
         #region TextChanged
