@@ -1688,12 +1688,14 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
         /// <returns></returns>
         private PointF RotatePointF(PointF center, PointF point, double angle)
         {
-            // A fresh Matrix is created for each call. It is not disposed here.
-            Matrix matrix = new Matrix();
-            matrix.Rotate((float)angle);
-            PointF[] points = new PointF[] {new PointF(point.X-center.X,point.Y-center.Y)};
-            matrix.TransformPoints(points);
-            return new PointF(center.X + points[0].X, center.Y + points[0].Y);            
+            // A fresh Matrix is created for each call and disposed when the call ends.
+            using (Matrix matrix = new Matrix())
+            {
+                matrix.Rotate((float)angle);
+                PointF[] points = new PointF[] {new PointF(point.X-center.X,point.Y-center.Y)};
+                matrix.TransformPoints(points);
+                return new PointF(center.X + points[0].X, center.Y + points[0].Y);            
+            }
         }
 
 
@@ -2117,8 +2119,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             get
             {
                 // An instance counts as a label exactly when DrawLast holds true, ignoring case. A
-                // null DrawLast throws here.
-                return Instance.DrawLast.Equals(this.GetTrueString(), StringComparison.OrdinalIgnoreCase);
+                // null DrawLast is not a label.
+                return string.Equals(Instance.DrawLast, this.GetTrueString(), StringComparison.OrdinalIgnoreCase);
             }
         }
         /// <summary>
@@ -3129,8 +3131,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
                 if (AngleParameter.IsEditable)
                 {
                     AngleParameter.ValueParameter = value;
-                    // The notification names "PointAngles", not PointAngle.
-                    OnPropertyChanged("PointAngles");
+                    // The notification names PointAngle.
+                    OnPropertyChanged("PointAngle");
                 }
             }
         }
