@@ -45,7 +45,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             else
                 _symbols.Insert(index, item);
 
-            CollectionChanged(this, new NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset));
+            OnCollectionChanged();
         }
 
         /// <summary>
@@ -69,7 +69,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
                 }
             }
             if(bChange)
-                CollectionChanged(this, new NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset));
+                OnCollectionChanged();
         }
 
         public bool Contains(SymbolInstanceViewModel item)
@@ -120,7 +120,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
                 if (newIndex == index)
                 {
                     _symbols.Insert(i, item);
-                    CollectionChanged(_symbols, new NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset));
+                    OnCollectionChanged();
                     return;
                 }
                 else
@@ -133,7 +133,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             }
 
             _symbols.Add(item);
-            CollectionChanged(_symbols, new NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset));
+            OnCollectionChanged();
         }
 
         public bool IsReadOnly
@@ -147,7 +147,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
             if (bRemove)
             {
                 NotifyCollectionChangedEventArgs notify = new NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Reset);
-                CollectionChanged(this, notify);
+                if (CollectionChanged != null)
+                    CollectionChanged(this, notify);
             }
 
             return bRemove;
