@@ -392,13 +392,20 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
                                         // Without a configured list, every feature of the raster
                                         // class is read and listed by its "FeatId" value, so one
                                         // class can add many entries.
-                                        while (fr.ReadNext())
+                                        try
                                         {
-                                            string fid = fr.GetString("FeatId");
-                                            string existValue = string.Format("{0}:{1}:{2}@{3}",
-                                                schemaName, classcollection.GetItem(j), fid, connName);
+                                            while (fr.ReadNext())
+                                            {
+                                                string fid = fr.GetString("FeatId");
+                                                string existValue = string.Format("{0}:{1}:{2}@{3}",
+                                                    schemaName, classcollection.GetItem(j), fid, connName);
 
-                                            names.Add(existValue);
+                                                names.Add(existValue);
+                                            }
+                                        }
+                                        finally
+                                        {
+                                            fr.Close();
                                         }
                                     }
                                 }
