@@ -132,7 +132,11 @@ namespace Autodesk.Gis.Map.Workflow.Services
                 // refCount counts Lisp starts so nested routines are matched with their ends. For
                 // example, two LispWillStart calls give 2; the first LispEnded leaves 1 and raises
                 // nothing, and the second reaches 0 and raises the ended event.
-                refCount++;
+                // The first start also clears any cancellation left from an earlier routine.
+                if (0 == refCount++)
+                {
+                    CommandHandler.isLispCancelled = false;
+                }
             }
 
             private void HandleCommand(object sender, CommandEventArgs e)
@@ -176,6 +180,10 @@ namespace Autodesk.Gis.Map.Workflow.Services
                  }
                  else if (CommandHandler.isLispCancelled)
                  {
+                     if (null != doc)
+                     {
+                         doc.LispWillStart -= new LispWillStartEventHandler(doc_LispWillStart);
+                     }
                      service.RaiseEvent(AutoCADCommandService.AutoCADLispRoutineCancelledEventName, command, commandToken, e);
                      service.RemoveHandlers(originalCommand, commandToken);
                      CommandHandler.isLispCancelled = false;
@@ -184,14 +192,15 @@ namespace Autodesk.Gis.Map.Workflow.Services
 
             private void HandleLispRoutineCancelled(object sender, EventArgs e)
             {
-                // Cancelling raises nothing here. The next LispEnded sees the flag and raises the
-                // cancelled event instead.
+                // Cancelling raises the cancelled event for this monitor. The flag makes the next
+                // LispEnded of an ended monitor raise the cancelled event instead.
                 CommandHandler.isLispCancelled = true;
                 Document doc = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument;
                 if ((--refCount) == 0 && null != doc)
                 {
                     doc.LispWillStart -= new LispWillStartEventHandler(doc_LispWillStart);
                 }
+                CleanUpAndRaiseEvent(e);
             }
             /// <summary>
             /// RemoveHandlers drops the handlers for all six event names under this command and
