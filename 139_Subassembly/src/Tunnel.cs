@@ -18,7 +18,7 @@ namespace Subassembly
             // Initialize our methods
             _subassemblyProxy = null;
             // These are already null by default; the assignments only make the starting state
-            // explicit before any early return.
+            // explicit.
             _DrawMethod = null;
             _GetLogicalNamesMethod = null;
             _GetInputParametersMethod = null;
@@ -40,9 +40,8 @@ namespace Subassembly
             // in which case the existing DLL is loaded as is.
             bool needToRebuildProxy = false;
 
-            // When the proxy exists but the template does not, the constructor returns early and
-            // never calls InitializeMethods, so the method fields stay null and every forwarded
-            // call fails.
+            // When the proxy exists but the template does not, the existing proxy is loaded
+            // without a rebuild.
             if (System.IO.File.Exists(proxyDLLPath))
             {
                 if (System.IO.File.Exists(templateCodeFilePath))
@@ -59,7 +58,7 @@ namespace Subassembly
                 else
                 {
                     // Without the template file we won't be able to rebuild the proxy dll, so just use whatever one is there
-                    return;
+                    needToRebuildProxy = false;
                 }
             }
             else
@@ -113,16 +112,15 @@ namespace Subassembly
         /// <param name="dllFile">The DLL file.</param>
         private static void InitializeMethods(string dllFile)
         {
-            // Any failure to load, resolve or instantiate is swallowed, so a later call to Draw or
-            // the Get methods throws NullReferenceException on the null MethodInfo instead of
-            // reporting the load error.
+            // Any failure to load, resolve or instantiate is rethrown, so it surfaces as a
+            // TypeInitializationException carrying the load error on first use of Tunnel.
             try
             {
                 // Load up the DLL
                 Assembly assembly = Assembly.LoadFrom(dllFile);
 
-                // Passing true for throwOnError makes a missing type throw here, so the catch
-                // below leaves every static field null rather than a subset of them.
+                // Passing true for throwOnError makes a missing type throw here, which the catch
+                // below rethrows.
                 Type rootClass = assembly.GetType("Autodesk.SubassemblyComposer.CivilRuntime.Tunnel",true);
 
                 // GetMethod returns null for a missing or overloaded name without throwing, so a
@@ -136,7 +134,8 @@ namespace Subassembly
                 _subassemblyProxy = Activator.CreateInstance(rootClass);
             }
             catch( Exception)
-            {            
+            {
+                throw;
             }
         }
 
@@ -167,9 +166,12 @@ namespace Subassembly
                 // Throw an exception if any errors in the code
                 if (compilerResult.Errors.HasErrors)
                 {
-                    // CompilerErrorCollection does not override ToString, so this message carries
-                    // the collection's type name rather than the individual compiler errors.
-                    throw new ApplicationException("Failed to compile assembly from source!" + compilerResult.Errors.ToString());
+                    // CompilerErrorCollection does not override ToString, so each compiler error
+                    // is appended to the message individually.
+                    string errors = "";
+                    foreach (System.CodeDom.Compiler.CompilerError error in compilerResult.Errors)
+                        errors += Environment.NewLine + error.ToString();
+                    throw new ApplicationException("Failed to compile assembly from source!" + errors);
                 }
 
             } // END: using (Microsoft.CSharp.CSharpCodeProvider compiler = new Microsoft.CSharp.CSharpCodeProvider())
