@@ -73,7 +73,8 @@ namespace MELDERIA.Toolkit.AssemblyResolver
 
 		private void LoadAssembly(object sender, AssemblyLoadEventArgs args)
 		{
-			LogMessage("Loaded " + args.LoadedAssembly.FullName + " from " + Path.GetDirectoryName(args.LoadedAssembly.Location) + ".");
+			string location = args.LoadedAssembly.IsDynamic ? string.Empty : args.LoadedAssembly.Location;
+			LogMessage("Loaded " + args.LoadedAssembly.FullName + " from " + (string.IsNullOrEmpty(location) ? location : Path.GetDirectoryName(location)) + ".");
 		}
 
 		private Assembly ResolveAssembly(object sender, ResolveEventArgs args)
@@ -174,7 +175,8 @@ namespace MELDERIA.Toolkit.AssemblyResolver
 			}
 			// Compared byte by byte, so an unsigned file never satisfies a signed request, and the
 			// reverse also fails.
-			if (!expected.GetPublicKeyToken().SequenceEqual(actual.GetPublicKeyToken()))
+			byte[] expectedToken = expected.GetPublicKeyToken();
+			if (expectedToken != null && !expectedToken.SequenceEqual(actual.GetPublicKeyToken() ?? new byte[0]))
 			{
                 return false;
 			}

@@ -49,6 +49,26 @@ public class AssemblyResolverTests
         }
     }
 
+    // A request by the plain name (no version, culture or key token) is resolved from a registered folder.
+    [Fact]
+    public void ResolvesAnAssemblyRequestedByItsPlainName()
+    {
+        string dir = NewFolder();
+        string name = "Probe" + Guid.NewGuid().ToString("N");
+        Compile(dir, name);
+        var errors = new List<Exception>();
+        using (var resolver = new AssemblyResolver())
+        {
+            resolver.LogError += (s, e) => errors.Add(e.Exception);
+            resolver.AddAssemblyDirectory(new DirectoryInfo(dir));
+
+            Assembly a = Assembly.Load(name);
+
+            Assert.Equal(Path.Combine(dir, name + ".dll"), a.Location);
+            Assert.Empty(errors);
+        }
+    }
+
     [Fact]
     public void ResolvesASatelliteFromTheParentCultureFolder()
     {
