@@ -44,9 +44,9 @@ namespace Subassembly
             }
             else
             {
-                // Reached only when the proxy DLL exists but the template does not. Nothing is
-                // loaded, so every method field and the proxy instance stay null.
-                return;
+                // Reached only when the proxy DLL exists but the template does not. The existing
+                // proxy is loaded without recompiling.
+                needCompile = false;
             }
             if (needCompile)
             {
@@ -72,8 +72,8 @@ namespace Subassembly
         }
         private static void InitializeMethods(string dllFile)
         {
-            // Any failure in loading, type lookup or instantiation is swallowed, so later fields
-            // can stay null while earlier ones are set.
+            // Any failure in loading, type lookup or instantiation is rethrown, so the type fails
+            // to initialize with its cause.
             try
             {
                 Assembly assembly = Assembly.LoadFrom(dllFile);
@@ -88,6 +88,7 @@ namespace Subassembly
             }
             catch(Exception)
             {
+                throw;
             }
         }
         private static void CompileCodes(string sourceCodes, string[] assembliesReferenced, string outputDLLPath)
@@ -101,7 +102,10 @@ namespace Subassembly
                 System.CodeDom.Compiler.CompilerResults cr = cscp.CompileAssemblyFromSource(cp, sourceCodes);
                 if (cr.Errors.HasErrors)
                 {
-                     throw new System.ApplicationException("Failed to compile assembly from source!" + cr.Errors.ToString());
+                     string errors = "";
+                     foreach (System.CodeDom.Compiler.CompilerError error in cr.Errors)
+                         errors += Environment.NewLine + error.ToString();
+                     throw new System.ApplicationException("Failed to compile assembly from source!" + errors);
                 }
             }
         }
