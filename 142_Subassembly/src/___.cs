@@ -73,8 +73,7 @@ namespace Subassembly
 				//Generate the code into the proxy dll
 				if(File.Exists(proxyFile))
 					File.Delete(proxyFile);
-				// A compile error throws out of the static constructor rather than being swallowed
-				// like load failures.
+				// A compile error throws out of the static constructor, as load failures do.
 				CompileCodes(proxyContent, assemblyList, proxyFile);
 			}
 
@@ -88,8 +87,7 @@ namespace Subassembly
 		/// <param name="dllFile">Proxy DLL path</param>
 		private static void InitializeMethods(string dllFile)
 		{
-			// Any failure here is caught, so the method fields and the proxy instance keep
-			// whatever values were set before the failure, possibly null.
+			// Any failure here is rethrown, so the type fails to initialize with its cause.
 			try
 			{
 				// Initialize all methods by using reflection
@@ -108,6 +106,7 @@ namespace Subassembly
 			catch (Exception)
 			{
 				// Failed to load the proxy dll to AutoCAD memory
+				throw;
 			}
 		}
 
@@ -127,7 +126,12 @@ namespace Subassembly
 				System.CodeDom.Compiler.CompilerResults cr =
 					provider.CompileAssemblyFromSource(cp, sourceCodes);
 				if (cr.Errors.HasErrors)
-					throw new ApplicationException("Failed to compile assembly from source!" + cr.Errors.ToString());
+				{
+					string errors = "";
+					foreach (CompilerError error in cr.Errors)
+						errors += Environment.NewLine + error.ToString();
+					throw new ApplicationException("Failed to compile assembly from source!" + errors);
+				}
 			}
 		}
 		#endregion
