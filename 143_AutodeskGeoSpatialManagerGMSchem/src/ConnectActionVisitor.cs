@@ -64,7 +64,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         _form.updateTreeView(store, store.Item, false);
                         _form.updateToolMenu();
                         _form.DisplaySuccessMessage(LocalizedStrings.GetString("ConnectVisitor.SuccessfullyConnect"));
-                        break;
+                        return true;
                     }
                     else
                     {
