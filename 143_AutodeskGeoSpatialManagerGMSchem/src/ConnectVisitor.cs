@@ -237,6 +237,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             {
                 datastores.Add(dataStoreReader.GetName());
             }
+            dataStoreReader.Close();
+            command.Dispose();
 
             return datastores;
         }
