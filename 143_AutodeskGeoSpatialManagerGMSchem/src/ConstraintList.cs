@@ -26,7 +26,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 
         /// <summary>
         /// Copies the values, the length update flag, the new length and isCreate. The length and
-        /// dataType are not copied, so the clone keeps the constructor defaults of 1 and String.
+        /// dataType are copied as well.
         /// </summary>
         public ConstraintList Clone()
         {
@@ -36,6 +36,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             result.updateStringLength = this.updateStringLength;
             result.newStringLength = this.newStringLength;
             result.isCreate = this.isCreate;
+            result.length = this.length;
+            result.dataType = this.dataType;
             return result;
         }
 
