@@ -21,8 +21,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 
         public static bool IsPossiblyWkt(string wkt)
         {
-            // This forwards to the SRID check, not to a WKT check.
-            return Autodesk.GeoSpatialManager.GMSchemaEditorCs.CoordSysHelperbase.IsPossiblySRID(wkt);
+            // This forwards to the WKT check.
+            return Autodesk.GeoSpatialManager.GMSchemaEditorCs.CoordSysHelperbase.IsPossiblyWkt(wkt);
         }
 
         public static bool CheckForSupportedWktBasedCoordsys(string cs, bool showDialog)
