@@ -519,9 +519,9 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                             }
                             catch (FormatException)
                             {
-                                Thread.CurrentThread.CurrentCulture = nativeCultureInfo;
+                                Thread.CurrentThread.CurrentCulture = rawCultureInfo;
 
-                                isNormalCulture = true;
+                                isNormalCulture = false;
                                 double.Parse(value);
                             }
                             
@@ -542,9 +542,9 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                             }
                             catch (FormatException)
                             {
-                                Thread.CurrentThread.CurrentCulture = nativeCultureInfo;
+                                Thread.CurrentThread.CurrentCulture = rawCultureInfo;
 
-                                isNormalCulture = true;
+                                isNormalCulture = false;
                                 float.Parse(value);
                             }
                             break;
