@@ -82,9 +82,11 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 									// Text containing DATE or TIME is parsed as FDO expression
 									// text rather than by DateTime.Parse.
 									Expression expr = Expression.Parse(value);
-									// If the parsed expression is not a DateTimeValue, the cast
-									// gives null and the method returns null.
+									// If the parsed expression is not a DateTimeValue, the text
+									// is rejected with FormatException.
 									DateTimeValue dt = expr as DateTimeValue; //Convert an Expression to DataValue
+									if (dt == null)
+										throw new FormatException();
 									ret = dt;
 								}
 								else
