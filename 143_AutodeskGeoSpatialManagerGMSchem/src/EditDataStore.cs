@@ -120,11 +120,15 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             // Extents parse as int and resolution as double under the current culture. This
             // matches the ToString calls used when the boxes were filled, so unedited values read
             // back unchanged.
-            int minx = int.Parse(this.EditMinX.Text);
-            int miny = int.Parse(this.EditMinY.Text);
-            int maxx = int.Parse(this.EditMaxX.Text);
-            int maxy = int.Parse(this.EditMaxY.Text);
-            double resolution = double.Parse(this.EditResolution.Text);
+            int minx, miny, maxx, maxy;
+            double resolution;
+            if (!int.TryParse(this.EditMinX.Text, out minx) || !int.TryParse(this.EditMinY.Text, out miny)
+                || !int.TryParse(this.EditMaxX.Text, out maxx) || !int.TryParse(this.EditMaxY.Text, out maxy)
+                || !double.TryParse(this.EditResolution.Text, out resolution))
+            {
+                GMErrorHandler.Instance().HandleWarning(this, "Extents and resolution should be valid numbers");
+                return false;
+            }
             string tablespace = this.EditTableSpace.Text;
            // The store's parent must be a Service. Its connection name is passed along with the
            // commit.
