@@ -1041,7 +1041,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 }
             }
             // The base class list is rebuilt so it offers only classes of the newly selected type.
-            AddAllClassAndSelect(_feature.Parent.Parent, _feature, type, _feature.Parent.Name + "." + _feature.BaseClass);
+            AddAllClassAndSelect(_feature.Parent.Parent, _feature, type, (_feature.BaseClass.Contains(".") || _feature.BaseClass == "") ? _feature.BaseClass : _feature.Parent.Name + "." + _feature.BaseClass);
         }
 
         private void ComboBaseClass_SelectedIndexChanged(object sender, EventArgs e)
@@ -1172,7 +1172,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             }
             // Any checked identity property disables base class selection. This is the counterpart
             // of the rule in ComboBaseClass_SelectedIndexChanged.
-            ComboBaseClass.Enabled = (_feature.IsCreated ? false : (isModifiable != false) && (false == isChecked));
+            ComboBaseClass.Enabled = (_feature.IsCreated ? false : SchemaEditorForm.ProviderCapabilities.SupportsInheritance && (isModifiable != false) && (false == isChecked));
         }
         private void constraint_BeforeCheck(object sender, TreeViewCancelEventArgs e)
         {
