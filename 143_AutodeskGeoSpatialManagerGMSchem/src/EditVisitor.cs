@@ -10,8 +10,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 
         /// <summary>
         /// The copy shares the saved old-state references and target rather than cloning them.
-        /// oldClass is not copied, so undoing a feature-class edit on the clone would restore from
-        /// null.
+        /// oldClass is copied as well, so undoing a feature-class edit on the clone restores the
+        /// saved class.
         /// </summary>
         public IVisitor Clone()
         {
@@ -20,6 +20,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             result.oldSchema = oldSchema;
             result.oldDataStore = oldDataStore;
             result.oldProperty = oldProperty;
+            result.oldClass = oldClass;
             result.oldService = oldService;
             result.oldFile = oldFile;
 
