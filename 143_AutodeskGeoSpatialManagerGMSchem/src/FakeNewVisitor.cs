@@ -31,7 +31,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor {
         }
 
         public bool VisitDataStore(DataStore store, OperatorMode mode, params object[] args) {
-            bool retVal = false;
+            bool retVal = true;
             switch (mode) {
                 case OperatorMode.EXECUTE_FOREGROUND:
                     // newSchema is also written by VisitSchemaFile, so one instance tracks only
@@ -55,7 +55,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor {
             // Target is set in every mode, including background, so Target read after an undo or
             // redo is the created schema.
             target = newSchema;
-            return true;
+            return retVal;
         }
 
         /// <summary>
