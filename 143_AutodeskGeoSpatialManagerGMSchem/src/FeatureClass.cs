@@ -503,7 +503,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 {
                     OSGeo.FDO.Schema.FeatureClass feature = (OSGeo.FDO.Schema.FeatureClass)pClass;
                     GeometricPropertyDefinition gprop = (GeometricPropertyDefinition)prop;
-                    if (feature.GeometryProperty.Equals(gprop))
+                    if (feature.GeometryProperty != null && feature.GeometryProperty.Equals(gprop))
                     {
                         feature.GeometryProperty = null;
                     }
@@ -601,6 +601,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 
             if (isDeepClone)
             {
+                cls._classPhysicalSettings = ClassPhysicalSettings.CopyFrom(this._classPhysicalSettings);
                 foreach (Item s in Children)
                 {
                     Property p = (Property)s;
