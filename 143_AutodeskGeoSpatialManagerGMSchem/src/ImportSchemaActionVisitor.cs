@@ -96,8 +96,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         // return value.
                         if (tracking.Messages.Count > 0)
                         {
-                            ImportSchemasWarningForm warningForm = new ImportSchemasWarningForm(tracking.Messages);
-                            warningForm.ShowDialog();
+                            using (ImportSchemasWarningForm warningForm = new ImportSchemasWarningForm(tracking.Messages))
+                                warningForm.ShowDialog();
                         }
                         return bResult;
                     }
