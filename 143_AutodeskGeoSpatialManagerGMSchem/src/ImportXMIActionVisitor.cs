@@ -76,6 +76,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         {
                             ImportSchemasWarningForm importSchemasWarningForm = new ImportSchemasWarningForm(importSchemasTracking.Messages);
                             importSchemasWarningForm.ShowDialog();
+                            importSchemasWarningForm.Dispose();
                         }
                         return ret;
                     }
