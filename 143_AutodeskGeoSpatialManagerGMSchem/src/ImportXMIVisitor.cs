@@ -34,24 +34,36 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 // get target xml file name;
                 String xmiFileName = (String)args[0];
                 // output file;
-                IoTextWriter mylog = new IoTextWriter("log.txt");
+                FeatureSchemaCollection schemas;
+                using (IoTextWriter mylog = new IoTextWriter("log.txt"))
                 // open xmi file;
-                XmlReader reader = new XmlReader(xmiFileName);
-                // The XMI is first converted to FDO XML in a fixed temporary file in the working
-                // directory, then read back as schemas.
-                XmlWriter writer = new XmlWriter("tmp.xml", true);
+                using (XmlReader reader = new XmlReader(xmiFileName))
+                {
+                    // The XMI is first converted to FDO XML in a fixed temporary file in the working
+                    // directory, then read back as schemas.
+                    XmlWriter writer = new XmlWriter("tmp.xml", true);
+                    try
+                    {
+                        XmiSchemaTransform.XmiToFdo(reader, writer, mylog);
+                    }
+                    finally
+                    {
+                        // The writer is disposed before ReadXml so the temporary file is complete and
+                        // closed.
+                        writer.Dispose();
+                    }
 
-                XmiSchemaTransform.XmiToFdo(reader, writer, mylog);
-                // The writer is disposed before ReadXml so the temporary file is complete and
-                // closed.
-                writer.Dispose();
-
-                FeatureSchemaCollection schemas = new FeatureSchemaCollection(null);
-                schemas.ReadXml("tmp.xml");
-
-                // This delete is reached only if ReadXml succeeds; if an exception is thrown
-                // first, the temporary file stays on disk.
-                System.IO.File.Delete("tmp.xml");
+                    try
+                    {
+                        schemas = new FeatureSchemaCollection(null);
+                        schemas.ReadXml("tmp.xml");
+                    }
+                    finally
+                    {
+                        // The temporary file is deleted whether or not ReadXml succeeds.
+                        System.IO.File.Delete("tmp.xml");
+                    }
+                }
                 // check schemas;
                 bool isContinueLoading = true;
                 // before loading, the provider checks whether 
