@@ -55,6 +55,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                     if (result == DialogResult.OK)
                     {
                         filePath = dialog.FileName;
+                        dialog.Dispose();
                         string action = null;
                         // The extension test ignores case, so ".XSD" and ".Xml" both go to the XML
                         // import.
@@ -103,6 +104,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                     }
                     else
                     {
+                        dialog.Dispose();
                         return false;
                     }
             }

@@ -55,6 +55,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                     if (result == DialogResult.OK)
                     {
                         fileToSelect = dlg.FileName;
+                        dlg.Dispose();
                         ImportSchemasTracking importSchemasTracking = new ImportSchemasTracking();
                         Command cmd = CommandFactory.CreateCommand(_form.Gws, store.SourceItem, "importxmi");
                         bool ret = false;
@@ -82,6 +83,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                     }
                     else
                     {
+                        dlg.Dispose();
                         return false;
                     }
                 default:

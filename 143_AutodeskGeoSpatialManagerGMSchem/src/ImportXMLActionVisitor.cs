@@ -56,6 +56,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                     if (result == DialogResult.OK)
                     {
                         fileToSelect = dlg.FileName;
+                        dlg.Dispose();
                         ImportSchemasTracking importSchemasTracking = new ImportSchemasTracking();
                         Command cmd = CommandFactory.CreateCommand(_form.Gws, store.SourceItem, "importxml");
                         bool ret = false;
@@ -75,13 +76,16 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         // schemas. With no messages, nothing is shown.
                         if (importSchemasTracking.Messages.Count > 0)
                         {
-                            ImportSchemasWarningForm importSchemasWarningForm = new ImportSchemasWarningForm(importSchemasTracking.Messages);
-                            importSchemasWarningForm.ShowDialog();
+                            using (ImportSchemasWarningForm importSchemasWarningForm = new ImportSchemasWarningForm(importSchemasTracking.Messages))
+                            {
+                                importSchemasWarningForm.ShowDialog();
+                            }
                         }
                         return ret;
                     }
                     else
                     {
+                        dlg.Dispose();
                         return false;
                     }
                 default:
