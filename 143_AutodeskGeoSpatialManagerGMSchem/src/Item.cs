@@ -507,7 +507,11 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             {
                 DeleteItemFromMapping(child);
             }
-            DeleteItem(item.GetPath('.'));
+            string path = item.GetPath('.');
+            if (object.ReferenceEquals(LocateItem(path), item))
+            {
+                DeleteItem(path);
+            }
         }
 
         #endregion
