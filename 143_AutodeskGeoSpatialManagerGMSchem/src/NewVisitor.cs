@@ -336,6 +336,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             connProperties.SetProperty("Username", service.Username);
             connProperties.SetProperty("Password", service.Password);
             connProperties.SetProperty("Service", service.ServiceName);
+            bool created = false;
             try
             {
                 // Only an Open state goes on to create the store. Busy becomes a warning, and
@@ -365,6 +366,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         connProperties.SetProperty("DataStore", name);
                         //re-open the datastore
                         conn.Open();
+                        created = true;
                         return conn;
                     default:
                         throw new ErrorException("Unexpected exception");
@@ -373,6 +375,11 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             catch (OSGeo.FDO.Common.Exception e)
             {
                 throw new ErrorException(e.Message);
+            }
+            finally
+            {
+                if (!created)
+                    conn.Close();
             }
         }
 
