@@ -586,7 +586,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 message = message.Replace("$(MAXVALUE)", 255.ToString());
                 message = message.Replace("$(CURRENTVALUE)", EditDescription.Text.Trim().Length.ToString());
                 GMErrorHandler.Instance().HandleWarning(this, message);
-                this.EditName.Focus();
+                this.EditDescription.Focus();
                 return false;
             }
             // The password boxes are enabled only for Oracle. An empty password is refused, and
@@ -750,11 +750,13 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         /// </summary>
         private void SelectOracleCS()
         {
-            OracleCSPicker csPicker = new OracleCSPicker(_lstCSName);
-            DialogResult result = csPicker.ShowDialog();
-            if (result == DialogResult.OK)
+            using (OracleCSPicker csPicker = new OracleCSPicker(_lstCSName))
             {
-                csName.Text = (string)_lstCSName[csPicker.CSIndex];
+                DialogResult result = csPicker.ShowDialog();
+                if (result == DialogResult.OK)
+                {
+                    csName.Text = (string)_lstCSName[csPicker.CSIndex];
+                }
             }
         }
 
