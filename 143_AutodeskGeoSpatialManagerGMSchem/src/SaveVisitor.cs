@@ -103,9 +103,6 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 // tree.
                 OSGeo.FDO.Schema.FeatureSchema fdoschema = (OSGeo.FDO.Schema.FeatureSchema)schema;
                 apply.FeatureSchema = fdoschema;
-                // This writes a copy of the schema to a file with a relative name before it is
-                // applied.
-                fdoschema.WriteXml("nowork.XML");
                 apply.Execute();
                 // The modified flags are cleared only after Execute returns. If FDO throws, the
                 // schema stays marked as modified and the error is rethrown as ErrorException.
