@@ -402,7 +402,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 
         /// <summary>
         /// Renames the schema prefix in base-class and object-class references. The prefix is
-        /// compared without the '.', so a reference to "AB.x" is also rewritten when "A" is
+        /// compared with the '.', so a reference to "AB.x" is kept when "A" is
         /// renamed.
         /// </summary>
         public static void UpdateSchemaCascade(Item datastore, string orgname, string curname)
@@ -413,7 +413,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 {
                     FeatureClass cls = (FeatureClass)_child;
                     string prefix = cls.BaseClass;
-                    if (Schema.TestAndReplacePrefix(ref prefix, orgname, curname))
+                    if (Schema.TestAndReplacePrefix(ref prefix, orgname + '.', curname + '.'))
                     {
                         cls.BaseClass = prefix;
                         cls.IsModified = true;
@@ -425,7 +425,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         if (prop.PropertyType == PropertyType.PropertyType_ObjectProperty)
                         {
                             prefix = prop.ObjectClass;
-                            if (Schema.TestAndReplacePrefix(ref prefix, orgname, curname))
+                            if (Schema.TestAndReplacePrefix(ref prefix, orgname + '.', curname + '.'))
                             {
                                 prop.ObjectClass = prefix;
                                 ((ObjectPropertyAttributesCollection)prop.Properties).ClassName = prefix;
@@ -479,8 +479,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         }
 
         /// <summary>
-        /// Prefix replacement with an empty string leaves any text after the class name in place.
-        /// For example, "S.C" becomes "", while "S.CX" becomes "X".
+        /// Only references equal to the deleted class are cleared.
+        /// For example, "S.C" becomes "", while "S.CX" is kept.
         /// </summary>
         public static void DeleteClassCascade(Item datastore, string schemaname, string orgname)
         {
@@ -490,7 +490,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 {
                     FeatureClass cls = (FeatureClass)_child;
                     string prefix = cls.BaseClass;
-                    if (Schema.TestAndReplacePrefix(ref prefix, schemaname + '.' + orgname, ""))
+                    if (prefix.Equals(schemaname + '.' + orgname) && Schema.TestAndReplacePrefix(ref prefix, schemaname + '.' + orgname, ""))
                     {
                         cls.BaseClass = prefix;
                         cls.IsModified = true;
@@ -501,7 +501,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         if (prop.PropertyType == PropertyType.PropertyType_ObjectProperty)
                         {
                             prefix = prop.ObjectClass;
-                            if (Schema.TestAndReplacePrefix(ref prefix, schemaname + '.' + orgname, ""))
+                            if (prefix.Equals(schemaname + '.' + orgname) && Schema.TestAndReplacePrefix(ref prefix, schemaname + '.' + orgname, ""))
                             {
                                 prop.ObjectClass = prefix;
                                 ((ObjectPropertyAttributesCollection)prop.Properties).ClassName = prefix;
@@ -527,7 +527,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 
         /// <summary>
         /// Same-schema association targets are renamed to the bare class name. Qualified references
-        /// are renamed through their "schema.class" prefix.
+        /// are renamed when they equal "schema.class".
         /// </summary>
         public static void UpdateClassCascade(Item datastore, string schemaname, string orgname, string curname)
         {
@@ -537,7 +537,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 {
                     FeatureClass cls = (FeatureClass)_child;
                     string prefix = cls.BaseClass;
-                    if (Schema.TestAndReplacePrefix(ref prefix, schemaname + '.' + orgname, schemaname + '.' + curname))
+                    if (prefix.Equals(schemaname + '.' + orgname) && Schema.TestAndReplacePrefix(ref prefix, schemaname + '.' + orgname, schemaname + '.' + curname))
                     {
                         cls.BaseClass = prefix;
                         cls.IsModified = true;
@@ -549,7 +549,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         if (prop.PropertyType == PropertyType.PropertyType_ObjectProperty)
                         {
                             prefix = prop.ObjectClass;
-                            if (Schema.TestAndReplacePrefix(ref prefix, schemaname + '.' + orgname, schemaname + '.' + curname))
+                            if (prefix.Equals(schemaname + '.' + orgname) && Schema.TestAndReplacePrefix(ref prefix, schemaname + '.' + orgname, schemaname + '.' + curname))
                             {
                                 prop.ObjectClass = prefix;
                                 ((ObjectPropertyAttributesCollection)prop.Properties).ClassName = prefix;
