@@ -171,14 +171,14 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 
                     if (newSchemasSortedCycleDependent.Count > 0)
                     {
-                        // Pre-order places each tree's root ahead of every schema it reaches, and
-                        // the trees are appended from last to first.
-                        List<List<int>> lists2 = DPSTraverse(BuildSchemadependencies(sortedSubColleciton));
+                        // Reversed post-order places each schema ahead of every schema it depends on,
+                        // and the trees are appended from last to first.
+                        List<List<int>> lists2 = DFSTraverse(BuildSchemadependencies(sortedSubColleciton));
                         for (int i1 = lists2.Count - 1; i1 >= 0; i1--)
                             {
-                                foreach (int i in lists2[i1])
+                                for (int i2 = lists2[i1].Count - 1; i2 >= 0; i2--)
                                 {
-                                    newShemaSortedLink.Add(newSchemasSortedCycleDependent[i]);
+                                    newShemaSortedLink.Add(newSchemasSortedCycleDependent[lists2[i1][i2]]);
                                 }
                             }       
                     }
