@@ -602,6 +602,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 										PhysicalSchemaMappingCollection schemaMappingCollection)
 		{
 			this.workspace.Controls.Clear();
+			this.deletedControl = null;
 			this.treeViewSchemas.SelectedNode = null;
 			this.treeViewSchemas.Nodes.Clear();
 
