@@ -107,7 +107,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             // Override default name and details with name and details
             // passed in on the argments array
             string name = getName(parent, args);
-            string description = getDescription(parent, args);
+            // The provider string (args[2]) is stored in Description.
+            string description = (null != args && args.Length > 0) ? (string)args[2] : "";
             DataStore newDs = new DataStore(parent, name, description, null, false, false);
             // Edit the property
             newDs = EditDataStore(newDs, args, true);
@@ -219,9 +220,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             string name = getName(parent, args);
             string description = getDescription(parent, args);
             PropertyPhysicalSettings physicalSettings = null;
-            // args.Length is read without a null check, so unlike the other create methods, a null
-            // args array throws here.
-            if (args.Length > 0)
+            // Like the other create methods, a null or empty args array uses defaults.
+            if (null != args && args.Length > 0)
             {
                 // The physical settings are expected as the last element of args.
                 physicalSettings = (PropertyPhysicalSettings)args[args.Length - 1];
