@@ -25,7 +25,7 @@ namespace ManagedInternal.AsciiImportStarter
                 try
                 {
                     IntPtr pCoordSys = System.Runtime.InteropServices.Marshal.StringToHGlobalUni(coordSys);
-                    pSourceCoordSys = (char*)pCoordSys.ToInt32();
+                    pSourceCoordSys = (char*)pCoordSys.ToPointer();
 
                     AcDbDatabase* pDb = (AcDbDatabase*)HostMapApplicationServices.GetInstance().hostApplicationServices().workingDatabase();
                     SetCoordsysCode(pDb, pSourceCoordSys);
