@@ -228,7 +228,7 @@ namespace Autodesk.Gis.Map.MapPublish.UI
 				// The hidden link's space is reclaimed: the button panel moves up to where the
 				// link was, and the form ends at the panel.
 				panelBottomHalf.Top = linkLabelMoreInformation.Location.Y;
-				Height = panelBottomHalf.Bottom;
+				ClientSize = new Size(ClientSize.Width, panelBottomHalf.Bottom);
 
 				int referencingResourcesCount = 1; //by default, operate on a folder
 				if (ResourceOrFolder is ResourceInfo)
@@ -268,7 +268,7 @@ namespace Autodesk.Gis.Map.MapPublish.UI
 				{
 					// For a folder, {0} is filled here with the bracketed name, so the count
 					// format below finds no placeholder left.
-					string resourceNameBrackets = "[" + resourceName + "]";
+					string resourceNameBrackets = "[" + resourceName.Replace("{", "{{").Replace("}", "}}") + "]";
 					labelFolderText = String.Format(labelFolderText, resourceNameBrackets);
 				}
 				//caption
