@@ -65,11 +65,12 @@ namespace Autodesk.Gis.Map.MapPublish.UI
 
 				//extra width for ok/cancel buttons
 				buttonOK.Left = buttonOK.Left + extraWidth;
-				// Only when the labels overflow are the buttons set to their bare measured text
-				// size, which replaces the designer size.
-				buttonOK.Size = okbtnSize;
-				buttonCancel.Size = cancelbtnSize;
-				buttonCancel.Left = buttonCancel.Left + extraWidth;
+				// Only when the labels overflow are the buttons widened, if needed, to fit their
+				// text; the designer size is never reduced.
+				int okGrow = Math.Max(0, buttonOK.GetPreferredSize(Size.Empty).Width - buttonOK.Width);
+				buttonOK.Width = buttonOK.Width + okGrow;
+				buttonCancel.Width = Math.Max(buttonCancel.Width, buttonCancel.GetPreferredSize(Size.Empty).Width);
+				buttonCancel.Left = buttonCancel.Left + extraWidth + okGrow;
 
 				//extra width for username and password textbox
 				textBox1.Width = textBox1.Width + extraWidth;
