@@ -344,7 +344,7 @@ namespace Autodesk.Gis.Map.MapPublish.UI
 
                 if (tn == null)
                 {
-                    tn = node.NextVisibleNode;
+                    tn = node.IsExpanded ? node.NextNode : node.NextVisibleNode;
                 }
 
                 // When the removed branch held a selection, a neighboring visible node is selected
@@ -570,8 +570,8 @@ namespace Autodesk.Gis.Map.MapPublish.UI
                         DeselectAllNodes();
                     }
 
-                    // Select the selected node if there was none prior!
-                    if (selectStartNode == null)
+                    // Select the selected node if there was none prior, or if it lies under another parent!
+                    if ((selectStartNode == null) || !SharedParent(selectStartNode, selNode))
                     {
                         selectStartNode = selNode;
                     }
@@ -680,6 +680,10 @@ namespace Autodesk.Gis.Map.MapPublish.UI
                         }
                         break;
                     case Keys.A:
+                        if (!e.Control)
+                        {
+                            break;
+                        }
                         // Select All sibling nodes
                         TreeNodeCollection col = GetSiblingNodes(selNode);
 
@@ -909,15 +913,16 @@ namespace Autodesk.Gis.Map.MapPublish.UI
         /// <param name="drgevent">Native arguments.</param>
         protected override void OnDragEnter(DragEventArgs drgevent)
         {
-            // Unlike OnDragOver, these coordinates are passed to GetNodeAt without conversion from
-            // screen space.
-            TreeNode tn = GetNodeAt(drgevent.X, drgevent.Y);
+            // As in OnDragOver, these coordinates are converted from screen space before they are
+            // passed to GetNodeAt.
+            Point p = this.PointToClient(new Point(drgevent.X, drgevent.Y));
+            TreeNode tn = GetNodeAt(p.X, p.Y);
 
             if (tn != null)
             {
-                if ((tn != hoverNode) && (!IsNodeSelected(tn)))
+                if ((tn != hoverNode) && (hoverNode != null) && (!IsNodeSelected(hoverNode)))
                 {
-                    UnhighlightNode(tn);
+                    UnhighlightNode(hoverNode);
                 }
                 HighlightNode(tn);
                 hoverNode = tn;
@@ -1055,7 +1060,7 @@ namespace Autodesk.Gis.Map.MapPublish.UI
                 // sibling in the visible order.
                 if (clickedmodel.Index < nodemodelsel.Index)
                 {
-                    return clickedmodel.Parent.Nodes[clickedmodel.Index + 1];
+                    return GetSiblingNodes(clickedmodel)[clickedmodel.Index + 1];
                 }
                 return clickedmodel;
             }
