@@ -314,8 +314,14 @@ namespace Autodesk.Gis.Map.Internal.ResourceManager
             dataGrid.SelectionBackColor = Color.SlateGray;
             dataGrid.SelectionForeColor = Color.White;
             dataGrid.TabIndex = 0;
-            new System.Windows.Forms.Form()
-                { Controls = { dataGrid } }.ShowDialog();
+            using (System.Windows.Forms.Form form = new System.Windows.Forms.Form()
+                { Controls = { dataGrid } })
+            {
+                form.ShowDialog();
+            }
+            dataGrid.CaptionFont.Dispose();
+            dataGrid.Font.Dispose();
+            dataGrid.HeaderFont.Dispose();
         }
     }
 }
