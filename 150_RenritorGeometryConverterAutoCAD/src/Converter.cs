@@ -125,7 +125,10 @@ namespace Renritor.GeometryConverter.AutoCAD
     /// </summary>
     public virtual bool CanConvertTo(Renritor.Graphic.Geometry geometry, Type destinationType)
     {
-      return null!=ConvertTo(geometry , destinationType);
+      object result = ConvertTo(geometry , destinationType);
+      IDisposable disposable = result as IDisposable;
+      if (disposable != null) disposable.Dispose();
+      return null!=result;
     }
 
     /// <summary>
@@ -137,7 +140,10 @@ namespace Renritor.GeometryConverter.AutoCAD
     /// </returns>
     public virtual bool CanConvertTo(Renritor.Graphic.Geometry geometry)
     {
-      return null != ConvertTo(geometry );
+      object result = ConvertTo(geometry );
+      IDisposable disposable = result as IDisposable;
+      if (disposable != null) disposable.Dispose();
+      return null != result;
     }
 
     /// <summary>
@@ -172,6 +178,8 @@ namespace Renritor.GeometryConverter.AutoCAD
       object result = ConvertTo(geometry);
       if( result == null || result.GetType() != destinationType )
      {
+       IDisposable disposable = result as IDisposable;
+       if (disposable != null) disposable.Dispose();
        if ( geometry is LineString && destinationType == typeof( QuadatorPolyline3d ) )
        {
          LineString lineString = (LineString)geometry;
