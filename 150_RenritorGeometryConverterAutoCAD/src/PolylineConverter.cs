@@ -203,7 +203,7 @@ namespace Renritor.GeometryConverter.AutoCAD
       for ( int iPoint = 0, iToDo = polyline.NumberOfVertices; iPoint < iToDo; ++iPoint )
       {
         point = polyline.GetPoint2dAt( iPoint );
-        double bulge = polyline.GetBulgeAt( iPoint );
+        double bulge = ( iPoint + 1 == iToDo && !polyline.Closed ) ? 0.0 : polyline.GetBulgeAt( iPoint );
         if ( bulge == 0.0 )
         {
           if ( !lastPointWasARealPoint )

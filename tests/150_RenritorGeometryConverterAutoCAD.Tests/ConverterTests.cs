@@ -44,6 +44,15 @@ namespace Renritor.GeometryConverter.AutoCAD.Tests
         }
 
         [Fact]
+        public void AnOpenPolylineEndsAtItsLastVertexWhateverBulgeThatVertexKeeps()
+        {
+            Polyline polyline = WithArc(false);
+            polyline.SetBulgeAt(3, 1);
+            LineString line = (LineString)converter.ConvertFrom(polyline);
+            Assert.Equal("0,0 Line | 10,0 Line | 15,5 Arc | 10,10 End | 0,10 Line", Points(line));
+        }
+
+        [Fact]
         public void AClosedPolylineAskedForAsPolygonIsClosedAndBecomesAClosedPolylineAgain()
         {
             Assert.Equal(typeof(LineString), converter.ConvertFrom(WithArc(true)).GetType());
