@@ -169,7 +169,7 @@ namespace Renritor.Map.Gws
         internal GwsSpatialMask()
         {
             _operation = SpatialOperation.EnvelopeIntersects;
-            _useSdoRelate = true;
+            _useSdoRelate = false;
             _spatialRelateFromTbDictionary = new Dictionary<string, string>();
         }
 
