@@ -137,6 +137,7 @@ namespace Renritor.Map.Gws
             if (null != resultBuffer)
             {
                 xdata = resultBuffer.AsArray();
+                resultBuffer.Dispose();
 
                 // Buffers shorter than XDataMinLength are ignored and leave the object invalid
                 // with a null AppName.
@@ -260,6 +261,10 @@ namespace Renritor.Map.Gws
                                 }
                             }
                             catch (InvalidCastException)
+                            {
+                                m_isValid = false;
+                            }
+                            catch (IndexOutOfRangeException)
                             {
                                 m_isValid = false;
                             }
