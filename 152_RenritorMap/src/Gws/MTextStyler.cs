@@ -120,7 +120,7 @@ namespace Renritor.Map.Gws
 
             // The scale ratio must be read after _nativeDatabase is set, because GetScaleRatio
             // reads through that pointer.
-            if (double.IsNaN(_currentScaleRatio))
+            if (double.IsInfinity(_currentScaleRatio))
             {
                 if (double.IsNegativeInfinity(_currentScaleRatio))
                     _currentScaleRatio = 0.0;
