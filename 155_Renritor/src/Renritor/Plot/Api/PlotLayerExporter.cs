@@ -98,7 +98,7 @@ namespace Renritor.Plot.Api
 					{
 						ObjectId current = enumerator.Current;
 						// Layer 0 is never erased, so it is skipped before the purge test.
-						if (exportedDatabase.LayerZero != current)
+						if (exportedDatabase.LayerZero != current && objectId != current)
 						{
 							layerTableRecord = (LayerTableRecord)transactionManager.GetObject(current, OpenMode.ForWrite, openErased: true, forceOpenOnLockedLayer: true);
 							// GenerateUsageData above fills IsUsed; only layers that are still
@@ -378,7 +378,7 @@ namespace Renritor.Plot.Api
 			{
 				string key = item.Key;
 				ObjectId objectId = item.Value;
-				LayerTableRecord layerTableRecord = (LayerTableRecord)transactionManager.GetObject(objectId, OpenMode.ForWrite);
+				LayerTableRecord layerTableRecord = (LayerTableRecord)exportedDatabase.TransactionManager.GetObject(objectId, OpenMode.ForWrite);
 				if (layerTableRecord.IsDependent)
 				{
 					continue;
