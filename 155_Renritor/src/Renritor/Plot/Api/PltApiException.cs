@@ -95,7 +95,7 @@ namespace Renritor.Plot.Api
             // Null is rejected, but an empty layer name is accepted.
             if (null == layerName)
             {
-                throw new ArgumentNullException("layerNameArg");
+                throw new ArgumentNullException("layerName");
             }
             _pLayerName = layerName;
             _pLayerModType = layerModType;
