@@ -2747,10 +2747,9 @@ namespace Renritor.Plot.Api
                     }
 
                     HashSet<String> dejaVus = new HashSet<String>();
-                    dejaVus.Add(tableName);
-                    // dejaVus holds names as they come from the relation here, but FindHops checks
-                    // and adds lower-cased names. A starting name with capitals may therefore not
-                    // stop the search from coming back to it.
+                    dejaVus.Add(tableName.ToLowerInvariant());
+                    // dejaVus holds lower-cased names here, as FindHops checks and adds them, so
+                    // the starting table stops the search from coming back to it.
                     conversionHops = FindHops(dejaVus, tableName, rltn.ChildColumnName, conn);
                     if (conversionHops != null && conversionHops.Count > 0)
                     {
