@@ -163,7 +163,7 @@ namespace Renritor.Plot.Api
             m_doc = documentToLock;
 
             // The pre-decrement gives 99 attempts, not 100. If every attempt hits a busy document,
-            // the method returns with no lock held and no exception.
+            // the method throws TbDocumentLockException.
             int nTries = 100;
             while (--nTries > 0)
             {
@@ -272,6 +272,9 @@ namespace Renritor.Plot.Api
                         throw;
                 }
             }
+
+            if (null == m_lock)
+                throw new TbDocumentLockException();
         }
 
         /// <summary>
