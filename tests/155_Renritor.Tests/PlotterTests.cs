@@ -47,5 +47,16 @@ namespace Renritor.Plot.Api.Tests
                 Assert.Equal(pdf, refreshed);
             });
         }
+
+        [Fact]
+        public void APaperOfTheListShowsItsLocalNameBeforeItsSizeIsRead()
+        {
+            InHost(() =>
+            {
+                PltPlotter pdf = PltAutoCadConnector.GetCurrent(new NoPlotTables()).GetPlotter("DWG To PDF.pc3", true);
+                PltPaper a4 = pdf.GetPaper("ISO_full_bleed_A4_(210.00_x_297.00_MM)");
+                Assert.Equal("ISO full bleed A4 (210.00 x 297.00 MM)", a4.LocalPapername);
+            });
+        }
     }
 }

@@ -102,6 +102,7 @@ namespace Renritor.Plot.Api
                 // string.
                 if (null == localPaperName)
                 {
+                    InitializePaperSize();
                     PlotSettingsValidator validator = PlotSettingsValidator.Current;
                     try
                     {
