@@ -58,7 +58,8 @@ namespace Renritor.Plot.Api
             this.Plotter = plotter;
 
             // Plotter lock this, so that no other object can use it. 
-            PlotSettings devSettings = new PlotSettings(true);
+            using (PlotSettings devSettings = new PlotSettings(true))
+            {
             PlotSettingsValidator validator = PlotSettingsValidator.Current;
             validator.SetPlotConfigurationName(devSettings, plotter.PlotterName, null);
             // Only the media-list query runs while the document manager's monitor is held.
@@ -77,6 +78,7 @@ namespace Renritor.Plot.Api
                 // Leaving from inside the using block still disposes the handle and releases the
                 // monitor.
                 return;
+            }
             }
         }
 
