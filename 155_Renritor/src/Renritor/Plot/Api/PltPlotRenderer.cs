@@ -907,6 +907,7 @@ namespace Renritor.Plot.Api
                 if (null != lvpOwnedProgressBar)
                 {
                     lvpOwnedProgressBar.Dispose();
+                    mPltProgressBar = null;
                 }
             }
         }
@@ -1588,7 +1589,7 @@ namespace Renritor.Plot.Api
             int lvRestPercentage = 0;
             // The main map (DrawIndex 0) gets no preview, so the progress step is divided by one
             // fewer map.
-            int lvcMphBlocksToBuild = lvPlotMphCount - 1;
+            int lvcMphBlocksToBuild = Math.Max(1, lvPlotMphCount - 1);
 
             if (null != mPltProgressBar)
             {
