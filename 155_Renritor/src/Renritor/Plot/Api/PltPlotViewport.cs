@@ -127,8 +127,8 @@ namespace Renritor.Plot.Api
                         {
                             transWatcher.reset(TM.StartTransaction());
                         }
-                        ObjectId layoutId = m_paperspaceLayout.ObjectId;
-                        Layout paperspaceLayoutOpened = (Layout)(TM.GetObject(layoutId, OpenMode.ForRead));
+                        PltPlotLayout plotLayout = new PltPlotLayout(m_dbPlot, m_document, m_paperspaceLayout);
+                        Layout paperspaceLayoutOpened = plotLayout.OpenLayoutChecked(OpenMode.ForRead, true);
 
                         // Throws PlotViewportNotFoundException rather than returning null, so the
                         // extents below always have a viewport to read.
