@@ -148,7 +148,10 @@ namespace Renritor.Plot.Api
 		private void ReleaseWindow()
 		{
 			// Set before jobResult is cleared below.
-			ProgressPercentage = 100;
+			if (!finisheWork)
+			{
+				ProgressPercentage = 100;
+			}
 			using (new GcRootHandle(this))
 			{
 				// Pulse and clear only once, however often this runs.
