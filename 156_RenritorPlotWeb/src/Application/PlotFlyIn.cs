@@ -82,7 +82,7 @@ namespace Renritor.Plot.Web.Application
 		{
 			// On a postback the plot connection stays as set on the first load; only a fresh page
 			// load reconnects.
-			if (e.Page.IsPostBack)
+			if (e.Page.IsPostBack || library == null)
 			{
 				return;
 			}
@@ -176,10 +176,10 @@ namespace Renritor.Plot.Web.Application
 			library.Position = new Point(8, 8);
 			plotLibraryPanel.Controls.Add(library);
 
-			InitializePlot();
-			// The buttons are created after InitializePlot, yet InitializePlot disables
+			// The buttons are created before InitializePlot, since InitializePlot disables
 			// createNewButton when the connection is invalid.
 			InitializeButtons(); //requires library
+			InitializePlot();
 
 		}
 
