@@ -20,14 +20,14 @@ namespace Renritor.Plot.Web.Components.PlotLibrary.Command
 			PltCreateNewPlotForm newPlotDialog = new PltCreateNewPlotForm(library.Connection);
 			newPlotDialog.Confirmed += CreateNewPlotFormConfirmed;
 			Forms.TreeNode selectedNode = library.PlotTree.SelectedNode;
-			if (selectedNode == null)
+			if (selectedNode == null || !(selectedNode.Tag is PltTreeNodeTag))
 			{
 				newPlotDialog.LibraryLocation = library.Connection.Library.Root;
 			}
 			else
 			{
 				PltTreeNodeTag tag = selectedNode.Tag as PltTreeNodeTag;
-				// Assumes a selected node carries a tag; an untagged node throws here.
+				// An untagged node is handled like no selection above, so a tag is present here.
 				if (tag.NodeItem is IPlotGroup)
 				{
 					// Any other node item leaves the dialog's default location and template.
