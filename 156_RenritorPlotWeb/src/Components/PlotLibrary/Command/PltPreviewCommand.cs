@@ -15,9 +15,11 @@ namespace Renritor.Plot.Web.Components.PlotLibrary.Command
 
 		protected override void ExecuteCommand()
 		{
-			// Assumes a selected, tagged node; anything other than a plot does nothing.
+			// Anything other than a selected, tagged plot node does nothing.
+			if (library.PlotTree.SelectedNode == null)
+				return;
 			PltTreeNodeTag tag = library.PlotTree.SelectedNode.Tag as PltTreeNodeTag;
-			if (tag.NodeItem is IPlot)
+			if (tag != null && tag.NodeItem is IPlot)
 			{
 				IPlot plot = tag.NodeItem as IPlot;
 				PltPreviewPlotForm previewForm = new PltPreviewPlotForm(library, plot, previewType);
