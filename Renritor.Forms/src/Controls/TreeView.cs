@@ -308,6 +308,11 @@ namespace Renritor.Forms
             items.Add(item);
         }
 
+        public void Clear()
+        {
+            items.Clear();
+        }
+
         public IEnumerator<MenuItem> GetEnumerator()
         {
             return items.GetEnumerator();

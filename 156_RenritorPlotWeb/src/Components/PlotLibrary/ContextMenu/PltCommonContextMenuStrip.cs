@@ -32,7 +32,8 @@ namespace Renritor.Plot.Web.Components.PlotLibrary.ContextMenu
 			set
 			{
 				library = value;
-				// Setting the library adds items again, so items are repeated on every assignment.
+				// Setting the library rebuilds the items for the new library.
+				base.MenuItems.Clear();
 				AddMenuItems();
 			}
 		}
