@@ -165,7 +165,7 @@ namespace Renritor.Plot.Web.Components
         {
             get
             {
-                return this.nameTextBox.Text;
+                return this.nameTextBox.Text.Trim();
             }
         }
 
@@ -330,7 +330,7 @@ namespace Renritor.Plot.Web.Components
             //cell'in row'unda hücre olarak saklanan plotmap bilgisinden current plot map'in bulunması ve atanması
             this.currentPlotMap = cell.Value as IPlotMap;
             // The map and row are remembered here. The settings form's result is later written to
-            // whichever map and row were clicked last.
+            // the map and row that opened that form.
             this.currentMatrixRow = cell.OwningRow;
 
             // A new capture handler is created on every click and replaces the previous one.
@@ -350,7 +350,14 @@ namespace Renritor.Plot.Web.Components
                 captureMapSettingsForm = new PltCaptureMapSettingsForm( currentPlotMap, this.captureMapHandler );
             }
 
-            captureMapSettingsForm.Confirmed += this.CaptureMapSettingsFormConfirmed;
+            IPlotMap formPlotMap = this.currentPlotMap;
+            MatrixRow formMatrixRow = this.currentMatrixRow;
+            captureMapSettingsForm.Confirmed += (s, args) =>
+            {
+                this.currentPlotMap = formPlotMap;
+                this.currentMatrixRow = formMatrixRow;
+                this.CaptureMapSettingsFormConfirmed(s, args);
+            };
             captureMapSettingsForm.Show();
         }
 
@@ -406,7 +413,7 @@ namespace Renritor.Plot.Web.Components
             //-------
             string plotName = this.nameTextBox.Text.Trim();
             // The name is trimmed first, so a name of only whitespace counts as empty. The checks
-            // that follow use the trimmed name, while PlotName returns the untrimmed text.
+            // that follow use the trimmed name, which PlotName also returns.
             if ( string.IsNullOrEmpty( plotName ) )
             {
                 errors.AppendLine( Resources.InvalidPlotNameMessage );
