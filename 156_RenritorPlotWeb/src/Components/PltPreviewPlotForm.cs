@@ -330,16 +330,20 @@ namespace Renritor.Plot.Web.Components
             Size newSize = new Size();
             int srcDPI;
             int srcDPIy;
+            SortedList<int, int> resList = ReadSupportedResolutions();
+            int maxDPI = resList.Count > 0 ? Math.Max(DEFAULT_DPI, resList.Keys[resList.Count - 1]) : DEFAULT_DPI;
             bool convResult = Int32.TryParse(e.page.QueryString("XDPI"), out srcDPI);
-            if (!convResult)
+            if (!convResult || srcDPI <= 0)
             {
                 srcDPI = DEFAULT_DPI;
             }
+            srcDPI = Math.Min(srcDPI, maxDPI);
             convResult = Int32.TryParse(e.page.QueryString("YDPI"), out srcDPIy);
-            if (!convResult)
+            if (!convResult || srcDPIy <= 0)
             {
                 srcDPIy = DEFAULT_DPI;
             }
+            srcDPIy = Math.Min(srcDPIy, maxDPI);
             // change screen dpi to src dpi 
             newSize.Width = (int) (Conversion.FromUnitToUnit(plot.PlotInfo.PaperWidth, MeasuringUnit.Millimeter, MeasuringUnit.Pixel)*srcDPI);
             newSize.Height = (int)(Conversion.FromUnitToUnit(plot.PlotInfo.PaperHeight, MeasuringUnit.Millimeter, MeasuringUnit.Pixel) * srcDPIy);
