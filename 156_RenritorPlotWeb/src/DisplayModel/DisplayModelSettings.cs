@@ -110,7 +110,7 @@ namespace Renritor.Plot.Web.DisplayModel
             if (string.IsNullOrEmpty(displayModelID) || !displayModelInfoToMapDefinition.ContainsKey(displayModelID)) return string.Empty;
 
             IDictionary<string, KeyValuePair<string, string>> displayMaps = displayModelInfoToMapDefinition[displayModelID].Value;
-            if (displayMaps.ContainsKey(displayModelMapId)) return displayMaps[displayModelMapId].Value;
+            if (displayModelMapId != null && displayMaps.ContainsKey(displayModelMapId)) return displayMaps[displayModelMapId].Value;
             return string.Empty;
         }
 
