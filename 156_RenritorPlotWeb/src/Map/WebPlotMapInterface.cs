@@ -284,8 +284,14 @@ namespace Renritor.Plot.Web.Map
                             {
                                 // Don't know why but map is not refreshed with dpi change, must get the map object freshly
                                 string name = mgPlotCoverMap.Name;
+                                MgMap previousMap = mgPlotCoverMap;
                                 mgPlotCoverMap = new MgMap();
                                 mgPlotCoverMap.Open(resourceService, name);
+                                if (originalDPIs.ContainsKey(previousMap))
+                                {
+                                    originalDPIs[mgPlotCoverMap] = originalDPIs[previousMap];
+                                    originalDPIs.Remove(previousMap);
+                                }
                             }
                         }
                     }
@@ -372,8 +378,14 @@ namespace Renritor.Plot.Web.Map
                         {
                             // Don't know why but map is not refreshed with dpi change, must get the map object freshly
                             string name = mgMap.Name;
+                            MgMap previousMap = mgMap;
                             mgMap = new MgMap();
                             mgMap.Open(resourceService, name);
+                            if (originalDPIs.ContainsKey(previousMap))
+                            {
+                                originalDPIs[mgMap] = originalDPIs[previousMap];
+                                originalDPIs.Remove(previousMap);
+                            }
                         }
                     }
                 }
@@ -581,8 +593,8 @@ namespace Renritor.Plot.Web.Map
             // Set Resource
             resourceService.SetResource(sessionLayerID, resourceService.GetResourceContent(sourceLayer.LayerDefinition), null);
             MgLayer sessionLayer = new MgLayer(sessionLayerID, resourceService);
-            // New session copies start hidden.
-            sessionLayer.Visible = false;
+            // New session copies start with the visibility of their source layer.
+            sessionLayer.Visible = sourceLayer.Visible;
 
             return sessionLayer;
         }
@@ -1460,6 +1472,7 @@ namespace Renritor.Plot.Web.Map
                 // session and map. Nothing is sent when the map already has this DPI.
                 string url = string.Format("{0}?OPERATION=GETVISIBLEMAPEXTENT&VERSION=1.0.0&SESSION={1}&MAPNAME={2}&SETDISPLAYDPI={3}",
                     mapAgentUrl, mgSessionID, mgMap.Name, dpi);
+                int originalDpi = mgMap.DisplayDpi;
 
                 WebRequest req = WebRequest.Create(url);
                 try
@@ -1473,7 +1486,7 @@ namespace Renritor.Plot.Web.Map
                         }
                         if (httpResp.StatusCode == HttpStatusCode.OK)
                         {
-                            originalDPIs[mgMap] = dpi;
+                            originalDPIs[mgMap] = originalDpi;
                         }
                         else
                         {
@@ -1923,9 +1936,9 @@ namespace Renritor.Plot.Web.Map
             // Both counts are zero only when the rendered width or height truncated to 0 px.
             if ((heightDiv == 0) || (widthDiv == 0))
             {
-                // An empty bitmap is returned when the region is under one pixel in either
-                // direction.
-                return new Bitmap(0, 0);
+                // A single transparent pixel bitmap is returned when the region is under one
+                // pixel in either direction.
+                return new Bitmap(1, 1);
             }
             MgColor mgBackgroundColor = new MgColor(backgroundColor);
 
