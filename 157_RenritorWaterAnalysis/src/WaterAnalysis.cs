@@ -169,10 +169,13 @@ namespace Renritor.WaterAnalysis
 
             if (!ReferenceEquals(null, ssaKey))
             {
-                string ssaPath = System.Convert.ToString(ssaKey.GetValue(REG_KEY_LOCATION));
-                if (!string.IsNullOrEmpty(ssaPath))
+                using (ssaKey)
                 {
-                    applicationFilePath = Path.Combine(ssaPath, APP_NAME);
+                    string ssaPath = System.Convert.ToString(ssaKey.GetValue(REG_KEY_LOCATION));
+                    if (!string.IsNullOrEmpty(ssaPath))
+                    {
+                        applicationFilePath = Path.Combine(ssaPath, APP_NAME);
+                    }
                 }
             }
 
