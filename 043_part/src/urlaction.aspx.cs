@@ -189,7 +189,7 @@ public partial class UrlAction : System.Web.UI.Page, System.Web.SessionState.IRe
                 }
                 if (null != client)
                 {
-                    client.LogOut(null);
+                    client.LogOut(ApplicationInstance);
                 }
 
                 Session.Abandon();

@@ -285,13 +285,16 @@ namespace Renritor.Web.App
             {
                 app.Session["TBWeb"] = null;
 
-                if (app.Application["TBWebClients"] != null)
+                lock (lockObj)
                 {
-                    Hashtable oClients = (Hashtable)app.Application["TBWebClients"];
-                    // Removing the entry lets the client table release this instance. Sid is then
-                    // emptied, and Login refuses to run with an empty Sid.
-                    oClients.Remove(this.Sid);
-                    this.Sid = "";
+                    if (app.Application["TBWebClients"] != null)
+                    {
+                        Hashtable oClients = (Hashtable)app.Application["TBWebClients"];
+                        // Removing the entry lets the client table release this instance. Sid is then
+                        // emptied, and Login refuses to run with an empty Sid.
+                        oClients.Remove(this.Sid);
+                        this.Sid = "";
+                    }
                 }
             }
         }
@@ -355,16 +358,19 @@ namespace Renritor.Web.App
                     "Renritor.Forms.WebClient.WebApp");
 
                 mWebClient.WebLastAction = DateTime.Now;
-                // The check and creation of the table are not locked, so two logins arriving
-                // together could each create a table.
-                if (page.Application["TBWebClients"] == null)
-                    page.Application["TBWebClients"] = new Hashtable();
+                // The check and creation of the table are locked, so two logins arriving
+                // together share one table.
+                lock (lockObj)
+                {
+                    if (page.Application["TBWebClients"] == null)
+                        page.Application["TBWebClients"] = new Hashtable();
 
-                Hashtable clients = (Hashtable)page.Application["TBWebClients"];
+                    Hashtable clients = (Hashtable)page.Application["TBWebClients"];
 
-                page.Session["TBWeb"] = this;
-                // Add throws on a duplicate Sid; the catch below then disposes this client.
-                clients.Add(this.Sid, this);
+                    page.Session["TBWeb"] = this;
+                    // Add throws on a duplicate Sid; the catch below then disposes this client.
+                    clients.Add(this.Sid, this);
+                }
 
                 IsLoggedIn = true;
                 return true;
@@ -440,6 +446,12 @@ namespace Renritor.Web.App
                 else
                 {
                     IsApplicationLoggedIn = false;
+                    lock (lockObj)
+                    {
+                        Hashtable clients = page.Application["TBWebClients"] as Hashtable;
+                        if (clients != null)
+                            clients.Remove(this.Sid);
+                    }
                     Dispose(null);
 
                     page.Session["TBWeb"] = null;
@@ -453,6 +465,12 @@ namespace Renritor.Web.App
             catch (System.Exception excpt)
             {
                 IsApplicationLoggedIn = false;
+                lock (lockObj)
+                {
+                    Hashtable clients = page.Application["TBWebClients"] as Hashtable;
+                    if (clients != null)
+                        clients.Remove(this.Sid);
+                }
                 Dispose(null);
 
                 page.Session["TBWeb"] = null;

@@ -96,9 +96,14 @@ namespace Renritor.Web.Site.Tests
             Browser browser = new Browser(site.BaseUrl);
             Assert.Equal("Success", browser.Get("urlaction.aspx?ACTION=WAITFORMAP"));
             SignIn(browser, "renritor");
+            string clients = System.Text.RegularExpressions.Regex.Match(browser.Get("info.aspx"), @"\d+InfoTBClientsInMemory").Value;
             string logout = browser.Get("urlaction.aspx?ACTION=LOGOUT");
             Assert.Contains("MainWindow.location = 'Login.aspx';", logout);
             Assert.Equal("ExecuteNotLogIn", browser.Get("workspaceopenstatus.aspx"));
+            // The client is let go here too: after a new sign-in as many clients are in memory as before.
+            Browser next = new Browser(site.BaseUrl);
+            SignIn(next, "renritor");
+            Assert.Equal(clients, System.Text.RegularExpressions.Regex.Match(next.Get("info.aspx"), @"\d+InfoTBClientsInMemory").Value);
         }
 
         [Fact]
