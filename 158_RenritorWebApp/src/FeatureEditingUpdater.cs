@@ -57,11 +57,11 @@ namespace Renritor.Web.App
                 user = new MgUserInformation(sessionId);
                 conn = new MgSiteConnection();
                 conn.Open(user);
-                // The user information is released once the connection is open. On an expired
-                // session both objects are disposed and the exception is passed on.
+                // The user information is released once the connection is open. On any failure
+                // both objects are disposed and the exception is passed on.
                 user.Dispose();
             }
-            catch (MgSessionExpiredException)
+            catch
             {
                 if (conn != null) conn.Dispose();
                 if (user != null) user.Dispose();
@@ -69,6 +69,8 @@ namespace Renritor.Web.App
             }
             #endregion
 
+            using (conn)
+            {
             #region Get Layer
             //Get a resource service from our server connection
             var resourceSrvc = (MgResourceService)conn.CreateService((int)MgServiceType.ResourceService);
@@ -145,6 +147,7 @@ namespace Renritor.Web.App
 
             #endregion
             return string.Empty;
+            }
         }
 
         private MgLayerBase GetLayerByName(MgMapBase map, string name)
@@ -192,8 +195,11 @@ namespace Renritor.Web.App
             if (string.IsNullOrEmpty(resourceId))
                 return false;
 
-            if (renritorCache.ContainsKey(resourceId))
-                return renritorCache[resourceId];
+            lock (renritorCache)
+            {
+                if (renritorCache.ContainsKey(resourceId))
+                    return renritorCache[resourceId];
+            }
 
             try
             {
@@ -218,11 +224,11 @@ namespace Renritor.Web.App
                         // provider, compared case-insensitively.
                         if (provider.InnerText.Equals(RENRITOR_PROVIDER_NAME, StringComparison.InvariantCultureIgnoreCase))
                         {
-                            renritorCache[resourceId] = true;
+                            lock (renritorCache) renritorCache[resourceId] = true;
                             return true;
                         }
                     }
-                    renritorCache[resourceId] = false;
+                    lock (renritorCache) renritorCache[resourceId] = false;
                     return false;
                 }
                 finally

@@ -578,7 +578,7 @@ namespace Renritor.Web.App.MapSwitch
 
 				return mgConnection;
 			}
-			catch (MgSessionExpiredException)
+			catch
 			{
 				if (mgConnection != null)
 				{
