@@ -25,7 +25,7 @@ namespace Renritor.Web.App
             var requestFile = context.Request.FilePath;
             // Strips the application path and the slash after it to get a path relative to the
             // application. For example, "/app/pics/a.png" becomes "pics/a.png".
-            var requestFileRelative = requestFile.Substring(context.Request.ApplicationPath.Length + 1);
+            var requestFileRelative = requestFile.Substring(context.Request.ApplicationPath.TrimEnd('/').Length + 1);
             var serverFilePath = context.Server.MapPath(requestFile);
             var lastSlashIndex = requestFileRelative.LastIndexOf('/');
             var fileSubFolder = lastSlashIndex == -1 ? String.Empty : requestFileRelative.Substring(0, lastSlashIndex);
@@ -34,6 +34,7 @@ namespace Renritor.Web.App
             var fileExtension = Path.GetExtension(serverFilePath).Substring(1);
 
             Bitmap bmp = null;
+            Image loadedImage = null;
 
             // Only the exact subfolder "pics" is looked up by name in the built-in images. Any
             // other path is read from disk.
@@ -41,7 +42,8 @@ namespace Renritor.Web.App
             {
                 if (File.Exists(serverFilePath))
                 {
-                    bmp = Image.FromFile(serverFilePath) as Bitmap;
+                    loadedImage = Image.FromFile(serverFilePath);
+                    bmp = loadedImage as Bitmap;
                 }
                 else
                 {
@@ -58,6 +60,7 @@ namespace Renritor.Web.App
                 bmp = Images.Empty;
             }
 
+            using (loadedImage)
             using (MemoryStream stream = new MemoryStream())
             {
                 // The image is re-encoded in the format named by the extension. Unknown extensions
