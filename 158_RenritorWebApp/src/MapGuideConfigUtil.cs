@@ -109,7 +109,7 @@ namespace Renritor.Web.App
             }
         }
 
-        private static bool mIsAdminPasswordLoaded;
+        private static volatile bool mIsAdminPasswordLoaded;
         private static string mDefaultAdminPassword;
         public static string DefaultAdminPassword
         {
@@ -117,8 +117,8 @@ namespace Renritor.Web.App
             {
                 if (!mIsAdminPasswordLoaded)
                 {
-                    mDefaultAdminPassword = WebConfigurationManager.AppSettings[ADMIN_PASSWORD_APP_SETTING_KEY];
-                    if (!string.IsNullOrEmpty(mDefaultAdminPassword))
+                    var adminPassword = WebConfigurationManager.AppSettings[ADMIN_PASSWORD_APP_SETTING_KEY];
+                    if (!string.IsNullOrEmpty(adminPassword))
                     {
                         bool isEncrypted;
                         // The password is treated as encrypted unless the encrypted flag is
@@ -129,9 +129,9 @@ namespace Renritor.Web.App
                         {
                             try
                             {
-                                if (!string.IsNullOrEmpty(mDefaultAdminPassword))
+                                if (!string.IsNullOrEmpty(adminPassword))
                                 {
-                                    mDefaultAdminPassword = Cryptography.Decrypt(mDefaultAdminPassword);
+                                    adminPassword = Cryptography.Decrypt(adminPassword);
                                 }
                             }
                             catch (Exception e)
@@ -142,6 +142,7 @@ namespace Renritor.Web.App
                             }
                         }
                     }
+                    mDefaultAdminPassword = adminPassword;
                     mIsAdminPasswordLoaded = true;
                 }
 
