@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Text;
 using System.Xml.XPath;
@@ -58,6 +59,8 @@ namespace Renritor.Web.App.MapSwitch
 			finally
 			{
 				mgMap.Dispose();
+				resourceService.Dispose();
+				connection.Dispose();
 			}
 		}
 
@@ -232,6 +235,8 @@ namespace Renritor.Web.App.MapSwitch
 			{
 				return this.mapInfoCache;
 			}
+			MgSiteConnection conn = null;
+			MgResourceService resourceService = null;
 			try
 			{
 				List<MapInfo> result = new List<MapInfo>();
@@ -240,8 +245,8 @@ namespace Renritor.Web.App.MapSwitch
 
 				// Set the path to find localized strings.
 				MgLocalizer.SetLocalizedFilesPath(this.Application.RootDirectory + "..\\localized\\");
-				MgSiteConnection conn = this.GetConnection();
-				var resourceService = (MgResourceService)conn.CreateService(MgServiceType.ResourceService);
+				conn = this.GetConnection();
+				resourceService = (MgResourceService)conn.CreateService(MgServiceType.ResourceService);
 				string defaultMapDefinition = null;
 				try
 				{
@@ -400,19 +405,23 @@ namespace Renritor.Web.App.MapSwitch
 
 				// Names are joined with dots and the leading dot is removed, e.g. "MapA0.MapB0".
 				this.Application.SharedValues.SetValue("MapInfoAllMapsName", string.IsNullOrEmpty(mapNamesStr) ? string.Empty : mapNamesStr.Substring(1));
-				if (resourceService != null)
-				{
-					resourceService.Dispose();
-				}
-
-				conn.Dispose();
-
 				this.mapInfoCache = result.ToArray();
 				return this.mapInfoCache;
 			}
 			catch (MgException e)
 			{
 				throw new SerializableMgException(e);
+			}
+			finally
+			{
+				if (resourceService != null)
+				{
+					resourceService.Dispose();
+				}
+				if (conn != null)
+				{
+					conn.Dispose();
+				}
 			}
 
 		}
@@ -461,7 +470,10 @@ namespace Renritor.Web.App.MapSwitch
 					{
 						return null;
 					}
-					mapWidgetMapIdNodes.MoveNext();
+					if (!mapWidgetMapIdNodes.MoveNext())
+					{
+						return null;
+					}
 					string mapWidgetMapIdValue = mapWidgetMapIdNodes.Current.Value;
 					// The MapGroup whose id matches the widget's MapId is searched, and its first
 					// non-empty ResourceId is used.
@@ -533,7 +545,7 @@ namespace Renritor.Web.App.MapSwitch
 			for (int index = 0; index < finiteScales.Count; index++)
 			{
 				// This string is sent to the browser and run as script text there.
-				info.ScaleCreationCode += string.Format("scales[{0}]={1}; ", index, finiteScales[index]);
+				info.ScaleCreationCode += string.Format(CultureInfo.InvariantCulture, "scales[{0}]={1}; ", index, finiteScales[index]);
 			}
 		}
 

@@ -129,9 +129,8 @@ namespace Renritor.Web.App.URLInvoking
                             XPathNavigator nav = appDef.CreateNavigator();
 
                             XPathNodeIterator mapIds = nav.Select("/ApplicationDefinition/WidgetSet/MapWidget/MapId");
-                            if (mapIds.Count <= 1)
+                            if (mapIds.Count <= 1 && mapIds.MoveNext())
                             {
-                                mapIds.MoveNext();
                                 string mapId = mapIds.Current.Value;
 
                                 // search for the resourceId node of the maps in the map group with the given Id

@@ -424,11 +424,10 @@ namespace Renritor.Web.App.URLInvoking.Tasks
                         XPathDocument xpd = new XPathDocument(new StringReader(appDefinition));
                         XPathNavigator xpdNav = xpd.CreateNavigator();
                         XPathNodeIterator mapId = xpdNav.Select(@"/ApplicationDefinition/WidgetSet/MapWidget/MapId");
-                        // This branch runs only with at most one MapId. With several, mapName
-                        // stays empty and the exception below is thrown.
-                        if (mapId.Count <= 1)
+                        // This branch runs only with exactly one MapId. With none or several,
+                        // mapName stays empty and the exception below is thrown.
+                        if (mapId.Count <= 1 && mapId.MoveNext())
                         {
-                            mapId.MoveNext();
                             string mapID = mapId.Current.Value;
                             XPathNodeIterator mapSet = xpdNav.Select(@"/ApplicationDefinition/MapSet/MapGroup/Map/Extension/ResourceId");
                             while (mapSet.MoveNext())
