@@ -42,10 +42,15 @@ namespace Renritor.Web.App
                     this.ViewState["FormId"] = FormId;
                 }
                 // The id ties the logic to this form across postbacks of the same page.
-                this._Logic = client.GetLogic(type, FormId);
-
-                // End of thread synchro
-                client.Finish(this);
+                try
+                {
+                    this._Logic = client.GetLogic(type, FormId);
+                }
+                finally
+                {
+                    // End of thread synchro
+                    client.Finish(this);
+                }
             }
             return this._Logic;
         }
