@@ -23,7 +23,7 @@ namespace Renritor.Web.App.Positionfinder
             // as in the value could be also the "," but
             // only if the value is the last of the sequence.
             // Otherwise the value may not contain "," 
-            string sPattern = attributeName + @"=(?<value>[^,=]+)(,|$)";
+            string sPattern = @"(?<![^,\s])(?:" + attributeName + @")=(?<value>[^,=]+)(,|$)";
             // Values may not contain "," or "="; for "a=1,b=2" and "b" the result is "2".
             Regex regAttr = new Regex(sPattern, RegexOptions.IgnoreCase);
             Match matchAttr = regAttr.Match(attributes);
@@ -71,12 +71,22 @@ namespace Renritor.Web.App.Positionfinder
                 return null;
             }
             client.Begin(webPage);
-            // If the lookup throws, Dispose and Finish are skipped.
-            WebPageSearchLogic Logic = (WebPageSearchLogic)client.CreateInstance(typeof(WebPageSearchLogic));
-            TBPositionFinderMeta meta = Logic.PositionFinderEntryMeta(tbDocumentID, id);
-            Logic.Dispose();
-            client.Finish(webPage);
-            return meta;
+            // Dispose and Finish run even if the lookup throws.
+            WebPageSearchLogic Logic = null;
+            try
+            {
+                Logic = (WebPageSearchLogic)client.CreateInstance(typeof(WebPageSearchLogic));
+                TBPositionFinderMeta meta = Logic.PositionFinderEntryMeta(tbDocumentID, id);
+                return meta;
+            }
+            finally
+            {
+                if (Logic != null)
+                {
+                    Logic.Dispose();
+                }
+                client.Finish(webPage);
+            }
         }
 
         public static string GetMessage(TBPositionFinderMeta tbPositionFinderMeta)
