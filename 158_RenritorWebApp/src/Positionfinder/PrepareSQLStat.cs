@@ -17,12 +17,12 @@ namespace Renritor.Web.App.Positionfinder
         //print sql tidy
         public static string tidySQL(string sSql)
         {
-            // Windows breaks become a space first; otherwise the "\r" and "\n" steps would join
-            // the two lines' words.
+            // Windows breaks become a space first; otherwise the "\r" and "\n" steps would turn
+            // each into two spaces.
             sSql = sSql.Trim();         // remove leading and trailing whitespace
             sSql = sSql.Replace("\r\n", " ");   // Windows line breaks
-            sSql = sSql.Replace("\r", "");      // old Macintosh line breaks
-            sSql = sSql.Replace("\n", "");      // Unix line breaks
+            sSql = sSql.Replace("\r", " ");     // old Macintosh line breaks
+            sSql = sSql.Replace("\n", " ");     // Unix line breaks
             // Only one trailing ";" is removed, and only if no whitespace follows it.
             if (sSql.EndsWith(";"))
             {
