@@ -258,11 +258,13 @@ namespace Renritor.Web.App.Positionfinder
             }
             if (WorkspaceId != Guid.Empty)  // WorkspaceId passed
             {
-                // The loop does not change the result: a well-formed guid is returned even when no
-                // workspace has it.
+                // A well-formed guid is returned only when a workspace has it; otherwise
+                // Guid.Empty means not found.
+                Guid passedId = WorkspaceId;
+                WorkspaceId = Guid.Empty;
                 foreach (Workspace ws in Application.Connection.Workspaces)
                 {
-                    if (ws.ID == WorkspaceId)
+                    if (ws.ID == passedId)
                     {
                         WorkspaceId = ws.ID;
                         break;
