@@ -336,7 +336,7 @@ namespace Renritor.Web.App.Positionfinder
                 param1 = Positionfinder.PrepareSQLStat.SQLEncodeLikeSimple(param1);
 
                 // set back
-                parameters[fieldNumber - 1] = Positionfinder.PrepareSQLStat.SQLEncodeLikeSimple(param1);
+                parameters[fieldNumber - 1] = param1;
 
                 // The test uses the encoded value, so a "%" typed by the user (or produced by the
                 // encoding) skips the exact search and goes straight to the LIKE search below;
