@@ -44,6 +44,7 @@ namespace Autodesk.Gis.Map.TextEdit.UI
 
         List<TransitoryLayerInfo> _transitoryAnnotationLayer = new List<TransitoryLayerInfo>();
         List<ChangedFeatureLayerInfo> _changedFeatureLayerInfo = new List<ChangedFeatureLayerInfo>();
+        List<string> _temporaryFiles = new List<string>();
 
         void mapPublisher_OnBeforePublish(string siteUrl, string userName, string path)
         {
@@ -74,6 +75,7 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                             string temporaryLocation = Path.GetTempFileName();
                             File.Delete(temporaryLocation);
                             temporaryLocation += ".sqlite";
+                            _temporaryFiles.Add(temporaryLocation);
                             MgFeatureSchema mgSchema = new MgFeatureSchema("Default", "Default Schema");
 
                             string resIdFsName = "Library://" + "Annotation" + ".FeatureSource";
@@ -136,6 +138,13 @@ namespace Autodesk.Gis.Map.TextEdit.UI
                 {
                     Util.ResourceService.DeleteResource(layerInfo.FeatureSourceId);
                 });
+
+                _temporaryFiles.ForEach(file =>
+                {
+                    try { File.Delete(file); }
+                    catch (IOException) { }
+                });
+                _temporaryFiles.Clear();
 
                 _changedFeatureLayerInfo.ForEach(change =>
                     {
