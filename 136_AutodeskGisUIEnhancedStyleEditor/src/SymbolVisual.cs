@@ -172,9 +172,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
         /// </summary>
         private void SymbolVisual_Loaded(object sender, RoutedEventArgs e)
         {
-            this.symbolVisual = this.CreateSymbolVisual();
-            this.AddVisualChild(this.symbolVisual);
-            this.AddLogicalChild(this.symbolVisual);
+            this.UpdateVisual();
         }
 
         #endregion
@@ -305,6 +303,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor
             BitmapSource bitmapSource = Imaging.CreateBitmapSourceFromHBitmap(hBitmap, IntPtr.Zero, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions());
             
             DeleteObject(hBitmap);
+            bitmap.Dispose();
 
             MW.DrawingContext context = dv.RenderOpen();
             try

@@ -55,6 +55,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                     if (result == DialogResult.OK)
                     {
                         filePath = dialog.FileName;
+                        dialog.Dispose();
                         string action = null;
                         // The extension test ignores case, so ".XSD" and ".Xml" both go to the XML
                         // import.
@@ -96,13 +97,14 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         // return value.
                         if (tracking.Messages.Count > 0)
                         {
-                            ImportSchemasWarningForm warningForm = new ImportSchemasWarningForm(tracking.Messages);
-                            warningForm.ShowDialog();
+                            using (ImportSchemasWarningForm warningForm = new ImportSchemasWarningForm(tracking.Messages))
+                                warningForm.ShowDialog();
                         }
                         return bResult;
                     }
                     else
                     {
+                        dialog.Dispose();
                         return false;
                     }
             }

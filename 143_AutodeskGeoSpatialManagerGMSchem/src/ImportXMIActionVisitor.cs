@@ -55,6 +55,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                     if (result == DialogResult.OK)
                     {
                         fileToSelect = dlg.FileName;
+                        dlg.Dispose();
                         ImportSchemasTracking importSchemasTracking = new ImportSchemasTracking();
                         Command cmd = CommandFactory.CreateCommand(_form.Gws, store.SourceItem, "importxmi");
                         bool ret = false;
@@ -76,11 +77,13 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         {
                             ImportSchemasWarningForm importSchemasWarningForm = new ImportSchemasWarningForm(importSchemasTracking.Messages);
                             importSchemasWarningForm.ShowDialog();
+                            importSchemasWarningForm.Dispose();
                         }
                         return ret;
                     }
                     else
                     {
+                        dlg.Dispose();
                         return false;
                     }
                 default:

@@ -49,10 +49,10 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         {
             LineJoinControl c = sender as LineJoinControl;
 
-            // Both values go through ToString, so a null SelectedValue here would throw.
+            // A null SelectedValue is treated as empty.
             c.OnSelectedValueChanged(
-                c.EnumToIndexValues(args.OldValue.ToString()),
-                c.EnumToIndexValues(args.NewValue.ToString()));
+                c.EnumToIndexValues(Convert.ToString(args.OldValue)),
+                c.EnumToIndexValues(Convert.ToString(args.NewValue)));
         }
 
         /// <summary>
@@ -231,10 +231,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                     }
                     else
                     {
-                        // The tooltip shows ValueExpression, which is only filled by the builder;
-                        // when the change came from the property it may hold an older expression
-                        // or null.
-                        ToolTip = ValueExpression;
+                        // The tooltip shows the expression text that is being applied.
+                        ToolTip = value;
                         Check4.Visibility = Visibility.Visible;
                         ControlImage.Source = FindResource("ExpressionImage") as ImageSource; 
                     }
@@ -256,9 +254,10 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         /// </summary>
         private System.Windows.Forms.DialogResult ShowExpressionBuilder()
         {
-            Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI expressionEditor =
+            using (Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI expressionEditor =
                 new Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI(
-                this.StyleContext.ExpressionEditorContext, this.SelectedValue);
+                this.StyleContext.ExpressionEditorContext, this.SelectedValue))
+            {
 
             expressionEditor.EvaluatorContext.ExpectedResultType =
                 Autodesk.Gis.UI.ExpressionEditor.ExpectedResultType.String;
@@ -279,6 +278,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
             else
             {
                 return System.Windows.Forms.DialogResult.Cancel;
+            }
             }
         }
 

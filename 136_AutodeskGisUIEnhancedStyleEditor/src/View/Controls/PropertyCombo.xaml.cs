@@ -129,9 +129,9 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                     }
                     else
                     {
-                        // The field name is inserted into the pattern unescaped, so regex
-                        // characters in a name change what it matches.
-                        Regex reg1 = new Regex(@"^\s*tostring\s*\(\s*\""?\s*" + me.Items[i].ToString().ToLower() + @"\s*\""?\s*\)\s*$");
+                        // The field name is escaped before it is inserted into the pattern, so it
+                        // matches literally.
+                        Regex reg1 = new Regex(@"^\s*tostring\s*\(\s*\""?\s*" + Regex.Escape(me.Items[i].ToString().ToLower()) + @"\s*\""?\s*\)\s*$");
                         if (reg1.IsMatch(_selectedText)) 
                         {
                             me.SelectedIndex = i;
@@ -300,7 +300,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         #region Methods
         private System.Windows.Forms.DialogResult ShowExpressionBuilder()
         {
-            Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI editor = new Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedTextValue);
+            using (Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI editor = new Autodesk.Gis.UI.ExpressionEditor.ExpressionEditorUI(this.StyleContext.ExpressionEditorContext, this.SelectedTextValue))
+            {
             // The builder is limited to expressions yielding text, as labels need.
             editor.EvaluatorContext.ExpectedResultType = Autodesk.Gis.UI.ExpressionEditor.ExpectedResultType.TEXT;
             if (editor.ShowDialog() == System.Windows.Forms.DialogResult.OK)
@@ -316,6 +317,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
             else
             {
                 return System.Windows.Forms.DialogResult.Cancel;
+            }
             }
         }
         #endregion
