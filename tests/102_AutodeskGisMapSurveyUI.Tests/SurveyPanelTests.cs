@@ -21,7 +21,7 @@ using Xunit;
 // no progress window; then, on the command line, a point is made in the first project (MAPSURVEYCREATEPOINT) and the view
 // zoomed to it (MAPSURVEYZOOMTOPROJECT); the first project's point group's menu makes a point (Create New Point, shown in
 // 008's view of the group) and starts a COGO point, the project's Properties stores a value typed in its dialog, Tools >
-// Input runs during a command and without one, and the group's Remove All Points deletes its points; last the store
+// Input runs during a command and without one, and the group's Delete All Points deletes its points; last the store
 // (whose groups hold points) is disconnected and opened again, and the panel's Zoom To on the file's point group
 // centres the drawing (in LL84) on its point.
 public class SurveyPanelTests
@@ -188,7 +188,7 @@ public class SurveyPanelTests
         };
         // Lot 4's point group: Create New Point (its point typed at the prompt), shown in 008's view of the group; Lot 4's
         // Properties; Create COGO Point, during whose prompt Tools > Input sends the COGO command transparently; Tools > Input
-        // with no command running; the group's Remove All Points (Yes typed at its question).
+        // with no command running; the group's Delete All Points (Yes typed at its question).
         string group = @"Survey Data File\Lot 4\PointGroup 1";
         string[] groupView = null, groupPoints = null;
         Action newPoint = () => Choose(RightClick(panel, group), Field<ToolStripMenuItem>(panel, "tsmrCreateNewPoint"));

@@ -3041,7 +3041,7 @@ namespace AcMapSurveyRes {
         }
         
         /// <summary>
-        ///   Looks up a localized string similar to Remove All Points....
+        ///   Looks up a localized string similar to Delete All Points....
         /// </summary>
         internal static string tsmrDeleteAllPointsTxt {
             get {
@@ -3329,7 +3329,7 @@ namespace AcMapSurveyRes {
         }
         
         /// <summary>
-        ///   Looks up a localized string similar to Remove All Points.
+        ///   Looks up a localized string similar to Delete All Points.
         /// </summary>
         internal static string ttDeleteAllPointGroupPoints {
             get {
