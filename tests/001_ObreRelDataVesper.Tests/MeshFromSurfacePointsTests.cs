@@ -41,6 +41,11 @@ public class MeshFromSurfacePointsTests
         Assert.Equal(2, begin.FaceCount);
         Assert.Equal(new[] { 20, 2, 4, 2 }, new[] { end.PointCount, end.FaceCount, end.RemainingPointCount, end.RemainingFaceCount });
         Assert.Empty(mesh.TextureVertices);
+
+        // (1, 23, 0) and (12, 3, 0) both read "1230" when their values are joined: they stay distinct.
+        var distinct = new VesperTriangleMesh();
+        Assert.Equal(3, distinct.FromSurfacePoints(new double[] { 0, 0, 0,  1, 23, 0,  12, 3, 0 }, 1, 0, 0));
+        Assert.Equal(new[] { 2, 1, 0, 1 }, Face(distinct.Faces[0]));
     }
 
     [Fact]
@@ -77,22 +82,10 @@ public class MeshFromSurfacePointsTests
         var corridor = new VesperTriangleMesh();
         corridor.FromSurfacePoints(points, -7, 2.0, -3.0, 0, 0);
         Assert.Equal(new[] { 0, 1, 2, 7 }, Face(corridor.Faces[0]));
-    }
 
-    [Fact]
-    public void PointsWhoseDigitsRunTogetherStayDistinct()
-    {
-        // (1, 23, 0) and (12, 3, 0) both read "1230" when their values are joined.
-        var mesh = new VesperTriangleMesh();
-        Assert.Equal(3, mesh.FromSurfacePoints(new double[] { 0, 0, 0,  1, 23, 0,  12, 3, 0 }, 1, 0, 0));
-        Assert.Equal(new[] { 2, 1, 0, 1 }, Face(mesh.Faces[0]));
-    }
-
-    [Fact]
-    public void WallWithOneXGetsZeroTextureUInsteadOfNaN()
-    {
-        var mesh = new VesperTriangleMesh();
-        mesh.FromSurfacePoints(new double[] { 5, 0, 0,  5, 2, 0,  5, 0, 3 }, 1, 2.0, 2.0, 0, 0);
-        Assert.Equal(new[] { 0.0, 0.0 }, mesh.TextureVertices.Select(t => t.X));
+        // A wall with one x gets texture u 0, not NaN.
+        var wall = new VesperTriangleMesh();
+        wall.FromSurfacePoints(new double[] { 5, 0, 0,  5, 2, 0,  5, 0, 3 }, 1, 2.0, 2.0, 0, 0);
+        Assert.Equal(new[] { 0.0, 0.0 }, wall.TextureVertices.Select(t => t.X));
     }
 }

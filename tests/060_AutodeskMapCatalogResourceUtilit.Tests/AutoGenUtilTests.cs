@@ -38,18 +38,13 @@ public class AutoGenUtilTests
         {
             Assert.Equal("raster digital data", AutoGenUtil.GetPresentationFormFromFile(file));
             Assert.Equal("document", AutoGenUtil.GetPresentationFormFromFile("roads.csv"));
+            Assert.Equal("audio", AutoGenUtil.GetPresentationFormFromFile("interview.wav"));
+            Assert.Equal("video", AutoGenUtil.GetPresentationFormFromFile("flight.avi"));
             Assert.Equal("SDTS", AutoGenUtil.GetFormatNameFromFile("roads.unknown"));
             Assert.Equal("2.5", AutoGenUtil.GetFileSize(file));
             Assert.Equal(file, AutoGenUtil.GetOnlineLinkFromFile(file));
         }
         finally { File.Delete(file); }
-    }
-
-    [Fact]
-    public void AudioAndVideoFilesGetTheirPresentationForm()
-    {
-        Assert.Equal("audio", AutoGenUtil.GetPresentationFormFromFile("interview.wav"));
-        Assert.Equal("video", AutoGenUtil.GetPresentationFormFromFile("flight.avi"));
     }
 
     [Fact]

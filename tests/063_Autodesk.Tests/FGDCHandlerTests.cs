@@ -30,6 +30,18 @@ public class FGDCHandlerTests
         Assert.True(service.ValidateMetadata(metadata));
         Assert.Equal("Parcels", Text(metadata, "idinfo/citation/citeinfo/title"));
         Assert.Equal("-71.500000", Text(metadata, "idinfo/spdom/bounding/westbc"));
+        // Also where the user's locale writes a comma, as other readers of the standard take it.
+        System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        try
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+            Metadata comma = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_WEST_BOUNDING_COORDINATE", -71.5m } });
+            Assert.Equal("-71.500000", Text(comma, "idinfo/spdom/bounding/westbc"));
+        }
+        finally
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+        }
         Assert.Equal("FGDC-STD-001-1998", Text(metadata, "metainfo/metstdv"));
         Assert.Equal(new[] { "idinfo", "dataqual", "spdoinfo", "spref", "eainfo", "distinfo", "metainfo" }, service.Handler.GetMetadtaTabs(null));
 
@@ -44,26 +56,6 @@ public class FGDCHandlerTests
             stream.Position = 0;
             Assert.Equal(metadata.Content.OuterXml, service.DeserializerMetadata(stream).Content.OuterXml);
         }
-    }
-
-    /// <summary>A bounding coordinate is written with a decimal point, as other readers of the standard take it, also
-    /// where the user's locale writes a comma.</summary>
-    [Fact]
-    public void BoundingCoordinateKeepsItsDecimalPointInACommaLocale()
-    {
-        MetadataService service = Start();
-        System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
-        Metadata metadata;
-        try
-        {
-            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
-            metadata = service.CreateMetadata(new Dictionary<string, object> { { "AUTOSYNC_WEST_BOUNDING_COORDINATE", -71.5m } });
-        }
-        finally
-        {
-            System.Threading.Thread.CurrentThread.CurrentCulture = culture;
-        }
-        Assert.Equal("-71.500000", Text(metadata, "idinfo/spdom/bounding/westbc"));
     }
 
     // Shows the editor on the tab; answers its property tree.

@@ -21,14 +21,8 @@ public class BindingRulesTests
         Assert.True(new BindingRulesAttribute(typeof(string), new string[] { BindingCategory.ConnectionId }, false)
             .CanBindTo(ids, new List<string> { "SDF_1" }));
         Assert.False(new BindingRulesAttribute(typeof(string), BindingCategory.ConnectionId).CanBindTo(ids, new List<string>()));
-    }
-
-    [Fact]
-    public void ACollectionWithAnEmptyEntryStillAnswersWhetherItBinds()
-    {
-        BindingRulesAttribute ids = new BindingRulesAttribute(typeof(List<string>), BindingCategory.ConnectionId);
+        // An empty entry is passed over.
         BindingRulesAttribute connection = new BindingRulesAttribute(typeof(string), BindingCategory.ConnectionId);
-
         Assert.True(connection.CanBindTo(ids, new List<string> { null, "SDF_1" }));
         Assert.False(connection.CanBindTo(ids, new List<string> { null }));
     }

@@ -14,13 +14,14 @@ public class UtilTests
 {
     const string LL84 = "GEOGCS[\"LL84\",DATUM[\"WGS84\",SPHEROID[\"WGS84\",6378137.000,298.25722293]],PRIMEM[\"Greenwich\",0],UNIT[\"Degree\",0.01745329251994]]";
 
-    // The results file of an analysis: made with its schema, filled, published as a feature source
-    // and read back into the feature table.
+    // The results file of an analysis: made with its schema (and a date attribute), filled, published as a feature
+    // source and read back into the feature table: every feature, its dates as dates.
     [Fact]
     public void ResultsFileIsReadBackIntoTheFeatureTable()
     {
         string file = Path.Combine(Path.GetTempPath(), "util135-results.sdf");
         FeatureSchema schema = Util.CreateResultsFdoSchema("Results", "Buffers", MgFeatureGeometricType.Surface, "Name", DataType.DataType_String);
+        schema.Classes["Buffers"].Properties.Add(new DataPropertyDefinition("Surveyed", "") { DataType = DataType.DataType_DateTime });
         Util.CreateSdfFile(file, schema, LL84);
 
         IConnection connection = FeatureAccessManager.GetConnectionManager().CreateConnection(Util.SDFProviderName);
@@ -31,6 +32,7 @@ public class UtilTests
             var insert = (IInsert)connection.CreateCommand(CommandType.CommandType_Insert);
             insert.SetFeatureClassName("Results:Buffers");
             insert.PropertyValues.Add(new PropertyValue("Name", new StringValue(name)));
+            insert.PropertyValues.Add(new PropertyValue("Surveyed", new DateTimeValue(new System.DateTime(2024, 5, name == "Lake" ? 3 : 4))));
             insert.Execute().Close();
         }
         connection.Close();
@@ -49,34 +51,8 @@ public class UtilTests
         Assert.Equal("Id", table.PrimaryKey[0].ColumnName);
         Assert.Equal(2, table.Rows.Count);
         Assert.Equal("Road", table.Rows.Find(2)["Name"]);
-        Assert.Equal(MgFeatureGeometricType.Surface, ((MgGeometricPropertyDefinition)cls.GetProperties()["geometry"]).GeometryTypes);
-    }
-
-    // A results file with a date attribute: every feature comes into the feature table, its dates as dates.
-    [Fact]
-    public void DateAttributesAreReadIntoTheFeatureTable()
-    {
-        string file = Path.Combine(Path.GetTempPath(), "util135-dates.sdf");
-        Util.CreateSdfFile(file, Util.CreateResultsFdoSchema("Results", "Buffers", MgFeatureGeometricType.Surface, "Surveyed", DataType.DataType_DateTime), LL84);
-        IConnection connection = FeatureAccessManager.GetConnectionManager().CreateConnection(Util.SDFProviderName);
-        connection.ConnectionString = "File=" + file;
-        connection.Open();
-        foreach (int day in new[] { 3, 4 })
-        {
-            var insert = (IInsert)connection.CreateCommand(CommandType.CommandType_Insert);
-            insert.SetFeatureClassName("Results:Buffers");
-            insert.PropertyValues.Add(new PropertyValue("Surveyed", new DateTimeValue(new System.DateTime(2024, 5, day))));
-            insert.Execute().Close();
-        }
-        connection.Close();
-        var id = new MgResourceIdentifier("Library://Util135Dates/Results.FeatureSource");
-        Util.ResourceService.SetResource(id, new MgByteReader(Util.CreateSdfFeatureSourceDefinition(file, true), MgMimeType.Xml), null);
-
-        MgClassDefinition cls = Util.FeatureService.GetClassDefinition(id, "Results", "Buffers");
-        var table = new Features(cls, Features.GetFeatures(cls, Util.FeatureService.SelectFeatures(id, "Results:Buffers", new MgFeatureQueryOptions())), null);
-
-        Assert.Equal(2, table.Rows.Count);
         Assert.Equal(new System.DateTime(2024, 5, 4), table.Rows.Find(2)["Surveyed"]);
+        Assert.Equal(MgFeatureGeometricType.Surface, ((MgGeometricPropertyDefinition)cls.GetProperties()["geometry"]).GeometryTypes);
     }
 
     // All classes of a feature source added to the current map (in a drawing): its class and its extension (a

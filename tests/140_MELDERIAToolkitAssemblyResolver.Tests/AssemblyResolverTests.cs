@@ -46,26 +46,10 @@ public class AssemblyResolverTests
             Assert.Equal(Path.Combine(dir, name + ".dll"), a.Location);
             Assert.Single(log.FindAll(m => m == "Added Directory: " + dir));
             Assert.Contains(log, m => m.StartsWith("Loaded " + name + ","));
-        }
-    }
-
-    // A request by the plain name (no version, culture or key token) is resolved from a registered folder.
-    [Fact]
-    public void ResolvesAnAssemblyRequestedByItsPlainName()
-    {
-        string dir = NewFolder();
-        string name = "Probe" + Guid.NewGuid().ToString("N");
-        Compile(dir, name);
-        var errors = new List<Exception>();
-        using (var resolver = new AssemblyResolver())
-        {
-            resolver.LogError += (s, e) => errors.Add(e.Exception);
-            resolver.AddAssemblyDirectory(new DirectoryInfo(dir));
-
-            Assembly a = Assembly.Load(name);
-
-            Assert.Equal(Path.Combine(dir, name + ".dll"), a.Location);
-            Assert.Empty(errors);
+            // A request by the plain name (no version, culture or key token) is resolved too.
+            string plain = "Probe" + Guid.NewGuid().ToString("N");
+            Compile(dir, plain);
+            Assert.Equal(Path.Combine(dir, plain + ".dll"), Assembly.Load(plain).Location);
         }
     }
 

@@ -33,7 +33,10 @@ namespace Renritor.GeometryConverter.AutoCAD.Tests
         [Fact]
         public void APolylineWithAnArcBecomesALineStringAndComesBackWithItsBulge()
         {
-            LineString line = (LineString)converter.ConvertFrom(WithArc(false));
+            // An open polyline ends at its last vertex, whatever bulge that vertex keeps.
+            Polyline polyline = WithArc(false);
+            polyline.SetBulgeAt(3, 1);
+            LineString line = (LineString)converter.ConvertFrom(polyline);
             Assert.Equal("0,0 Line | 10,0 Line | 15,5 Arc | 10,10 End | 0,10 Line", Points(line));
 
             Polyline back = (Polyline)converter.ConvertTo(line);
@@ -41,15 +44,6 @@ namespace Renritor.GeometryConverter.AutoCAD.Tests
             Assert.Equal(1.0, back.GetBulgeAt(1), 9);
             Assert.Equal(new Point2d(0, 10).ToString(), back.GetPoint2dAt(3).ToString());
             Assert.False(back.Closed);
-        }
-
-        [Fact]
-        public void AnOpenPolylineEndsAtItsLastVertexWhateverBulgeThatVertexKeeps()
-        {
-            Polyline polyline = WithArc(false);
-            polyline.SetBulgeAt(3, 1);
-            LineString line = (LineString)converter.ConvertFrom(polyline);
-            Assert.Equal("0,0 Line | 10,0 Line | 15,5 Arc | 10,10 End | 0,10 Line", Points(line));
         }
 
         [Fact]

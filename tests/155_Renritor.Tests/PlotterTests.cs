@@ -43,19 +43,10 @@ namespace Renritor.Plot.Api.Tests
                 Assert.Same(a3, pdf.GetPaper(a3.PaperName));
                 Assert.Null(pdf.GetPaper(500, 500, 1));
                 PltPlotter refreshed = connector.GetPlotter("DWG To PDF.pc3", true);
+                // A paper of the list shows its local name before its size is read.
+                Assert.Equal("ISO full bleed A4 (210.00 x 297.00 MM)", refreshed.GetPaper("ISO_full_bleed_A4_(210.00_x_297.00_MM)").LocalPapername);
                 Assert.NotSame(pdf, refreshed);
                 Assert.Equal(pdf, refreshed);
-            });
-        }
-
-        [Fact]
-        public void APaperOfTheListShowsItsLocalNameBeforeItsSizeIsRead()
-        {
-            InHost(() =>
-            {
-                PltPlotter pdf = PltAutoCadConnector.GetCurrent(new NoPlotTables()).GetPlotter("DWG To PDF.pc3", true);
-                PltPaper a4 = pdf.GetPaper("ISO_full_bleed_A4_(210.00_x_297.00_MM)");
-                Assert.Equal("ISO full bleed A4 (210.00 x 297.00 MM)", a4.LocalPapername);
             });
         }
     }
