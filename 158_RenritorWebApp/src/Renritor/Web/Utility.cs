@@ -104,6 +104,8 @@ namespace Renritor.Web
 
             cookie.Value = HttpUtility.UrlEncode(value);
             cookie.Path = "/";
+            cookie.HttpOnly = true;
+            cookie.Secure = HttpContext.Current != null && HttpContext.Current.Request.IsSecureConnection;
             cookie.Expires = new DateTime(3000, 1, 1);
         }
 
