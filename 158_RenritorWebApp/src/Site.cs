@@ -59,7 +59,14 @@ namespace Renritor.Web.App
             // Logs on with user name and password; the session created here is returned as the id
             // for all later calls, which log on with it instead of credentials.
             site.Open(userInfo);
-            sessionId = site.CreateSession();
+            try
+            {
+                sessionId = site.CreateSession();
+            }
+            finally
+            {
+                site.Close();
+            }
 
             return sessionId;
         }
@@ -81,6 +88,7 @@ namespace Renritor.Web.App
             MgSite site = new MgSite();
             site.Open(userInfo);
             site.DestroySession(sessionId);
+            site.Close();
         }
 
         /// <summary>
@@ -133,9 +141,9 @@ namespace Renritor.Web.App
                 // is null rather than an exception.
                 resultNav = nav.SelectSingleNode("//TemplateUrl");
 
-				// InnerXml returns the element's markup as is, so any escaped characters in the
-				// address stay escaped.
-				string url = resultNav != null ? resultNav.InnerXml : null;
+				// Value returns the element's text, so any escaped characters in the address are
+				// returned unescaped.
+				string url = resultNav != null ? resultNav.Value : null;
 				
 				return url;
             }

@@ -132,6 +132,12 @@ namespace OSGeo.MapGuide
             lock (Sessions)
                 Sessions.Remove(session);
         }
+
+        /// <summary>Closes the connection: the site must be opened again before the next call.</summary>
+        public void Close()
+        {
+            user = null;
+        }
     }
 
     /// <summary>A web layout resource: the map it shows.</summary>
