@@ -91,7 +91,8 @@ namespace Renritor.Web.App.URLInvoking.Tasks
             if (!StringValidations.IsList(
                 parameters[MarkTask.PARAMETER_POINTS],
                 MarkTask.LIST_STRING_SPLITTER, 
-                StringValidations.IsDouble))
+                StringValidations.IsDouble)
+                || this.ParseDouble(parameters[MarkTask.PARAMETER_POINTS], MarkTask.LIST_STRING_SPLITTER).Length % 2 != 0)
             {
                 throw new URLInvoking.URLInvokingException(
                     string.Format(
@@ -149,8 +150,7 @@ namespace Renritor.Web.App.URLInvoking.Tasks
                      mApplication.MapInterface.DrawingCoordinateSystem,
                      true);
                 Renritor.Graphic.Point p = new Renritor.Graphic.Point();
-                // The loop runs Length/2 times by integer division, so with an odd count the last
-                // value is never transformed.
+                // The loop runs Length/2 times, once per x,y pair (validation refuses an odd count).
                 for (int i = 0; i < points.Length/2; i++)
                 {
                     p.X = points[2 * i]; p.Y = points[2 * i + 1];
