@@ -66,6 +66,7 @@ namespace Renritor.Web.App.URLInvoking
 
         public IInvokingTask[] GetTasks(string name)
         {
+            name = name.ToUpper();
             if (this.tasks.ContainsKey(name))
             {
                 return this.tasks[name].ToArray();
