@@ -19,6 +19,7 @@ namespace Renritor.Web.App
         private const string WORKSPACE_OPEN_TIMEOUT = "WORKSPACE_OPEN_TIMEOUT";
         private const double DEFAULT_WORKSPACE_OPEN_TIMEOUT = 600000d;
         private string workspaceName;
+        private static readonly object OpenLock = new object();
 
         /// <summary>
         /// 工作区是否在打开状态
@@ -211,14 +212,18 @@ namespace Renritor.Web.App
         {
             try
             {
-                if (!string.IsNullOrEmpty(this.Application.SharedValues.GetValue(WORKSPACEOPEN)))
+                lock (OpenLock)
                 {
-                    return;
+                    if (!string.IsNullOrEmpty(this.Application.SharedValues.GetValue(WORKSPACEOPEN)))
+                    {
+                        return;
+                    }
+
+                    this.Application.SharedValues.SetValue(WORKSPACEOPEN, WORKSPACE_OPENING);
                 }
 
                 string mgMapName = this.Application.SharedValues.GetValue("FusionMapName");
                 
-                this.Application.SharedValues.SetValue(WORKSPACEOPEN, WORKSPACE_OPENING);
                 if (this.Application.Workspace != null)
                 {
                     this.Application.CloseWorkspace();
