@@ -611,16 +611,14 @@ Public Module C3DFuncs
 
                     ' Unlock the document
                     '
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                                       Nothing, Nothing, False)
+                    acDocLock.Dispose()
 
                 Catch ex As Exception
 
                     acTrans.Abort()
                     ' Unlock the document
                     '
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                                       Nothing, Nothing, False)
+                    acDocLock.Dispose()
                     AddSite = False
 
                 End Try
@@ -629,8 +627,7 @@ Public Module C3DFuncs
 
                 ' Unlock the document
                 '
-                acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                                   Nothing, Nothing, False)
+                acDocLock.Dispose()
                 AddSite = False
 
             End Try
@@ -887,16 +884,14 @@ Public Module C3DFuncs
 
                     ' Unlock the document
                     '
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                                       Nothing, Nothing, False)
+                    acDocLock.Dispose()
 
                 Catch ex As Exception
 
                     acTrans.Abort()
                     ' Unlock the document
                     '
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                                       Nothing, Nothing, False)
+                    acDocLock.Dispose()
                     AddProfile = False
 
                 End Try
@@ -905,8 +900,7 @@ Public Module C3DFuncs
 
                 ' Unlock the document
                 '
-                acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                                   Nothing, Nothing, False)
+                acDocLock.Dispose()
                 AddProfile = False
 
             End Try
@@ -1026,6 +1020,8 @@ Public Module C3DFuncs
 
                     If ProfileIdList Is Nothing Then
 
+                        acTrans.Abort()
+                        acDocLock.Dispose()
                         Exit Sub
 
                     End If
@@ -1037,6 +1033,7 @@ Public Module C3DFuncs
 
                         If prof.Name = ProfName Then
 
+                            prof.UpgradeOpen()
                             prof.Erase()
 
                         End If
@@ -1047,8 +1044,7 @@ Public Module C3DFuncs
                     acTrans.Commit()
 
                     ' Unlock the new document
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                        Nothing, Nothing, False)
+                    acDocLock.Dispose()
 
                 Catch ex As Exception
 
@@ -1056,16 +1052,14 @@ Public Module C3DFuncs
                     acTrans.Abort()
 
                     ' Unlock the new document
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                        Nothing, Nothing, False)
+                    acDocLock.Dispose()
 
                 End Try
 
             Catch ex As Exception
 
                 ' Unlock the new document
-                acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                    Nothing, Nothing, False)
+                acDocLock.Dispose()
 
             End Try
 
@@ -1319,16 +1313,14 @@ Public Module C3DFuncs
 
                     ' Unlock the document
                     '
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                                       Nothing, Nothing, False)
+                    acDocLock.Dispose()
 
                 Catch ex As Exception
 
                     acTrans.Abort()
                     ' Unlock the document
                     '
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                                       Nothing, Nothing, False)
+                    acDocLock.Dispose()
                     AddAlignment = False
 
                 End Try
@@ -1337,8 +1329,7 @@ Public Module C3DFuncs
 
                 ' Unlock the document
                 '
-                acDoc.LockDocument(DocumentLockMode.NotLocked, _
-                                   Nothing, Nothing, False)
+                acDocLock.Dispose()
                 AddAlignment = False
 
             End Try
