@@ -138,9 +138,14 @@ Public Module CoreStuff
                                                 ' the Layer assignment below throws if NewLayerName
                                                 ' is not a layer in the drawing, and the abort then
                                                 ' undoes every layer change made in this selection.
-                                                Dim oPline As Polyline = DirectCast(oTrans.GetObject(objID, OpenMode.ForWrite), Polyline)
+                                                Dim oEnt As Entity = DirectCast(oTrans.GetObject(objID, OpenMode.ForWrite), Entity)
                                                 If bChangeLayer Then
-                                                    oPline.Layer = NewLayerName
+                                                    oEnt.Layer = NewLayerName
+                                                End If
+                                                Dim oPline As Polyline = TryCast(oEnt, Polyline)
+                                                If oPline Is Nothing AndAlso TypeOf oEnt Is Polyline2d Then
+                                                    oPline = New Polyline()
+                                                    oPline.ConvertFrom(oEnt, False)
                                                 End If
 
                                                 Dim oPlineData As New PlineData
@@ -149,6 +154,9 @@ Public Module CoreStuff
                                                 bRet = ConvertLWPolylineToPlineData(oPline, oPlineData)
                                                 If bRet Then
                                                     Plines.Add(oPlineData)
+                                                End If
+                                                If oPline IsNot Nothing AndAlso oPline.ObjectId.IsNull Then
+                                                    oPline.Dispose()
                                                 End If
 
                                                 ' Ends the prompt loop once any object with a
@@ -170,15 +178,15 @@ Public Module CoreStuff
 
 
                         oTrans.Commit()
-                        doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                        docLock.Dispose()
 
                     Catch ex As System.Exception
                         oTrans.Abort()
-                        doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                        docLock.Dispose()
                         bRet = False
                     End Try
                 Catch ex As System.Exception
-                    doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    docLock.Dispose()
                     bRet = False
                 End Try
 
@@ -265,7 +273,7 @@ Public Module CoreStuff
 
                         Dim acLyrTblRec As LayerTableRecord
                         acLyrTblRec = oTrans.GetObject(objId, OpenMode.ForRead)
-                        If acLyrTblRec.Name = LName Then
+                        If String.Equals(acLyrTblRec.Name, LName, StringComparison.OrdinalIgnoreCase) Then
                             LayerId = objId
                             Exit For
                         End If
@@ -286,16 +294,16 @@ Public Module CoreStuff
                     oTrans.Commit()
                     ' Set the current layer.
                     doc.Database.Clayer = LayerId
-                    doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    docLock.Dispose()
 
 
                 Catch ex As System.Exception
                     oTrans.Abort()
-                    doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    docLock.Dispose()
                     bRet = False
                 End Try
             Catch ex As System.Exception
-                doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                docLock.Dispose()
                 bRet = False
             End Try
         Catch ex As Exception
@@ -367,7 +375,7 @@ Public Module CoreStuff
 
                         Dim acLyrTblRec As LayerTableRecord
                         acLyrTblRec = oTrans.GetObject(objId, OpenMode.ForRead)
-                        If acLyrTblRec.Name = LName Then
+                        If String.Equals(acLyrTblRec.Name, LName, StringComparison.OrdinalIgnoreCase) Then
                             LayerId = objId
                             Exit For
                         End If
@@ -385,16 +393,16 @@ Public Module CoreStuff
 
                     oTrans.Commit()
 
-                    doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    docLock.Dispose()
 
 
                 Catch ex As System.Exception
                     oTrans.Abort()
-                    doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    docLock.Dispose()
                     bRet = False
                 End Try
             Catch ex As System.Exception
-                doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                docLock.Dispose()
                 bRet = False
             End Try
         Catch ex As Exception
@@ -421,7 +429,7 @@ Public Module CoreStuff
             For Each objId As ObjectId In oLayerTable
 
                 Dim acLyrTblRec As LayerTableRecord = DirectCast(oTrans.GetObject(objId, OpenMode.ForRead), LayerTableRecord)
-                If acLyrTblRec.Name = LName Then
+                If String.Equals(acLyrTblRec.Name, LName, StringComparison.OrdinalIgnoreCase) Then
                     ResultID = objId
 
                     Exit For
@@ -476,7 +484,7 @@ Public Module CoreStuff
                     ' Every record up to the match is opened for write, since the matching one
                     ' must be writable to be erased.
                     acLyrTblRec = oTrans.GetObject(objId, OpenMode.ForWrite)
-                    If acLyrTblRec.Name = LName Then
+                    If String.Equals(acLyrTblRec.Name, LName, StringComparison.OrdinalIgnoreCase) Then
                         acLyrTblRec.Erase()
                         bRet = True
                         Exit For
@@ -524,14 +532,14 @@ Public Module CoreStuff
                     oTrans.AddNewlyCreatedDBObject(oLine, True)
                     oTrans.Commit()
 
-                    doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    docLock.Dispose()
                 Catch ex As System.Exception
                     oTrans.Abort()
-                    doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    docLock.Dispose()
                     bRet = False
                 End Try
             Catch ex As System.Exception
-                doc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                docLock.Dispose()
                 bRet = False
             End Try
 
@@ -751,14 +759,14 @@ Public Module CoreStuff
                     acTrans.AddNewlyCreatedDBObject(acTable, True)
                     acTrans.Commit()
 
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    acDocLock.Dispose()
                 Catch ex As Exception
                     acTrans.Abort()
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    acDocLock.Dispose()
                     bRet = False
                 End Try
             Catch ex As Exception
-                acDoc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                acDocLock.Dispose()
                 bRet = False
             End Try
         Catch ex As Exception
@@ -817,14 +825,14 @@ Public Module CoreStuff
                     End If
 
                     acTrans.Commit()
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    acDocLock.Dispose()
                 Catch ex As Exception
                     acTrans.Abort()
-                    acDoc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                    acDocLock.Dispose()
                     ResultID = ObjectId.Null
                 End Try
             Catch ex As Exception
-                acDoc.LockDocument(DocumentLockMode.NotLocked, Nothing, Nothing, False)
+                acDocLock.Dispose()
                 ResultID = ObjectId.Null
             End Try
         Catch ex As Exception

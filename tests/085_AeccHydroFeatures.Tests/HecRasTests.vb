@@ -77,6 +77,16 @@ Public Class HecRasTests
         Dim counts As String = ""
         Dim session As New Session
         session.On("AeccHECRASImport", Sub(f)
+                                           ' Layers of the stream and of a profile that are there already, in other letter case, are used.
+                                           Using tr As Transaction = S.Database.TransactionManager.StartTransaction()
+                                               Dim layers As LayerTable = CType(tr.GetObject(S.Database.LayerTableId, OpenMode.ForWrite), LayerTable)
+                                               For Each name As String In {"CREEK", "creek-pf 2"}
+                                                   Dim layer As New LayerTableRecord With {.Name = name}
+                                                   layers.Add(layer)
+                                                   tr.AddNewlyCreatedDBObject(layer, True)
+                                               Next
+                                               tr.Commit()
+                                           End Using
                                            S.Click(f, "Browse")
                                            counts = S.Control(Of ComboBox)(f, "Streamnames").Text & " " & S.Control(Of TextBox)(f, "SectCount").Text & " " & S.Control(Of TextBox)(f, "ProfCount").Text.Trim()
                                            S.Click(f, "ImportButton")
@@ -99,7 +109,7 @@ Public Class HecRasTests
                 Select(Function(p) p.Name & ": " & String.Join(" ", p.PVIs.Cast(Of ProfilePVI)().Select(Function(v) v.Station & "/" & v.Elevation))).ToArray()
             Assert.Equal({"PF 1: 100/92.5 500/97.5 900/101.5", "PF 2: 100/93.5 500/98.75 900/102.25"}, profiles)
             ' One water-surface extent line per section and profile, on the stream's profile layer.
-            Assert.Equal(3, S.Entities(Of Line)(tr).Where(Function(l) l.Layer = "Creek-PF 2" AndAlso l.StartPoint.Z = l.EndPoint.Z).Count())
+            Assert.Equal(3, S.Entities(Of Line)(tr).Where(Function(l) l.Layer = "creek-pf 2" AndAlso l.StartPoint.Z = l.EndPoint.Z).Count())
         End Using
     End Sub
 
