@@ -69,6 +69,7 @@ Public Module SortFunctions
             End While
             List(s) = List(i)
             s = s + 1
+            If s >= i Then GoTo Pivot1
             While List(s) < v
                 s = s + 1
                 If s >= i Then GoTo Pivot
@@ -180,6 +181,7 @@ QSSkip1:
             End While
             SectionDataObj.m_Points(s) = SectionDataObj.m_Points(i)
             s = s + 1
+            If s >= i Then GoTo Pivot1
             While SectionDataObj.m_Points(s).m_Offset < SectionPointLocation.m_Offset
                 s = s + 1
                 If s >= i Then GoTo Pivot
