@@ -125,6 +125,7 @@ Public Class BreakingCheckList
                 ' Figures are read only while their project is open. Each project is closed before
                 ' the next one is opened.
                 sProject.OpenEx(True)
+                Try
                 For Each sFigure In sProject.Figures
                     ' Only breakline figures that are present in the current drawing are listed.
                     ' Each row keeps just the figure name and has no Tag.
@@ -134,7 +135,9 @@ Public Class BreakingCheckList
                         ListView_CheckSource.Items.Add(newListView)
                     End If
                 Next
-                sProject.Close()
+                Finally
+                    sProject.Close()
+                End Try
             Next
         End If
     End Sub

@@ -140,8 +140,9 @@ Public Class UI_BreakingCheck
 
         Catch ex As Exception
             ' Any failure while writing or converting ends the progress and returns, so the report
-            ' is never opened. No message is shown.
+            ' is never opened. The error message is shown to the user.
             ctlProgressBar.ProgressEnd()
+            ReportUtilities.QUADATORMsgBox(ex.Message)
             Exit Sub
         End Try
 
@@ -317,6 +318,7 @@ Public Class UI_BreakingCheck
             ' The project is opened before its name, path and GUID are read, and closed once its
             ' rows are collected.
             database.OpenEx(True)
+            Try
 
             checkRes = New SegmentCheckResult
 
@@ -330,7 +332,9 @@ Public Class UI_BreakingCheck
 
             reportResults.Add(checkRes)
 
-            database.Close()
+            Finally
+                database.Close()
+            End Try
 
             ctlProgressBar.PerformStep()
         Next
