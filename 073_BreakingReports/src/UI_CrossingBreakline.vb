@@ -69,13 +69,14 @@ Public Class UI_CrossingBreakline
         ' Further steps are taken per source and per result.
         ctlProgressBar.ProgressBegin(Group_CheckList.progressSteps() + 1)
         Try
-            ' Any exception ends the progress bar and returns without opening anything, so a
-            ' failed run shows no report and no message.
+            ' Any exception ends the progress bar, shows the error and returns without opening
+            ' anything, so a failed run shows no report.
             Dim sTempHtmlFile As String = Report.ReportConverter.GetRandomTempHtmlPath()
             WriteHtmlReport(sTempHtmlFile)
             Report.ReportConverter.GenerateReportFileFromHTML(sTempHtmlFile, ctlSaveReport.SavePath, ctlSaveReport.ReportFileType)
         Catch ex As Exception
             ctlProgressBar.ProgressEnd()
+            ReportUtilities.QUADATORMsgBox(ex.Message)
             Exit Sub
         End Try
         ctlProgressBar.ProgressEnd()
@@ -205,6 +206,7 @@ Public Class UI_CrossingBreakline
             ' The project is opened before its name, path and GUID are read, and closed once its
             ' section is added.
             CmnDB.OpenEx(True)
+            Try
 
             result = New CrossingCheckResult()
             result.mDescriptions.Add(My.Resources.LocalizedStrings.BreakingCheck_Html_SurveyDBName + " " + CmnDB.Name)
@@ -218,7 +220,9 @@ Public Class UI_CrossingBreakline
             reportResults.Add(result)
             ctlProgressBar.PerformStep()
 
-            CmnDB.Close()
+            Finally
+                CmnDB.Close()
+            End Try
         Next
     End Sub
 #End Region

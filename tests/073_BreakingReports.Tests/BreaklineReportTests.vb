@@ -9,16 +9,24 @@ Public Class BreaklineReportTests
     Private Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(BreaklineReportTests).Assembly.Location)
     Private Shared ReadOnly Plugin As String = Path.Combine(Folder, "BreakingReports.dll")
     Private Shared ReadOnly Samples As String = Path.Combine(Folder, "samples")
+    ''' <summary>The captions of the message boxes the last run showed (each closed with OK).</summary>
+    Private Shared ReadOnly Shown As New List(Of String)
 
     ''' <summary>Runs the report on the sample drawing; the dialog (named formName) gets the
-    ''' surface source, the settings and the file, then Create Report and Done. Returns the file's text.</summary>
+    ''' surface source, the file and the settings, then Create Report and Done. Returns the file's text, if any.</summary>
     Private Shared Function RunReport(ByVal script As String, ByVal formName As String, ByVal settings As Action(Of Form), ByVal extension As String) As String
         Dim target As String = Path.Combine(Path.GetTempPath(), "breakline-report" & extension)
         File.Delete(target)
         Dim done As Boolean = False
         Dim cut As New List(Of String)
+        Shown.Clear()
         Dim fill As EventHandler =
             Sub(s, e)
+                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+                If box IsNot Nothing Then
+                    Shown.Add(box.Text)
+                    box.Controls.OfType(Of Button)().First().PerformClick()
+                End If
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = formName)
                 If dialog Is Nothing OrElse done Then Exit Sub
                 done = True
@@ -38,8 +46,8 @@ Public Class BreaklineReportTests
                 For Each h As ColumnHeader In list.Columns
                     If TextRenderer.MeasureText(h.Text, list.Font).Width > h.Width Then cut.Add("column '" & h.Text & "' in " & h.Width)
                 Next
-                settings(dialog)
                 dialog.Controls.Find("TextBox_SaveReport", True)(0).Text = target
+                settings(dialog)
                 CType(dialog.Controls.Find("Button_CreateReport", True)(0), Button).PerformClick()
                 CType(dialog.Controls.Find("Button_Done", True)(0), Button).PerformClick()
             End Sub
@@ -52,7 +60,7 @@ Public Class BreaklineReportTests
         End Try
         Assert.True(done)
         Assert.Empty(cut)
-        Return File.ReadAllText(target)
+        Return If(File.Exists(target), File.ReadAllText(target), Nothing)
     End Function
 
     Private Shared Sub SetValue(ByVal dialog As Form, ByVal name As String, ByVal value As Decimal)
@@ -81,5 +89,12 @@ Public Class BreaklineReportTests
         Dim text As String = RunReport("CrossingBreakline.txt", "UI_CrossingBreakline", Sub(d) SetValue(d, "numericElevationDifferenceThreshold", 2), ".txt")
         Assert.Contains("Ditch" & vbTab & "Curb" & vbTab & "50.000" & vbTab & "50.000" & vbTab & "2.167", text)
         Assert.Empty(RunReport("CrossingBreakline.txt", "UI_CrossingBreakline", Sub(d) SetValue(d, "numericElevationDifferenceThreshold", 3), ".html").Split({"<tr><td"}, StringSplitOptions.None).Skip(1))
+    End Sub
+
+    <Fact>
+    Public Sub AReportThatCannotBeSavedSaysSo()
+        Dim missing As String = Path.Combine(Path.GetTempPath(), "no-such-folder-" & Guid.NewGuid().ToString("N"), "report.html")
+        Assert.Null(RunReport("CrossingBreakline.txt", "UI_CrossingBreakline", Sub(d) d.Controls.Find("TextBox_SaveReport", True)(0).Text = missing, ".html"))
+        Assert.Equal({"ReportUtilitie_Msg_Title"}, Shown)
     End Sub
 End Class
