@@ -144,7 +144,7 @@ Public Class CodedLinkMulti2
         doubleParamDoubleCollection.Add("dW3", W3Def)
         doubleParamDoubleCollection.Add("dZ3", Z3Def)
         nameParamStringCollection.Add("CodeP3", PointCode3Def)
-        nameParamStringCollection.Add("CodeL2", LinkCode2Def)
+        nameParamStringCollection.Add("CodeL12", LinkCode12Def)
 
         ' Horizontal and vertical increments, point and link codes for the group P4-L3
         ' P3 to P4 distance
@@ -240,6 +240,7 @@ Public Class CodedLinkMulti2
         Dim vdW() As Double
         Dim vdZ() As Double
         Dim vsCodes() As String
+        Dim vsPCodeP0 As String
         Dim vsPCodeP1 As String
         Dim vsPCodeP2 As String
         Dim vsPCodeP3 As String
@@ -343,6 +344,13 @@ Public Class CodedLinkMulti2
         End Try
 
         ' --- Point codes
+
+        ' P0 Point Code
+        Try
+            vsPCodeP0 = corridorState.ParamsString.Value("CodeP0")
+        Catch
+            vsPCodeP0 = PointCode0Def
+        End Try
 
         ' P1 Point Code	
         Try
@@ -763,22 +771,22 @@ Public Class CodedLinkMulti2
         vdZ(11) = vdZ12
 
 
-        ' The array has 13 rows (0 to 12) and one column. Row 0 holds the CodeP1 value and is used
+        ' The array has 13 rows (0 to 12) and one column. Row 0 holds the CodeP0 value and is used
         ' for the base point. The point that ends step i (0-based) takes row i + 1, so with 12
-        ' steps the last point reads row 12. Rows 11 and 12 both hold the CodeP12 value.
+        ' steps the last point reads row 12, which holds the CodeP12 value.
         Dim vsPointsCodes(12, 0) As String
-        vsPointsCodes(0, 0) = vsPCodeP1
-        vsPointsCodes(1, 0) = vsPCodeP2
-        vsPointsCodes(2, 0) = vsPCodeP3
-        vsPointsCodes(3, 0) = vsPCodeP4
-        vsPointsCodes(4, 0) = vsPCodeP5
-        vsPointsCodes(5, 0) = vsPCodeP6
-        vsPointsCodes(6, 0) = vsPCodeP7
-        vsPointsCodes(7, 0) = vsPCodeP8
-        vsPointsCodes(8, 0) = vsPCodeP9
-        vsPointsCodes(9, 0) = vsPCodeP10
-        vsPointsCodes(10, 0) = vsPCodeP11
-        vsPointsCodes(11, 0) = vsPCodeP12
+        vsPointsCodes(0, 0) = vsPCodeP0
+        vsPointsCodes(1, 0) = vsPCodeP1
+        vsPointsCodes(2, 0) = vsPCodeP2
+        vsPointsCodes(3, 0) = vsPCodeP3
+        vsPointsCodes(4, 0) = vsPCodeP4
+        vsPointsCodes(5, 0) = vsPCodeP5
+        vsPointsCodes(6, 0) = vsPCodeP6
+        vsPointsCodes(7, 0) = vsPCodeP7
+        vsPointsCodes(8, 0) = vsPCodeP8
+        vsPointsCodes(9, 0) = vsPCodeP9
+        vsPointsCodes(10, 0) = vsPCodeP10
+        vsPointsCodes(11, 0) = vsPCodeP11
         vsPointsCodes(12, 0) = vsPCodeP12
 
         ' Two slots are reused for every step. Slot 0 is the previous point and slot 1 is the new
@@ -832,10 +840,10 @@ Public Class CodedLinkMulti2
             ' Don t allow to have a Point and Link at dw = 0
             If vdW(vnCodesIndex) = 0 Then
                 ' A zero width is replaced so that two consecutive points never share an offset.
-                ' The replacement is multiplied by the side sign again on the next line, so the
-                ' net step is +0.001 on either side. For example, left side gives -1 × (-1 ×
-                ' 0.001) = +0.001.
-                vdW(vnCodesIndex) = vdCurrentOffsetInit * 0.001
+                ' The replacement is multiplied by the side sign on the next line, so the
+                ' net step is 0.001 outward on either side. For example, left side gives -1 ×
+                ' 0.001 = -0.001.
+                vdW(vnCodesIndex) = 0.001
             End If
 
             ' --- Computes points Pt(x+1) from Pt(x)  (for x=0 : first point = Base Point)

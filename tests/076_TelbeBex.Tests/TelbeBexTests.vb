@@ -63,10 +63,12 @@ Public Class TelbeBexTests
   <Fact>
   Public Sub CodedLinkMulti2ChainsItsLinksIntoAShape()
     Dim text As String = Station0("TelbeBex.CodedLinkMulti2;NoOfLinks=3;dW1=3.5;dZ1=-0.07;dW2=0.5;dZ2=-0.2;dW3=-4;dZ3=0")
-    Assert.Contains("Point 1 3.500,100.430 P2" & vbLf & "  Point 2 4.000,100.230 P3" & vbLf & "  Point 3 0.000,100.230 P4", text)
+    Assert.Contains("Point 0 0.000,100.500 P0" & vbLf & "  Point 1 3.500,100.430 P1" & vbLf & "  Point 2 4.000,100.230 P2" & vbLf & "  Point 3 0.000,100.230 P3", text)
     Assert.Contains("Link 2 2-3 L3" & vbLf & "  Shape 0,1,2 Beton", text)
     Assert.DoesNotContain("Point", Station0("TelbeBex.CodedLinkMulti2"))
     Assert.Contains("LinkMulti Error (NoOfOcurrencesOutOfRange): NoOfLinks", Station0("TelbeBex.CodedLinkMulti2;NoOfLinks=-1"))
+    ' A step of width zero on the left still moves outward, by 0.001.
+    Assert.Contains("Point 2 -1.001,100.400 P2", Station0("TelbeBex.CodedLinkMulti2;Side=1;NoOfLinks=2;dW1=1;dZ1=0;dW2=0;dZ2=-0.1"))
   End Sub
 
   <Fact>
