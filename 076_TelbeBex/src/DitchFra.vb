@@ -427,6 +427,15 @@ Public Class DitchFra
 
 
     'Start links - Graben
+    ' A profile that yields no elevation at this station switches off reuse, like a missing one.
+    If ReuseDitch Then
+      Try
+        hVAAlign = slopeElevationTarget.GetElevation(align, corridorState.CurrentStation, Utilities.GetSide(CInt(side)))
+      Catch
+        ReuseDitch = False
+      End Try
+    End If
+
     'Test H&H
     If (ReuseDitch <> True) Then        '*** "R01-"
       ' In cut, DitchIn sits at the end of the cut bench, and the bottom lies MinHeight below it
@@ -509,8 +518,7 @@ Public Class DitchFra
 
       'Entnehme Hoehe H&H-Spec
       Try
-        ' If the profile yields no elevation at this station, the error is swallowed and hVAAlign
-        ' keeps its initial 0.0.
+        ' The profile was already found to yield an elevation at this station above.
         hVAAlign = slopeElevationTarget.GetElevation(align, corridorState.CurrentStation, Utilities.GetSide(CInt(side)))
       Catch
 
@@ -542,7 +550,7 @@ Public Class DitchFra
       offsetDelta = offsetDelta + offsetSign * Math.Abs(hVAAlign - (origin.Elevation + _
                     Math.Abs(elevCorr) * hVASub)) / sideSlope       '*** Div/Sub
 
-      HGraben = HGraben + (hVAAlign - origin.Elevation - Math.Abs(ExtraCutWidth) * ExtraCutSlope) '*** AddSub
+      HGraben = HGraben + (hVAAlign - origin.Elevation - Math.Abs(elevCorr) * hVASub) '*** AddSub
 
       'second point
       iPointDitchTrenchCornerIn = pointCollection.Add(offsetDelta, _

@@ -4,8 +4,9 @@ Imports Xunit
 ''' <summary>
 ''' The TelbeBex subassemblies applied by the civil stand-in's corridor engine through CadHost:
 ''' samples/drawing.txt makes surface 100 (the plane z = 100 + 0.04 y), alignment 102 from 0,0 to
-''' 100,0 with profiles 103 (100.5) and 104 (99.2 to 99.7), and alignment 106 at y = -8. Offsets
-''' are positive to the right (toward -y), so the ground falls to the right.
+''' 100,0 with profiles 103 (100.5), 104 (99.2 to 99.7) and 107 (from station 50 only), and
+''' alignment 106 at y = -8. Offsets are positive to the right (toward -y), so the ground falls to
+''' the right.
 ''' </summary>
 Public Class TelbeBexTests
 
@@ -33,13 +34,14 @@ Public Class TelbeBexTests
 
   <Fact>
   Public Sub DitchFraInFillMeetsTheGroundAndOnTheLeftTakesItsBottomFromTheProfile()
-    Dim fill As String = Station0("TelbeBex.DitchFra;TargetSurface=100")
+    ' Profile 107 has no elevation at station 0: the ditch is built as without a profile.
+    Dim fill As String = Station0("TelbeBex.DitchFra;TargetSurface=100;TargetVA=107")
     Assert.Contains("Point 1 1.000,100.460 DitchIn" & vbLf & "  Point 2 1.708,99.398 TrenchBottom" & vbLf &
                     "  Point 3 2.208,99.398 TrenchBottom" & vbLf & "  Point 4 2.541,99.898 TrenchBottom", fill)
     Assert.Contains("Link 3 3-4 Datum,Top,Ditch", fill)
     Dim reuse As String = Station0("TelbeBex.DitchFra;TargetSurface=100;TargetVA=104;Side=1;Width=1")
-    Assert.Contains("Point 2 -1.840,99.160 TrenchBottom" & vbLf & "  Point 3 -2.840,99.160 TrenchBottom" & vbLf &
-                    "  Point 4 -3.493,100.140 TrenchBottom", reuse)
+    Assert.Contains("Point 2 -1.840,99.200 TrenchBottom" & vbLf & "  Point 3 -2.840,99.200 TrenchBottom" & vbLf &
+                    "  Point 4 -3.466,100.139 TrenchBottom", reuse)
   End Sub
 
   <Fact>
