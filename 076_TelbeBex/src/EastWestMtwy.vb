@@ -21,7 +21,7 @@ Public Class EastWestMtwy
     Const defLaneSuperelevTypeLeft As Integer = 0
     Const defLaneSuperelevDefaultLeft As Double = -0.025
     Const defLaneSuperelevTypeRight As Integer = 0
-    Const defLaneSuperelevDefaultRight As Double = -0.25
+    Const defLaneSuperelevDefaultRight As Double = -0.025
     Const defPave1Depth As Double = 0.06
     ''' <summary>
     ''' This value makes the pavement-1 edge vertical in effect: 0.06 / (999999999 - 0.025) is about
@@ -441,7 +441,7 @@ NoRightAlign:
             If laneSuperelevSourceLeft = 1 Then
                 Try
                     TargetAlignment = CType(oTrans.GetObject(AlignmentId, OpenMode.ForRead, False), Alignment)
-                    laneSlopeLeft = TargetAlignment.GetCrossSlopeAtStation(orgPoint.Station, SuperelevationCrossSegmentType.LeftOutLaneCrossSlope, False)
+                    laneSlopeLeft = TargetAlignment.GetCrossSlopeAtStation(orgPoint.Station, SuperelevationCrossSegmentType.LeftOutLaneCrossSlope, True)
                 Catch
                 End Try
 
@@ -1215,9 +1215,9 @@ nextLaneRight:
                 Dim extShape As Shape = shapes.Add(extLinks, CodesSpecific.Codes.Pave1.Code)
             Else
                 points.Add(EShRPave1TI(0), EShRPave1TI(1), "")
-                points.Add(EShRPave1TI(0), EShRPave1TI(1), "")
-                points.Add(EShRPave1TI(0), EShRPave1TI(1), "EShR_Pave")
-                points.Add(EShRPave1TI(0), EShRPave1TI(1), "EShR_Pave1")
+                points.Add(EShRPave1BI(0), EShRPave1BI(1), "")
+                points.Add(EShRPave1TO(0), EShRPave1TO(1), "EShR_Pave")
+                points.Add(EShRPave1BO(0), EShRPave1BO(1), "EShR_Pave1")
             End If
 
             EShRPave2TI(0) = EPave2TR(0) : EShRPave2TI(1) = EPave2TR(1)
@@ -1674,6 +1674,7 @@ nextLaneRight:
                         EBaseTop(0) = EBL(0) - baseExtWidth
                         EBaseTop(1) = EBL(1) + cutSlopeToDitch * baseExtWidth
                         If Not CalculateIntersection(EBaseTop(0), EBaseTop(1), finishSlope, EBaseBL(0), EBaseBL(1), -laneSlopeLeft, EBaseBot(0), EBaseBot(1)) Then
+                            Utilities.RecordError(corridorState, CType(&H80040016, CorridorError), "Cut Base Finish Slope is Parallel to Base Slope", "EastWestMtwy")
                             Return
                         End If
                         EBaseEnd(0) = EBaseBot(0) : EBaseEnd(1) = EBaseBot(1)

@@ -77,8 +77,8 @@ Public Class TelbeBexTests
   Public Sub EastWestMtwyTakesItsRightWidthFromTheTargetAlignment()
     Dim text As String = Station0("TelbeBex.EastWestMtwy;TargetSurface=100;WidthRightAlign=106")
     Assert.Contains("Point 2 -12.300,100.193 ETW", text)
-    Assert.Contains("Point 6 8.000,98.500 ETW", text)
-    Assert.Contains("Point 62 11.100,97.477 EShR", text)
+    Assert.Contains("Point 6 8.000,100.300 ETW", text)
+    Assert.Contains("Point 62 11.100,100.176 EShR", text)
     Assert.Contains("Shape", text)
   End Sub
 
