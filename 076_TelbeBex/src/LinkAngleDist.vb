@@ -69,7 +69,7 @@ Public Class LinkAngleDist : Inherits SATemplate
     Dim codePoint As String
     Dim slopeRef As Double
     Dim lengthLink As Double
-    Dim slope As Double
+    Dim linkAngle As Double
     Dim omitLink As Long
     Dim pntPathEnd() As Double
     Dim pntAng() As Double
@@ -132,7 +132,7 @@ Public Class LinkAngleDist : Inherits SATemplate
     End With
 
 
-    slope = slopeRef
+    linkAngle = Math.Atan(slopeRef)
 
 
     ReDim pntPathEnd(2)
@@ -151,7 +151,7 @@ Public Class LinkAngleDist : Inherits SATemplate
       Dim alid As ObjectId
       Utilities.GetAlignmentAndOrigin(corridorState, alid, centerPointMem)
 
-      ' Any failure here leaves slope at SlopeRef without warning. That covers an empty or
+      ' Any failure here leaves the SlopeRef direction without warning. That covers an empty or
       ' unknown marked point name and a failed alignment lookup.
       Try
         pntMarked = Utilities.GetMarkedPoint(markedPointName, corridorState)
@@ -160,7 +160,7 @@ Public Class LinkAngleDist : Inherits SATemplate
         alignment.StationOffset(pntMarked.Station, pntMarked.Offset, b, a)
         ' This compares the result a from StationOffset with the origin offset, and the marked
         ' elevation with the origin elevation.
-        slope = Math.Atan2(pntMarked.Elevation - centerPointMem.Elevation, a - centerPointMem.Offset)
+        linkAngle = Math.Atan2(pntMarked.Elevation - centerPointMem.Elevation, a - centerPointMem.Offset)
       Catch
       End Try
     End If
@@ -169,9 +169,9 @@ Public Class LinkAngleDist : Inherits SATemplate
     pntPathEnd(1) = 0.0
     pntPathEnd(2) = 0.0
 
-    ' The direction is arctan(slope) plus AngleFromSeg, in radians. With the defaults, atan(-1)
+    ' The direction is linkAngle plus AngleFromSeg, in radians. With the defaults, atan(-1)
     ' + π/2 = π/4, so the 1.0-long link runs at 45 degrees from the origin.
-    pntAng = Autodesk.Civil.Utility.PolarPoint(pntPathEnd, Math.Atan(slope) + angle, lengthLink)
+    pntAng = Autodesk.Civil.Utility.PolarPoint(pntPathEnd, linkAngle + angle, lengthLink)
     ' Points are placed relative to the subassembly origin. Only the end point gets CodePoint.
     points(0) = pointsCSS.Add(0.0, 0.0, "")
     points(1) = pointsCSS.Add(pntAng(0), pntAng(1), codePoint)

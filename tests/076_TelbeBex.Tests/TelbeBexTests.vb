@@ -111,6 +111,9 @@ Public Class TelbeBexTests
     Assert.Contains("Point 1 0.707,101.207" & vbLf & "  Link 0 0-1 Top,Datum", Station0("TelbeBex.LinkAngleDist"))
     Assert.Contains("Point 1 0.960,100.218" & vbLf & "  Link 0 0-1 Top,Datum", Station0("TelbeBex.LinkAngleDist;AngleFromSeg=0.5"))
     Assert.Contains("Point 1 0.000,101.500 Crown", Station0("TelbeBex.LinkAngleDist;SlopeRef=0;CodePoint=Crown;OmitLink=1"))
+    ' Aimed at a point marked 2 to its left, the link runs toward it.
+    Assert.Contains("Point 3 -1.000,100.500", Station0("MarkPoint;PointName=top", "TelbeBex.LinkAngleDist;SlopeRef=0;AngleFromSeg=0;LengthLink=2",
+                                                       "TelbeBex.LinkAngleDist;MarkedPointName=top;AngleFromSeg=0;LengthLink=3"))
   End Sub
 
 End Class
