@@ -11,6 +11,7 @@ Friend Class COMPC
     ''' </summary>
     Dim CC As Single
     Dim TotAreas As Single
+    Dim FieldsLoaded As Boolean
 	Private Sub Area1_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Area1.Enter
 		Area1.SelectAll()
 	End Sub
@@ -367,8 +368,8 @@ Friend Class COMPC
 
     ''' <summary>
     ''' Activated can fire more than once while the dialog is open. Each time it relabels the
-    ''' fields, reloads them from CompA and CompCN (replacing entries not yet stored), recomputes
-    ''' the composite and moves focus to Area1.
+    ''' fields; only the first time per opening does it load them from CompA and CompCN, recompute
+    ''' the composite and move focus to Area1.
     ''' </summary>
     Private Sub COMPC_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
 
@@ -395,6 +396,9 @@ Friend Class COMPC
             Frame3D4.Text = My.Resources.Compc_Composite_CN
             Me.Text = My.Resources.Compc_Composite_CN
         End Select
+
+        If FieldsLoaded Then Exit Sub
+        FieldsLoaded = True
 
 
         ' Stored areas are always shown to two decimals, whatever the hydrograph type.
@@ -430,6 +434,10 @@ Friend Class COMPC
 
 
 	
+    Private Sub COMPC_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        FieldsLoaded = False
+    End Sub
+
     Private Sub COMPC_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim Temp_LabelArea_Text As String
 
@@ -472,9 +480,9 @@ Friend Class COMPC
 		' Close does not leave this method on a dialog. The lines below still run after
 		' DialogResult is set.
 		Me.Close()
-        ' The total is summed from the box text with Val, apart from the HHVal values stored
+        ' The total is summed from the box text with HHVal, as for the values stored
         ' above.
-        TotAreas = CSng(Val(Area1.Text) + Val(Area2.Text) + Val(Area3.Text) + Val(Area4.Text) + Val(Area5.Text) + Val(Area6.Text))
+        TotAreas = CSng(HHVal(Area1.Text) + HHVal(Area2.Text) + HHVal(Area3.Text) + HHVal(Area4.Text) + HHVal(Area5.Text) + HHVal(Area6.Text))
 		AR(Sc).EngValue = TotAreas
 		
 		' CC is whatever the last CalcC left. It is not recalculated from the fields here.
