@@ -90,9 +90,8 @@ ErrorTrap: ' Yes bad form but Microsoft forces us to use them
         End If
 
         cmdDownload.Text = "Download"
-        cmdDownload.Enabled = False
 
-        ' Any other assembly name leaves all three file names Nothing.
+        ' Any other assembly name leaves all three file names Nothing, and Download disabled.
         Select Case My.Application.Info.AssemblyName
             Case "Hydro2004"
                 NewsText = "Hydro2004News.txt"
@@ -116,6 +115,8 @@ ErrorTrap: ' Yes bad form but Microsoft forces us to use them
                 VersionText = Nothing
 
         End Select
+
+        cmdDownload.Enabled = FileText IsNot Nothing
 
     End Sub
 
