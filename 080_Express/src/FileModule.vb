@@ -200,7 +200,7 @@ Public Sub OpenFile()
         ' There are 51 station/elevation/n rows, indexes 0 to 50, each a label followed by three
         ' values. They go straight into the Sc slot and are not part of the per-slot loop.
         For j = 0 To 50
-            MainMenu.GetCurrentInstance().ProgressBar.Value += 0.4
+            MainMenu.GetCurrentInstance().ProgressBar.Value = 20 + CInt(j * 0.4)
             Input(1, FileType)
             Input(1, StaEl(j, 0, Sc).Value)
             Input(1, StaEl(j, 1, Sc).Value)
@@ -616,7 +616,7 @@ Public Sub OpenFile()
         Input(1, ChKnownD(Sc).Value)
 
         For j = 0 To 50
-            MainMenu.GetCurrentInstance().ProgressBar.Value += 0.4
+            MainMenu.GetCurrentInstance().ProgressBar.Value = 20 + CInt(j * 0.4)
             Input(1, FileType)
             Input(1, StaEl(j, 0, Sc).Value)
             Input(1, StaEl(j, 1, Sc).Value)
@@ -903,10 +903,12 @@ End Sub
 Public Sub SaveFile()
     Dim FILN1 As String
     Dim i As Short, j As Short, k As Short, m As Short
+    Dim WasWatching As Boolean
 
     ' The watcher is detached before writing so this method's own write is not reported as an
     ' outside change.
     If (MainMenu.GetCurrentInstance().FileSystemWatcher1.EnableRaisingEvents = True) Then
+        WasWatching = True
         MainMenu.GetCurrentInstance().FileSystemWatcher1.EnableRaisingEvents = False
         RemoveHandler MainMenu.GetCurrentInstance.FileSystemWatcher1.Changed, AddressOf MainMenu.OnEXPFileChanged
         MainMenu.GetCurrentInstance.Timer1.Enabled = False
@@ -923,6 +925,7 @@ Public Sub SaveFile()
     '   meaningless after too many updates in the long run.  In other words, I want
     '   to make sure the user can figure it out even if I am not.
     '
+    On Error GoTo 4
     FileOpen(1, FILN, OpenMode.Output)
 
     'The first line is a quasi-Unique identifier for the hydraflow xml express file.  This line should always change after a major change in data.
@@ -1012,7 +1015,7 @@ Public Sub SaveFile()
     ' The station table is written once from the Sc slot, as 51 rows of one label plus three
     ' values.
     For j = 0 To 50
-        MainMenu.GetCurrentInstance().ProgressBar.Value += 0.4
+        MainMenu.GetCurrentInstance().ProgressBar.Value = 20 + CInt(j * 0.4)
         HHWriteLine(1, "User Sta/Elev/n = ", StaEl(j, 0, Sc).Value, StaEl(j, 1, Sc).Value, ChUNVC(j, Sc))
     Next j
         '
@@ -1164,6 +1167,7 @@ Public Sub SaveFile()
         ' OpenFile stops after the precipitation rows and never reads this marker.
         HHWriteLine(1, "End of file")
         FileClose()
+        On Error GoTo 0
 
         MainMenu.GetCurrentInstance().ProgressBar.Value = MainMenu.GetCurrentInstance().ProgressBar.Minimum
 
@@ -1183,6 +1187,21 @@ Public Sub SaveFile()
 
         Msg = String.Format(My.Resources.FileModule__0__saved, Title)
         MsgBox(Msg, MsgBoxStyle.Information, My.Resources.ExpressApp_Hydraflow_Express)
+        Exit Sub
+
+4:
+    ' A failed write closes file 1, restores the cursor and watches the previous file again.
+    Msg = Err.Description
+    FileClose()
+    MainMenu.GetCurrentInstance().ProgressBar.Value = MainMenu.GetCurrentInstance().ProgressBar.Minimum
+    MainMenu.GetCurrentInstance().Cursor = Cursors.Default
+    If (WasWatching) Then
+        AddHandler MainMenu.GetCurrentInstance.FileSystemWatcher1.Changed, AddressOf MainMenu.OnEXPFileChanged
+        MainMenu.GetCurrentInstance.FileSystemWatcher1.EnableRaisingEvents = True
+        MainMenu.GetCurrentInstance.Timer1.Enabled = True
+    End If
+    MsgBox(Msg, MsgBoxStyle.Critical, My.Resources.ExpressApp_Hydraflow_Express)
+    On Error GoTo 0
 
 End Sub
 

@@ -15,6 +15,9 @@ Public Class ProjectFileTests
         Using w = OpenMainWindow()
             Dim menu As MainMenu = w.Panel1
             EnterCulvert(menu)
+            ' A save into a missing folder fails with a message and leaves file number 1 free for the next.
+            FILN = Path.Combine(Harness.DataDir, "missing", "Sample.hxp")
+            Answering(Sub() menu.MNUSave.PerformClick())
             FILN = file
             Assert.Contains("FileModule__0__saved", Answering(Sub() menu.MNUSave.PerformClick())(0))
             Assert.True(IO.File.Exists(file))
