@@ -124,8 +124,9 @@ Friend Class GraphicsFactory
 		' If the family lacks the requested combination, the font stays as it is and no error is
 		' raised.
 		If m_font.FontFamily.IsStyleAvailable(style) Then
+			Dim newFont As Font = New Font(FontName, FontSize, style)
 			m_font.Dispose()
-			m_font = New Font(FontName, FontSize, style)
+			m_font = newFont
 		End If
 	End Sub
 	
@@ -248,8 +249,9 @@ Friend Class GraphicsFactory
 				If Not family.IsStyleAvailable(style) Then
 					style = MakeFontStyle(style, FontStyle.Strikeout, Not FontStrikethru)
 				End If
+				Dim newFont As Font = New Font(family, FontSize, style)
 				m_font.Dispose()
-				m_font = New Font(family, FontSize, style)
+				m_font = newFont
 			Catch ex As ArgumentException
 				m_font.Dispose()
 				m_font = CType(System.Drawing.SystemFonts.DefaultFont.Clone(), Font)
@@ -275,8 +277,9 @@ Friend Class GraphicsFactory
 			If Value <= 0.0001 Then
 				Err.Raise(380)
 			End If
+			Dim newFont As Font = New Font(m_font.Name, Value, m_font.Style)
 			m_font.Dispose()
-			m_font = New Font(m_font.Name, Value, m_font.Style)
+			m_font = newFont
 		End Set
 	End Property
 	
