@@ -84,9 +84,9 @@ ErrorTrap: ' Yes bad form but Microsoft forces us to use them
         ' The InStr check stops the version text from being appended again each time the form is
         ' activated.
         If InStr(Label1.Text, " This version = ") = 0 Then
-            ' Minor and Revision are joined with no separator, and Build is not used. For example,
-            ' 3, 1, 5 shows 3.15, and 3, 1, 12 shows 3.112.
-            Label1.Text = Label1.Text & " This version = " & CDbl(My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & My.Application.Info.Version.Revision)
+            ' Major, Minor and Revision are joined by dots, and Build is not used. For example,
+            ' 3, 1, 5 shows 3.1.5, and 3, 1, 12 shows 3.1.12.
+            Label1.Text = Label1.Text & " This version = " & My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & My.Application.Info.Version.Revision
         End If
 
         cmdDownload.Text = "Download"

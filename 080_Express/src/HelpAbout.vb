@@ -19,9 +19,9 @@ Friend Class HelpAbout
 		' are ignored. Example: a 1920-pixel screen and a 400-pixel form give x = 760.
 		Me.SetBounds(CInt(VB6.TwipsToPixelsX((VB6.PixelsToTwipsX(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width) - VB6.PixelsToTwipsX(Me.Width)) / 2)), CInt(VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height) - VB6.PixelsToTwipsY(Me.Height)) / 2)), 0, 0, System.Windows.Forms.BoundsSpecified.Location)
 		TextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
-		' Revision follows Minor with no dot between them. Major 2, Minor 1, Revision 5 gives
-		' "2.15", which is read as 2.15.
-		AppVersion = CDbl(My.Application.Info.Version.Major.ToString & "." & My.Application.Info.Version.Minor.ToString & My.Application.Info.Version.Revision().ToString)
+		' Revision follows Minor after a dot. Major 2, Minor 1, Revision 5 gives
+		' "2.1.5", which is shown as text.
+		AppVersion = My.Application.Info.Version.Major.ToString & "." & My.Application.Info.Version.Minor.ToString & "." & My.Application.Info.Version.Revision().ToString
 		TextBox.Text = My.Resources.HelpAbout_Hydraflow_Express_Extension_for_AutoCAD__Civil_3D & vbCr & String.Format(My.Resources.HelpAbout_Version___0____by_Autodesk__Inc_, AppVersion) & vbCr & My.Resources.HelpAbout_http___www_autodesk_com_civil3d_stormwater
 		textabout.Text = My.Resources.HelpAbout___2007_Autodesk__Inc___All_rights_reserved_ & vbCrLf
 		' With the caret at the end, each SelectedText assignment appends to the text instead of
