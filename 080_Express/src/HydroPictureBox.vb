@@ -59,7 +59,9 @@ Public Class HydroPictureBox
             If Me.Image IsNot Nothing Then
                   If Me.Image.PixelFormat <> Drawing.Imaging.PixelFormat.Undefined Then
                         Dim bmp As Image = Me.Image
-                        Drawing.Graphics.FromImage(bmp).Clear(Me.BackColor)
+                        Using gImg As Graphics = Drawing.Graphics.FromImage(bmp)
+                              gImg.Clear(Me.BackColor)
+                        End Using
                         Me.Image = bmp
                   End If
             End If
@@ -177,7 +179,7 @@ Public Class HydroPictureBox
       ''' </summary>
       Public Overridable Sub CreateHydroGraphics()
             If m_isInitialized Then
-                  m_bmp.Dispose()
+                  If m_bmp IsNot Nothing Then m_bmp.Dispose()
                   G.Dispose()
             End If
             If (Not Me.Width = 0) And (Not Me.Height = 0) Then
@@ -257,6 +259,9 @@ Public Class HydroPictureBox
       ''' </summary>
       Public Sub Print()
             CurrentX = 0
+            If m_hdc <> System.IntPtr.Zero Then
+                  ReleaseHDC()
+            End If
             CurrentY += m_coordinateSpace.FromPixelsHeight(G.MeasureString("W", Font).Height)
       End Sub
 
@@ -332,11 +337,19 @@ Public Class HydroPictureBox
                   pointsUsingPixels(i).X = m_coordinateSpace.ToPixelsX(points(i).X)
                   pointsUsingPixels(i).Y = m_coordinateSpace.ToPixelsY(points(i).Y)
             Next
-            G.FillPolygon(New System.Drawing.SolidBrush(ColorTranslator.FromOle(color)), pointsUsingPixels)
+            If m_hdc <> System.IntPtr.Zero Then
+                  ReleaseHDC()
+            End If
+            Using fillBrush As New System.Drawing.SolidBrush(ColorTranslator.FromOle(color))
+                  G.FillPolygon(fillBrush, pointsUsingPixels)
+            End Using
       End Sub
 
       Public Sub PaintPicture(ByVal picture As Image, ByVal x1 As Single, ByVal y1 As Single)
             ' x1 and y1 are passed to DrawImage unconverted, so they are pixels.
+            If m_hdc <> System.IntPtr.Zero Then
+                  ReleaseHDC()
+            End If
             G.DrawImage(picture, x1, y1)
       End Sub
 
@@ -389,9 +402,10 @@ Public Class HydroPictureBox
             ' A 1 x 1 bitmap sets exactly one pixel. Wider pens instead draw a
             ' one-pixel-long line so the pen width sets the dot size.
             If DrawWidth = 1 Then
-                  Dim bmp As New Bitmap(1, 1)
-                  bmp.SetPixel(0, 0, ColorTranslator.FromOle(color))
-                  G.DrawImage(bmp, lineStartX, lineStartY)
+                  Using bmp As New Bitmap(1, 1)
+                        bmp.SetPixel(0, 0, ColorTranslator.FromOle(color))
+                        G.DrawImage(bmp, lineStartX, lineStartY)
+                  End Using
             Else
                   Dim pen As Pen = m_graphicsFactory.CreateDrawPen(color)
                   G.DrawLine(pen, lineStartX, lineStartY, lineStartX + 1, lineStartY)
@@ -865,6 +879,7 @@ Public Class HydroPictureBox
             ' Only screen mode needs copying. In bitmap mode the drawing already lives in
             ' the Image bitmap.
             If m_IsScreenMode Then
+                  Dim oldBmp As Bitmap = m_bmp
                   If (Not Me.Width = 0) And (Not Me.Height = 0) Then
                         m_preWidth = Me.Width
                         m_preHeight = Me.Height
@@ -882,6 +897,7 @@ Public Class HydroPictureBox
                   ' The destination context must be handed back before G1 or the bitmap is
                   ' used again.
                   G1.ReleaseHdc()
+                  G1.Dispose()
                   ' The source context is released so G can take GDI+ calls again after the
                   ' copy.
                   If m_hdc <> System.IntPtr.Zero Then
@@ -897,6 +913,7 @@ Public Class HydroPictureBox
                   ' Graphics instance of PictureBox, but these changes must be copied to
                   ' a separate bitmap for image preservation.
                   MyBase.Image = m_bmp
+                  If oldBmp IsNot Nothing Then oldBmp.Dispose()
             End If
 
       End Sub
