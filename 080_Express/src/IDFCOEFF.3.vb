@@ -430,7 +430,7 @@ Partial Friend Class IDFCOEFF
         Next J1
         ASTR = My.Resources.idfcoeff_Int__ & UnitIntensity
         MainMenu.Printer.CurrentY = StartY + (YSCALE * (YScaleTicks + 0.5))
-        MainMenu.Printer.CurrentX = MainMenu.Printer.CurrentX - 1 - 0.5 * Math.Abs(MainMenu.Printer.TextWidth(ASTR))
+        MainMenu.Printer.CurrentX = XMINV - 1 - 0.5 * Math.Abs(MainMenu.Printer.TextWidth(ASTR))
         MainMenu.Printer.Write(ASTR)
 
         For J1 = 0 To YScaleTicks
