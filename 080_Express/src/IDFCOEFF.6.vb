@@ -231,8 +231,8 @@ Partial Friend Class IDFCOEFF
         Next
         Cursor = Cursors.WaitCursor
         For idx = 1 To 8
-            ' The 15 minute value must be positive here but is not used in the fit.
-            If MIN15(idx).EngValue > 0 And MIN30(idx).EngValue > 0 And MIN60(idx).EngValue > 0 Then
+            ' The 5, 30 and 60 minute values must be positive here, since the fit takes their logs.
+            If MIN5(idx).EngValue > 0 And MIN30(idx).EngValue > 0 And MIN60(idx).EngValue > 0 Then
                 xers = 0.1
                 Do
                     ' This cap fires once xers passes 1000, before the While test at 1001 can end

@@ -174,4 +174,21 @@ Public Class IdfDialogTests
                                          End Sub))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub IntensityTableWithoutAFiveMinuteValueSolvesTheOtherRows()
+        StartBehindCheck()
+        IDFType = EnumIDFType.ExpressApp_FHA
+        ' i = 60 / (t + 10)^0.8 at 5, 15, 30 and 60 minutes in every row; the first row's 5 minute value is then cleared.
+        For i As Integer = 1 To 8
+            MIN5(i).Value = 6.87! : MIN15(i).Value = 4.57! : MIN30(i).Value = 3.14! : MIN60(i).Value = 2.0!
+        Next
+        Using f = Show(New IDFCOEFF())
+            Click(f.SSTab1, f.SSTab1.GetTabRect(1).Location + New Size(8, 8))
+            Type(f.TDBGrid3, 1, 0, "0")
+            Assert.Empty(Answering(Sub() Click(f.UPDATETABLE)))
+        End Using
+        Assert.Equal(0!, B1.Value)
+        Assert.InRange(D2.Value, 9.0!, 12.0!)
+    End Sub
 End Class
