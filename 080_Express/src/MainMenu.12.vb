@@ -358,7 +358,7 @@ SKIPLETTER:
             If Y2 = DepthDia(Sc).EngValue + ChInvEl(Sc).EngValue And ChType(Sc) = ExpressEnums.EnumChType.ExpressApp_Circular And HHVal(DrawInds) = 0 Then
 
                 Pic1.ForeColor = WaterFill
-                Pic1.PSet((SCX + (0.5 * DepthDia(Sc).Value)), DepthDia(Sc).Value + ChInvEl(Sc).Value)
+                Pic1.PSet((SCX + (0.5 * DepthDia(Sc).EngValue)), DepthDia(Sc).EngValue + ChInvEl(Sc).EngValue)
                 For I = 1 To 50
                     If StaEl(I, 0, Sc).EngValue > 0 Or StaEl(I, 1, Sc).EngValue > 0 Then
                         K = StaEl(I, 1, Sc).EngValue
