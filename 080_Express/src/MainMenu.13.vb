@@ -265,7 +265,7 @@ Partial Public Class MainMenu
 
         'Set the number format for the time axis numbers
         If TimeUnit = 60 Then
-            If (LIMIT * SCX - XMINV) * DUR(Sc) / TimeUnit = 60 >= 24 Then
+            If (LIMIT * SCX - XMINV) * DUR(Sc) / TimeUnit >= 24 Then
                 TimeFormat = "0"
             Else
                 TimeFormat = "0.0"
