@@ -470,7 +470,7 @@ Partial Class MainMenu
                 ' Point 17 is the seed for the concrete flood fill below.
                 Gut(17, 1) = Gut(5, 1) + (Gut(13, 1) - Gut(5, 1))
                 Gut(17, 2) = Gut(5, 2)
-                Gut(17, 1) = 0
+                Gut(17, 3) = 0
                 ' Projection: x' = (Xu * Zt - Xt * Zu) / (Zt - Zu). A point at Zt = 0 stays put,
                 ' and larger Zt pulls it toward (Xu, Yu). For example, with Zu = -6 and Zt = 6, x'
                 ' = 0.5 * Xu + 0.5 * Xt. The projected values overwrite the table, so this must
