@@ -249,12 +249,12 @@ Partial Public Class MainMenu
         Printer.CurrentX = XRightLabel
         Printer.Write(String.Format(My.Resources.ExpressApp_Q_format_0, UnitQ))
         Printer.CurrentX = XRightValue
-        ' The format is chosen from the engineering value but applied to the display value. Under
+        ' The format is chosen from the same display value it is applied to. Under
         ' 10 it gets three decimals, so 8.5 prints "8.500". At 1000 or more it gets a thousands
         ' separator and no decimals, so 1234.6 prints "1,235".
-        If ChQ(0).EngValue < 10.0# Then
+        If ChQ(0).Value < 10.0# Then
             Printer.Print(String.Format("= {0}", VB6.Format(ChQ(0).Value, "0.000")))
-        ElseIf ChQ(0).EngValue >= 1000.0# Then
+        ElseIf ChQ(0).Value >= 1000.0# Then
             Printer.Print(String.Format("= {0}", VB6.Format(ChQ(0).Value, "#,##0")))
         Else
             Printer.Print(String.Format("= {0}", VB6.Format(ChQ(0).Value, UnitFormat)))
@@ -500,14 +500,14 @@ Partial Public Class MainMenu
                             ' The EGL is plotted at invert plus the EGL result, dashed (DrawStyle
                             ' 1). DrawStyle is reset to solid right after so later lines are not
                             ' dashed.
-                            Printer.Line(((StaX2 + SCX)), ChInvEl(Sc).Value + ChEGL(0).Value, ((StaX + SCX)), ChInvEl(Sc).Value + ChEGL(0).Value, QBColor(0))
+                            Printer.Line(((StaX2 + SCX)), ChInvEl(Sc).EngValue + ChEGL(0).EngValue, ((StaX + SCX)), ChInvEl(Sc).EngValue + ChEGL(0).EngValue, QBColor(0))
                             Printer.DrawStyle = 0
                         End If
 
                         ' The water symbol is drawn only when the water line is wider than 0.2
                         ' inch. Narrower spans get the line alone.
                         If Pic1.ScaleX((StaX - StaX2), VB6Constants.vbUser, VB6Constants.vbInches) > 0.2 Then
-                            If WSEL = DepthDia(Sc).Value + ChInvEl(Sc).Value And ChType(Sc) = ExpressEnums.EnumChType.ExpressApp_Circular Then
+                            If WSEL = DepthDia(Sc).EngValue + ChInvEl(Sc).EngValue And ChType(Sc) = ExpressEnums.EnumChType.ExpressApp_Circular Then
                                 '   Circular channel is pressurized (full to the crown)
                                 '   Exit the for loop
                                 Exit For

@@ -75,9 +75,8 @@ Partial Public Class MainMenu
         Printer.CurrentX = XRightLabel
         Printer.Write(String.Format(My.Resources.MainMenu_Peak_discharge__0_, UnitQ))
         Printer.CurrentX = XRightValue
-        ' Peaks below 10 in engineering units get three decimals. The test uses EngValue, but the
-        ' printed number is Value.
-        If QPK(Sc).EngValue < 10 Then
+        ' Peaks below 10 get three decimals, tested on the same value that is printed.
+        If QPK(Sc).Value < 10 Then
             Printer.Print($"= {VB6.Format(QPK(Sc).Value, "0.000")}")
         Else
             Printer.Print($"= {VB6.Format(QPK(Sc).Value, UnitFormat)}")

@@ -196,9 +196,9 @@ Partial Public Class MainMenu
         Printer.CurrentX = XRightLabel
         Printer.Write(String.Format(My.Resources.ExpressApp_Q_format_0, Module1.UnitQ))
         Printer.CurrentX = XRightValue
-        ' The test uses the engineering-unit flow, but the printed value is the displayed one.
+        ' The test uses the printed, displayed flow.
         ' Flows under 10 get three decimals so small values don't round away.
-        If Module1.WeirQ(0).EngValue < 10 Then
+        If Module1.WeirQ(0).Value < 10 Then
             Printer.Print(String.Format("= {0}", VB6.Format(Module1.WeirQ(0).Value, "0.000")))
         Else
             Printer.Print(String.Format("= {0}", VB6.Format(Module1.WeirQ(0).Value, Module1.UnitFormat)))

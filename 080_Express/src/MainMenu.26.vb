@@ -383,9 +383,8 @@ Partial Class MainMenu
                     GridCR.Col = 0
                     GridCR.Text = VB6.Format(WeirDepth(I).Value, UnitFormat)
                     GridCR.Col = 1
-                    ' The test uses the English flow while the display uses Value, so a small flow
-                    ' gets three decimals.
-                    If WeirQ(I).EngValue < 10 Then
+                    ' The test uses the displayed flow, so a small flow gets three decimals.
+                    If WeirQ(I).Value < 10 Then
                         GridCR.Text = VB6.Format(WeirQ(I).Value, "0.000")
                     Else
                         GridCR.Text = VB6.Format(WeirQ(I).Value, UnitFormat)
