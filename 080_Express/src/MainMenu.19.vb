@@ -102,7 +102,7 @@ Partial Public Class MainMenu
                 Exit For
             End If
         Next J
-        Printer.PSet(H, K)
+        If J <= StageMax Then Printer.PSet(H, K)
         Printer.DrawWidth = LineWidth
         For J = J To StageMax
             H = ReqDia(J)
