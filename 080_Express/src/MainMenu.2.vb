@@ -74,6 +74,7 @@ Partial Public Class MainMenu
                 TmpStr2 = LineText(i)
             End If
         Next
+        ss.Dispose()
         Return StrFit
     End Function
 
