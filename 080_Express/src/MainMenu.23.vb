@@ -363,6 +363,7 @@ Partial Public Class MainMenu
             H = MHCenter + PipeLen * 0.5
             K = INVD(Sc).EngValue + PipeLen * SLINV(Sc) * 0.5 + 0.5 * (DEPD(Sc) + DEPU(Sc)) * 0.5
             ConvertToPixels()
+            DummyGauge = FloodFill(Pic1.hDC, CInt(H), CInt(K), WaterFill)
             H = MHCenter + PipeLen - SCX * 0.5
             K = INVU(Sc).EngValue + 0.5 * DEPU(Sc) - SCX * 0.5 * SLINV(Sc)
             ConvertToPixels()
