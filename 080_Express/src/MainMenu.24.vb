@@ -95,7 +95,7 @@ Partial Public Class MainMenu
             Dim R As Short
             If NPoints <> 0 Then
                 For R = 1 To NPoints
-                    .set_RowHeight(R + 1, GridRowHt * HMDFfactor)
+                    .set_RowHeight(R + 2, GridRowHt * HMDFfactor)
                     'Flow
                     If Q(R).EngValue > 0 Then
                         .Row = .Row + 1
