@@ -243,7 +243,7 @@ Partial Class MainMenu
             Pic1.Print(GridText)
             Pic1.CurrentY = StartY + J * YSCALE + 0.5 * Math.Abs(Pic1.TextHeight(GridText))
             Pic1.CurrentX = XMINV + LIMIT * SCX + 0.02 * Pic1.ScaleWidth + Pic1.TextWidth("A")
-            GridText = VB6.Format(TempY * LengthFt2M.Factor, UnitFormat)
+            GridText = VB6.Format(TempY, UnitFormat)
             Pic1.Print(GridText)
         Next J
 
@@ -325,7 +325,7 @@ Partial Class MainMenu
         GridCR.Cols = 6
         GridCR.FixedCols = 0
         ' Keep at least 10 rows so that a short table still fills its space.
-        If WeirNPoints < 5 Then
+        If WeirNPoints < 8 Then
             GridCR.Rows = 10
         Else
             GridCR.Rows = WeirNPoints + 2
