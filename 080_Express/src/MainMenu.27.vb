@@ -112,9 +112,11 @@ Partial Public Class MainMenu
                     HydCurrentCalc(Sc) = False
                     AR(Sc).EngValue = 0
                     CN(Sc) = 0
-                    ' ReDim without Preserve zeroes every element of these arrays, not just row
-                    ' Sc.
-                    ReDim CompCN(Sc, 6), CompA(Sc, 6)
+                    ' Only row Sc of these arrays is zeroed, so other scenarios keep their values.
+                    For i As Integer = 0 To UBound(CompCN, 2)
+                        CompCN(Sc, i) = 0
+                        CompA(Sc, i).EngValue = 0
+                    Next
                     TC(Sc) = 0
                     STDUR(Sc) = 0
                     QTarget(Sc).EngValue = 0
