@@ -543,6 +543,7 @@ Partial Public Class MainMenu
 
                 GridCR.Left = Pic1.Left
                 GridCR.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(Pic1.Top) + VB6.PixelsToTwipsY(Pic1.Height) + VB6.PixelsToTwipsY(RunBut.Height) * 0.5)
+                GridCR.Width = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(Pic1.Width) + VB6.PixelsToTwipsX(SCROLLY.Width))
                 GridCR.Height = (Me.Bottom - Pic1.Bottom) * 0.8
 
                 ZOOMOUTBUT.Left = VB6.TwipsToPixelsX(VB6.PixelsToTwipsX(REDRAW.Left) - VB6.PixelsToTwipsX(ZOOMOUTBUT.Width) * 1.05)
