@@ -78,7 +78,11 @@ Partial Public Class MainMenu
                             ' The slope is derived back from the inverts: (101 − 100) / 50 = 0.02,
                             ' shown on row 3 as 2. Row 4 is restored afterwards so the cursor
                             ' stays on the edited row.
-                            SLINV(Sc) = (INVU(Sc).EngValue - INVD(Sc).EngValue) / RLC(Sc).EngValue
+                            If RLC(Sc).EngValue <> 0.0! Then
+                                SLINV(Sc) = (INVU(Sc).EngValue - INVD(Sc).EngValue) / RLC(Sc).EngValue
+                            Else
+                                SLINV(Sc) = 0.0!
+                            End If
                             Grid.Row = 3
                             Grid.Text = VB.Format(CSng(SLINV(Sc) * 100), UnitFormat)
                             Grid.Row = 4
@@ -260,6 +264,7 @@ Partial Public Class MainMenu
                                     ChQINCR(Sc) = 10
                                 Else : ChQINCR(Sc) = CSng(Int(HHVal(Grid.Text)))
                                 End If
+                                If ChQINCR(Sc) > 50 Then ChQINCR(Sc) = 50
                                 Grid.Text = VB.Format(ChQINCR(Sc), "0")
                             Case EnumChMethod.ExpressApp_Known_Depth
                                 Grid.Text = String.Format(My.Resources.MainMenu_Depth__0____, UnitFeet)
