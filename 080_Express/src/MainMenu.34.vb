@@ -205,7 +205,7 @@ Partial Public Class MainMenu
 
         CMDialog1Save.FileName = ""
         ' Resume Next stays active through the save. A missing plot image or an unwritable
-        ' path fails silently with no message.
+        ' path is reported in a message after the save attempt.
         On Error Resume Next
         CMDialog1Save.Title = My.Resources.MainMenu_Export_Plot
         CMDialog1Save.Filter = My.Resources.MainMenu_Bitmap____bmp____bmp
@@ -215,7 +215,9 @@ Partial Public Class MainMenu
         ExportName = CMDialog1Save.FileName
         If ExportName = "" Then Exit Sub
         System.Windows.Forms.Application.DoEvents()
+        Err.Clear()
         Pic1.Image.Save(ExportName, System.Drawing.Imaging.ImageFormat.Bmp)
+        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, My.Resources.MainMenu_Cannot_export)
 
 100:        On Error GoTo 0
 
@@ -267,7 +269,9 @@ Partial Public Class MainMenu
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
         ' IncludeFixedCells also writes the header row and column, so the file carries its own
         ' labels.
+        Err.Clear()
         GridCR.SaveGrid(ExportName, C1.Win.C1FlexGrid.FileFormatEnum.TextComma, C1.Win.C1FlexGrid.FileFlags.IncludeFixedCells)
+        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, My.Resources.MainMenu_Cannot_export)
 
 105:        On Error GoTo 0
 
@@ -314,7 +318,9 @@ Partial Public Class MainMenu
         End If
         Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
         ' Same as the comma export but tab-delimited, with the same header cells included.
+        Err.Clear()
         GridCR.SaveGrid(ExportName, C1.Win.C1FlexGrid.FileFormatEnum.TextTab, C1.Win.C1FlexGrid.FileFlags.IncludeFixedCells)
+        If Err.Number <> 0 Then MsgBox(Err.Description, MsgBoxStyle.Exclamation, My.Resources.MainMenu_Cannot_export)
 
 105:        On Error GoTo 0
 
@@ -364,11 +370,12 @@ Partial Public Class MainMenu
                 If Not (Nothing = IEPath) And Not (String.Empty = IEPath) Then
                     ' Quotes already present in the registry value are trimmed and then
                     ' re-added around both paths, so spaces in either survive. Any launch
-                    ' error is swallowed by the empty Catch.
+                    ' error is shown by the Catch.
                     Shell("""" & IEPath.Trim(""""c) & """ """ & IExplore & """", AppWinStyle.NormalFocus)
                 End If
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, My.Resources.ExpressApp_Warning, MessageBoxButtons.OK)
             End Try
         End If ' to check if pdf exists
     End Sub
