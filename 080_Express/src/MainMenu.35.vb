@@ -32,13 +32,13 @@ Partial Public Class MainMenu
                     Exit Sub
             End Select
         End If
-        INeedSaved = False
         Msg = My.Resources.ExpressApp_Clear_all_data_
         Beep()
         ' Any answer but Yes leaves the data in place.
         If MsgBox(Msg, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, My.Resources.ExpressApp_Clear_Data) <> MsgBoxResult.Yes Then
             Exit Sub
         End If
+        INeedSaved = False
         Title = My.Resources.ExpressApp_New_hxp
         FILN = String.Empty
         CulvName = String.Empty
@@ -152,7 +152,7 @@ Partial Public Class MainMenu
 
         ' Cleared so the dialog does not offer the previously opened file.
         CMDialog1Open.FileName = String.Empty
-        ' Any exception inside this block, including one from OpenFile, ends the command without a
+        ' Any exception inside this block, including one from OpenFile, ends the command with a
         ' message.
         Try
             CMDialog1Open.Title = My.Resources.MainMenu_Open_Project
@@ -175,13 +175,16 @@ Partial Public Class MainMenu
             ProgressBar.Value = ProgressBar.Minimum
 
         Catch ex As Exception
+            Cursor = System.Windows.Forms.Cursors.Default
+            ProgressBar.Value = ProgressBar.Minimum
+            MsgBox(ex.Message, MsgBoxStyle.Critical, My.Resources.MainMenu_Open_Project)
         End Try
 
 
     End Sub
     Public Sub MNUPrintReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MNUPrintReport.Click, ReportToolStripMenuItem.Click
         ' A zoomed plot blocks the report for every task except inlets.
-        If ImZoomed = True And Task <> My.Resources.MainMenu_Inlets Then
+        If ImZoomed = True And Task <> 3 Then
             Msg = My.Resources.MainMenu_Cannot_print_while_zoomed__Reset_graph_and_try_again_
             MsgBox(Msg, vbInformation, My.Resources.MainMenu_Cannot_Print)
             Exit Sub
@@ -449,6 +452,8 @@ errhandler:
                 Exit For
             End If
         Next
+        objCol.Dispose()
+        objListPrinter.Dispose()
         Return strDefaultPrinter
     End Function
 
@@ -470,6 +475,7 @@ errhandler:
         CMDialog1Save.ShowDialog()
         If Err.Number = 32755 Then GoTo 100
         If CMDialog1Save.FileName = String.Empty Then Exit Sub
+        On Error GoTo 0
         FILN = CMDialog1Save.FileName
         Title = CMDialog1Save.FileName
         SaveFile()
