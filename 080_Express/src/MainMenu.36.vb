@@ -217,6 +217,7 @@ Partial Public Class MainMenu
             ' The rectangle is centred on the cursor and is half the picture's size, matching the
             ' window that the click will zoom to.
             gs.DrawRectangle(rectpen, CInt(eventArgs.X - Pic1.Width / 4), CInt(eventArgs.Y - Pic1.Height / 4), CInt(Pic1.Width / 2), CInt(Pic1.Height / 2))
+            gs.Dispose()
             Pic1.Image = cmd
         End If
     End Sub
