@@ -199,7 +199,7 @@ Partial Public Class MainMenu
                             If QMax(Sc).EngValue > QMIN(Sc).EngValue And QINCR(Sc).EngValue > 0.0! Then
                                 ' More than 100 steps is rejected, because the result arrays below
                                 ' are sized from this count.
-                                If CShort((QMax(Sc).EngValue - QMIN(Sc).EngValue) / QINCR(Sc).EngValue) > 100 Then
+                                If Round((QMax(Sc).EngValue - QMIN(Sc).EngValue) / QINCR(Sc).EngValue) > 100 Then
                                     Msg = My.Resources.MainMenu_Range_of_Qs_cannot_exceed_100__Try_larger_increment_
                                     MsgBox(Msg, MsgBoxStyle.Critical, My.Resources.ExpressApp_Data_Error)
                                     Grid.Focus()
@@ -213,7 +213,7 @@ Partial Public Class MainMenu
                                 StartHG(Sc) = Grid.Text
                             End If
                             'Top elevation of embankment must be greater HGL
-                            If (HHVal(StartHG(Sc)) > TOPELEV(Sc).EngValue) Then
+                            If (HHVal(StartHG(Sc)) > TOPELEV(Sc).Value) Then
                                 Msg = My.Resources.MainMenu_Tailwater_cannot_exceed_Top_Elevation_of_embankment_
                                 MsgBox(Msg, MsgBoxStyle.Critical, My.Resources.ExpressApp_Data_Error)
                                 Grid.Focus()
@@ -890,7 +890,7 @@ Partial Public Class MainMenu
                                 Msg = String.Format(My.Resources.MainMenu_Depression_must_be_greater_than_or_equal_Sw_Sx___Gutter_Width_____0__1__, VB6.Format((INSW(Sc) - INSX(Sc)) * INGW(Sc).EngValue * InchPerFt * LengthIn2MM.Factor, UnitFormat), LengthIn2MM.Unit)
                                 MsgBox(Msg, MsgBoxStyle.Critical, My.Resources.ExpressApp_Data_Error)
                                 Grid.Row = Grid.Row - 1
-                                Grid.Text = VB6.Format((INSW(Sc) - INSX(Sc)) * INGW(Sc).Value * InchPerFt, UnitFormat)
+                                Grid.Text = VB6.Format((INSW(Sc) - INSX(Sc)) * INGW(Sc).EngValue * InchPerFt * LengthIn2MM.Factor, UnitFormat)
                                 Grid.Focus()
                                 Exit Sub
                             End If
@@ -1231,9 +1231,9 @@ Partial Public Class MainMenu
                         UnitHyd()
                         If ErrorCalcStop Then
                             HydCurrentCalc(Sc) = False
-                            ErrorCalcStop = False 'Does not interfere with the next
+                        Else
+                            SCSCALC()
                         End If
-                        SCSCALC()
                 End Select
                 If Not ErrorCalcStop Then
                     HydCurrentCalc(Sc) = True
@@ -1277,7 +1277,7 @@ Partial Public Class MainMenu
                     VOLIn(J) = CSng(VOLIn(J - 1) + ((Hydro(J - 1) + Hydro(J)) * 0.5 * DUR(Sc) * 60.0))
                 Next
                 ' Storage is estimated only for a positive target outflow.
-                If (QTarget(Sc).EngValue > 0.0!) And (Not ErrorCalcStop) Then 'Find initial storage
+                If (QTarget(Sc).EngValue > 0.0!) And HydCurrentCalc(Sc) Then 'Find initial storage
                     StorEstimate()
                     ' The search runs SHF from its value plus 0.01 up to 20 in 0.01 steps, about
                     ' 1900 passes when starting from 1. Each pass rebuilds the hydrograph and
@@ -1285,6 +1285,7 @@ Partial Public Class MainMenu
                     ' that largest storage.
                     If HydType(Sc) = ExpressEnums.EnumHydType.ExpressApp_Mod_Rational And FindMax Then
                         ExtractedFlow = 0.0!
+                        CoeffOfEff = SHF(Sc)
                         SHF(Sc) = CSng(SHF(Sc) + 0.01) 'Try a few methods.
                         Do Until SHF(Sc) > 20.0!  'Try until 20 in this modified rational method
                             RAT()
@@ -1431,11 +1432,11 @@ Partial Public Class MainMenu
                                 Exit Sub
                             End If
                             WeirD(Sc).Value = HHVal(Grid.Text)
-                            ' A circular weir must be exactly half its diameter deep, using exact
-                            ' Single equality. On a mismatch the half diameter is stored and
+                            ' A circular weir must be half its diameter deep, compared at the
+                            ' displayed precision. On a mismatch the half diameter is stored and
                             ' shown, and the run stops so it can be run again with the corrected
                             ' value.
-                            If Not WeirD(Sc).EngValue = WeirL(Sc).EngValue * 0.5 And WeirType(Sc) = ExpressEnums.EnumWeirType.ExpressApp_Circular Then
+                            If Not VB6.Format(WeirD(Sc).Value, UnitFormat) = VB6.Format(WeirL(Sc).Value * 0.5, UnitFormat) And WeirType(Sc) = ExpressEnums.EnumWeirType.ExpressApp_Circular Then
                                 Msg = My.Resources.MainMenu_Total_Depth_must_be_1_2_diameter_
                                 MsgBox(Msg, MsgBoxStyle.Critical, My.Resources.ExpressApp_Data_Error)
                                 WeirD(Sc).EngValue = CSng(WeirL(Sc).EngValue * 0.5) 'Just in case
@@ -1448,7 +1449,7 @@ Partial Public Class MainMenu
                                 Case EnumWeirType.ExpressApp_Compound
                                     ' Compound needs x in (0, L], trapezoidal needs side slope z
                                     ' in (0, 4], and proportional needs a in (0, D).
-                                    If HHVal(Grid.Text) <= 0.0! Or HHVal(Grid.Text) > WeirL(Sc).EngValue Then
+                                    If HHVal(Grid.Text) <= 0.0! Or HHVal(Grid.Text) > WeirL(Sc).Value Then
                                         Msg = My.Resources.MainMenu_Length__x_must_be_greater_than_0_and_less_than & VB6.Format(WeirL(Sc).Value, UnitFormat)
                                         MsgBox(Msg, MsgBoxStyle.Critical, My.Resources.ExpressApp_Data_Error)
                                         Grid.Focus()
@@ -1464,8 +1465,8 @@ Partial Public Class MainMenu
                                     End If
                                     Weirz(Sc) = HHVal(Grid.Text)
                                 Case ExpressEnums.EnumWeirType.ExpressApp_Proportional
-                                    If HHVal(Grid.Text) <= 0.0! Or HHVal(Grid.Text) >= WeirD(Sc).EngValue Then
-                                        Msg = My.Resources.ExpressApp_Depth__a_must_be_greater_than_0_and_less_ & VB6.Format(WeirD(Sc).EngValue, UnitFormat)
+                                    If HHVal(Grid.Text) <= 0.0! Or HHVal(Grid.Text) >= WeirD(Sc).Value Then
+                                        Msg = My.Resources.ExpressApp_Depth__a_must_be_greater_than_0_and_less_ & VB6.Format(WeirD(Sc).Value, UnitFormat)
                                         MsgBox(Msg, MsgBoxStyle.Critical, My.Resources.ExpressApp_Data_Error)
                                         Grid.Focus()
                                         Exit Sub
@@ -1474,8 +1475,8 @@ Partial Public Class MainMenu
                             End Select
                         Case 6
                             If WeirType(Sc) = EnumWeirType.ExpressApp_Compound Then
-                                If HHVal(Grid.Text) <= 0.0! Or HHVal(Grid.Text) >= WeirD(Sc).EngValue Then
-                                    Msg = My.Resources.ExpressApp_Depth__a_must_be_greater_than_0_and_less_ & VB6.Format(WeirD(Sc).EngValue, UnitFormat)
+                                If HHVal(Grid.Text) <= 0.0! Or HHVal(Grid.Text) >= WeirD(Sc).Value Then
+                                    Msg = My.Resources.ExpressApp_Depth__a_must_be_greater_than_0_and_less_ & VB6.Format(WeirD(Sc).Value, UnitFormat)
                                     MsgBox(Msg, MsgBoxStyle.Critical, My.Resources.ExpressApp_Data_Error)
                                     Grid.Focus()
                                     Exit Sub
@@ -1611,7 +1612,7 @@ Partial Public Class MainMenu
                         End If
                 End Select
                 ProgressBar.Value = ProgressBar.Minimum
-                If Not ErrorCalcStop Then
+                If Not ErrorCalcStop And WeirCurrentCalc(Sc) Then
                     WeirCurrentCalc(Sc) = True
                 Else
                     ErrorCalcStop = False

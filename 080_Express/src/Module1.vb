@@ -2059,7 +2059,7 @@ LBL64:
             Case Else
                 ' Any other text is taken as an elevation. Text that does not convert raises an
                 ' error, which the handler reports.
-                HGDN(Sc).EngValue = StartHG(Sc)
+                HGDN(Sc).Value = StartHG(Sc)
         End Select
         Select Case LType(Sc)
             Case ExpressEnums.EnumLType.ExpressApp_Ell

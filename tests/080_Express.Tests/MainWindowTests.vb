@@ -198,4 +198,19 @@ Public Class MainWindowTests
             Assert.True(Pixels(menu, RGB(146, 219, 255)) > 1000)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ScsHydrographWhoseUnitHydrographFailsIsNotCurrent()
+        Using w = OpenMainWindow()
+            Dim menu = Page(w, w.Panel1.TaskBut3)
+            Page(w, menu.RadioButton13)
+            Choose(menu, 4, 0)
+            ' A 1-min Tc puts the unit hydrograph's peak at 1 min, short of the two 1-min steps it needs.
+            Enter(menu, 2, "10", 3, "80", 5, "1")
+            Choose(menu, 6, 0)
+            Enter(menu, 7, "1")
+            Assert.Contains(Answering(Sub() menu.RunBut.PerformClick()), Function(box) box.Contains("Module4_Cannot_compute_Unit_Hydrograph"))
+            Assert.False(HydCurrentCalc(Sc))
+        End Using
+    End Sub
 End Class
