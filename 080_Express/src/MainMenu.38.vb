@@ -194,9 +194,9 @@ Partial Public Class MainMenu
             ReDim ChQ(ChNPoints) : ReDim ChDepth(ChNPoints) : ReDim ChArea(ChNPoints) : ReDim ChVel(ChNPoints)
             ReDim ChWp(ChNPoints) : ReDim ChYc(ChNPoints) : ReDim ChTopWid(ChNPoints) : ReDim ChEGL(ChNPoints)
 
-            ChannelReport()
             'UPGRADE_WARNING: Couldn't resolve default property of object ChCurrentCalc(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             ChCurrentCalc(Sc) = False
+            ChannelReport()
             ProfBut.Checked = True
             PlotChannel()
         ElseIf Task = CStr(3) Then
@@ -227,9 +227,9 @@ Partial Public Class MainMenu
             WeirNPoints = 0
             ReDim WeirQ(WeirNPoints) : ReDim WeirDepth(WeirNPoints) : ReDim WeirTopWid(WeirNPoints)
             ReDim WeirArea(WeirNPoints) : ReDim WeirVel(WeirNPoints) : ReDim WeirEGL(WeirNPoints)
-            WeirReport()
             'UPGRADE_WARNING: Couldn't resolve default property of object WeirCurrentCalc(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             WeirCurrentCalc(Sc) = False
+            WeirReport()
             ProfBut.Checked = True
             PlotWeir()
         End If
@@ -457,7 +457,7 @@ Partial Public Class MainMenu
         ' A second click on the zoom button finishes the zoom through the same path as releasing
         ' the mouse on the plot.
         If ZoomOn Then
-            Pic1_MouseUp(CType(eventSender, Object), CType(eventArgs, MouseEventArgs))
+            Pic1_MouseUp(CType(eventSender, Object), If(TryCast(eventArgs, MouseEventArgs), New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0)))
             Cursor = System.Windows.Forms.Cursors.Default
         Else
             'Start zooming
