@@ -183,6 +183,7 @@ Partial Public Class MainMenu
 						Grid.Row = SaveRow + 3
 					End If
 				Case 4
+					Grid.Row = SaveRow + 1
 			End Select
 		Else
 			Grid.Row = 1
