@@ -34,6 +34,9 @@ Partial Public Class MainMenu
         If PCBut.Checked = True Then
             'Set Grid dimensions for detention pond
             GridCR.Cols = 5
+            For i = 0 To GridCR.Cols - 1
+                GridCR.ColWidth(i) = ((VB6.PixelsToTwipsX(Pic1.Width) / (GridCR.Cols + 0.5)) * 0.06F)
+            Next
             GridCR.FixedCols = 0
             GridCR.Rows = 12
             GridCR.FixedRows = 2
@@ -181,7 +184,7 @@ Partial Public Class MainMenu
             GridCR.Row = 2
             GridCR.RowHeight(2) = (GridRowHt * HMDFfactor)
             GridCR.Col = 0
-            If STDUR(Sc) >= 6 Then
+            If STDUR(Sc) >= 6 And HydType(Sc) = ExpressEnums.EnumHydType.ExpressApp_SCS Then
                 GridCR.Text = My.Resources.ExpressApp__hrs_
             Else
                 GridCR.Text = My.Resources.ExpressApp__min_
