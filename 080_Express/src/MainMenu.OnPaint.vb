@@ -367,7 +367,7 @@ Partial Public Class MainMenu
 
         Printer.PSet(H, K, N)
 
-        If InlCtl(P) = False Then
+        If InlCtl(1) = False Then
             Printer.Circle(H, K, 0.003 * Printer.ScaleWidth, N)
         End If
 
@@ -453,9 +453,9 @@ Partial Public Class MainMenu
         ' flow.
         For P = 2 To NPoints
             If QT(P).EngValue > 0 Then
-                H = XMINV + DL + Printer.TextWidth(GridText) + 1 * DL
-                ' GridText now holds the inlet-control label, so that width is added a second time
-                ' to place the third swatch.
+                H = XMINV + DL + Printer.TextWidth(My.Resources.MainMenu___Outlet_Control) + 1 * DL
+                ' GridText now holds the inlet-control label, so its width is added to place the
+                ' third swatch.
                 H = H + DL + Printer.TextWidth(GridText) + 1 * DL
                 K = StartY + 3 * Printer.TextHeight(GridText)
                 Printer.Line(H, K, H + DL, K, RGB(153, 0, 0), False, False)
