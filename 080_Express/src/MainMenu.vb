@@ -116,8 +116,8 @@ Imports Microsoft.VisualBasic.Compatibility
     ''' hWnd can be 0 when no owner window is needed. nShowCmd takes a show-window value such as
     ''' SW_SHOWNORMAL.
     ''' </summary>
-    Private Declare Function ShellExecute Lib "shell.dll" Alias _
-        "ShellExecute" (ByVal hWnd As Integer, _
+    Private Declare Function ShellExecute Lib "shell32.dll" Alias _
+        "ShellExecuteA" (ByVal hWnd As Integer, _
         ByVal lpOperation As String, _
         ByVal lpFile As String, _
         ByVal lpParameters As String, _
