@@ -2,7 +2,7 @@ Public Class MainWindow
     Inherits System.Windows.Forms.Form
 
 
-    Private Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
+    Private Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Integer
 
 
     Public Sub MainMenuTextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Panel1.TextChanged
