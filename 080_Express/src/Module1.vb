@@ -1402,8 +1402,7 @@ LBL50Tcr:
                 If HGUpStep - InvUp > DepDn(i) Then YBar = HGUpStep - InvUp
             Else
                 YBar = GetCentroid(DepDn(i) / PRISE(X).EngValue)
-                YBar *= PRISE(X).EngValue
-                If YBar >= 1 Then YBar = HGUpStep - InvUp
+                If YBar >= 1 Then YBar = HGUpStep - InvUp Else YBar *= PRISE(X).EngValue
             End If
             ' Momentum function M = Q²/(gA) + ȳ·A, where ȳ is the centroid depth.
             MomDn(i) = QCH(X).EngValue ^ 2 / (g * AreaUp)
@@ -1611,8 +1610,8 @@ LBL50Tcr:
                 If JmpLen(X) < 0 Then JmpLen(X) = 0
                 HGJ2(X) = INVD(X).EngValue + SLINV(X) * JmpLoc(X) + DepDn(i)
                 HVJ2(X) = HvDnProfile(i)
-                HGJ1(X) = INVD(X).EngValue + SLINV(X) * (JmpLoc(X) + JmpLen(X)) + DepUp(i)
-                HVJ1(X) = HvUpProfile(i)
+                HGJ1(X) = INVD(X).EngValue + SLINV(X) * (JmpLoc(X) + JmpLen(X)) + DepUp(ArrDimension - i)
+                HVJ1(X) = HvUpProfile(ArrDimension - i)
                 Jump(X) = True
                 Exit Sub
             End If
@@ -1785,15 +1784,15 @@ LBL40:
         If SLINV(Sc) > 0 Then
             CHECK = QCH(Sc).EngValue * NVC(Sc) / (ManEq * SLINV(Sc) ^ 0.5)
         Else
-            ' With no positive slope the target is the full area, so the loop ends at step 20 and
+            ' With no positive slope no step reaches the target, so the loop ends at step 20 and
             ' normal depth equals the rise.
-            CHECK = HbyD
+            CHECK = Single.MaxValue
         End If
         Depth = 0
         For n = 1 To 20
             Pct = n * 0.05
             NDepth(Sc) = Pct * PRISE(Sc).EngValue
-            If NA(n) >= CHECK Then Exit For
+            If NA(n) * NAV(n) ^ 0.667 >= CHECK Then Exit For
         Next n
         If FindNormal Then Exit Sub
         If StartHG(Sc) = My.Resources.ExpressApp__dc_D__2 Then
@@ -2022,7 +2021,7 @@ LBL64:
         If PRISE(Sc).EngValue = 0 Then PIPESIZE()
         ' Zero marks an invert as not given. SETINVERTS then recomputes INVU from the design slope
         ' even when only INVD was zero.
-        If INVD(Sc).EngValue = 0 Or INVU(Sc).EngValue = 0 Then SETINVERTS()
+        If INVD(Sc).EngValue = 0 Or INVU(Sc).EngValue = 0 Then HGDN(Sc).Value = HHVal(StartHG(Sc)) : SETINVERTS()
         ' HalfArea and HalfWP are set only here, and ArchCalc, CriticalArch and NMCALA read them.
         ' The arch is modelled as the upper half of a circle of diameter PSPAN standing on a flat
         ' floor of width PSPAN. For a 6 ft span, HalfArea is 14.14 sq ft and HalfWP 9.42 ft.
