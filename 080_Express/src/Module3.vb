@@ -283,6 +283,7 @@ Module Module3
                         If GTL(J).EngValue <= 0 Then
                             GTL(J).EngValue = DL
                         End If
+                        If GTL(J).EngValue > DL Then DL = GTL(J).EngValue
                         ' Bypass is zero when the slot length equals DL. Example: a slot half as
                         ' long as DL lets 0.918 * 0.5^1.769, about 0.27 of the flow, pass.
                         QBY(J) = 0.918 * TOTQ * (1 - (GTL(J).EngValue / DL)) ^ 1.769 'Changed 1.584 to 1.769 per release: Express_9.15.01
@@ -368,7 +369,7 @@ LS1:
 
                             End If
 
-                            If INL(J).EngValue > (1 * SIFeet) Then Exit Do
+                            If INL(J).EngValue >= (1 * SIFeet) Then Exit Do
 
                             INL(J).EngValue = 1 * SIFeet
 
@@ -705,7 +706,7 @@ LS1:
                             If QC(J) > TOTQ Then QC(J) = TOTQ
                             QC(J) = QC(J) + QB
 
-                            If QC(J) > TOTQ Then QC(J) = QG2
+                            If QC(J) > QG2 Then QC(J) = QG2
 
                             QBY(J) = QG2 - QC(J)
 

@@ -200,6 +200,18 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub SagCurbInletOfAFootOrLessIsRunAsAFootLong()
+        Using w = OpenMainWindow()
+            Dim menu = Page(w, w.Panel1.TaskBut2)
+            Enter(menu, 3, "0.5", 4, "6", 10, "2", 12, "2", 13, "0.013", 14, "ExpressApp_Known_Q", 15, "3")
+            Choose(menu, 2, 0)
+            Run(menu)
+            ' A shorter curb is taken as 1 ft long, which the sag captures all of.
+            Assert.Equal({"3.00", "3.00", "0.00"}, Enumerable.Range(0, 3).Select(Function(c) menu.GridCR.TextMatrix(3, c)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ScsHydrographWhoseUnitHydrographFailsIsNotCurrent()
         Using w = OpenMainWindow()
             Dim menu = Page(w, w.Panel1.TaskBut3)
