@@ -648,6 +648,7 @@ Module Module4
             ' Runoff Q = (P - 0.2 S)^2 / (P + 0.8 S) on each cumulative PT. With P = 3 and S =
             ' 2.5, Q = 6.25 / 5 = 1.25.
             AA = (PT(MM) - (0.2 * S)) ^ 2
+            If PT(MM) < 0.2 * S Then AA = 0.0#
             BB = PT(MM) + 0.8 * S
 
             PT(MM) = AA / BB
@@ -1241,8 +1242,8 @@ Module Module4
 
         'First, locate the time of the required peak outflow
         For N = 0 To HydNPoints
-            ' TDUR is in minutes, while several later loops use it directly as an index. The two
-            ' match only when DUR(Sc) is 1, as RAT sets.
+            ' TDUR is in minutes; the SCS loops below index steps by TDUR / DUR(Sc), the others use
+            ' it directly as an index, which matches only when DUR(Sc) is 1, as RAT sets.
             TDUR = N * DUR(Sc)
             ' Finds the first step at or after the inflow peak where inflow has dropped to the
             ' target. If no step qualifies, N leaves the loop as HydNPoints + 1.
@@ -1358,14 +1359,14 @@ ITRVCL: 'Compute the new hydro intervals along the modified vertical line
                 Next N
 
                 'Modify out<=in from n to the left of qd until out=o
-                For N = TDUR To 0 Step -DUR(Sc)
-                    DSeg = PSEC / TDUR * N
-                    MS = TDUR - N
+                For N = TDUR / DUR(Sc) To 0 Step -1
+                    DSeg = PSEC / (TDUR / DUR(Sc)) * N
+                    MS = TDUR / DUR(Sc) - N
                     HOut(MS) = HOut(MS + DSeg)
                 Next N
 
                 'Correct any cases where outflow has flat tops
-                For N = 1 To TDUR - 1
+                For N = 1 To TDUR / DUR(Sc) - 1
                     If HOut(N) = HOut(N - 1) Then HOut(N) = (HOut(N + 1) + HOut(N)) * 0.5
                 Next N
 
@@ -1394,20 +1395,20 @@ ITRVCL: 'Compute the new hydro intervals along the modified vertical line
                     'of qc in this case of an SCS curv N
                     DX = VOLIn(HydNPoints) - VOLOut(HydNPoints)
                     ' The missing volume (80 % of the gap) divided by the headroom between target
-                    ' and last outflow gives seconds; /60 gives the extra stretch in steps. A gap
-                    ' of 30000 with target 20 and last outflow 4 gives 24000 / 16 = 1500 s, so
-                    ' PSEC = 25.
+                    ' and last outflow gives seconds; / (60 DUR) gives the extra stretch in steps. A
+                    ' gap of 30000 with target 20, last outflow 4 and DUR 1 gives 24000 / 16 = 1500
+                    ' s, so PSEC = 25.
                     DX = DX * 0.8
                     DX = DX / (QTarget(Sc).EngValue - HOut(HydNPoints))
-                    PSEC = DX / 60
+                    PSEC = DX / (60 * DUR(Sc))
 
-                    For N = TDUR To HydNPoints
+                    For N = TDUR / DUR(Sc) To HydNPoints
 
                         'DSeg is the segment N from Qd to m (HydNPoints)
-                        DSeg = PSEC / (HydNPoints - TDUR) * (HydNPoints - N)
+                        DSeg = PSEC / (HydNPoints - TDUR / DUR(Sc)) * (HydNPoints - N)
 
                         'MS is the point on M shaft to the right from QTarget(Sc).EngValue
-                        MS = (HydNPoints - N) + TDUR
+                        MS = (HydNPoints - N) + TDUR / DUR(Sc)
                         ' The guard keeps shifted ordinates inside HOut.
                         If MS + DSeg <= HydNPoints Then HOut(MS + DSeg) = HOut(MS)
 
@@ -1416,7 +1417,7 @@ ITRVCL: 'Compute the new hydro intervals along the modified vertical line
                     'Define 2 new points connecting hydrograph from n to q(Sc),
                     'query to m
 
-                    For N = HydNPoints To TDUR + 2 Step -DUR(Sc)
+                    For N = HydNPoints To TDUR / DUR(Sc) + 2 Step -1
                         ' Where the recession rises again, the point before N is set halfway
                         ' between HOut(N) and the first earlier point above it; ConDer is always 2
                         ' when used.
@@ -1424,7 +1425,7 @@ ITRVCL: 'Compute the new hydro intervals along the modified vertical line
                             'Correct any cases there hout > hout(n) and
                             'some points to the right of n are << hout(n)
                             ConDer = 1.0#
-                            For MS = N - 2 To TDUR + 2 Step -DUR(Sc)
+                            For MS = N - 2 To TDUR / DUR(Sc) + 2 Step -1
                                 If HOut(MS) > HOut(N) Then
                                     ConDer = ConDer + 1
                                     HOut(N - 1) = HOut(N) + (HOut(MS) - HOut(N)) / ConDer
