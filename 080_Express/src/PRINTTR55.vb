@@ -297,7 +297,7 @@ Module PRINTTR55
             .Print()
             .CurrentX = 5
             .FontBold = True
-            .Print(My.Resources.PRINTTR5_Travel_Time__min_)
+            .Write(My.Resources.PRINTTR5_Travel_Time__min_)
             .CurrentX = 28
             .Write("=")
             For I = 1 To 3
