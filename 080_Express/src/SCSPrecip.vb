@@ -145,6 +145,8 @@ Friend Class SCSPrecip
 		
 		Dim Dummy As String
         Dim i As Short
+        Dim P24(IDF) As Single
+        Dim P6(IDF) As Single
         Dummy = String.Empty
         On Error Resume Next
 
@@ -156,6 +158,7 @@ Friend Class SCSPrecip
 		If Err.Number = 32755 Then GoTo 201
         If CMDialog1Open.FileName = String.Empty Then Exit Sub
 
+		Err.Clear()
 		FileOpen(1, CMDialog1Open.FileName, OpenMode.Input)
         Input(1, Dummy)
 
@@ -163,7 +166,8 @@ Friend Class SCSPrecip
 		' SCS6 keeps whatever values it already had.
 		If Dummy = "Hydraflow Hydrographs 2002 Precipitation Data" Then
 			For i = 1 To IDF
-				Input(1, SCSP(i).EngValue)
+				Input(1, P24(i))
+				P6(i) = SCS6(i).EngValue
 				Input(1, HuffDummy)
 				Input(1, CustomDummy)
 				Input(1, ActiveDummy)
@@ -174,13 +178,23 @@ Friend Class SCSPrecip
 
 
             For i = 1 To IDF
-                Input(1, SCSP(i).EngValue)
-                Input(1, SCS6(i).EngValue)
+                Input(1, P24(i))
+                Input(1, P6(i))
                 Input(1, HuffDummy)
 				Input(1, CustomDummy)
 				Input(1, ActiveDummy)
 			Next i
 		End If
+
+		If Err.Number <> 0 Then
+			MsgBox(Err.Description, MsgBoxStyle.Exclamation)
+			FileClose(1)
+			Exit Sub
+		End If
+		For i = 1 To IDF
+			SCSP(i).EngValue = P24(i)
+			SCS6(i).EngValue = P6(i)
+		Next i
 
 		FileClose()
 
@@ -208,13 +222,11 @@ Friend Class SCSPrecip
         If Err.Number = 32755 Then GoTo 100
         If CMDialog1Save.FileName = String.Empty Then Exit Sub
 
-        PRECIPFILN = CMDialog1Save.FileName
-        PRECIPTITLE = CMDialog1Save.FileName
-
 		' These fields are always written as zero.
 		CustomDummy = 0.0!
 		HuffDummy = 0.0!
-		FileOpen(1, PRECIPFILN, OpenMode.Output)
+		Err.Clear()
+		FileOpen(1, CMDialog1Save.FileName, OpenMode.Output)
 		' Saving writes a different header, so a file saved here is read back by the five-field
 		' branch below.
 		HHWriteLine(1, "Hydraflow Express Precipitation Data")
@@ -234,6 +246,12 @@ Friend Class SCSPrecip
         Next K
 
 		FileClose()
+		If Err.Number <> 0 Then
+			MsgBox(Err.Description, MsgBoxStyle.Exclamation)
+			Exit Sub
+		End If
+        PRECIPFILN = CMDialog1Save.FileName
+        PRECIPTITLE = CMDialog1Save.FileName
 100:
         On Error GoTo 0
         Me.Text = String.Format(My.Resources.SCSPrecip_SCS_Precipitation_Data____0_, PRECIPTITLE)
