@@ -7,6 +7,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Friend Class StaElev
 	Inherits System.Windows.Forms.Form
     Dim DefNValue As String
+    Dim GridLoaded As Boolean
 	''' <summary>
 	''' Header row plus 50 point rows. A row is shown only when its station or elevation is
 	''' positive, so a point at 0,0 appears blank.
@@ -190,12 +191,19 @@ Friend Class StaElev
 	End Sub
 	
 	''' <summary>
-	''' Runs on every activation and reloads the grid from the stored arrays, replacing any grid
-	''' text not yet stored by OK.
+	''' Loads the grid from the stored arrays on the first activation after the form is shown;
+	''' later activations keep grid text not yet stored by OK.
 	''' </summary>
 	Private Sub StaElev_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
-		GridSet()
+		If Not GridLoaded Then
+			GridLoaded = True
+			GridSet()
+		End If
 		
+	End Sub
+	
+	Private Sub StaElev_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+		GridLoaded = False
 	End Sub
 	
 	Private Sub StaElev_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
