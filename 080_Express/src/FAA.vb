@@ -2,6 +2,7 @@ Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 Friend Class FAA
 	Inherits System.Windows.Forms.Form
+	Dim FieldsLoaded As Boolean
 	Private Sub COMPUTEBUT_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles COMPUTEBUT.Click
 		Dim X As Single
 		' The record is flagged as changed even if validation below rejects the input.
@@ -51,8 +52,10 @@ Friend Class FAA
 		FlowLength.SelectAll()
 	End Sub
 	Private Sub FAA_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
-		' The fields are refilled from the stored values each time the form is activated. The
-		' computed Tc is cleared so that any figure shown comes from a Compute press.
+		' The fields are refilled from the stored values the first time the form is activated after
+		' it is shown. The computed Tc is cleared so that any figure shown comes from a Compute press.
+		If FieldsLoaded Then Exit Sub
+		FieldsLoaded = True
 		If SHALLOWFL(Sc, 1).EngValue > 0 Then
 			FlowLength.Text = CStr(SHALLOWFL(Sc, 1).Value)
 		Else
@@ -75,6 +78,7 @@ Friend Class FAA
         Label_FlowLength.Text = String.Format(My.Resources.FAA_LabelFlowLength_Text, UnitFeet)
     End Sub
     Private Sub FAA_FormClosed(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        FieldsLoaded = False
         EXITBUT_Click(EXITBUT, New System.EventArgs())
     End Sub
     Private Sub RUNOFFC_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RUNOFFC.Enter

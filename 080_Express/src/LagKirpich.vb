@@ -3,6 +3,7 @@ Option Explicit On
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Friend Class LagKirpich
     Inherits System.Windows.Forms.Form
+    Dim FieldsLoaded As Boolean
     Private Sub COMPUTEBUT_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles COMPUTEBUT.Click
         ' The data is marked unsaved before validation, so even rejected input counts as a change.
         INeedSaved = True
@@ -55,11 +56,13 @@ Friend Class LagKirpich
         FlowLength.SelectAll()
     End Sub
     ''' <summary>
-    ''' This runs on every activation, so the fields are refilled from stored data and any shown
-    ''' result is cleared.
+    ''' On the first activation after the form is shown the fields are refilled from stored data and
+    ''' any shown result is cleared; later activations keep what is typed.
     ''' </summary>
     Private Sub LagKirpich_Activated(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles MyBase.Activated
         Dim UFormat As String
+        If FieldsLoaded Then Exit Sub
+        FieldsLoaded = True
         UFormat = ""
         ' A stored value of zero or less shows as an empty box, not "0".
         If BS(Sc) > 0 Then
@@ -89,6 +92,7 @@ Friend Class LagKirpich
         Label_HydLength.Text = String.Format(My.Resources.LagKirpich_HydrLength_Text, UnitFeet)
     End Sub
     Private Sub LagKirpich_FormClosed(ByVal eventSender As Object, ByVal eventArgs As FormClosedEventArgs) Handles MyBase.FormClosed
+        FieldsLoaded = False
         EXITBUT_Click(EXITBUT, New System.EventArgs())
     End Sub
     Private Sub SLOPE_Enter(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles Slope.Enter

@@ -7,6 +7,7 @@ Friend Class TR55
     Dim CHANNELTt As Single
     Dim SHALLOWTt As Single
     Dim SHEETTt As Single
+    Dim FieldsLoaded As Boolean
     ''' <summary>
     ''' Entering any input marks the shown results stale. Print is disabled so a report is never
     ''' made from times that no longer match the fields.
@@ -227,11 +228,13 @@ Friend Class TR55
 	End Sub
 	
 	''' <summary>
-	''' Activated runs every time the form regains focus. Each time, the boxes are reloaded from the
-	''' scenario arrays and the shown times are cleared, so unsaved edits are lost.
+	''' Activated runs every time the form regains focus. Only the first time after the form is
+	''' shown are the boxes reloaded from the scenario arrays and the shown times cleared.
 	''' </summary>
 	Private Sub TR55_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
 		Dim Idx As Short
+		If FieldsLoaded Then Exit Sub
+		FieldsLoaded = True
 		
 		'For Back Calc
 		For Idx = 1 To 3
@@ -316,6 +319,10 @@ Friend Class TR55
 		SHEETN(0).Focus()
 	End Sub
 	
+	Private Sub TR55_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+		FieldsLoaded = False
+	End Sub
+
 	Private Sub TR55_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim Val As Short
 		Dim F As String

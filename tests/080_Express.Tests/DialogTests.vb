@@ -136,4 +136,27 @@ Public Class DialogTests
             Assert.Equal({"5.00", "0.54"}, {menu.Grid.TextMatrix(2, 2), menu.Grid.TextMatrix(3, 2)})
         End Using
     End Sub
+
+    <Fact>
+    Public Sub TR55KeepsTheTypedFieldsWhenActivatedAgain()
+        Using w = OpenMainWindow()
+            Dim menu = HydrographPage(w, True, "ExpressApp_TR55")
+            InDialog(Of TR55)(Sub() menu.Grid.StartEditing(5, 2),
+                              Sub(f)
+                                  f.SHEETL(0).Text = "100" : f.SHALLOWL(0).Text = "500"
+                                  ' The user turns to another window and back.
+                                  Dim activated As Boolean
+                                  AddHandler f.Activated, Sub() activated = True
+                                  Using other = Show(New Form())
+                                  End Using
+                                  Dim clock As Stopwatch = Stopwatch.StartNew()
+                                  Do Until activated OrElse clock.Elapsed.TotalSeconds > 5
+                                      Application.DoEvents()
+                                      Threading.Thread.Sleep(10)
+                                  Loop
+                                  Assert.True(activated)
+                                  Assert.Equal({"100", "500"}, {f.SHEETL(0).Text, f.SHALLOWL(0).Text})
+                              End Sub)
+        End Using
+    End Sub
 End Class
