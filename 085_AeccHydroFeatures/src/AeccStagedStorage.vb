@@ -491,6 +491,8 @@ Partial Public Class AeccStagedStorage
         Dim FieldPrec As String
         Dim VolumePrec As String
         Dim SortedSSTable(,) As Double
+        Dim SortedItems() As ListViewItem
+        Dim TempItem As ListViewItem
         Dim DiffElev As Double
         Dim lvl As ListViewItem
         Dim i As Integer
@@ -513,14 +515,16 @@ Partial Public Class AeccStagedStorage
         FieldPrec = FieldPrecStr(False)
         ListCount = LVSSTable.Items.Count
         ReDim SortedSSTable(1, ListCount - 1)
+        ReDim SortedItems(ListCount - 1)
         For i = 0 To ListCount - 1
+            SortedItems(i) = LVSSTable.Items(i)
             ' Cell text is converted to Double implicitly, so non-numeric elevation or area text
             ' throws here. CalcSST itself catches nothing.
             SortedSSTable(0, i) = LVSSTable.Items(i).Text
             SortedSSTable(1, i) = LVSSTable.Items(i).SubItems(1).Text
         Next
         NotDone = False
-        ' Bubble sort by elevation on the copy only. Passes repeat until one makes no swap. Equal
+        ' Bubble sort by elevation on the copy and its rows. Passes repeat until one makes no swap. Equal
         ' elevations stay in place and later give a zero depth and a zero incremental volume.
         Do Until NotDone
             NotDone = True
@@ -532,10 +536,16 @@ Partial Public Class AeccStagedStorage
                     SortedSSTable(1, i) = SortedSSTable(1, i + 1)
                     SortedSSTable(0, i + 1) = Temp
                     SortedSSTable(1, i + 1) = Temp2
+                    TempItem = SortedItems(i)
+                    SortedItems(i) = SortedItems(i + 1)
+                    SortedItems(i + 1) = TempItem
                     NotDone = False
                 End If
             Next
         Loop
+
+        LVSSTable.Items.Clear()
+        LVSSTable.Items.AddRange(SortedItems)
 
         IncrVolume = 0.0
         CumVolume = 0.0
@@ -544,7 +554,7 @@ Partial Public Class AeccStagedStorage
         Temp = 0.0
         Temp2 = 0.0
         ' Sorted values are written back to list rows by the same index. The list rows themselves
-        ' keep their original order.
+        ' have been put in the same sorted order.
         For J = 0 To ListCount - 1
             lvl = LVSSTable.Items(J)
             ' The first row has no contour before it, so depth and incremental volumes show the

@@ -99,10 +99,11 @@ Public Class StageStorageTests
                                             S.Click(f, "BNDefineBasin")
                                         End Sub).
             On("AeccVbFormEnterBasinData", Sub(f)
-                                               S.Control(Of TextBox)(f, "TextBoxE1").Text = "10"
-                                               S.Control(Of TextBox)(f, "TextBoxA1").Text = "1000"
-                                               S.Control(Of TextBox)(f, "TextBoxE2").Text = "12"
-                                               S.Control(Of TextBox)(f, "TextBoxA2").Text = "2000"
+                                               ' Entered highest first: each row keeps its own area and volumes.
+                                               S.Control(Of TextBox)(f, "TextBoxE1").Text = "12"
+                                               S.Control(Of TextBox)(f, "TextBoxA1").Text = "2000"
+                                               S.Control(Of TextBox)(f, "TextBoxE2").Text = "10"
+                                               S.Control(Of TextBox)(f, "TextBoxA2").Text = "1000"
                                                S.Click(f, "BtnDone")
                                            End Sub).
             On("AeccStagedStorage", Sub(f)
