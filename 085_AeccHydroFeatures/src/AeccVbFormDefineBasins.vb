@@ -258,7 +258,7 @@ Public Class AeccVbFormDefineBasins
             ' A polyline is dropped as a duplicate when its elevation, area and first coordinate
             ' value all equal a stored column, so the same contour picked twice is counted once.
             If Num_Plines > 0 Then
-                For j As Integer = 0 To Num_Plines
+                For j As Integer = 0 To Num_Plines - 1
                     If (Elev = Areas(0, j) AndAlso Area = Areas(1, j) AndAlso Verts(0) = Areas(2, j)) Then
                         Flag = True
                     End If
