@@ -184,6 +184,13 @@ Public Class CodedLinkMulti2
             sShapeCodeForme = ShapeCodesDef
         End Try
         Dim sShapeCode As String = sShapeCodeForme
+        Dim sPointCode0 As String
+        Try
+            sPointCode0 = sParams.Value("CodeP0")
+        Catch
+            sPointCode0 = PointCode0Def
+        End Try
+
         Dim sPointCode1 As String
         Try
             sPointCode1 = sParams.Value("CodeP1")
@@ -549,6 +556,7 @@ Public Class CodedLinkMulti2
         ' single column.
         Dim pointCodes(12, 0) As String
         FillCodesFromTable(pointCodes)
+        pointCodes(0, 0) = sPointCode0
         pointCodes(1, 0) = sPointCode1
         pointCodes(2, 0) = sPointCode2
         pointCodes(3, 0) = sPointCode3
@@ -592,7 +600,7 @@ Public Class CodedLinkMulti2
         p(0) = PtR
         For iPCount = 0 To iNoOfLinks - 1
             If dWidth(iPCount) = 0.0# Then
-                dWidth(iPCount) = dSide * 0.001
+                dWidth(iPCount) = 0.001
             End If
             ' Each step adds to the previous point, not to the start point. Example: W 9.5, Side
             ' 1, dW1 2, dZ1 -0.2 gives W = 7.5 and a point 0.2 below the start point.
@@ -624,7 +632,7 @@ Public Class CodedLinkMulti2
     'Fonction pour nettoyer la table de codes
     Private Sub FillCodesFromTable(ByVal sPointCodesArray(,) As String)
         ' Arrays are reference types, so clearing elements here changes the caller's array even
-        ' though it is passed ByVal. All thirteen rows are blanked before the caller fills rows 1
+        ' though it is passed ByVal. All thirteen rows are blanked before the caller fills rows 0
         ' to 12.
         sPointCodesArray(0, 0) = ""
         sPointCodesArray(1, 0) = ""
