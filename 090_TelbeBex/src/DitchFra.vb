@@ -299,6 +299,14 @@ Public Class DitchFra
             pointMip1.Offset = originMip.Offset + width
             pointMip1.Elevation = originMip.Elevation + Math.Abs(dExtraFillWidth) * dExtraFillSlope
             originAbove = Not corridorState.IsAboveSurface(targetSurfaceId, alignmentID, pointMip1) '#146
+            ' A profile that yields no elevation at this station counts as no profile.
+            If bInterceptWithSurface Then
+                Try
+                    zbp = targetSurfaceVaTarget.GetElevation(alignmentID, corridorState.CurrentStation, Utilities.GetSide(CInt(lSide)))
+                Catch
+                    bInterceptWithSurface = False
+                End Try
+            End If
             ' No target profile: the bottom sits exactly MinHeight below the shelf end.
             If bInterceptWithSurface = False Then
                 If originAbove Then '#146
@@ -367,7 +375,8 @@ Public Class DitchFra
                 'We will get the Elevation depending on SIDE calling GetElevation function from VA.
 
                 Try
-                    ' Bottom elevation comes from the target profile on the ditch side.
+                    ' Bottom elevation comes from the target profile on the ditch side; it was already
+                    ' found to yield one at this station above.
                     zbp = targetSurfaceVaTarget.GetElevation(alignmentID, corridorState.CurrentStation, Utilities.GetSide(CInt(lSide)))
                 Catch
                 End Try
@@ -389,7 +398,7 @@ Public Class DitchFra
                 ' Horizontal run needed to drop from the shelf end to the profile elevation at the
                 ' side slope. For example, a 0.96 drop at 1.5 gives 0.64.
                 width = width + dSideCorr * (Math.Abs(zbp - (originMip.Elevation + (Math.Abs(dStartWidth) * dStartSlope)))) / dSideSlope
-                height = height + zbp - originMip.Elevation - (Math.Abs(dExtraCutWidth) * dExtraCutSlope)
+                height = height + zbp - originMip.Elevation - (Math.Abs(dStartWidth) * dStartSlope)
 
                 pFCext = points.Add(width, height, CodesSpecific.Codes.TrenchBottom.Code)
 
