@@ -21,7 +21,7 @@ Public Class EastWestMtwy
   Private Const defLaneSuperelevTypeLeft As Integer = 0
   Private Const defLaneSuperelevDefaultLeft As Double = -2.5 / 100.0
   Private Const defLaneSuperelevTypeRight As Integer = 0
-  Private Const defLaneSuperelevDefaultRight As Double = -25.0 / 100.0
+  Private Const defLaneSuperelevDefaultRight As Double = -2.5 / 100.0
   Private Const defPave1Depth As Double = 0.06
   Private Const defPave1Slope As Double = 999999999.9
   Private Const defPave2Depth As Double = 0.09
@@ -662,7 +662,7 @@ jEnd:
       If laneSuperelevTypeLeft = 1 Then
         Try
           oAlignment = trans.GetObject(alignId, OpenMode.ForRead, False)
-          superElevLeft = oAlignment.GetCrossSlopeAtStation(baseline.Station, SuperelevationCrossSegmentType.LeftOutLaneCrossSlope, False)
+          superElevLeft = oAlignment.GetCrossSlopeAtStation(baseline.Station, SuperelevationCrossSegmentType.LeftOutLaneCrossSlope, True)
         Catch
         End Try
       ElseIf laneSuperelevTypeLeft = 2 Then
@@ -1298,9 +1298,9 @@ jEndProfRight:
         shapes.Add(extLinks, CodesSpecific.Codes.Pave1.Code)
       Else
         points.Add(shPaveTopR(0), shPaveTopR(1), "")
-        points.Add(shPaveTopR(0), shPaveTopR(1), "")
+        points.Add(shPave1BotR(0), shPave1BotR(1), "")
         points.Add(shPaveTopR(0), shPaveTopR(1), "EShR_Pave")
-        points.Add(shPaveTopR(0), shPaveTopR(1), "EShR_Pave1")
+        points.Add(shPave1BotExtR(0), shPave1BotExtR(1), "EShR_Pave1")
       End If
 
       'Pave2 on shoulder
@@ -1706,7 +1706,10 @@ jEndProfRight:
           Else
             cutBaseTop(0) = ecl(0) - baseExtension
             cutBaseTop(1) = ecl(1) + cutSlopeToDitch * baseExtension
-            If Not CalculateIntersection(cutBaseTop(0), cutBaseTop(1), baseSlope, ebase(0), ebase(1), -superElevLeft, cutBaseBot(0), cutBaseBot(1)) Then Exit Sub
+            If Not CalculateIntersection(cutBaseTop(0), cutBaseTop(1), baseSlope, ebase(0), ebase(1), -superElevLeft, cutBaseBot(0), cutBaseBot(1)) Then
+              Utilities.RecordError(corridorState, CorridorError.ValueInvalid, "Cut Base Finish Slope is Parallel to Base Slope", "EastWestMtwy")
+              Exit Sub
+            End If
             cutBaseRef(0) = cutBaseBot(0) : cutBaseRef(1) = cutBaseBot(1)
             cbStart = points.Add(ecl(0), ecl(1), "")
             cbTop = points.Add(cutBaseTop(0), cutBaseTop(1), "ECL_BaseTop")
