@@ -128,6 +128,7 @@ Public Class LinkAngleDist
     Dim alignmentId As ObjectId
     Dim oriPoint As New PointInMem With {.Offset = 0.0, .Elevation = 0.0}
     Dim cseOffset As Double, cseElevation As Double
+    Dim linkAngle As Double = Atan(slopeRef)
     Dim corridorStateParam As IParam
 
     ' In Layout mode there is no alignment, so the origin stays at offset 0, elevation 0 and the
@@ -135,14 +136,14 @@ Public Class LinkAngleDist
     If corridorState.Mode <> CorridorMode.Layout Then
       Utilities.GetAlignmentAndOrigin(corridorState, alignmentId, oriPoint)
 
-      ' Any failure in this block is swallowed, and slopeRef keeps the SlopeRef input.
+      ' Any failure in this block is swallowed, and linkAngle keeps the SlopeRef direction.
       Try
         paramPoint = Utilities.GetMarkedPoint(markedPointName, corridorState)
         Dim alignment As Alignment = HostApplicationServices.WorkingDatabase.TransactionManager() _
           .GetObject(alignmentId, OpenMode.ForRead)
         alignment.StationOffset(paramPoint.Station, paramPoint.Offset, cseOffset, cseElevation)
         Dim elev As Double = paramPoint.Elevation
-        slopeRef = System.Math.Atan2(elev - oriPoint.Elevation, cseElevation - oriPoint.Offset)
+        linkAngle = System.Math.Atan2(elev - oriPoint.Elevation, cseElevation - oriPoint.Offset)
       Catch
       End Try
     End If
@@ -152,7 +153,7 @@ Public Class LinkAngleDist
     pt(2) = 0.0
     ' With the defaults, Atan(-1) + π/2 = π/4, so a link of length 1 ends about 0.707 out and
     ' 0.707 up from the start.
-    newPoint = Utility.PolarPoint(pt, Atan(slopeRef) + angleFromSeg, lengthLink)
+    newPoint = Utility.PolarPoint(pt, linkAngle + angleFromSeg, lengthLink)
     newPoints(0) = points.Add(0.0, 0.0, "")
     newPoints(1) = points.Add(newPoint(0), newPoint(1), codePoint)
 
