@@ -12,8 +12,8 @@ Imports Autodesk.Civil.Land.DatabaseServices
 
 
 ''' <summary>
-''' Draws one link of length LengthLink from the origin (0, 0). Its slope is taken from the line to
-''' a marked point, or from SlopeRef in layout mode. The end point carries CodePoint and the link
+''' Draws one link of length LengthLink from the origin (0, 0). It runs along the line toward
+''' a marked point, or at SlopeRef in layout mode. The end point carries CodePoint and the link
 ''' carries each of SurfaceCodes.
 ''' </summary>
 Public Class Link2PtsDist
@@ -145,7 +145,7 @@ Public Class Link2PtsDist
     End Try
 
     'others variable
-    Dim SlopeLink As Double
+    Dim LinkAngle As Double
     Dim PointCoord0() As Double
     Dim PointCoord1() As Double
     'array of points and links created
@@ -163,9 +163,9 @@ Public Class Link2PtsDist
     'for IP3.0
     Dim ValueParam As IParam
 
-    ' SlopeRef stays in use in layout mode, and also when the marked point lookup or the alignment
-    ' read throws.
-    SlopeLink = SlopeRef
+    ' The direction of SlopeRef stays in use in layout mode, and also when the marked point lookup
+    ' or the alignment read throws; it points right.
+    LinkAngle = Math.Atan(SlopeRef)
     '*** Memory allocation
     ReDim PointCoord0(2)
     CreatedLink = Nothing
@@ -197,8 +197,8 @@ Public Class Link2PtsDist
         Align = DirectCast(transMan.GetObject(AlignID, OpenMode.ForRead), Alignment)
         Align.StationOffset(MarkedPoint.Station, MarkedPoint.Offset, StationAlignment, OffsetAlignment)
         Elevation = MarkedPoint.Elevation
-        'Calculation of segment slope
-        SlopeLink = Math.Tan(Math.Atan2(Elevation - PointOrigin.Elevation, OffsetAlignment - PointOrigin.Offset))
+        ' The direction toward the marked point, on either side.
+        LinkAngle = Math.Atan2(Elevation - PointOrigin.Elevation, OffsetAlignment - PointOrigin.Offset)
       Catch
       End Try
     End If
@@ -207,7 +207,7 @@ Public Class Link2PtsDist
     PointCoord0(2) = 0.0#
 
     'Use Link Maths.
-    PointCoord1 = Autodesk.Civil.Utility.PolarPoint(PointCoord0, Math.Atan(SlopeLink), LengthLink)
+    PointCoord1 = Autodesk.Civil.Utility.PolarPoint(PointCoord0, LinkAngle, LengthLink)
 
     'Creation of points
     PointsList(0) = ptColl.Add(0.0#, 0.0#, "")

@@ -585,6 +585,7 @@ Public Class Link2PtsDist
         Dim Points As PointCollection = corridorState.Points
         Dim Links As LinkCollection = corridorState.Links
         SlopeAngle = l_SlopeRef
+        Dim LinkAngle As Double = Math.Atan(l_SlopeRef)
         Dim PointRef As ParamPoint
 
 
@@ -616,8 +617,9 @@ Public Class Link2PtsDist
                 Dim Elev As Double
                 CorridorAlignment.StationOffset(PointRef.Station, PointRef.Offset, Station, offset)
                 Elev = PointRef.Elevation
-                ' This is the slope from the origin to the marked point, as rise over run.
-                SlopeAngle = Math.Tan(Math.Atan2(Elev - PointInit.Elevation, offset - PointInit.Offset))
+                ' This is the direction from the origin to the marked point; the slope is rise over run.
+                LinkAngle = Math.Atan2(Elev - PointInit.Elevation, offset - PointInit.Offset)
+                SlopeAngle = Math.Tan(LinkAngle)
 
             Catch
             End Try
@@ -627,10 +629,9 @@ Public Class Link2PtsDist
         Dx(2) = 0.0#
 
 
-        ' Atan returns an angle between -90 and 90 degrees, so only the slope survives the round
-        ' trip. A point at offset -3, elevation -3 and one at offset 3, elevation 3 both give
-        ' slope 1 and 45 degrees.
-        NewPt = Utility.PolarPoint(Dx, Math.Atan(SlopeAngle), l_LengthLink)
+        ' When SlopeRef is used, Atan returns an angle between -90 and 90 degrees, so the link
+        ' points right. When the marked point is read, the angle points toward it, on either side.
+        NewPt = Utility.PolarPoint(Dx, LinkAngle, l_LengthLink)
         l_pt(0) = Points.Add(0.0#, 0.0#, "")
         l_pt(1) = Points.Add(NewPt(0), NewPt(1), l_CodePoint)
 

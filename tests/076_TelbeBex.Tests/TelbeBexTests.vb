@@ -103,7 +103,7 @@ Public Class TelbeBexTests
     Assert.Contains("Point 1 0.707,101.207" & vbLf & "  Link 0 0-1 Top,Datum", Station0("TelbeBex.Link2PtsDist"))
     Dim text As String = Station0("MarkPoint;PointName=top", "TelbeBex.LinkAngleDist;SlopeRef=0;AngleFromSeg=0;LengthLink=2",
                                   "TelbeBex.Link2PtsDist;MarkedPointName=top;LengthLink=3;CodePoint=Toe")
-    Assert.Contains("Point 3 5.000,100.500 Toe", text)
+    Assert.Contains("Point 3 -1.000,100.500 Toe", text)
   End Sub
 
   <Fact>
