@@ -309,11 +309,11 @@ Friend Class CheckAxePl_DataExtractor
         If oAlignEntity.Type = Autodesk.AECC.Interop.Land.AeccAlignmentEntityType.aeccTangent Then
             oTangent = oAlignEntity
 
-            ' An entity is dropped only when neither its start nor its end lies within the range,
-            ' bounds included. With a range of 100 to 200, a tangent from 150 to 250 is kept and
+            ' An entity is dropped only when it lies wholly outside the range, bounds included.
+            ' With a range of 100 to 200, a tangent from 150 to 250 is kept and
             ' one from 210 to 300 is dropped.
-            If (oTangent.StartingStation < dStationStart Or oTangent.StartingStation > dStationEnd) And
-               (oTangent.EndingStation < dStationStart Or oTangent.EndingStation > dStationEnd) Then
+            If oTangent.EndingStation < dStationStart Or
+               oTangent.StartingStation > dStationEnd Then
                 Return False
             End If
 
@@ -334,8 +334,8 @@ Friend Class CheckAxePl_DataExtractor
 
         If oAlignEntity.Type = Autodesk.AECC.Interop.Land.AeccAlignmentEntityType.aeccArc Then
             oArc = oAlignEntity
-            If (oArc.StartingStation < dStationStart Or oArc.StartingStation > dStationEnd) And
-               (oArc.EndingStation < dStationStart Or oArc.EndingStation > dStationEnd) Then
+            If oArc.EndingStation < dStationStart Or
+               oArc.StartingStation > dStationEnd Then
                 Return False
             End If
 
@@ -355,8 +355,8 @@ Friend Class CheckAxePl_DataExtractor
 
         If oAlignEntity.Type = Autodesk.AECC.Interop.Land.AeccAlignmentEntityType.aeccSpiral Then
             oSpiral = oAlignEntity
-            If (oSpiral.StartingStation < dStationStart Or oSpiral.StartingStation > dStationEnd) And
-               (oSpiral.EndingStation < dStationStart Or oSpiral.EndingStation > dStationEnd) Then
+            If oSpiral.EndingStation < dStationStart Or
+               oSpiral.StartingStation > dStationEnd Then
                 Return False
             End If
 
