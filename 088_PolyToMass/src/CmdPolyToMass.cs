@@ -67,6 +67,8 @@ namespace PolyToMass
 
                 // Get mass element style to use:
                 ObjectId idStyle = SelectMassElemStyle(ed, db);
+                if (idStyle.IsNull)
+                    return;
 
                 // Select polylines to extrude into Massee Elements:
                 PromptSelectionResult sset = SelectPolylines(ed, db);

@@ -36,9 +36,15 @@ Public Class CmdPolyToMass
 
             ' Select a single surface
             Dim surf As AecLand.Land.AeccSurface = SelectSingleSurface(ed, acCurDb, cvDoc)
+            If surf Is Nothing Then
+                Exit Sub
+            End If
 
             ' Allow users to select a Mass Element style
             Dim styleId As ObjectId = SelectMassElemStyle(ed, acCurDb)
+            If styleId.IsNull Then
+                Exit Sub
+            End If
 
 
             ' Ask user to select polylines
@@ -167,6 +173,7 @@ Public Class CmdPolyToMass
         Dim hauteur As Double
         If Not (GetElevSurf(poly, surf, surfZmin, ed)) Then
             MsgBox("Erreur de projection sur la MNT! Masse élémentaire non crée")
+            massElem.Dispose()
             massElem = Nothing
             Return Nothing
         End If
@@ -177,6 +184,7 @@ Public Class CmdPolyToMass
         ' terrain point creates nothing.
         If hauteur <= 0 Then
             MsgBox("Polyligne sous le MNT! Masse élémentaire non crée")
+            massElem.Dispose()
             massElem = Nothing
             Return Nothing
         End If

@@ -77,4 +77,11 @@ public class PolyToMassTests
         Assert.Equal(0, Run(Sample.Replace("P2M\n100\n\n101", "P2M\n\nStandard\n101")));
         Assert.Empty(MassElements());
     }
+
+    [Fact]
+    public void AStyleNameNotInTheDrawingEndsTheCommand()
+    {
+        Assert.Equal(1, Run(Sample.Replace("P2M\n100\n\n101", "P2M\n100\nNoSuchStyle\n101")));
+        Assert.Empty(MassElements());
+    }
 }
