@@ -62,8 +62,8 @@ Friend Class CtrlSLGroupListView
                         lvi.SubItems.Add(ReportUtilities.GetStationString(alignment, alignment.StartingStation, Nothing))
                         lvi.SubItems.Add(ReportUtilities.GetStationString(alignment, alignment.EndingStation, Nothing))
                         lvi.SubItems.Add(alignment.SampleLineGroups.Item(i).Name)
-                        lvi.SubItems.Add(Corridor.Name)
                         lvi.SubItems.Add(Profil.Name)
+                        lvi.SubItems.Add(Corridor.Name)
                         ' Several rows can point to one alignment; getAssociateAlignment reads it
                         ' back from here.
                         lvi.Tag = alignment
