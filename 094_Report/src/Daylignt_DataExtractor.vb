@@ -97,9 +97,9 @@ Friend Class Daylignt_DataExtractor
         ' The shared list holds only the rows of the latest call.
         g_oSampleLineDataArr.Clear()
 
-        ' This runs before the error handler, so the alignment needs an existing-ground profile
-        ' here.
-        oTin = CType(oProfileTN.Surface, AECCLandLib.AeccTinSurface)
+        ' This runs before the error handler, so the surface is read only when the alignment has
+        ' an existing-ground profile.
+        If oProfileTN IsNot Nothing Then oTin = CType(oProfileTN.Surface, AECCLandLib.AeccTinSurface)
 
 
         For Each oSampleLine In oSampleLineGroup.SampleLines          'boucle sur les sections comprises entre stationStart et stationEnd
@@ -118,8 +118,10 @@ Friend Class Daylignt_DataExtractor
                 oDataRow(nNameIndex) = oSampleLine.Name          'Nom
                 dStation = oSampleLine.Station
                 If bRes Then
+                    oStaEmpriseG = 0
+                    oStaEmpriseD = 0
                     For Each oBaseline In oCorridor.Baselines
-                        If oSampleLine.Station >= oBaseline.StartStation And oSampleLine.Station <= oBaseline.EndStation Then
+                        If oBaseline.Alignment.Name = oSampleLineGroup.Parent.Name And oSampleLine.Station >= oBaseline.StartStation And oSampleLine.Station <= oBaseline.EndStation Then
                             ' The code string must match the assembly's point code exactly,
                             ' including the accent.
                             For Each oPointEnEnTerre In oBaseline.Item(oSampleLine.Station).GetPointsByCode("Entrée en terre")
