@@ -144,9 +144,11 @@ Public Class Dlg_Daylight
             'then convert it to other formats if necessary
             ReportConverter.GenerateReportFileFromHTML(sTempFileName, ctlSaveReport.SavePath, ctlSaveReport.ReportFileType)
         Catch ex As Exception
-            ' On failure the progress bar is not ended and no file is opened. Debug.Assert reports
+            ' On failure the progress bar is ended, the error is shown and no file is opened. Debug.Assert reports
             ' only in debug builds.
             Debug.Assert(False, ex.Message)
+            ctlProgressBar.ProgressEnd()
+            ReportUtilities.QUADATORMsgBox(ex.Message, Nothing, MsgBoxStyle.OkOnly)
             Return
         End Try
         ctlProgressBar.ProgressEnd()
@@ -186,6 +188,7 @@ Public Class Dlg_Daylight
                 For i As Integer = 0 To oAlign.SampleLineGroups.Count - 1
                     oSampleLineGroup = oAlign.SampleLineGroups.Item(i)
 
+                    ' The rows come from CtrlSLGroupListView, which puts the group's name in column 5.
                     Dim strSLGName As String = oLi.SubItems(nAlignNameIndex).Text
                     If Not (oSampleLineGroup Is Nothing) And strSLGName = oSampleLineGroup.Name Then
                         ' The station text was formatted with equations, so it is converted back
@@ -319,8 +322,8 @@ Public Class Dlg_Daylight
                         oLi.SubItems.Add(oAlignment.GetStationStringWithEquations(oAlignment.StartingStation))
                         oLi.SubItems.Add(oAlignment.GetStationStringWithEquations(oAlignment.EndingStation))
                         oLi.SubItems.Add(oAlignment.Name)
-                        oLi.SubItems.Add(oCorridor.Name)
                         oLi.SubItems.Add(oProfilePR.Name)
+                        oLi.SubItems.Add(oCorridor.Name)
                         oLi.Checked = True
                         Me.ListView.Items.Add(oLi)
 
@@ -350,8 +353,8 @@ Public Class Dlg_Daylight
                         oLi.SubItems.Add(oAlignment.GetStationStringWithEquations(oAlignment.StartingStation))
                         oLi.SubItems.Add(oAlignment.GetStationStringWithEquations(oAlignment.EndingStation))
                         oLi.SubItems.Add(oAlignment.Name)
-                        oLi.SubItems.Add(oCorridor.Name)
                         oLi.SubItems.Add(oProfilePR.Name)
+                        oLi.SubItems.Add(oCorridor.Name)
                         oLi.Checked = True
                         Me.ListView.Items.Add(oLi)
 
