@@ -51,6 +51,7 @@ Public Class Dlg_Daylight
         Else
             oDialog.Close()
         End If
+        oDialog.Dispose()
         oDialog = Nothing 'should release this object
     End Sub
 

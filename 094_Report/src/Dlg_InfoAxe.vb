@@ -43,6 +43,7 @@ Public Class Dlg_InfoAxe
 
         dlg.ShowDialog()
 
+        dlg.Dispose()
         dlg = Nothing
 
     End Sub
@@ -67,6 +68,8 @@ Public Class Dlg_InfoAxe
             ReportConverter.GenerateReportFileFromHTML(sTempHtmlFilePath, ctlSaveReport.SavePath, ctlSaveReport.ReportFileType)
         Catch ex As System.Exception
             Debug.Assert(False, ex.Message)
+            ctlProgressBar.ProgressEnd()
+            ReportUtilities.QUADATORMsgBox(ex.Message, Nothing, MsgBoxStyle.OkOnly)
             Return
         End Try
 

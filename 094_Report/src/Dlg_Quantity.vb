@@ -65,6 +65,7 @@ Public Class Dlg_Quantity
                 l_dlg_quantity.Close()
             End If
 
+            l_dlg_quantity.Dispose()
             l_dlg_quantity = Nothing
         End If
 

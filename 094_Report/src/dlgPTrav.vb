@@ -32,6 +32,7 @@ Public Class dlgPTrav
             dialog.Close()
         End If
 
+        dialog.Dispose()
         dialog = Nothing
 
     End Sub
