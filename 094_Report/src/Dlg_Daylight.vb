@@ -203,6 +203,7 @@ Public Class Dlg_Daylight
 
                         Catch ex As Exception
                             Debug.Assert(False, ex.Message)
+                            Throw
                         End Try
                     End If
                 Next

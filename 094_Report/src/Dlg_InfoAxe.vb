@@ -130,8 +130,8 @@ Public Class Dlg_InfoAxe
             dRawStationStart = ctlAlignmentListView.StartRawStation(oChkItem)
             dRawStationEnd = ctlAlignmentListView.EndRawStation(oChkItem)
 
-            ' Each alignment has its own Try, so one failure does not stop the others. Its section
-            ' may stay half written in the file.
+            ' A failure on one alignment is passed on to the caller, so an incomplete report is
+            ' never presented.
             Try
                 oAlignment = CType(oChkItem.Tag, AeccAlignment)
                 Me.AppendReport(oAlignment, dRawStationStart, dRawStationEnd, oHtmlWriter)
@@ -139,6 +139,7 @@ Public Class Dlg_InfoAxe
 
             Catch ex As System.Exception
                 Debug.Assert(False, ex.Message)
+                Throw
             End Try
         Next
 

@@ -24,6 +24,7 @@ Public Class Dlg_InfoProfil
             ' The form is released without ever being shown.
             dlg.Close()
         End If
+        dlg.Dispose()
         dlg = Nothing
     End Sub
 
@@ -76,8 +77,10 @@ Public Class Dlg_InfoProfil
 
             ReportConverter.GenerateReportFileFromHTML(lContainer, ctlSaveReport.SavePath, ctlSaveReport.ReportFileType)
         Catch ex As Exception
-            ' On failure the method leaves before ProgressEnd and never opens the output file.
+            ' On failure the method ends the progress bar, shows the error and never opens the output file.
             Debug.Assert(False, ex.Message)
+            ctlProgressBar.ProgressEnd()
+            ReportUtilities.QUADATORMsgBox(ex.Message, Nothing, MsgBoxStyle.OkOnly)
             Exit Sub
         End Try
 
@@ -117,8 +120,8 @@ Public Class Dlg_InfoProfil
             Dim StartStation As Double = ctlProfileListView.StartRawStation(oItem)
             Dim EndStation As Double = ctlProfileListView.EndRawStation(oItem)
 
-            ' A failure on one profile is caught here, so the other profiles are still written,
-            ' but that profile's progress step is skipped.
+            ' A failure on one profile is passed on to the caller, so an incomplete report is
+            ' never presented.
             Try
                 ' Stations are read per item from the list view, so each profile can have its own
                 ' range.
@@ -126,6 +129,7 @@ Public Class Dlg_InfoProfil
                 ctlProgressBar.PerformStep()
             Catch ex As Exception
                 Debug.Assert(False, ex.Message)
+                Throw
             End Try
         Next
 

@@ -160,11 +160,10 @@ Public Class Dlg_TabulPR
                         stationStart = ReportUtilities.GetRawStation(item.SubItems.Item(3).Text, oSLG.Parent.StationIndexIncrement, Nothing)
                         stationEnd = ReportUtilities.GetRawStation(item.SubItems.Item(4).Text, oSLG.Parent.StationIndexIncrement, Nothing)
                         Try
-                            ' A failure in one group is swallowed so the remaining groups are
-                            ' still written. PerformStep follows AppendReport, so the bar advances
-                            ' only for groups that were written.
+                            ' A failure in one group is passed on to the caller, so an incomplete
+                            ' report is never presented.
                             AppendReport(oSLG, stationStart, stationEnd, writer) : ctlProgressBar.PerformStep()
-                        Catch ex As Exception : Debug.Assert(False, ex.Message)
+                        Catch ex As Exception : Debug.Assert(False, ex.Message) : Throw
                         End Try
                     End If
                 Next

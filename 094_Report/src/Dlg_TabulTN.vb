@@ -155,13 +155,14 @@ Public Class Dlg_TabulTN
 						StationDebut = ReportUtilities.GetRawStation(oItem.SubItems(nStationStartIndex).Text, oSLG.Parent.StationIndexIncrement, Nothing)
 						'station de fin
 						StationFin = ReportUtilities.GetRawStation(oItem.SubItems(nStationEndIndex).Text, oSLG.Parent.StationIndexIncrement, Nothing)
-						' A failure in one group only trips a debug assert, and the remaining
-						' groups are still written.
+						' A failure in one group is passed on to the caller, so an incomplete
+						' report is never presented.
 						Try
 							AppendReport(oSLG, StationDebut, StationFin, oHtmlWriter)
 							ctlProgressBar.PerformStep()
 						Catch ex As System.Exception
 							System.Diagnostics.Debug.Assert(False, ex.Message)
+							Throw
 						End Try
 					End If
 				Next i
