@@ -251,6 +251,36 @@ Public Class Dlg_Quantity
 
     End Sub
 
+    Private Sub cbxAlignment_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cbxAlignment.SelectedIndexChanged
+        ' During Load the prefixes are not set yet; Load fills the code column itself.
+        If m_sArrCodePrefix(0) Is Nothing OrElse cbxAlignment.SelectedIndex < 0 Then Exit Sub
+
+        FillCodeColumn(m_Corridors(cbxCorridor.Text).mBaselines(cbxAlignment.Text))
+    End Sub
+
+    Private Sub FillCodeColumn(ByVal oBaseline As CAlignment)
+        Dim oCodeColumn As DataGridViewComboBoxColumn = DataGridView.Columns(m_iDgvColumnCode)
+
+        oCodeColumn.Items.Clear()
+        For Each sCode As KeyValuePair(Of String, Integer) In oBaseline.mCodeShapeAssembly
+            oCodeColumn.Items.Add(m_sArrCodePrefix(2) & sCode.Key)
+        Next
+        For Each sCode As KeyValuePair(Of String, Integer) In oBaseline.mCodeLinkAssembly
+            oCodeColumn.Items.Add(m_sArrCodePrefix(1) & sCode.Key)
+        Next
+        For Each sCode As KeyValuePair(Of String, Integer) In oBaseline.mCodePointAssembly
+            oCodeColumn.Items.Add(m_sArrCodePrefix(0) & sCode.Key)
+        Next
+
+        ' Codes that are not in the selected alignment are left out of the code cell.
+        For Each l_Row As System.Windows.Forms.DataGridViewRow In DataGridView.Rows
+            If l_Row.Cells(m_iDgvColumnCode).Value IsNot Nothing AndAlso _
+               Not oCodeColumn.Items.Contains(l_Row.Cells(m_iDgvColumnCode).Value) Then
+                l_Row.Cells(m_iDgvColumnCode).Value = Nothing
+            End If
+        Next
+    End Sub
+
     Private Sub Dlg_Quantity_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim oAlignmentInfo As CAlignment
         Dim oAeccAlignment As AeccAlignment
@@ -261,6 +291,13 @@ Public Class Dlg_Quantity
         Next
         If m_Corridors.Count > 0 Then
             cbxCorridor.SelectedIndex = 0
+            ' The first corridor that has a baseline is selected.
+            For Each sCorridor As String In m_Corridors.Keys
+                If m_Corridors(sCorridor).mBaselines.Count > 0 Then
+                    cbxCorridor.SelectedItem = sCorridor
+                    Exit For
+                End If
+            Next
         End If
 
         For Each sSurface As String In m_Surfaces.Keys
@@ -392,6 +429,9 @@ Public Class Dlg_Quantity
 
         Valide_Input = True
 
+        ' A corridor without baselines leaves the alignment list empty.
+        If cbxAlignment.SelectedIndex < 0 Then Return False
+
         If m_Corridors.Item(cbxCorridor.Text).mBaselines.Item(cbxAlignment.Text).mSampleLine.Count = 0 Then
             MsgBox("L'axe en plan : " & cbxAlignment.Text & " ne possède pas de tabulation" & _
                    " => quantitatif impossible", MsgBoxStyle.OkOnly, "ERREUR")
@@ -429,12 +469,21 @@ Public Class Dlg_Quantity
             End If
 
             ' CDbl of an empty (Nothing) cell gives 0.
-            oMat.m_dPriceU = CDbl(l_Row.Cells(m_iDgvColumnPrice).Value)
+            Try
+                oMat.m_dPriceU = CDbl(l_Row.Cells(m_iDgvColumnPrice).Value)
+            Catch err As InvalidCastException
+                MsgBox("Prix unitaire invalide : " & CStr(l_Row.Cells(m_iDgvColumnPrice).Value), _
+                       MsgBoxStyle.OkOnly, "ERREUR")
+                Return False
+            End Try
 
             ' Rows with no name or no code are dropped; this includes the placeholder row.
             If oMat.m_sName Is Nothing Or oMat.m_sName Is System.DBNull.Value Or _
                oMat.m_sCode Is Nothing Or oMat.m_sCode Is System.DBNull.Value Then
                 oMat = Nothing
+            ElseIf Array.FindIndex(m_oTabMaterial, 0, iMatCount, Function(m) m.m_sName = oMat.m_sName) >= 0 Then
+                MsgBox("Matériau en double : " & oMat.m_sName, MsgBoxStyle.OkOnly, "ERREUR")
+                Return False
             Else
                 m_oTabMaterial(iMatCount) = oMat
                 iMatCount = iMatCount + 1
@@ -457,6 +506,7 @@ Public Class Dlg_Quantity
         ctlProgressBar.ProgressBegin(m_Corridors(cbxCorridor.Text).mBaselines(cbxAlignment.Text).mSampleLine.Count)
 
         'Calcul du Report
+        m_oReport = New CReportQuantity
         Calcul_Quantity()
 
         'write quantity report
@@ -470,9 +520,11 @@ Public Class Dlg_Quantity
                                                         ctlSaveReport.ReportFileType)
 
         Catch err As Exception
-            ' Debug.Assert shows nothing in a release build. The dialog and progress bar stay as
-            ' they were.
+            ' Debug.Assert shows nothing in a release build. The error is shown to the user and
+            ' the progress bar is ended.
             System.Diagnostics.Debug.Assert(False, err.Message)
+            ReportUtilities.QUADATORMsgBox(err.Message, "ERREUR", MsgBoxStyle.Critical)
+            ctlProgressBar.ProgressEnd()
             Exit Sub
         End Try
 
@@ -533,7 +585,7 @@ Public Class Dlg_Quantity
         oBaselineInfo = m_Corridors.Item(cbxCorridor.Text).mBaselines.Item(cbxAlignment.Text)
         oBaseline = oBaselineInfo.mObject.Alignment
 
-        ' Totals are keyed by material name, so two grid rows with the same name make Add throw.
+        ' Totals are keyed by material name, so Valide_Input refuses two grid rows with one name.
         ' The same applies to each per-section table below.
         For i As Integer = 0 To m_oTabMaterial.Length - 1
             oReportMat = New CQtyMaterial
@@ -622,10 +674,14 @@ Public Class Dlg_Quantity
             Next
             oReportLine.m_sName = oSampleLine.Name
             oReportLine.m_dStation = oSampleLine.Station
-            ' dLengthPrev starts at 0, so the first computed sample line gets its full station as
-            ' its previous length. A sample line skipped above for lack of Z is never recorded.
+            ' The first computed sample line has no previous length. A sample line skipped above
+            ' for lack of Z is never recorded.
             ' The next one then measures from the last station that was computed.
-            oReportLine.m_dLengthPrev = oSampleLine.Station - dLengthPrev
+            If m_oReport.mTabQuantity.Count = 0 Then
+                oReportLine.m_dLengthPrev = 0
+            Else
+                oReportLine.m_dLengthPrev = oSampleLine.Station - dLengthPrev
+            End If
             dLengthPrev = oSampleLine.Station
 
             For Each oKeyValueReportInfo As KeyValuePair(Of String, CQtyMaterial) In oReportLine.m_TabMaterial

@@ -17,8 +17,8 @@ Public Class ReportTests
 
     ''' <summary>Runs a report's start on the drawing of road.txt (after the commands in before);
     ''' when its dialog (formName) shows, act works it as a user would and closes it. Message boxes
-    ''' are noted and closed.</summary>
-    Friend Shared Sub WithDialog(ByVal method As String, ByVal formName As String, ByVal act As Action(Of Form), Optional ByVal before As String = "")
+    ''' are noted and closed. edit, if given, changes road.txt's text first.</summary>
+    Friend Shared Sub WithDialog(ByVal method As String, ByVal formName As String, ByVal act As Action(Of Form), Optional ByVal before As String = "", Optional ByVal edit As Func(Of String, String) = Nothing)
         Messages.Clear()
         Dim done As Boolean = False
         Dim handler As EventHandler =
@@ -34,7 +34,8 @@ Public Class ReportTests
             End Sub
         AddHandler Application.Idle, handler
         Try
-            Dim input As String = before & File.ReadAllText(Path.Combine(Samples, "road.txt")) & "NETRUN" & vbLf & method & vbLf
+            Dim road As String = File.ReadAllText(Path.Combine(Samples, "road.txt"))
+            Dim input As String = before & If(edit Is Nothing, road, edit(road)) & "NETRUN" & vbLf & method & vbLf
             Host.Run({Plugin}, New StringReader(input), New StringWriter())
         Finally
             RemoveHandler Application.Idle, handler
@@ -48,7 +49,7 @@ Public Class ReportTests
 
     ''' <summary>Runs a report whose dialog saves to a file: fill prepares the dialog, then the
     ''' file is set, Create and Quit are pressed. Returns the file's text.</summary>
-    Friend Shared Function RunReport(ByVal method As String, ByVal formName As String, Optional ByVal fill As Action(Of Form) = Nothing, Optional ByVal before As String = "") As String
+    Friend Shared Function RunReport(ByVal method As String, ByVal formName As String, Optional ByVal fill As Action(Of Form) = Nothing, Optional ByVal before As String = "", Optional ByVal edit As Func(Of String, String) = Nothing) As String
         Dim target As String = Path.Combine(Path.GetTempPath(), "civil-report.html")
         File.Delete(target)
         WithDialog(method, formName,
@@ -57,7 +58,7 @@ Public Class ReportTests
                 dialog.Controls.Find("tbxReportName", True)(0).Text = target
                 Click(dialog, "butCreate")
                 Click(dialog, "butQuit")
-            End Sub, before)
+            End Sub, before, edit)
         Return File.ReadAllText(target)
     End Function
 
@@ -144,6 +145,10 @@ Public Class ReportTests
         Dim html As String = RunReport("Report.Dlg_Quantity.Quantity_RunReport", "Dlg_Quantity", before:="SETVAR" & vbLf & "ROAMABLEROOTPREFIX" & vbLf & folder & vbLf)
         Assert.Contains("<td align=""left"">Bordure</td><td align=""right"">ml</td><td align=""right"">---</td><td align=""right"">300.000</td><td align=""right"">10.00</td><td align=""right"">3000.00</td>", html)
         Assert.Contains("<td align=""left"">Bordure</td><td align=""right"">ml</td><td align=""right"">2.000</td><td align=""right"">150.000</td><td align=""right"">10.00</td><td align=""right"">1500.00</td>", html)
+        ' Without SL-1, SL-2 (0+50) comes first and carries only half the way to SL-3: 50 and 50.
+        html = RunReport("Report.Dlg_Quantity.Quantity_RunReport", "Dlg_Quantity", before:="SETVAR" & vbLf & "ROAMABLEROOTPREFIX" & vbLf & folder & vbLf,
+                         edit:=Function(road) road.Replace("Stations" & vbLf & "0,10,10" & vbLf, "Stations" & vbLf))
+        Assert.Contains("<td align=""left"">Bordure</td><td align=""right"">ml</td><td align=""right"">---</td><td align=""right"">200.000</td><td align=""right"">10.00</td><td align=""right"">2000.00</td>", html)
     End Sub
 
     <Fact>
