@@ -24,6 +24,7 @@ Public Class Dlg_TabulPR
         Else
             dlg.Close()
         End If
+        dlg.Dispose()
         dlg = Nothing
     End Sub
 
@@ -105,13 +106,13 @@ Public Class Dlg_TabulPR
 
         ctlProgressBar.ProgressBegin(1)
         ' The HTML is written to a temporary file first, then converted into the chosen path and
-        ' file type. If any step throws, the handler returns before ProgressEnd and before the
-        ' file is opened.
+        ' file type. If any step throws, the progress bar is ended, the error is shown and the
+        ' handler returns before the file is opened.
         Try
             Dim outputFileName As String = ReportConverter.GetRandomTempHtmlPath
             WriteHtmlReport(outputFileName)
             ReportConverter.GenerateReportFileFromHTML(outputFileName, ctlSaveReport.SavePath, ctlSaveReport.ReportFileType)
-        Catch ex As Exception : Debug.Assert(False, ex.Message) : Exit Sub
+        Catch ex As Exception : Debug.Assert(False, ex.Message) : ctlProgressBar.ProgressEnd() : Call ReportUtilities.QUADATORMsgBox(ex.Message, Nothing, MsgBoxStyle.OkOnly) : Exit Sub
         End Try
 
         ctlProgressBar.ProgressEnd()
