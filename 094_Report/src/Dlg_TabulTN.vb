@@ -37,6 +37,7 @@ Public Class Dlg_TabulTN
 		Else
 			dlg.Close()
 		End If
+		dlg.Dispose()
 		dlg = Nothing
 	End Sub
 
@@ -102,9 +103,11 @@ Public Class Dlg_TabulTN
 			ReportConverter.GenerateReportFileFromHTML(HtmlFile, ctlSaveReport.SavePath, ctlSaveReport.ReportFileType)
 
 		Catch ex As System.Exception
-			' On failure this returns before ProgressEnd and before opening the file. The assert
-			' shows only in debug builds.
+			' On failure this ends the progress, shows the message and returns before opening the
+			' file. The assert shows only in debug builds.
 			System.Diagnostics.Debug.Assert(False, ex.Message)
+			ctlProgressBar.ProgressEnd()
+			ReportUtilities.QUADATORMsgBox(ex.Message, Nothing, MsgBoxStyle.OkOnly)
 			Return
 		End Try
 
@@ -150,6 +153,7 @@ Public Class Dlg_TabulTN
 					Dim StationFin As Double
 
 					'si on a bien trouvé le groupe de tabulations en cours
+					' The rows come from CtrlSLGroupListView, which puts the group's name in column 5.
 					If Not oSLG Is Nothing And oItem.SubItems(nAlignNameIndex).Text = oSLG.Name Then
 						'station de début
 						StationDebut = ReportUtilities.GetRawStation(oItem.SubItems(nStationStartIndex).Text, oSLG.Parent.StationIndexIncrement, Nothing)
