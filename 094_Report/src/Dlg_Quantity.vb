@@ -438,6 +438,11 @@ Public Class Dlg_Quantity
             Return False
         End If
 
+        If Not m_Surfaces.ContainsKey(cbxSurface.Text) Then
+            MsgBox("Aucune surface n'a été sélectionnée, traitement abandonné", MsgBoxStyle.OkOnly, "ERREUR")
+            Return False
+        End If
+
         ' Rows include the new-row placeholder, so a count of 1 means there are no materials.
         If DataGridView.Rows.Count <= 1 Then
             MsgBox("Aucun matériau défini", MsgBoxStyle.OkOnly, "ERREUR")
@@ -1077,7 +1082,7 @@ Public Class Dlg_Quantity
                                             New Object() {})
         arrData(5) = String.Format(My.Resources.LocalizedStrings.Quantity_Html_Material_PriceTot, _
                                             New Object() {})
-        WriteOneTableRow(arrData, oHtmlWriter, False)
+        WriteOneTableRow(arrData, oHtmlWriter, True)
 
         For Each oKeyValueReportInfo As KeyValuePair(Of String, CQtyMaterial) In m_oReport.mTotQtyMat
 
@@ -1148,7 +1153,7 @@ Public Class Dlg_Quantity
                                                     New Object() {})
             arrData(5) = String.Format(My.Resources.LocalizedStrings.Quantity_Html_Material_PriceTot, _
                                                     New Object() {})
-            WriteOneTableRow(arrData, oHtmlWriter, False)
+            WriteOneTableRow(arrData, oHtmlWriter, True)
 
             For Each oKeyValue1 As KeyValuePair(Of String, CQtyMaterial) In oReportLine.m_TabMaterial
 

@@ -30,6 +30,7 @@ Public Class Dlg_Visibility
 			Else
 				dlg.Close()
 			End If
+			dlg.Dispose()
 			dlg = Nothing
 		End If
 	End Sub
@@ -220,6 +221,12 @@ Public Class Dlg_Visibility
 
 	Private Function Valide_Input() As Boolean
 		Dim bResult As Boolean = True
+
+		If Not m_Surfaces.ContainsKey(cbxSurface.Text) Then
+			MsgBox("Aucune surface n'a été sélectionnée, traitement abandonné", vbOKOnly, "Erreur")
+			bResult = False
+			Return bResult
+		End If
 
 		If chkBordSel.Checked Then
 			' When edges come from picked lines, both feature lines are required.
@@ -615,7 +622,7 @@ Public Class Dlg_Visibility
                                 DeltaR = DistanceObs
                             End If
                         Else
-                            If distances1 <= Alignment.EndingStation Then
+                            If obsstation <= Alignment.EndingStation Then
                                 ' Forward example: sight lost at 250 and clear again at 290 gives
                                 ' 40. Backward example: lost at 250 and clear at 210 also gives
                                 ' 40.
@@ -697,9 +704,11 @@ Public Class Dlg_Visibility
 			Write_Report(tempFilePath)
 			ReportConverter.GenerateReportFileFromHTML(tempFilePath, Me.ctlSaveReport.SavePath, Me.ctlSaveReport.ReportFileType)
 		Catch ex As Exception
-			' On failure the dialog stays open and the progress bar is not ended. Debug.Assert has
-			' no effect in release builds.
+			' On failure the dialog stays open, the error is shown and the progress bar is ended.
+			' Debug.Assert has no effect in release builds.
 			Debug.Assert(False, ex.Message)
+			Me.ctlProgressBar.ProgressEnd()
+			ReportUtilities.QUADATORMsgBox(ex.Message, , vbOKOnly)
 			Exit Sub
 		End Try
 
@@ -822,7 +831,7 @@ Public Class Dlg_Visibility
         arrDatas(12) = String.Format(My.Resources.LocalizedStrings.Visibility_Html_TestVisibility)
         arrDatas(13) = String.Format(My.Resources.LocalizedStrings.Visibility_Html_DistanceLostVisibility)
 
-        WriteOneTableRow(arrDatas, oReportWrite, False)
+        WriteOneTableRow(arrDatas, oReportWrite, True)
 
         For Each sample As CReportTabulation In m_oReport.mTabulation.Values
 			arrDatas(0) = sample.m_sName
@@ -1076,6 +1085,7 @@ Public Class Dlg_Visibility
 			radPierre.Checked = True
 		Else
 			radParticulier.Checked = True
+			tbxHautVise.Text = oIni.ReadString("Visibility", "HauteurCible", "0.35")
 			tbxHautVise.ReadOnly = False
 		End If
 	End Sub
