@@ -176,10 +176,12 @@ Friend Class TabulPR_DataExtractor
                 If hasCorridor Then
 
                     rowDataArray(nElevationFGIndex) = FormatElevSettings(oProfilePR.ElevationAt(oSampleLine.Station))
+                    dCrossCrownLeft = 0.0 : dCrossCrownRight = 0.0
+                    vOffLeftTmp = 0.0 : vOffRightTmp = 0.0
 
                     For Each oBaseLine In oCorridor.Baselines
 
-                        If oSampleLine.Station >= oBaseLine.StartStation And oSampleLine.Station <= oBaseLine.EndStation Then
+                        If oBaseLine.Alignment.Name = oSampleLineGroup.Parent.Name And oSampleLine.Station >= oBaseLine.StartStation And oSampleLine.Station <= oBaseLine.EndStation Then
 
                             Dim oroadwayPoints3_ As AeccCalculatedPoints
 
@@ -195,7 +197,7 @@ Friend Class TabulPR_DataExtractor
 
                                 ' A point at offset exactly 0 sets neither side. When several
                                 ' points match, the last one found on each side wins, across all
-                                ' baselines.
+                                ' baselines of the sample line's alignment.
                                 If nOff < 0 Then
                                     dCrossCrownLeft = oTmpObj(2)
                                     vOffLeftTmp = nOff
@@ -210,9 +212,8 @@ Friend Class TabulPR_DataExtractor
                     Next
 
                     ' The slope runs from offset 0, elevation 0 to the edge point. These offset
-                    ' and elevation variables are not reset per sample line, so a line with no
-                    ' edge point reuses the previous values. If none was ever found, the offset
-                    ' stays 0 and the result is "vertical".
+                    ' and elevation variables are reset per sample line. If no edge point is
+                    ' found on a side, the offset stays 0 and the result is "vertical".
                     rowDataArray(nCrossCrownLeftIndex) = GetSlopeData(0, vOffLeftTmp, 0, dCrossCrownLeft)
                     rowDataArray(nCrossCrownRightIndex) = GetSlopeData(0, vOffRightTmp, 0, dCrossCrownRight)
                 Else
@@ -254,7 +255,7 @@ Friend Class TabulPR_DataExtractor
             If Math.Abs(dSlope) <= 0.1 Then
                 Return dSlope.ToString("0.0%")
             Else
-                Return "1:" & dSlope.ToString("0.00")
+                Return "1:" & (1.0 / dSlope).ToString("0.00")
             End If
         Else
             Return "vertical"

@@ -110,6 +110,9 @@ Public Class ReportTests
         ' the axis 3.5 away: 2.0% (edge to axis) both sides.
         Dim html As String = RunReport("Report.Dlg_TabulPR.TabulPR_RunReport", "Dlg_TabulPR")
         Assert.Contains("<td align=""right"">SL-2</td><td align=""right"">0+50.000</td><td align=""right"">103.333</td><td align=""right"">106.000</td><td align=""right"">50.000</td><td align=""right"">0.000</td><td align=""right"">2.0%</td><td align=""right"">2.0%</td>", html)
+        ' A right edge 1.75 below the axis 3.5 away falls 1 in 2.
+        html = RunReport("Report.Dlg_TabulPR.TabulPR_RunReport", "Dlg_TabulPR", edit:=Function(road) road.Replace("chaussée,3.5,-0.07", "chaussée,3.5,-1.75"))
+        Assert.Contains("<td align=""right"">2.0%</td><td align=""right"">1:2.00</td>", html)
     End Sub
 
     <Fact>
