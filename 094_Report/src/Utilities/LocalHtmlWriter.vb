@@ -173,11 +173,12 @@ Namespace Utilities
         ''' <summary>Close the writer</summary>
         Public Sub Close()
             If _writer Is Nothing Then Return
-            ' Exceptions from the underlying writer are swallowed, so Close can be followed by
-            ' Dispose.
+            ' Exceptions from the underlying writer are wrapped and rethrown; Close can still be
+            ' followed by Dispose.
             Try
                 _writer.Close()
-            Catch
+            Catch ex As Exception
+                Throw New InvalidOperationException("LocalHtmlWriter.Close failed: " & ex.Message, ex)
             End Try
         End Sub
 
@@ -188,7 +189,8 @@ Namespace Utilities
                 ' This instance disposes the TextWriter it was given, so the caller should not
                 ' keep using it afterwards.
                 _writer.Dispose()
-            Catch
+            Catch ex As Exception
+                Throw New InvalidOperationException("LocalHtmlWriter.Dispose failed: " & ex.Message, ex)
             End Try
         End Sub
 
