@@ -263,8 +263,10 @@ Public Class dlgPTrav
 
         dgvSampleLine.Rows.Clear()
 
-        ' All three lists must have a selection. An empty name here makes the dictionary lookup
-        ' throw KeyNotFoundException.
+        ' All three lists must have a selection. Otherwise the grid is left empty.
+        If cbxCorridor.SelectedIndex < 0 OrElse cbxAlignment.SelectedIndex < 0 OrElse cbxSampleGroup.SelectedIndex < 0 Then
+            Exit Sub
+        End If
         Dim oSG As CSampleLineGroup = m_Corridors.Item(cbxCorridor.Text).mBaselines.Item(cbxAlignment.Text).mSampleLineGroup(cbxSampleGroup.Text)
         Dim iRow As Integer
         For Each oSL As Autodesk.AECC.Interop.Land.AeccSampleLine In oSG.mSampleLine.Values
