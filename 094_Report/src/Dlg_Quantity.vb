@@ -460,7 +460,7 @@ Public Class Dlg_Quantity
         For Each l_Row As System.Windows.Forms.DataGridViewRow In DataGridView.Rows
             oMat = New CQtyMaterial
 
-            oMat.m_sName = CStr(l_Row.Cells(m_iDgvColumnMaterial).Value)
+            oMat.m_sName = Convert.ToString(l_Row.Cells(m_iDgvColumnMaterial).Value)
             oMat.m_sCode = CStr(l_Row.Cells(m_iDgvColumnCode).Value)
             sTypeQty = CStr(l_Row.Cells(m_iDgvColumnTypeQty).Value)
 
@@ -483,8 +483,7 @@ Public Class Dlg_Quantity
             End Try
 
             ' Rows with no name or no code are dropped; this includes the placeholder row.
-            If oMat.m_sName Is Nothing Or oMat.m_sName Is System.DBNull.Value Or _
-               oMat.m_sCode Is Nothing Or oMat.m_sCode Is System.DBNull.Value Then
+            If oMat.m_sName.Trim = "" Or oMat.m_sCode = "" Then
                 oMat = Nothing
             ElseIf Array.FindIndex(m_oTabMaterial, 0, iMatCount, Function(m) m.m_sName = oMat.m_sName) >= 0 Then
                 MsgBox("Matériau en double : " & oMat.m_sName, MsgBoxStyle.OkOnly, "ERREUR")
@@ -1324,9 +1323,8 @@ Public Class Dlg_Quantity
         For Each l_Row As System.Windows.Forms.DataGridViewRow In DataGridView.Rows
 
             If Not l_Row.Cells(m_iDgvColumnMaterial).Value Is Nothing Then
-                ' A string is never DBNull.Value, so every row whose name cell is not Nothing is
-                ' counted, whether blank or not.
-                If Not l_Row.Cells(m_iDgvColumnMaterial).Value.ToString.Trim Is System.DBNull.Value Then
+                ' A row whose name cell is blank is not counted.
+                If l_Row.Cells(m_iDgvColumnMaterial).Value.ToString.Trim <> "" Then
                     iNbMaterial = iNbMaterial + 1
                 End If
             End If
@@ -1342,7 +1340,7 @@ Public Class Dlg_Quantity
         For Each l_Row As System.Windows.Forms.DataGridViewRow In DataGridView.Rows
 
             If Not l_Row.Cells(m_iDgvColumnMaterial).Value Is Nothing Then
-                If Not l_Row.Cells(m_iDgvColumnMaterial).Value.ToString.Trim Is System.DBNull.Value Then
+                If l_Row.Cells(m_iDgvColumnMaterial).Value.ToString.Trim <> "" Then
                     iNbMaterial = iNbMaterial + 1
                     sGroup = String.Format(My.Resources.LocalizedStrings.Quantity_File_Ini_Section_Material, _
                                             iNbMaterial)

@@ -149,7 +149,7 @@ Public Class dlgPTravParam
             ' A name cell that is Nothing, as in the grid's blank new row, keeps the row out of
             ' both the count and the writes.
             If dgLayout.Cells(0).Value IsNot Nothing Then
-                If dgLayout.Cells(0).Value.ToString.Trim IsNot DBNull.Value Then nbLayout = nbLayout + 1
+                If dgLayout.Cells(0).Value.ToString.Trim <> "" Then nbLayout = nbLayout + 1
             End If
         Next
 
@@ -160,7 +160,7 @@ Public Class dlgPTravParam
         ' skipped rows leave no gaps in the file.
         For Each dgLayout As DataGridViewRow In Me.dgvParam.Rows
             If dgLayout.Cells(0).Value IsNot Nothing Then
-                If dgLayout.Cells(0).Value.ToString.Trim IsNot DBNull.Value Then
+                If dgLayout.Cells(0).Value.ToString.Trim <> "" Then
                     nbLayout = nbLayout + 1
                     ' Must use the same format as ReadIniFile so that section i written here is
                     ' found as section i there.
