@@ -15,7 +15,9 @@ Public Class CoGoEditor : Implements IExtensionApplication
     ''' </summary>
     Public Sub Initialize() Implements IExtensionApplication.Initialize
 
-        Dim oEdit As Editor = Application.DocumentManager.MdiActiveDocument.Editor
+        Dim oDoc As Document = Application.DocumentManager.MdiActiveDocument
+        If oDoc Is Nothing Then Return
+        Dim oEdit As Editor = oDoc.Editor
         oEdit.WriteMessage(My.Resources.Resources.AECCTRT_STR_LOADING_COORDINATE_GEOMETRY_EDITOR & vbCrLf)
 
     End Sub
