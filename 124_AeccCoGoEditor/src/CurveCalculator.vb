@@ -95,9 +95,9 @@ Public Class CurveCalculator
             dArcLen = dRadius * dDelta
             dTangent = dRadius * Tan(dDelta / 2)
             dChordLen = 2 * dRadius * Sin(dDelta / 2)
-            ' The external distance is updated only while 0 < cos(Δ/2) < 1. At Δ = 0 or 180° it
+            ' The external distance is updated only while 0 < cos(Δ/2) <= 1. At 180° it
             ' keeps its previous value, which avoids dividing by zero at 180°.
-            If Cos(dDelta / 2) < 1 And Cos(dDelta / 2) > 0 Then
+            If Cos(dDelta / 2) <= 1 And Cos(dDelta / 2) > 0 Then
                 dExternal = dRadius * ((1 / Cos(dDelta / 2)) - 1)
             End If
             dMidOrd = dRadius * (1 - Cos(dDelta / 2))
@@ -402,10 +402,9 @@ Public Class CurveCalculator
                                 dRadius = dChordLen / (2 * Sin(dDelta / 2))
                             End If
                         Else
-                            If dRadius > 0 Then
-                                ' This requires the chord to be at most 2R. Beyond that, Math.Asin
-                                ' returns NaN instead of throwing, so the Catch below does not see
-                                ' it.
+                            If dRadius > 0 AndAlso Abs(dChordLen / 2 / dRadius) <= 1 Then
+                                ' This requires the chord to be at most 2R; a longer one, for which
+                                ' Math.Asin would return NaN, leaves the angle as it was.
                                 dDelta = 2 * Asin(dChordLen / 2 / dRadius)
                             End If
                         End If
@@ -525,9 +524,9 @@ Public Class CurveCalculator
                                 dRadius = dMidOrd / (1 - Cos(dDelta / 2))
                             End If
                         Else
-                            If dRadius > 0 Then
+                            If dRadius > 0 AndAlso Abs((dRadius - dMidOrd) / dRadius) <= 1 Then
                                 ' This requires the middle ordinate to be between 0 and 2R for
-                                ' Acos to return a number.
+                                ' Acos to return a number; any other leaves the angle as it was.
                                 dDelta = 2 * Acos((dRadius - dMidOrd) / dRadius)
                             End If
                         End If
