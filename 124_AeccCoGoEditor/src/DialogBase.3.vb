@@ -38,6 +38,7 @@ Partial Public Class DialogBase
 
         Dim reader As System.IO.StreamReader
         reader = System.IO.File.OpenText(g_txtTrvFilename)
+        Try
         oldVersionLine = Utilities.ReadLine(reader)
 
         ' Old-layout files are recognised only by "Record" somewhere in the first line. On
@@ -90,8 +91,8 @@ Partial Public Class DialogBase
         oldVersionLine = Utilities.ReadLine(reader)
         oldVersionLine = Utilities.ReadLine(reader)
 
-        ' Blank text, or any text containing "0.0" anywhere, is shown as a rotation of 0.000000.
-        If Trim(oldVersionLine) = "" OrElse InStr(oldVersionLine, "0.0") <> 0 Then
+        ' Blank text, or numeric text whose value is zero, is shown as a rotation of 0.000000.
+        If Trim(oldVersionLine) = "" OrElse (IsNumeric(oldVersionLine) AndAlso CDbl(oldVersionLine) = 0) Then
             ScaleRotateDataGridView(6, 0).Value = "0.000000"
         Else
             ScaleRotateDataGridView(6, 0).Value = oldVersionLine
@@ -141,7 +142,7 @@ Partial Public Class DialogBase
             End If
 
 
-            If paramType Like "Version 3.2*" Then
+            If arrLine(0) Like "Version 3.2*" Then
                 oldVersionLine = Utilities.ReadLine(reader)
                 oldVersionLine = Utilities.ReadLine(reader)
                 Exit While
@@ -166,7 +167,9 @@ Partial Public Class DialogBase
 
         ' A single space replaces any earlier report text.
         g_reportForm.SetTxtOutput(" ")
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
 
     End Sub
 
@@ -383,7 +386,7 @@ Partial Public Class DialogBase
                 ' check flag. A line needs at least seven fields.
                 gridTraverseData(5, rowIndex).Value = vSplitLine(5)
                 For j = 6 To UBound(vSplitLine) - 1
-                    gridTraverseData(5, rowIndex).Value = gridTraverseData(5, rowIndex).Value.ToString & "," & vSplitLine(j)
+                    gridTraverseData(5, rowIndex).Value = CStr(gridTraverseData(5, rowIndex).Value) & "," & vSplitLine(j)
                 Next j
                 Dim lastColumnSheck As DataGridViewCheckBoxCell = CType(gridTraverseData.Rows(rowIndex).Cells(6), DataGridViewCheckBoxCell)
 
@@ -402,6 +405,8 @@ Partial Public Class DialogBase
             UpdateFullTraverse(True)
             gridTraverseData.ResumeLayout()
         Catch
+            g_bSuspendUpdate = False
+            gridTraverseData.ResumeLayout()
             Utilities.PrintError("read new")
         Finally
             If reader IsNot Nothing Then
