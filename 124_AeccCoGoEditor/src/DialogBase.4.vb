@@ -106,7 +106,7 @@ Partial Public Class DialogBase
 
                         ' data change in the names column
                         bUpdating = True
-                        If dataGridPoints.Item(1, e.RowIndex).Value IsNot Nothing Then
+                        If dataGridPoints.Item(1, e.RowIndex).Value IsNot Nothing AndAlso dataGridPoints.Item(1, e.RowIndex).Value.ToString() <> "" Then
                             sName = dataGridPoints.Item(1, e.RowIndex).Value.ToString()
                             If sName = "" Then
                                 Exit Sub
@@ -542,7 +542,9 @@ Partial Public Class DialogBase
                 If Not Utilities.GetAngleFromString(s6, ang6) Then ScaleRotateDataGridView.Item(e.ColumnIndex, 0).Value = Utilities.RadianAngleToDegreeString(g_dblRotationAngle, g_formatAnglePrec)
             End If
         Catch ex As System.Exception
-
+            Utilities.PrintError("ScaleRotateDataGridView_CellValidated")
+            If e.ColumnIndex = 2 Then ScaleRotateDataGridView.Item(2, 0).Value = g_sDirection1
+            If e.ColumnIndex = 4 Then ScaleRotateDataGridView.Item(4, 0).Value = g_sDirection2
         End Try
     End Sub
 
