@@ -65,9 +65,17 @@ Partial Public Class DialogBase
                 g_oidPolyline = selRes.ObjectId
 
                 If TypeOf oEntity Is Polyline2d Then
-                    oPolyline.ConvertFrom(oEntity, True)
+                    oPolyline = New Polyline()
+                    oPolyline.ConvertFrom(oEntity, False)
                 ElseIf TypeOf oEntity Is Polyline3d Then
-                    oPolyline.ConvertFrom(oEntity, True)
+                    oPolyline = New Polyline()
+                    Dim iVert3d As Integer = 0
+                    For Each vId As ObjectId In DirectCast(oEntity, Polyline3d)
+                        Dim v3d As PolylineVertex3d = DirectCast(acTrans.GetObject(vId, OpenMode.ForRead), PolylineVertex3d)
+                        oPolyline.AddVertexAt(iVert3d, New Point2d(v3d.Position.X, v3d.Position.Y), 0.0, 0.0, 0.0)
+                        iVert3d += 1
+                    Next
+                    oPolyline.Closed = DirectCast(oEntity, Polyline3d).Closed
                 Else
                     oPolyline = DirectCast(oEntity, Polyline)
                 End If
@@ -170,8 +178,6 @@ Partial Public Class DialogBase
             ' The transaction only reads, so committing changes nothing in the drawing.
             acTrans.Commit()
             acTrans.Dispose()
-            acTransMgr.Dispose()
-            acCurDb.Dispose()
 
         End Using
 
@@ -285,6 +291,7 @@ Partial Public Class DialogBase
         Dim quadatorEd As Editor = acDoc.Editor
 
         Dim g_ext As New Extents3d
+        Dim bHasExt As Boolean = False
 
         Try
 
@@ -296,14 +303,19 @@ Partial Public Class DialogBase
                         ' Legs are looked up at grid row + 1, so row 0 maps to cLegs(1).
                         Dim g_leg As TraverseLeg = DirectCast(g_Traverse.cLegs(g_cell.RowIndex + 1), TraverseLeg)
 
-                        g_ext.AddPoint(g_leg.sPt)
+                        If bHasExt Then
+                            g_ext.AddPoint(g_leg.sPt)
+                        Else
+                            g_ext = New Extents3d(g_leg.sPt, g_leg.sPt)
+                            bHasExt = True
+                        End If
                         g_ext.AddPoint(g_leg.ePt)
                     Next
 
                 Else ' select the whole row
                     Dim g_leg As TraverseLeg = DirectCast(g_Traverse.cLegs(gridTraverseData.CurrentRow.Index + 1), TraverseLeg)
 
-                    g_ext.AddPoint(g_leg.sPt)
+                    g_ext = New Extents3d(g_leg.sPt, g_leg.sPt)
                     g_ext.AddPoint(g_leg.ePt)
 
                 End If
@@ -322,12 +334,15 @@ Partial Public Class DialogBase
 
     End Sub
 
+    Private m_errorCellFont As Drawing.Font
+
     Public Sub SetErrorOnCell(ByVal iColumn As Integer, ByVal irow As Integer, ByVal sError As String)
         Try
             gridTraverseData(iColumn, irow).Style.ForeColor = Color.Red
             Dim g_font As Drawing.Font = gridTraverseData.Font
-            ' A bold copy of the grid font is made for each flagged cell.
-            g_font = New Drawing.Font(g_font, Drawing.FontStyle.Bold)
+            ' A bold copy of the grid font is made once and shared by all flagged cells.
+            If m_errorCellFont Is Nothing Then m_errorCellFont = New Drawing.Font(g_font, Drawing.FontStyle.Bold)
+            g_font = m_errorCellFont
             gridTraverseData(iColumn, irow).Style.Font = g_font
             gridTraverseData(iColumn, irow).ToolTipText = sError
         Catch
@@ -351,7 +366,8 @@ Partial Public Class DialogBase
     Private Sub gridTraverseData_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles gridTraverseData.EditingControlShowing
 
         Try
-            Dim combo As ComboBox = CType(e.Control, ComboBox)
+            Dim combo As ComboBox = TryCast(e.Control, ComboBox)
+            If combo Is Nothing Then Return
             ' DataGridView reuses its editing control, so the handler is removed before it is
             ' added. That keeps a single subscription however often editing starts.
             RemoveHandler combo.SelectedIndexChanged, AddressOf Me.editingComboBox_SelectedIndexChanged
@@ -405,7 +421,7 @@ Partial Public Class DialogBase
 
             Dim strType As String
             For Each g_row As DataGridViewRow In gridTraverseData.Rows
-                strType = g_row.Cells(0).Value.ToString()
+                strType = Convert.ToString(g_row.Cells(0).Value)
 
                 g_row.Cells(1).Style.BackColor = g_row.Cells(0).Style.BackColor
                 g_row.Cells(2).Style.BackColor = g_row.Cells(0).Style.BackColor

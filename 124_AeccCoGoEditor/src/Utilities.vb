@@ -450,7 +450,6 @@ Friend Class Utilities
                 Finally
                     tr.Commit()
                     tr.Dispose()
-                    tm.Dispose()
                 End Try
 
             End Using
@@ -598,7 +597,6 @@ Friend Class Utilities
                 Finally
                     ThisTransaction.Commit()
                     ThisTransaction.Dispose()
-                    tm.Dispose()
                     acCurDb.Dispose()
                 End Try
             End Using
@@ -944,7 +942,6 @@ Friend Class Utilities
                 PrintError("commit")
             Finally
                 tr.Dispose()
-                tm.Dispose()
             End Try
         End Using
     End Sub

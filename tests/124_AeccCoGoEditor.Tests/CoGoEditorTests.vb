@@ -3,6 +3,7 @@ Imports System.Windows.Forms
 Imports AeccCoGoEditor
 Imports CadApplication = Autodesk.AutoCAD.ApplicationServices.Application
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.Civil.ApplicationServices
 Imports Autodesk.Civil.Land.DatabaseServices
 Imports Xunit
@@ -134,12 +135,23 @@ Public Class CoGoEditorTests
                                     Click(f, "CreateFromPolyline")
                                     ends.AddRange(Legs(f).Select(Function(leg) XY(leg.ePt)))
                                     ends.Add(XY(CType(f, DialogBase).g_Traverse.pPOC.pt))
+                                    ' then an open 3D polyline (handle 101) in place of those sides
+                                    Dim db As Database = CadApplication.DocumentManager.MdiActiveDocument.Database
+                                    Using tr As Transaction = db.TransactionManager.StartTransaction()
+                                        Dim ms As BlockTableRecord = CType(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForWrite), BlockTableRecord)
+                                        ms.AppendEntity(New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(100, 100, 5), New Point3d(130, 100, 7), New Point3d(130, 140, 9)}), False))
+                                        tr.Commit()
+                                    End Using
+                                    Click(f, "CreateFromPolyline")
+                                    ends.AddRange(Legs(f).Select(Function(leg) XY(leg.ePt)))
+                                    ends.Add(XY(CType(f, DialogBase).g_Traverse.pPOC.pt))
                                     CloseAll(f)
-                                End Sub)
-        script.Run("PLINE", "1000,1000", "1300,1000", "1300,1400", "C", "AeccCoGoEditor", "100")
+                                End Sub).Answer(DialogResult.Yes)
+        script.Run("PLINE", "1000,1000", "1300,1000", "1300,1400", "C", "AeccCoGoEditor", "100", "101")
 
         ' a closed polyline: its closing side is not a row, its start is the point of closure
-        Assert.Equal({"1300.0000,1000.0000", "1300.0000,1400.0000", "1000.0000,1000.0000"}, ends)
+        Assert.Equal({"1300.0000,1000.0000", "1300.0000,1400.0000", "1000.0000,1000.0000",
+                      "130.0000,100.0000", "130.0000,140.0000", "130.0000,140.0000"}, ends)
     End Sub
 
     <Fact>

@@ -241,13 +241,30 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public enum Poly3dType { SimplePoly }
 
-    /// <summary>A 3D polyline of straight segments.</summary>
+    /// <summary>A 3D polyline of straight segments; in a drawing, enumerating it gives the ids of
+    /// its vertices, objects of their own there.</summary>
     [Serializable]
-    public sealed partial class Polyline3d : Curve
+    public sealed partial class Polyline3d : Curve, System.Collections.IEnumerable
     {
         internal const string DxfName = "POLYLINE";
 
-        private readonly List<Point3d> points = new List<Point3d>();
+        internal readonly List<Point3d> points = new List<Point3d>();
+        private readonly List<long> vertices = new List<long>();
+
+        /// <summary>Each point's vertex is added to the drawing when first asked for.</summary>
+        public System.Collections.IEnumerator GetEnumerator()
+        {
+            if (Database == null)
+                throw new Exception(ErrorStatus.NotInDatabase);
+            for (int i = 0; i < points.Count; i++)
+            {
+                if (i == vertices.Count)
+                    vertices.Add(0);
+                if (Database.Lookup(vertices[i]) == null)
+                    vertices[i] = Database.AddObject(new PolylineVertex3d { Owner = Handle.Value, Index = i }).Value;
+            }
+            return vertices.Take(points.Count).Select(h => new ObjectId(Database, h)).ToList().GetEnumerator();
+        }
 
         public Polyline3d() { }
 
@@ -293,6 +310,23 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 points.InsertRange(0, other.Take(other.Count - 1));
             else
                 throw new Exception(ErrorStatus.InvalidInput);
+        }
+    }
+
+    /// <summary>A vertex of a 3D polyline: its position is its polyline's point at its index,
+    /// and moving it moves that point.</summary>
+    [Serializable]
+    public sealed class PolylineVertex3d : Vertex
+    {
+        internal long Owner;
+        internal int Index;
+
+        private Polyline3d Polyline { get { return (Polyline3d)Database.Lookup(Owner); } }
+
+        public Point3d Position
+        {
+            get { return Polyline.points[Index]; }
+            set { Polyline3d polyline = Polyline; polyline.UpgradeOpen(); polyline.points[Index] = value; }
         }
     }
 }

@@ -125,6 +125,8 @@ namespace Autodesk.AutoCAD.Geometry
         public Point3d MinPoint { get; private set; }
         public Point3d MaxPoint { get; private set; }
 
+        public Extents3d(Point3d min, Point3d max) : this() { MinPoint = min; MaxPoint = max; set = true; }
+
         public void AddPoint(Point3d point)
         {
             if (!set)
