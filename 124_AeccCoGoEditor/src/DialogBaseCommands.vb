@@ -206,6 +206,7 @@ Partial Public Class DialogBase
             g_bSuspendUpdate = False
             UpdateFullTraverse(True)
         Catch ex As System.Exception
+            g_bSuspendUpdate = False
             PrintError("grid reverse button" + vbCrLf + ex.Message.ToString)
         End Try
     End Sub
@@ -435,11 +436,12 @@ Partial Public Class DialogBase
 
             Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
             Dim exts As Extents3d = New Extents3d
-            ' The dialog is hidden so the user can pick in the drawing. It is shown again before
-            ' zooming, whether or not both corners were picked.
+            ' The dialog is hidden so the user can pick in the drawing. It is shown again whether
+            ' or not both corners were picked, and zooming runs only when both were.
             Me.Hide()
             Dim p1 As Point3d
             Dim p2 As Point3d
+            Dim bPicked As Boolean = False
             Dim pr1 As PromptPointResult = ed.GetPoint(vbLf & My.Resources.AECCTRT_STR_SPECIFY_FIRST_CORNER)
             If pr1.Status = PromptStatus.OK Then
                 p1 = pr1.Value
@@ -449,11 +451,14 @@ Partial Public Class DialogBase
                     ' The extents are filled only when both corners are picked.
                     exts.AddPoint(p1)
                     exts.AddPoint(p2)
+                    bPicked = True
                 End If
             End If
 
             Me.Show()
-            ZoomWin(ed, exts.MinPoint, exts.MaxPoint)
+            If bPicked Then
+                ZoomWin(ed, exts.MinPoint, exts.MaxPoint)
+            End If
         Catch
             PrintError("error: zoom in drawing")
         End Try
