@@ -411,7 +411,7 @@ Class FloatMathApp
             End While
 
             sSub = sExpression.Substring(iStart, iIndex - iStart)
-            Return Double.Parse(sSub)
+            Return Double.Parse(sSub, System.Globalization.CultureInfo.InvariantCulture)
 
         Else
             ' Any other character, including a leading ".", returns 0 without moving the cursor.

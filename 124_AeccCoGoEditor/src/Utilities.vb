@@ -150,9 +150,9 @@ Friend Class Utilities
                                     ' The point-to-point angle is substituted back into the
                                     ' expression, so arithmetic around it still applies. The
                                     ' result is returned as is, with no quadrant conversion.
-                                    ansString = ansString.Replace(ptName1 & "TO" & ptName2, (cgo1.GetVectorTo(cgo2).AngleOnPlane(xyz)).ToString())
+                                    ansString = ansString.Replace(ptName1 & "TO" & ptName2, (cgo1.GetVectorTo(cgo2).AngleOnPlane(xyz)).ToString(System.Globalization.CultureInfo.InvariantCulture))
                                 Else
-                                    ansString = ansString.Replace(ptName1 & My.Resources.AECCTRT_STR_TO & ptName2, (cgo1.GetVectorTo(cgo2).AngleOnPlane(xyz)).ToString())
+                                    ansString = ansString.Replace(ptName1 & My.Resources.AECCTRT_STR_TO & ptName2, (cgo1.GetVectorTo(cgo2).AngleOnPlane(xyz)).ToString(System.Globalization.CultureInfo.InvariantCulture))
                                 End If
 
                                 Dim fmath As FloatMathApp = New FloatMathApp
@@ -758,9 +758,9 @@ Friend Class Utilities
                         If hasEqual Then
                             ' For example, "1TO2*2" becomes "(d*2)", where d is the plan distance
                             ' from point 1 to point 2, and is then evaluated.
-                            ansString = ansString.Replace(ptName1 & "TO" & ptName2, (pt1.GetDistanceTo(pt2)).ToString())
+                            ansString = ansString.Replace(ptName1 & "TO" & ptName2, (pt1.GetDistanceTo(pt2)).ToString(System.Globalization.CultureInfo.InvariantCulture))
                         Else
-                            ansString = ansString.Replace(ptName1 & My.Resources.AECCTRT_STR_TO & ptName2, (pt1.GetDistanceTo(pt2)).ToString())
+                            ansString = ansString.Replace(ptName1 & My.Resources.AECCTRT_STR_TO & ptName2, (pt1.GetDistanceTo(pt2)).ToString(System.Globalization.CultureInfo.InvariantCulture))
                         End If
                         Dim fmath As FloatMathApp = New FloatMathApp
                         If Not ansString Like "(*)" Then ansString = "(" & ansString & ")"
