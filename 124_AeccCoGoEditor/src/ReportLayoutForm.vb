@@ -121,6 +121,7 @@ Public Class ReportLayoutForm
             If listUsed.Items.Count = 0 Then
                 buttonRemove.Enabled = False
                 dgColumns.Rows.Clear()
+                SectionLabel.Text = ""
             End If
             If listAvailable.Items.Count > 0 Then
                 buttonAdd.Enabled = True
@@ -265,7 +266,7 @@ Public Class ReportLayoutForm
                         ' A checkbox cell that was never set holds Nothing, which converts to
                         ' False.
                         Dim bDisplay As Boolean = row.Cells(2).Value
-                        Dim col As String = row.Cells(0).Value.ToString
+                        Dim col As String = Convert.ToString(row.Cells(0).Value)
                         Select Case col
                             Case My.Resources.AECCTRT_STR_CLOSURE_LENGTH
                                 If bDisplay Then
@@ -320,7 +321,7 @@ Public Class ReportLayoutForm
                 For Each row In dgColumns.Rows
                     If row.Cells.Count >= 3 Then
                         Dim bDisplay As Boolean = row.Cells(2).Value
-                        Dim col As String = row.Cells(0).Value.ToString
+                        Dim col As String = Convert.ToString(row.Cells(0).Value)
                         Select Case col
                             Case My.Resources.AECCTRT_STR_POINT_OF_BEGINNING
                                 If bDisplay Then
@@ -367,7 +368,7 @@ Public Class ReportLayoutForm
                 For Each row In dgColumns.Rows
                     If row.Cells.Count >= 3 Then
                         Dim bDisplay As Boolean = row.Cells(2).Value
-                        Dim col As String = row.Cells(0).Value.ToString
+                        Dim col As String = Convert.ToString(row.Cells(0).Value)
                         Select Case col
                             Case My.Resources.AECCTRT_STR_SIDE
                                 If bDisplay Then
@@ -421,7 +422,7 @@ Public Class ReportLayoutForm
                 For Each row In dgColumns.Rows
                     If row.Cells.Count >= 3 Then
                         Dim bDisplay As Boolean = row.Cells(2).Value
-                        Dim col As String = row.Cells(0).Value.ToString
+                        Dim col As String = Convert.ToString(row.Cells(0).Value)
                         Select Case col
                             Case My.Resources.AECCTRT_STR_SIDE
                                 If bDisplay Then
@@ -475,7 +476,7 @@ Public Class ReportLayoutForm
                 For Each row In dgColumns.Rows
                     If row.Cells.Count >= 3 Then
                         Dim bDisplay As Boolean = row.Cells(2).Value
-                        Dim col As String = row.Cells(0).Value.ToString
+                        Dim col As String = Convert.ToString(row.Cells(0).Value)
                         Select Case col
                             Case My.Resources.AECCTRT_STR_SIDE
                                 If bDisplay Then
