@@ -129,9 +129,10 @@ Friend Class SettingsForm
             My.Settings.DrawSideShot = SideShotCheckBox.Checked
 
             ' These names come from the layer table that LoadLayers read when the form was built.
-            My.Settings.ChainLayer = Me.ChainLayerCombo.SelectedItem.ToString
-            My.Settings.TraverseLayer = Me.TraverseLayerCombo.SelectedItem.ToString
-            My.Settings.SideShotLayer = Me.SideShotCombo.SelectedItem.ToString
+            ' A combo with no selection keeps the name already saved.
+            My.Settings.ChainLayer = If(Me.ChainLayerCombo.SelectedItem Is Nothing, My.Settings.ChainLayer, Me.ChainLayerCombo.SelectedItem.ToString)
+            My.Settings.TraverseLayer = If(Me.TraverseLayerCombo.SelectedItem Is Nothing, My.Settings.TraverseLayer, Me.TraverseLayerCombo.SelectedItem.ToString)
+            My.Settings.SideShotLayer = If(Me.SideShotCombo.SelectedItem Is Nothing, My.Settings.SideShotLayer, Me.SideShotCombo.SelectedItem.ToString)
 
             My.Settings.Save()
 
