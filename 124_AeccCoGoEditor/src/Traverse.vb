@@ -208,9 +208,23 @@ Partial Public Class Traverse
                 Try
                     oEnt = DirectCast(oTrans.GetObject(g_oidPolyline, OpenMode.ForWrite), Entity)
                     If TypeOf oEnt Is Polyline2d Then
+                        oPoly = New Polyline()
                         oPoly.ConvertFrom(oEnt, True)
+                        oTrans.AddNewlyCreatedDBObject(oPoly, True)
                     ElseIf TypeOf oEnt Is Polyline3d Then
-                        oPoly.ConvertFrom(oEnt, True)
+                        ' A 3D polyline cannot become a lightweight one: its vertices move to the
+                        ' start of each leg and the end of the last, keeping their Z.
+                        Dim iVert As Integer = 0
+                        For Each vId As ObjectId In DirectCast(oEnt, Polyline3d)
+                            If iVert <= cLegs.Count AndAlso cLegs.Count > 0 Then
+                                Dim leg As TraverseLeg = CType(cLegs(Math.Min(iVert + 1, cLegs.Count)), TraverseLeg)
+                                Dim pt As Point3d = If(iVert < cLegs.Count, leg.sPt, leg.ePt)
+                                Dim v3d As PolylineVertex3d = DirectCast(oTrans.GetObject(vId, OpenMode.ForWrite), PolylineVertex3d)
+                                v3d.Position = New Point3d(pt.X, pt.Y, v3d.Position.Z)
+                            End If
+                            iVert += 1
+                        Next
+                        Exit Try
                     ElseIf TypeOf oEnt Is Polyline Then
                         oPoly = CType(oEnt, Polyline)
                     End If

@@ -277,31 +277,38 @@ Public Class TraverseLeg
           Try
             oPlineGen = tr.GetObject(DialogBase.g_oidPolyline, OpenMode.ForWrite)
             If TypeOf oPlineGen Is Polyline2d Then
+              oPline = New Autodesk.AutoCAD.DatabaseServices.Polyline()
               oPline.ConvertFrom(oPlineGen, True)
+              tr.AddNewlyCreatedDBObject(oPline, True)
             ElseIf TypeOf oPlineGen Is Polyline3d Then
-              oPline.ConvertFrom(oPlineGen, True)
+              ' A 3D polyline cannot become a lightweight one, so side n moves its vertices n−1
+              ' and n in place, keeping their Z.
+              For Each vId As ObjectId In DirectCast(oPlineGen, Polyline3d)
+                If nVerts = iSide - 1 OrElse nVerts = iSide Then
+                  Dim v3d As PolylineVertex3d = DirectCast(tr.GetObject(vId, OpenMode.ForWrite), PolylineVertex3d)
+                  Dim pt As Point3d = If(nVerts = iSide, Me.oLine.EndPoint, Me.oLine.StartPoint)
+                  v3d.Position = New Point3d(pt.X, pt.Y, v3d.Position.Z)
+                End If
+                nVerts += 1
+              Next
             Else
               oPline = oPlineGen
             End If
 
-            nVerts = oPline.NumberOfVertices
-
-            ' Side n moves vertices n−1 and n, so valid sides run from 1 to nVerts−1. The points
-            ' come from oLine after the m3 transform, and Z is dropped.
-            If iSide > 0 AndAlso iSide < nVerts Then
+            ' Side n moves vertices n−1 and n, so valid sides run from 1 to the vertex count −1.
+            ' The points come from oLine after the m3 transform, and Z is dropped.
+            If oPline IsNot Nothing AndAlso iSide > 0 AndAlso iSide < oPline.NumberOfVertices Then
               oPline.SetPointAt(iSide - 1, New Point2d(Me.oLine.StartPoint.X, Me.oLine.StartPoint.Y))
               oPline.SetPointAt(iSide, New Point2d(Me.oLine.EndPoint.X, Me.oLine.EndPoint.Y))
 
             End If
 
           Catch
-
+            Throw
 
           End Try
           tr.Commit()
           tr.Dispose()
-          tmCurrent.Dispose()
-          db.Dispose()
 
         End Using
 
@@ -386,10 +393,8 @@ Public Class TraverseLeg
     Try
 
       ' Plain numeric text counts as a course angle.
-      eAngleType = AngleType.eCourseAngle
-
-
       If (IsNumeric(sRawAngle)) Then
+        eAngleType = AngleType.eCourseAngle
         ' Column 1 is the angle cell. Rows are zero-based while iSide starts at 1.
         gHost.g_Dialog.ClearErrorOnCell(1, iSide - 1)
         Return True

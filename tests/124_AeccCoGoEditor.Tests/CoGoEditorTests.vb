@@ -145,9 +145,18 @@ Public Class CoGoEditorTests
                                     Click(f, "CreateFromPolyline")
                                     ends.AddRange(Legs(f).Select(Function(leg) XY(leg.ePt)))
                                     ends.Add(XY(CType(f, DialogBase).g_Traverse.pPOC.pt))
+                                    ' with polyline updating on, a longer second side moves its end vertex
+                                    Click(f, "UpdatePolyline")
+                                    TypeInto(Grid(f), 2, 1, "50")
+                                    Grid(f).CurrentCell = Grid(f)(5, 1)
                                     CloseAll(f)
                                 End Sub).Answer(DialogResult.Yes)
         script.Run("PLINE", "1000,1000", "1300,1000", "1300,1400", "C", "AeccCoGoEditor", "100", "101")
+        Dim drawing As Database = CadApplication.DocumentManager.MdiActiveDocument.Database
+        Using tr As Transaction = drawing.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = CType(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(drawing), OpenMode.ForRead), BlockTableRecord)
+            Assert.Equal(New Point3d(130, 150, 9), ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Polyline3d)().Single().EndPoint)
+        End Using
 
         ' a closed polyline: its closing side is not a row, its start is the point of closure
         Assert.Equal({"1300.0000,1000.0000", "1300.0000,1400.0000", "1000.0000,1000.0000",
