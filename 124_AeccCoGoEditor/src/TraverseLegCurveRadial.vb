@@ -60,7 +60,7 @@ Public Class TraverseLegCurveRadial
                 ePt = cPt + v1
                 oArc.StartAngle = cPt.GetVectorTo(sPt).AngleOnPlane(xyz)
                 oArc.EndAngle = cPt.GetVectorTo(ePt).AngleOnPlane(xyz)
-                endDirection = oArc.StartAngle + System.Math.PI / 2
+                endDirection = oArc.EndAngle + System.Math.PI / 2
             Else
                 dTempDeltaAngle = dDeltaAngle * -1.0
                 v1 = v1.RotateBy(dTempDeltaAngle, Vector3d.ZAxis)
@@ -68,7 +68,7 @@ Public Class TraverseLegCurveRadial
                 oArc.StartAngle = cPt.GetVectorTo(ePt).AngleOnPlane(xyz)
                 oArc.EndAngle = cPt.GetVectorTo(sPt).AngleOnPlane(xyz)
 
-                endDirection = oArc.EndAngle - System.Math.PI / 2
+                endDirection = oArc.StartAngle - System.Math.PI / 2
                 dBulge *= -1.0
             End If
             oLine.StartPoint = sPt
@@ -97,7 +97,7 @@ Public Class TraverseLegCurveRadial
             oLine2.ColorIndex = oLine.ColorIndex
             oArrow3.ColorIndex = oLine.ColorIndex
             oArrow4.ColorIndex = oLine.ColorIndex
-            DrawArrow(oLine2.EndPoint, oLine2.Angle + System.Math.PI)
+            DrawArrow2(oLine2.EndPoint, oLine2.Angle + System.Math.PI)
             gHost.g_tm.UpdateTransient(oLine2, iC)
         Catch e As Exception
             PrintError("error: radial draw")
