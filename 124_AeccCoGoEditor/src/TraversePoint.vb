@@ -41,6 +41,7 @@ Public Class TraversePoint
                 Return True
             End If
 
+            If bValid = False Then bDrawIt = True
             bValid = True
 
             If pt <> xpt Then
@@ -58,7 +59,7 @@ Public Class TraversePoint
                 bDrawIt = True
             End If
 
-            ' True means the position, POB flag or name changed; this method never redraws, so
+            ' True means the point became valid or its position, POB flag or name changed; this method never redraws, so
             ' the caller decides whether to call Draw.
             Return bDrawIt
 
