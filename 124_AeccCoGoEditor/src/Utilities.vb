@@ -171,6 +171,7 @@ Friend Class Utilities
                 End If
 
                 'removed the "d" or "°" and "'" or "" chars and get everything into deg/min/sec form
+                strDegrees = strDegrees.Replace("D", " ")
                 strDegrees = strDegrees.Replace("°", " ")
                 strDegrees = strDegrees.Replace("""", " ")
                 strDegrees = strDegrees.Replace("'", " ")
@@ -488,9 +489,9 @@ Friend Class Utilities
                 Dim sArr() As String = Split(strDegrees, ".")
                 strDegrees = sArr(0) & "d"
                 If UBound(sArr) > 0 Then
-                    strD = sArr(1)
+                    strD = sArr(1).PadRight(4, "0"c)
                     If strD.Length >= 2 Then
-                        strDegrees = strDegrees & Microsoft.VisualBasic.Left(sArr(1), 2) & "'"
+                        strDegrees = strDegrees & Microsoft.VisualBasic.Left(strD, 2) & "'"
                     End If
                     If strD.Length >= 4 Then
                         strDegrees = strDegrees & Microsoft.VisualBasic.Mid(strD, 3, 2) & "."
@@ -597,7 +598,6 @@ Friend Class Utilities
                 Finally
                     ThisTransaction.Commit()
                     ThisTransaction.Dispose()
-                    acCurDb.Dispose()
                 End Try
             End Using
 
@@ -871,7 +871,7 @@ Friend Class Utilities
                 Dim scratchLayerIds As ObjectIdCollection = New ObjectIdCollection()
                 ' Our symbol table is actually a dictionary,
                 ' and this example adds a new dictionary record
-                objLayerId = ltb(sLayer)
+                If ltb.Has(sLayer) Then objLayerId = ltb(sLayer)
 
                 ' When the looked-up id is not valid, a layer record is created with that name and
                 ' its new id is returned.
@@ -879,9 +879,12 @@ Friend Class Utilities
                     Dim objLayer As LayerTableRecord = New LayerTableRecord()
 
                     objLayer.Name = sLayer
+                    ltb.UpgradeOpen()
                     objLayerId = ltb.Add(objLayer)
+                    ta.AddNewlyCreatedDBObject(objLayer, True)
                 End If
 
+                ta.Commit()
                 Return objLayerId
             End Using
 
