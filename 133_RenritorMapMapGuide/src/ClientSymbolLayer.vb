@@ -294,12 +294,12 @@ Public Class ClientSymbolLayer
                 symUnitNode.InnerText = mSymbolUnit
 
                 Dim symWidthNode As XmlNode = layerDefinitionXml.GetElementsByTagName("SizeX").Item(1)
-                ' Assigning a Double to InnerText converts it with the current culture, so 15
-                ' becomes "15" and a fractional size follows the local decimal separator.
-                symWidthNode.InnerText = mSymbolWidth
+                ' The size is written with the invariant culture, so 15 becomes "15" and a
+                ' fractional size always uses a period as the decimal separator.
+                symWidthNode.InnerText = mSymbolWidth.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 Dim symHeightNode As XmlNode = layerDefinitionXml.GetElementsByTagName("SizeY").Item(1)
-                symHeightNode.InnerText = mSymbolHeight
+                symHeightNode.InnerText = mSymbolHeight.ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                 ' Only the first LibraryItemName is used, for the symbol name inside the library.
                 Dim symNameNode As XmlNode = layerDefinitionXml.GetElementsByTagName("LibraryItemName").Item(0)
@@ -347,12 +347,12 @@ Public Class ClientSymbolLayer
             ' character is U+FEFF. Encoding from index 1 drops that mark before the XML reaches
             ' the resource service.
             Dim xmlString As String = New String(enc.GetChars(data))
-            ' The buffer holds one byte per character after the first, which fits only while the
-            ' whole document is single-byte (ASCII) text.
-            data = New Byte(xmlString.Length - 1) {}
+            ' The buffer is sized from the encoded byte count, and only the bytes written are
+            ' passed on.
+            data = New Byte(enc.GetByteCount(xmlString) - 1) {}
             Dim count As Integer = enc.GetBytes(xmlString, 1, xmlString.Length - 1, data, 0)
 
-            Dim byteSource As New MgByteSource(data, data.Length)
+            Dim byteSource As New MgByteSource(data, count)
             byteSource.SetMimeType("text/xml")
 
             ' The layer definition uses the same per-map naming, with the extension
@@ -529,6 +529,7 @@ Public Class ClientSymbolLayer
             If selectionLayer Is Nothing Then
                 Continue For
             End If
+            fidList.Clear()
             ' Coordinates are x,y pairs. Six values give i = 0..2, and an empty array gives no
             ' iterations. An even length is ensured by the check above.
             For i As Integer = 0 To CInt(coords.Length / 2 - 1)
@@ -555,7 +556,7 @@ Public Class ClientSymbolLayer
             Next
 
             If fidList.Count <= 0 Then
-                Exit Sub
+                Continue For
             End If
 
             ' For example, IDs 3 and 7 give the filter "ID IN (3,7)".
@@ -709,7 +710,7 @@ Public Class ClientSymbolLayer
             Dim fcomm As MgFeatureCommand = commands.GetItem(j)
             If TypeOf fcomm Is MgInsertFeatures Then
                 'Release analyzed reader
-                Dim fFeatureProperty As MgFeatureProperty = CType(res.GetItem(j), MgFeatureProperty)
+                Dim fFeatureProperty As MgFeatureProperty = TryCast(res.GetItem(j), MgFeatureProperty)
                 ' A result that is not a feature property is skipped.
                 If fFeatureProperty Is Nothing Then
                     Continue For
