@@ -74,11 +74,11 @@ Public Class DigitizationResultParser
 
             ' The root name is compared case-insensitively. Any other root element gives no
             ' points, yet still returns True.
-            If String.Compare(doc.FirstChild.Name, "DigiResult", True) = 0 Then
-                Me.geomType = doc.FirstChild.Item("GeometryType").InnerText
-                Me.numberOfPoint = Integer.Parse(doc.FirstChild.Item("NumberOfPoints").InnerText, CultureInfo.InvariantCulture)
-                If Not (doc.FirstChild.Item("SelectionRadius") Is Nothing) Then
-                    miniRadius = Me.StringToDouble(doc.FirstChild.Item("SelectionRadius").InnerText)
+            If String.Compare(doc.DocumentElement.Name, "DigiResult", True) = 0 Then
+                Me.geomType = doc.DocumentElement.Item("GeometryType").InnerText
+                Me.numberOfPoint = Integer.Parse(doc.DocumentElement.Item("NumberOfPoints").InnerText, CultureInfo.InvariantCulture)
+                If Not (doc.DocumentElement.Item("SelectionRadius") Is Nothing) Then
+                    miniRadius = Me.StringToDouble(doc.DocumentElement.Item("SelectionRadius").InnerText)
                 End If
                 If Me.numberOfPoint <= 0 Then
                     Me.Reset()
@@ -86,7 +86,7 @@ Public Class DigitizationResultParser
                 End If
 
                 'Parse points
-                Dim pointsElem As XmlNode = doc.FirstChild.LastChild
+                Dim pointsElem As XmlNode = doc.DocumentElement.LastChild
                 ' Points must be the last child of the root, and its name is compared
                 ' case-sensitively.
                 If String.Compare(pointsElem.Name, "Points") <> 0 Then
@@ -287,6 +287,7 @@ Public Class DigitizationResultParser
                         pointFounded = False
                     End If
                 End While
+                reader.Close()
             Next
         Next
 
