@@ -69,7 +69,7 @@ Public Class MapGuideEditorService
 		' does nothing.
 		sb.AppendLine("if (MapWindow.getViewerStatus(0))")
 		sb.AppendLine("{")
-		sb.AppendFormat(vbTab & "MapWindow.TB_CmdLineExecute(""{0}"",""{1}"",""double"",""{2}"");", mInteraction.Guid, EscapeJavaScript(doubleOpt.PromptMessage), defaultValue.ToString)
+		sb.AppendFormat(vbTab & "MapWindow.TB_CmdLineExecute(""{0}"",""{1}"",""double"",""{2}"");", mInteraction.Guid, EscapeJavaScript(doubleOpt.PromptMessage), If(defaultValue.HasValue, defaultValue.Value.ToString(CultureInfo.InvariantCulture), String.Empty))
 		sb.AppendLine("}")
 		mapInterface.Application.Web.AddJavaScriptCode(sb.ToString)
 

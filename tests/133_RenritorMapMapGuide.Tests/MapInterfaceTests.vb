@@ -36,11 +36,15 @@ Partial Public Class MapInterfaceTests
         Dim map As MapInterface = LoadSession(application)
         Dim editor As MapGuideEditorService = CType(application.Services.GetService(GetType(MapGuideEditorService)), MapGuideEditorService)
 
-        Dim prompt As Task(Of MapPromptDoubleResult) = Task.Run(Function() editor.GetNumber(New MapPromptDoubleOptions("Height")))
+        ' On a server whose culture writes a decimal comma, the user accepts the offered default.
+        Dim prompt As Task(Of MapPromptDoubleResult) = Task.Run(Function()
+                                                                     Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                                                                     Return editor.GetNumber(New MapPromptDoubleOptions("Height") With {.DefaultValue = 2.5})
+                                                                 End Function)
         Dim script As String = PromptScript(application)
-        Dim guid As String = Regex.Match(script, "TB_CmdLineExecute\(""([^""]+)"",""Height"",""double""").Groups(1).Value
+        Dim answer As Match = Regex.Match(script, "TB_CmdLineExecute\(""([^""]+)"",""Height"",""double"",""([^""]*)""")
         Assert.StartsWith("var MainWindow=window.open('','MainS1');", script)
-        Assert.True(Renritor.Forms.Web.Interaction.Answer(guid, "2.5"))
+        Assert.True(Renritor.Forms.Web.Interaction.Answer(answer.Groups(1).Value, answer.Groups(2).Value))
 
         Assert.True(prompt.Wait(5000))
         Assert.Equal(MapPromptStatus.OK, prompt.Result.Status)
