@@ -109,10 +109,10 @@ Partial Public Class MapInterface
                               associateFeatureTable)
                       Next 'extExtends
 
-                      ' A second feature source naming the same data store throws
-                      ' ArgumentException here, because the dictionary compares keys ignoring
+                      ' A second feature source naming the same data store replaces the
+                      ' earlier entry here, because the dictionary compares keys ignoring
                       ' case.
-                      UnionFCkey2DataStoresValue.Add(dataStoreName1, key2FCvalue)
+                      UnionFCkey2DataStoresValue(dataStoreName1) = key2FCvalue
                       ' The cache is filled for every data store in the map on this first call,
                       ' even when none matches dataStoreName; later calls only do a lookup.
                       If dataStoreName1.ToLower() = dataStoreName.ToLower() Then
@@ -150,9 +150,8 @@ Partial Public Class MapInterface
     If mapConnection Is Nothing Then
       Return
     End If
-    ' i is a Short, so more than 32,767 collected values (over 16,383 features) overflow this
-    ' copy loop.
-    Dim i As Short
+    ' i indexes the collected values in the copy loop.
+    Dim i As Integer
     Dim coordinates() As Double
     Dim tmplist As List(Of Double)
     Dim fList As New FeatureList(mapConnection, FIDs, True)
@@ -206,7 +205,7 @@ Partial Public Class MapInterface
     mMarkSymbol = symbolName
 
     Dim px As Double, py As Double
-    Dim j As Short
+    Dim j As Integer
     Dim flag As Boolean
     'Bug 2712, correct the calling of symbol point layer
     flag = False
