@@ -149,6 +149,8 @@ Partial Public Class MapInterface
             ' Pass the control
             If Not interaction.IsAvailable Then
                 Application.MessageBox(My.Resources.MapInterfaceUseInteractionInCogo)
+                RemoveAllFeaturesOnCogoLayer(map, layer, resourceService, featureService)
+                ForceClientLayerFresh(layerName)
                 Return False
             End If
 
@@ -729,6 +731,9 @@ Partial Public Class MapInterface
             End If
 
         End If
+
+        resourceService.Dispose()
+        resourceService = Nothing
 
         Return found
     End Function
