@@ -135,32 +135,32 @@ Partial Public Class MapInterface
                         Dim feature_class_parent As FeatureClass = Nothing
                         arrFIDs(iFeatureCount) = CLng(fid)
                         arrHandles(iFeatureCount) = DefHandle
+                        Dim feature_fc As FeatureClass = fc
                         ' fid is narrowed to the Integer parameter here. A value above
                         ' 2,147,483,647 raises OverflowException, which the MgException
                         ' handler below does not catch.
                         If Not return_views AndAlso GetFeatureClassFromView(DefHandle, fc, fid, feature_class_parent) Then
-                            fc = feature_class_parent
+                            feature_fc = feature_class_parent
                         End If
-                        ' From here on, the rest of this layer's FIDs skip the view lookup and
-                        ' reuse whatever fc the first FID resolved to. return_views is reset
-                        ' for each layer.
-                        return_views = True
-                        arrTabIDs(iFeatureCount) = fc.ID
+                        ' Each FID of this layer is looked up through the view on its own.
+                        ' return_views is reset for each layer.
+                        arrTabIDs(iFeatureCount) = feature_fc.ID
                         iFeatureCount += 1
                     Next
                 End If
             Next
         Catch ex As MgException
+            arrFIDs = Nothing
+            arrHandles = Nothing
+            arrTabIDs = Nothing
+            Return False
+        Finally
             If Not u Is Nothing Then
                 u.Dispose()
             End If
             If Not siteConnection Is Nothing Then
                 siteConnection.Dispose()
             End If
-            arrFIDs = Nothing
-            arrHandles = Nothing
-            arrTabIDs = Nothing
-            Return False
         End Try
 
         ' This is also reached when no layer produced an FID, leaving the arrays Nothing.
@@ -255,13 +255,13 @@ Partial Public Class MapInterface
             End If
 
             csKeyName = currentMap.MapSRS
-            If String.IsNullOrEmpty(csKeyName) Then
+            If Not String.IsNullOrEmpty(csKeyName) Then
                 Dim csFactory As New MgCoordinateSystemFactory()
                 Dim cs As MgCoordinateSystem = csFactory.Create(csKeyName)
                 Dim unit_convert As Double = 0.0254
 
-                mapWidthInCoordSys = cs.ConvertMetersToCoordinateSystemUnits(currentMap.DisplayWidth() * currentMap.DisplayDpi() * currentMap.ViewScale() * unit_convert)
-                mapHeightInCoordSys = cs.ConvertMetersToCoordinateSystemUnits(currentMap.DisplayHeight() * currentMap.DisplayDpi() * currentMap.ViewScale() * unit_convert)
+                mapWidthInCoordSys = cs.ConvertMetersToCoordinateSystemUnits(currentMap.DisplayWidth() / currentMap.DisplayDpi() * currentMap.ViewScale() * unit_convert)
+                mapHeightInCoordSys = cs.ConvertMetersToCoordinateSystemUnits(currentMap.DisplayHeight() / currentMap.DisplayDpi() * currentMap.ViewScale() * unit_convert)
             Else
                 ' meters per inch
                 Dim unit_convert As Double = 0.0254
@@ -555,6 +555,9 @@ Partial Public Class MapInterface
                     Dim tableIDs(0) As Long
 
                     If SelectionToFid(selected_feature_xml, featureIds, connectionHandles, tableIDs, returnViews) Then
+                        If featureIds Is Nothing Then
+                            Return MapPromptStatus.Error
+                        End If
                         ' Exactly one feature must come back from the pick. An error is raised
                         ' for any other count.
                         If featureIds.Length <> 1 Then
@@ -674,6 +677,8 @@ Partial Public Class MapInterface
 
                                                 Dim diffExact As Double = Math.Abs(rP - nN)
                                                 Dim diffBefore As Double = Math.Abs(rP - nP)
+                                                diffExact = Math.Min(diffExact, 400 - diffExact)
+                                                diffBefore = Math.Min(diffBefore, 400 - diffBefore)
                                                 'Confirm which is the correct point
                                                 If diffExact < diffBefore Then
                                                     secondPointIndex = firstPointIndex + 1
