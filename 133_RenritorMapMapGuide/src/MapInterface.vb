@@ -502,6 +502,7 @@ Partial Public Class MapInterface
             Application.MessageBox(ex.Message)
             If Not mSiteConnection Is Nothing Then
                 mSiteConnection.Dispose()
+                mSiteConnection = Nothing
             End If
             If Not userInfo Is Nothing Then
                 userInfo.Dispose()
