@@ -37,14 +37,20 @@ namespace Renritor.Web.Site.Tests
             string layer = MapPageTests.Map(session).GetLayers().GetItem("Manholes").GetObjectId();
             Assert.Contains("<Layer id=\\\"" + layer + "\\\"><Class id=\\\"Wastewater:Manhole\\\"><ID>1</ID><ID>2</ID></Class>", answer);
             Assert.Contains("MapWindow.TB_ZoomToView(1025,2000,scale,true);", answer);
+            // Marking leaves out the features of a class that is no point, line or polygon (plot group 100).
+            Assert.DoesNotContain("<Exception>", browser.Get("urlaction.aspx?ACTION=ZOOM&FIDS=1,100&MARK=true"));
+            Assert.Equal(new[] { "POINT (1000 2000)" }, MapPageTests.Features(session, "symbolMarker"));
         }
 
         [Fact]
         public void ZoomByBoxZoomsTheViewerToTheBox()
         {
             Browser browser = OpenWorkspace();
-            // A task that fails after its highlight leaves no script for the next answer.
-            Assert.Contains("<Exception>", browser.Get("urlaction.aspx?ACTION=ZOOM&FIDS=1&HIGHLIGHT=true&FACTOR=&SCALE=x"));
+            // A SCALE that is no number, without FACTOR, is refused before the tasks run.
+            Assert.Contains("Exception_WrongParameterValue x SCALE", browser.Get("urlaction.aspx?ACTION=ZOOM&FIDS=1&SCALE=x"));
+            // A task that fails after a highlight (the box's, in an unknown CRS, after the feature ids' task) leaves no
+            // script for the next answer.
+            Assert.Contains("<Exception>", browser.Get("urlaction.aspx?ACTION=ZOOM&FIDS=1&HIGHLIGHT=true&BBOX=1000,2000,1100,2100&CRS=NOSUCH"));
             string answer = browser.Get("urlaction.aspx?ACTION=ZOOM&BBOX=1000,2000,1100,2100");
             // 100 m high on the viewer's 600 pixels (96 dpi) is about 1:630.
             Assert.Contains("var scale=629.92", answer);

@@ -114,7 +114,7 @@ namespace Renritor.Web.App.URLInvoking.Tasks
                     ZoomViaFIDTask.PARAMETER_FACTOR);
             }
             if (!StringValidations.IsEmptyOrValid(parameters[ZoomViaFIDTask.PARAMETER_SCALE],
-                    StringValidations.IsDouble) && (!parameters[ZoomViaFIDTask.PARAMETER_FACTOR].Equals(string.Empty)))
+                    StringValidations.IsDouble) && string.IsNullOrEmpty(parameters[ZoomViaFIDTask.PARAMETER_FACTOR]))
             {
                 return string.Format(
                     Properties.Resources.Exception_WrongParameterValue,
@@ -183,7 +183,7 @@ namespace Renritor.Web.App.URLInvoking.Tasks
                 // computed before this filter, so the zoom still covers every feature.
                 foreach (var f in fl.Where(f=>f.FeatureClass.Type!=FeatureClassType.Line
                     &&f.FeatureClass.Type!=FeatureClassType.Polygon
-                    &&f.FeatureClass.Type!=FeatureClassType.Point))
+                    &&f.FeatureClass.Type!=FeatureClassType.Point).ToList())
                 {
                     fl.Remove(f);
                 }
