@@ -99,10 +99,27 @@ namespace Renritor.Web.App.URLInvoking
             
             MgUserInformation userInfo = new MgUserInformation(this.Application.SharedValues.GetValue(SHARED_VALUE_MG_SESSION_ID));
             MgSiteConnection siteConnection = new MgSiteConnection();
-            siteConnection.Open(userInfo);
+            MgResourceService resourceService = null;
+            try
+            {
+                siteConnection.Open(userInfo);
+                resourceService = (MgResourceService)siteConnection.CreateService(MgServiceType.ResourceService);
+                return this.WaitForMapReady(resourceService);
+            }
+            finally
+            {
+                if (resourceService != null)
+                {
+                    resourceService.Dispose();
+                }
 
-            MgResourceService resourceService = (MgResourceService)siteConnection.CreateService(MgServiceType.ResourceService);
-            
+                siteConnection.Dispose();
+                userInfo.Dispose();
+            }
+        }
+
+        private string WaitForMapReady(MgResourceService resourceService)
+        {
             string mapName = Application.SharedValues.GetValue(SHARED_VALUE_MG_MAP_NAME);
             if (string.IsNullOrEmpty(mapName))
             {
@@ -177,15 +194,13 @@ namespace Renritor.Web.App.URLInvoking
             catch (MgResourceNotFoundException)
             {
             }
-
-            if (mgMap != null)
+            finally
             {
-                mgMap.Dispose();
+                if (mgMap != null)
+                {
+                    mgMap.Dispose();
+                }
             }
-
-            resourceService.Dispose();
-            siteConnection.Dispose();
-            userInfo.Dispose();
 
             return this.HasMapInited ? SUCCESS : FAIL;
         }
