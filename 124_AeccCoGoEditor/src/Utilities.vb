@@ -150,9 +150,9 @@ Friend Class Utilities
                                     ' The point-to-point angle is substituted back into the
                                     ' expression, so arithmetic around it still applies. The
                                     ' result is returned as is, with no quadrant conversion.
-                                    ansString = ansString.Replace(ptName1 & "TO" & ptName2, (cgo1.GetVectorTo(cgo2).AngleOnPlane(xyz)).ToString())
+                                    ansString = ansString.Replace(ptName1 & "TO" & ptName2, (cgo1.GetVectorTo(cgo2).AngleOnPlane(xyz)).ToString(System.Globalization.CultureInfo.InvariantCulture))
                                 Else
-                                    ansString = ansString.Replace(ptName1 & My.Resources.AECCTRT_STR_TO & ptName2, (cgo1.GetVectorTo(cgo2).AngleOnPlane(xyz)).ToString())
+                                    ansString = ansString.Replace(ptName1 & My.Resources.AECCTRT_STR_TO & ptName2, (cgo1.GetVectorTo(cgo2).AngleOnPlane(xyz)).ToString(System.Globalization.CultureInfo.InvariantCulture))
                                 End If
 
                                 Dim fmath As FloatMathApp = New FloatMathApp
@@ -171,6 +171,7 @@ Friend Class Utilities
                 End If
 
                 'removed the "d" or "°" and "'" or "" chars and get everything into deg/min/sec form
+                strDegrees = strDegrees.Replace("D", " ")
                 strDegrees = strDegrees.Replace("°", " ")
                 strDegrees = strDegrees.Replace("""", " ")
                 strDegrees = strDegrees.Replace("'", " ")
@@ -450,7 +451,6 @@ Friend Class Utilities
                 Finally
                     tr.Commit()
                     tr.Dispose()
-                    tm.Dispose()
                 End Try
 
             End Using
@@ -489,9 +489,9 @@ Friend Class Utilities
                 Dim sArr() As String = Split(strDegrees, ".")
                 strDegrees = sArr(0) & "d"
                 If UBound(sArr) > 0 Then
-                    strD = sArr(1)
+                    strD = sArr(1).PadRight(4, "0"c)
                     If strD.Length >= 2 Then
-                        strDegrees = strDegrees & Microsoft.VisualBasic.Left(sArr(1), 2) & "'"
+                        strDegrees = strDegrees & Microsoft.VisualBasic.Left(strD, 2) & "'"
                     End If
                     If strD.Length >= 4 Then
                         strDegrees = strDegrees & Microsoft.VisualBasic.Mid(strD, 3, 2) & "."
@@ -598,8 +598,6 @@ Friend Class Utilities
                 Finally
                     ThisTransaction.Commit()
                     ThisTransaction.Dispose()
-                    tm.Dispose()
-                    acCurDb.Dispose()
                 End Try
             End Using
 
@@ -760,9 +758,9 @@ Friend Class Utilities
                         If hasEqual Then
                             ' For example, "1TO2*2" becomes "(d*2)", where d is the plan distance
                             ' from point 1 to point 2, and is then evaluated.
-                            ansString = ansString.Replace(ptName1 & "TO" & ptName2, (pt1.GetDistanceTo(pt2)).ToString())
+                            ansString = ansString.Replace(ptName1 & "TO" & ptName2, (pt1.GetDistanceTo(pt2)).ToString(System.Globalization.CultureInfo.InvariantCulture))
                         Else
-                            ansString = ansString.Replace(ptName1 & My.Resources.AECCTRT_STR_TO & ptName2, (pt1.GetDistanceTo(pt2)).ToString())
+                            ansString = ansString.Replace(ptName1 & My.Resources.AECCTRT_STR_TO & ptName2, (pt1.GetDistanceTo(pt2)).ToString(System.Globalization.CultureInfo.InvariantCulture))
                         End If
                         Dim fmath As FloatMathApp = New FloatMathApp
                         If Not ansString Like "(*)" Then ansString = "(" & ansString & ")"
@@ -873,7 +871,7 @@ Friend Class Utilities
                 Dim scratchLayerIds As ObjectIdCollection = New ObjectIdCollection()
                 ' Our symbol table is actually a dictionary,
                 ' and this example adds a new dictionary record
-                objLayerId = ltb(sLayer)
+                If ltb.Has(sLayer) Then objLayerId = ltb(sLayer)
 
                 ' When the looked-up id is not valid, a layer record is created with that name and
                 ' its new id is returned.
@@ -881,9 +879,12 @@ Friend Class Utilities
                     Dim objLayer As LayerTableRecord = New LayerTableRecord()
 
                     objLayer.Name = sLayer
+                    ltb.UpgradeOpen()
                     objLayerId = ltb.Add(objLayer)
+                    ta.AddNewlyCreatedDBObject(objLayer, True)
                 End If
 
+                ta.Commit()
                 Return objLayerId
             End Using
 
@@ -944,7 +945,6 @@ Friend Class Utilities
                 PrintError("commit")
             Finally
                 tr.Dispose()
-                tm.Dispose()
             End Try
         End Using
     End Sub

@@ -4,8 +4,9 @@ Imports Xunit
 ''' <summary>
 ''' The TelbeBex subassemblies applied by the civil stand-in's corridor engine through CadHost:
 ''' samples/drawing.txt makes surface 100 (the plane z = 100 + 0.04 y), alignment 102 from 0,0 to
-''' 100,0 with profiles 103 (100.5) and 104 (99.2 to 99.7), and alignment 106 at y = -8. Offsets
-''' are positive to the right (toward -y), so the ground falls to the right.
+''' 100,0 with profiles 103 (100.5), 104 (99.2 to 99.7) and 107 (from station 50 only), and
+''' alignment 106 at y = -8. Offsets are positive to the right (toward -y), so the ground falls to
+''' the right.
 ''' </summary>
 Public Class TelbeBexTests
 
@@ -33,13 +34,14 @@ Public Class TelbeBexTests
 
   <Fact>
   Public Sub DitchFraInFillMeetsTheGroundAndOnTheLeftTakesItsBottomFromTheProfile()
-    Dim fill As String = Station0("TelbeBex.DitchFra;TargetSurface=100")
+    ' Profile 107 has no elevation at station 0: the ditch is built as without a profile.
+    Dim fill As String = Station0("TelbeBex.DitchFra;TargetSurface=100;TargetVA=107")
     Assert.Contains("Point 1 1.000,100.460 DitchIn" & vbLf & "  Point 2 1.708,99.398 TrenchBottom" & vbLf &
                     "  Point 3 2.208,99.398 TrenchBottom" & vbLf & "  Point 4 2.541,99.898 TrenchBottom", fill)
     Assert.Contains("Link 3 3-4 Datum,Top,Ditch", fill)
     Dim reuse As String = Station0("TelbeBex.DitchFra;TargetSurface=100;TargetVA=104;Side=1;Width=1")
-    Assert.Contains("Point 2 -1.840,99.160 TrenchBottom" & vbLf & "  Point 3 -2.840,99.160 TrenchBottom" & vbLf &
-                    "  Point 4 -3.493,100.140 TrenchBottom", reuse)
+    Assert.Contains("Point 2 -1.840,99.200 TrenchBottom" & vbLf & "  Point 3 -2.840,99.200 TrenchBottom" & vbLf &
+                    "  Point 4 -3.466,100.139 TrenchBottom", reuse)
   End Sub
 
   <Fact>
@@ -63,18 +65,20 @@ Public Class TelbeBexTests
   <Fact>
   Public Sub CodedLinkMulti2ChainsItsLinksIntoAShape()
     Dim text As String = Station0("TelbeBex.CodedLinkMulti2;NoOfLinks=3;dW1=3.5;dZ1=-0.07;dW2=0.5;dZ2=-0.2;dW3=-4;dZ3=0")
-    Assert.Contains("Point 1 3.500,100.430 P2" & vbLf & "  Point 2 4.000,100.230 P3" & vbLf & "  Point 3 0.000,100.230 P4", text)
+    Assert.Contains("Point 0 0.000,100.500 P0" & vbLf & "  Point 1 3.500,100.430 P1" & vbLf & "  Point 2 4.000,100.230 P2" & vbLf & "  Point 3 0.000,100.230 P3", text)
     Assert.Contains("Link 2 2-3 L3" & vbLf & "  Shape 0,1,2 Beton", text)
     Assert.DoesNotContain("Point", Station0("TelbeBex.CodedLinkMulti2"))
     Assert.Contains("LinkMulti Error (NoOfOcurrencesOutOfRange): NoOfLinks", Station0("TelbeBex.CodedLinkMulti2;NoOfLinks=-1"))
+    ' A step of width zero on the left still moves outward, by 0.001.
+    Assert.Contains("Point 2 -1.001,100.400 P2", Station0("TelbeBex.CodedLinkMulti2;Side=1;NoOfLinks=2;dW1=1;dZ1=0;dW2=0;dZ2=-0.1"))
   End Sub
 
   <Fact>
   Public Sub EastWestMtwyTakesItsRightWidthFromTheTargetAlignment()
     Dim text As String = Station0("TelbeBex.EastWestMtwy;TargetSurface=100;WidthRightAlign=106")
     Assert.Contains("Point 2 -12.300,100.193 ETW", text)
-    Assert.Contains("Point 6 8.000,98.500 ETW", text)
-    Assert.Contains("Point 62 11.100,97.477 EShR", text)
+    Assert.Contains("Point 6 8.000,100.300 ETW", text)
+    Assert.Contains("Point 62 11.100,100.176 EShR", text)
     Assert.Contains("Shape", text)
   End Sub
 
@@ -99,7 +103,7 @@ Public Class TelbeBexTests
     Assert.Contains("Point 1 0.707,101.207" & vbLf & "  Link 0 0-1 Top,Datum", Station0("TelbeBex.Link2PtsDist"))
     Dim text As String = Station0("MarkPoint;PointName=top", "TelbeBex.LinkAngleDist;SlopeRef=0;AngleFromSeg=0;LengthLink=2",
                                   "TelbeBex.Link2PtsDist;MarkedPointName=top;LengthLink=3;CodePoint=Toe")
-    Assert.Contains("Point 3 5.000,100.500 Toe", text)
+    Assert.Contains("Point 3 -1.000,100.500 Toe", text)
   End Sub
 
   <Fact>
@@ -107,6 +111,9 @@ Public Class TelbeBexTests
     Assert.Contains("Point 1 0.707,101.207" & vbLf & "  Link 0 0-1 Top,Datum", Station0("TelbeBex.LinkAngleDist"))
     Assert.Contains("Point 1 0.960,100.218" & vbLf & "  Link 0 0-1 Top,Datum", Station0("TelbeBex.LinkAngleDist;AngleFromSeg=0.5"))
     Assert.Contains("Point 1 0.000,101.500 Crown", Station0("TelbeBex.LinkAngleDist;SlopeRef=0;CodePoint=Crown;OmitLink=1"))
+    ' Aimed at a point marked 2 to its left, the link runs toward it.
+    Assert.Contains("Point 3 -1.000,100.500", Station0("MarkPoint;PointName=top", "TelbeBex.LinkAngleDist;SlopeRef=0;AngleFromSeg=0;LengthLink=2",
+                                                       "TelbeBex.LinkAngleDist;MarkedPointName=top;AngleFromSeg=0;LengthLink=3"))
   End Sub
 
 End Class
