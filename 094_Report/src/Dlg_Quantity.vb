@@ -333,20 +333,10 @@ Public Class Dlg_Quantity
         oTypeColumn.Items.Add(m_sArrTypeQty(0))
 
         'Init Combo box Corridor / Code
-        oTypeColumn = DataGridView.Columns(m_iDgvColumnCode)
-
         oAlignmentInfo = m_Corridors(cbxCorridor.Text).mBaselines(cbxAlignment.Text)
         oAeccAlignment = oAlignmentInfo.mObject.Alignment
 
-        For Each sCode As KeyValuePair(Of String, Integer) In oAlignmentInfo.mCodeShapeAssembly
-            oTypeColumn.Items.Add(m_sArrCodePrefix(2) & sCode.Key)
-        Next
-        For Each sCode As KeyValuePair(Of String, Integer) In oAlignmentInfo.mCodeLinkAssembly
-            oTypeColumn.Items.Add(m_sArrCodePrefix(1) & sCode.Key)
-        Next
-        For Each sCode As KeyValuePair(Of String, Integer) In oAlignmentInfo.mCodePointAssembly
-            oTypeColumn.Items.Add(m_sArrCodePrefix(0) & sCode.Key)
-        Next
+        FillCodeColumn(oAlignmentInfo)
 
         ' This reads the default file from the constructor. A missing file yields 0 materials and
         ' an empty grid.

@@ -89,10 +89,7 @@ Public Class BreaklineReportTests
         Dim text As String = RunReport("CrossingBreakline.txt", "UI_CrossingBreakline", Sub(d) SetValue(d, "numericElevationDifferenceThreshold", 2), ".txt")
         Assert.Contains("Ditch" & vbTab & "Curb" & vbTab & "50.000" & vbTab & "50.000" & vbTab & "2.167", text)
         Assert.Empty(RunReport("CrossingBreakline.txt", "UI_CrossingBreakline", Sub(d) SetValue(d, "numericElevationDifferenceThreshold", 3), ".html").Split({"<tr><td"}, StringSplitOptions.None).Skip(1))
-    End Sub
-
-    <Fact>
-    Public Sub AReportThatCannotBeSavedSaysSo()
+        ' A report that cannot be saved says so.
         Dim missing As String = Path.Combine(Path.GetTempPath(), "no-such-folder-" & Guid.NewGuid().ToString("N"), "report.html")
         Assert.Null(RunReport("CrossingBreakline.txt", "UI_CrossingBreakline", Sub(d) d.Controls.Find("TextBox_SaveReport", True)(0).Text = missing, ".html"))
         Assert.Equal({"ReportUtilitie_Msg_Title"}, Shown)

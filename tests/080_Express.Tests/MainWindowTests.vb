@@ -164,6 +164,10 @@ Public Class MainWindowTests
             Choose(menu, 2, 0)
             Run(menu)
             Assert.Equal({"3.00", "3.00", "0.00", "4.61", "100"}, Enumerable.Range(0, 5).Select(Function(c) menu.GridCR.TextMatrix(3, c)))
+            ' A curb of a foot or less is taken as 1 ft long, which the sag captures all of.
+            Enter(menu, 3, "0.5")
+            Run(menu)
+            Assert.Equal({"3.00", "3.00", "0.00"}, Enumerable.Range(0, 3).Select(Function(c) menu.GridCR.TextMatrix(3, c)))
         End Using
     End Sub
 
@@ -183,6 +187,11 @@ Public Class MainWindowTests
             ' 75.6 cfs/in at 6 min and ends at 16: the peak, 17.53 cfs, comes at 39 min.
             Assert.Equal({"39", "17.53"}, {menu.GridCR.TextMatrix(42, 0), menu.GridCR.TextMatrix(42, 1)})
             Assert.Equal(17.53, Math.Round(QPK(Sc).Value, 2), 2)
+            ' A 1-min Tc puts the unit hydrograph's peak at 1 min, short of the two 1-min steps it needs: the run fails
+            ' and the hydrograph is not current.
+            Enter(menu, 5, "1")
+            Assert.Contains(Answering(Sub() menu.RunBut.PerformClick()), Function(box) box.Contains("Module4_Cannot_compute_Unit_Hydrograph"))
+            Assert.False(HydCurrentCalc(Sc))
         End Using
     End Sub
 
@@ -199,30 +208,4 @@ Public Class MainWindowTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub SagCurbInletOfAFootOrLessIsRunAsAFootLong()
-        Using w = OpenMainWindow()
-            Dim menu = Page(w, w.Panel1.TaskBut2)
-            Enter(menu, 3, "0.5", 4, "6", 10, "2", 12, "2", 13, "0.013", 14, "ExpressApp_Known_Q", 15, "3")
-            Choose(menu, 2, 0)
-            Run(menu)
-            ' A shorter curb is taken as 1 ft long, which the sag captures all of.
-            Assert.Equal({"3.00", "3.00", "0.00"}, Enumerable.Range(0, 3).Select(Function(c) menu.GridCR.TextMatrix(3, c)))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ScsHydrographWhoseUnitHydrographFailsIsNotCurrent()
-        Using w = OpenMainWindow()
-            Dim menu = Page(w, w.Panel1.TaskBut3)
-            Page(w, menu.RadioButton13)
-            Choose(menu, 4, 0)
-            ' A 1-min Tc puts the unit hydrograph's peak at 1 min, short of the two 1-min steps it needs.
-            Enter(menu, 2, "10", 3, "80", 5, "1")
-            Choose(menu, 6, 0)
-            Enter(menu, 7, "1")
-            Assert.Contains(Answering(Sub() menu.RunBut.PerformClick()), Function(box) box.Contains("Module4_Cannot_compute_Unit_Hydrograph"))
-            Assert.False(HydCurrentCalc(Sc))
-        End Using
-    End Sub
 End Class
