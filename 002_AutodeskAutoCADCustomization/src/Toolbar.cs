@@ -1,265 +1,240 @@
 using System;
+using System.Collections.Specialized;
 using System.Xml.Serialization;
-using System.Windows;
-using System.Xml;
 
 namespace Autodesk.AutoCAD.Customization
 {
-    [System.Xml.Serialization.XmlType]
-    [System.Xml.Serialization.XmlRoot(IsNullable = false)]
-    public class ToolbarFlyout : ToolbarItemBase
+/// <summary>
+/// Toolbar defines a single Toolbar
+/// </summary>
+/// 
+/// <name>AcCui Toolbar</name>
+/// <namespace>Autodesk.AutoCAD.Customization</namespace>
+///
+/// <library>acmgdinternal.lib</library>
+    [XmlType]
+    public class Toolbar : CustomizationElement, ICustomizationContainer
     {
-        #region " Constructors/Destructors"
+        private AliasCollection _aliases;
+        private XlateString m_description;
+        private XlateString _name;
+        private ToolbarItemCollection _toolbarItemCollection;
+        private ToolbarOrient m_toolbarOrient;
+        private ToolbarVisible m_toolbarVisible;
+        private int m_xval;
+        private int m_yval;
+        private int m_rows;
+        private bool _isToolPanel = false;
+
+        #region Constructors
 
         /// <summary>
-        /// This is used by XML deserialization. There is no parent, so the item is not added to any
-        /// toolbar here.
+        /// Constructor for the Toolbar class.
         /// </summary>
-        internal ToolbarFlyout()
-            : base(null)
+        internal Toolbar ()
+            :base(null)
         {
-            m_bIsCircularReference = false;
+            _toolbarItemCollection = new ToolbarItemCollection (this);
+            _aliases = new AliasCollection(this);
         }
 
-        public ToolbarFlyout(Toolbar parent, int index)
-            : base(parent)
+        /// <summary>
+        /// Toolbar Setter
+        /// </summary>
+        public Toolbar(MenuGroup parent)
+            :base(parent)
         {
-            m_bIsCircularReference = false;
-            // An index of -1, or one at or past the end, appends instead of inserting. The same
-            // rule applies in every constructor that takes an index.
-            if (index > -1 && index < Parent.ToolbarItems.Count)
-                Parent.ToolbarItems.Insert(index, this);
-            else
-                Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
+
+            // Probes default names with suffixes 1, 2, 3, ... until one is neither a toolbar name
+            // nor an alias in the menu group.
+            bool bNameFree = false;
+            string tempName = null;
+            string defname = LocalAPIResources.GetString("CSTW_DefaultTBName");
+            int i = 1;
+            while (!bNameFree)
+            {
+                tempName = defname + i.ToString();
+                bNameFree = Parent.Toolbars.IsNameFree(tempName);
+                if (bNameFree && Parent.Toolbars.FindToolbarWithAlias(tempName) != null)
+                {
+                    //alias name is taking before item name; cannot use item name
+                    bNameFree = false;
+                }
+                i++;
+            }
+            // Name is set here and again in ConstructorGuts; the second assignment makes no change
+            // because the value is the same.
+            Name = tempName;
+            AliasCollection tAliases = new AliasCollection(this);
+            tAliases.Add(tempName);
+            // New toolbars start visible and floating at 200, 200 with one row, appended at the
+            // end.
+            ConstructorGuts(tempName, null, null, tAliases, true,
+                    ToolbarOrient.floating, 200, 200, 1, parent, -1);
         }
 
-        public ToolbarFlyout(string name, string description, string menuGroup,
-            string searchAlias, Toolbar parent, int index)
-            : base(parent)
+        /// <summary>
+        /// Toolbar Setter
+        /// </summary>
+        public Toolbar(String name, MenuGroup parent)
+            :base(parent)
         {
-            m_bIsCircularReference = false;
-            FlyoutName = name;
+            AliasCollection tAliases = new AliasCollection (this);
+            tAliases.Add(name);
+            ConstructorGuts (name, null, null, tAliases, true,
+                    ToolbarOrient.floating, 200, 200, 1, parent, -1);
+        }
+
+        /// <summary>
+        /// This is internal for AddToolbar by index (which is internal)
+        /// </summary>
+        /// <param name="name">Name of the Toolbar to be created.</param>
+        /// <param name="parent">The MenuGroup in which the Toolbar is defined.</param>
+	    /// <param name="index">Position at which the Toolbar is inserted; out of range appends it.</param>
+        internal Toolbar(String name, MenuGroup parent, int index)
+            :base(parent)
+        {
+            AliasCollection tAliases = new AliasCollection (this);
+            tAliases.Add(name);
+            ConstructorGuts (name, null, null, tAliases, true,
+                    ToolbarOrient.floating, 200, 200, 1, parent, index);
+        }
+
+        /// <summary>
+        /// Toolbar Setter
+        /// </summary>
+        public Toolbar(String name, String description, String UID,
+                        StringCollection aliasList,
+                        bool bToolbarOn, ToolbarOrient orient,
+                        int xval, int yval, int rows, MenuGroup parent)
+            :base(parent)
+        {
+            AliasCollection tAliases = new AliasCollection (this, aliasList);
+            ConstructorGuts (name, description, UID, tAliases, bToolbarOn,
+                    orient, xval, yval, rows, parent, -1);
+        }
+
+        private void ConstructorGuts(String name, String description, String UID,
+                        AliasCollection aliasList,
+                        bool bToolbarOn, ToolbarOrient orient,
+                        int xval, int yval, int rows, MenuGroup parent,
+                        int index)
+        {
+            // Items must exist before the property setters run, because Replace and PostProcess
+            // read them.
+            _toolbarItemCollection = new ToolbarItemCollection(this);
+            Name = name;
             Description = description;
-            UseOwnIcon = false;
-            // This builds a qualified reference such as "QUADATOR" + "." + "TB_Draw". Because the base
-            // constructor has already set the parent, the setter unqualifies it when the group is
-            // the parent's own.
-            ToolbarReference = menuGroup + "." + searchAlias;
-            if (index > -1 && index < Parent.ToolbarItems.Count)
-                Parent.ToolbarItems.Insert(index, this);
-            else
-                Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-        }
-
-        public ToolbarFlyout(string name, string uid, string refToolbar, 
-            string smlImage, string lgImage, bool bToolbarOwnIcon, Toolbar parent, int index)
-            : base(parent)
-        {
-            m_bIsCircularReference = false;
-            ElementID = uid;
-            FlyoutName = name;
-            ToolbarReference = refToolbar;
-            SmallImage = smlImage;
-            LargeImage = lgImage;
-            UseOwnIcon = bToolbarOwnIcon;
-            if (index > -1 && index < Parent.ToolbarItems.Count)
-                Parent.ToolbarItems.Insert(index, this);
-            else
-                Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-        }
-
-        public ToolbarFlyout(ToolbarFlyout flyIn, Toolbar parent, int index)
-            : base(parent)
-        {
-            // A null source leaves the new item out of the parent's item list and raises no
-            // modified event.
-            if (flyIn == null)
-                return;
-            m_bIsCircularReference = false;
-            ElementID= flyIn.ElementID;
-            ToolbarReference= flyIn.ToolbarReference;
-            FlyoutName= flyIn.FlyoutName;
-            Description= flyIn.Description;
-            UseOwnIcon = flyIn.UseOwnIcon;
-            SmallImage= flyIn.SmallImage;
-            LargeImage= flyIn.LargeImage;
-            if (index > -1 && index < Parent.ToolbarItems.Count)
-                Parent.ToolbarItems.Insert(index, this);
-            else
-                Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-            // Without host services the flyout is never treated as coming from the enterprise
-            // file.
-            bool bEnterpriseCuiLoader = false;
-            if (CustomizationSection.HostServices != null)
+            if (UID != null)
             {
-                bEnterpriseCuiLoader = (flyIn.CustomizationSection == CustomizationSection.HostServices.EnterpriseCUIFile());
+                ElementID = UID;
             }
-            // Attached toolbars are copied along only when the flyout points into its own file's
-            // menu group, the source is not the enterprise file, and the flyout is not circular.
-            // Otherwise only the reference text is copied.
-            if (Util.IsEqualNoCase(flyIn.MenuGroup, flyIn.CustomizationSection.MenuGroupName) && !bEnterpriseCuiLoader && !flyIn.IsCircular)
+            // A fresh collection is built from the one passed in, so the caller's collection is
+            // not kept by this Toolbar.
+            _aliases = new AliasCollection(this, aliasList);
+            
+            ToolbarOrient = orient;
+
+            if (bToolbarOn)
             {
-                CloneAttachedToolbar(
-                    flyIn,
-                    flyIn.Parent.IsToolPanel,
-                    parent.IsToolPanel
-                    );
+                ToolbarVisible = ToolbarVisible.show;
+            }
+            else
+            {
+                ToolbarVisible = ToolbarVisible.hide;
+            }
+
+            XCoordinate = xval;
+            YCoordinate = yval;
+            Rows = rows;
+
+            // Registration comes last, once every property is set; an index of -1 or one past the
+            // end appends.
+            if (index > -1 && index < Parent.Toolbars.Count)
+            {
+                Parent.Toolbars.Insert(index, this);
+            }
+            else
+            {
+                Parent.Toolbars.Add(this);
             }
         }
 
         /// <summary>
-        /// Covers the four source/destination combinations of toolbar and tool panel. For each, it
-        /// searches the destination menu group for any alias of the source container and clones the
-        /// source only when none is found, so repeated copies don't duplicate the target.
+        /// Contructor
         /// </summary>
-        private void CloneAttachedToolbar(ToolbarFlyout flyIn, bool fromToolPanelOrToolbar, bool toToolPanelOrToolbar)
+        /// <param name="toolbarIn">Toolbar on which this Toolbar is based.</param>
+        /// <param name="parent">The MenuGroup in which the Toolbar is defined.</param>
+        /// <param name="index">Position at which the Toolbar is inserted; out of range appends it.</param>
+        public Toolbar(Toolbar toolbarIn, MenuGroup parent, int index)
+            : base(parent)
         {
-            if (!fromToolPanelOrToolbar)
+            Name = toolbarIn.Name;
+            Description = toolbarIn.Description;
+            // Items are not copied, so the new toolbar starts empty whatever the source held.
+            _aliases = new AliasCollection(this, toolbarIn.Aliases);
+            _toolbarItemCollection = new ToolbarItemCollection(this);
+            ToolbarOrient = toolbarIn.ToolbarOrient;
+            ToolbarVisible = toolbarIn.ToolbarVisible;
+            // The source's element ID is taken over, so the copy and the source share one ID.
+            if (!Util.IsEqualNoCase(ElementID, toolbarIn.ElementID))
             {
-                // The lookup uses the alias without its group prefix, so "QUADATOR.TB_Draw" is looked
-                // up as "TB_Draw" in the source file's menu group.
-                Toolbar sourceToolbarInMenuGroup = flyIn.CustomizationSection.MenuGroup.Toolbars.FindToolbarWithAlias(flyIn.UnqualifiedAlias);
-                if (sourceToolbarInMenuGroup != null)
-                {
-                    if (!toToolPanelOrToolbar)
-                    {
-                        Toolbar exist = null;
-                        // The first alias that already exists in the destination stops the search.
-                        // One match is enough to skip the clone.
-                        if (sourceToolbarInMenuGroup.Aliases.Count > 0)
-                        {
-                            foreach (string alias in sourceToolbarInMenuGroup.Aliases)
-                            {
-                                exist = CustomizationSection.MenuGroup.Toolbars.FindToolbarWithAlias(alias);
-                                if (exist != null)
-                                {
-                                    break;
-                                }
-                            }
-                        }
-                        if (exist == null)
-                        {
-                            // Cloning into toolbars uses Rename, while cloning into tool panels
-                            // uses Check.
-                            ContainerCloneAction cloneAction = ContainerCloneAction.Rename;
-                            Toolbar toolbar = this.Parent.Parent.Toolbars.Clone(sourceToolbarInMenuGroup, null, ref cloneAction);
-                        }
-                    }
-                    else
-                    {
-                        ToolPanel exist = null;
-                        if (sourceToolbarInMenuGroup.Aliases.Count > 0)
-                        {
-                            foreach (string alias in sourceToolbarInMenuGroup.Aliases)
-                            {
-                                exist = CustomizationSection.MenuGroup.ToolPanels.FindToolPanelWithAlias(alias);
-                                if (exist != null)
-                                {
-                                    break;
-                                }
-                            }
-                        }
-                        if (exist == null)
-                        {
-                            ContainerCloneAction cloneAction = ContainerCloneAction.Check;
-                            ToolPanel toolPanel = this.Parent.Parent.ToolPanels.Clone(sourceToolbarInMenuGroup, null, ref cloneAction);
-                        }
-                    }
-                }
+                ElementID = toolbarIn.ElementID;
+            }
+            XCoordinate = toolbarIn.XCoordinate;
+            YCoordinate = toolbarIn.YCoordinate;
+            Rows = toolbarIn.Rows;
+            if (index > -1 && index < Parent.Toolbars.Count)
+            {
+                Parent.Toolbars.Insert(index, this);
             }
             else
             {
-                ToolPanel sourceToolPanelInMenuGroup = flyIn.CustomizationSection.MenuGroup.ToolPanels.FindToolPanelWithAlias(flyIn.UnqualifiedAlias);
-                if (sourceToolPanelInMenuGroup != null)
-                {
-                    if (!toToolPanelOrToolbar)
-                    {
-                        Toolbar exist = null;
-                        if (sourceToolPanelInMenuGroup.Aliases.Count > 0)
-                        {
-                            foreach (string alias in sourceToolPanelInMenuGroup.Aliases)
-                            {
-                                exist = CustomizationSection.MenuGroup.Toolbars.FindToolbarWithAlias(alias);
-                                if (exist != null)
-                                {
-                                    break;
-                                }
-                            }
-                        }
-                        if (exist == null)
-                        {
-                            ContainerCloneAction cloneAction = ContainerCloneAction.Rename;
-                            Toolbar toolbar = this.Parent.Parent.Toolbars.Clone(sourceToolPanelInMenuGroup, null, ref cloneAction);
-                        }
-                    }
-                    else
-                    {
-                        ToolPanel exist = null;
-                        if (sourceToolPanelInMenuGroup.Aliases.Count > 0)
-                        {
-                            foreach (string alias in sourceToolPanelInMenuGroup.Aliases)
-                            {
-                                exist = CustomizationSection.MenuGroup.ToolPanels.FindToolPanelWithAlias(alias);
-                                if (exist != null)
-                                {
-                                    break;
-                                }
-                            }
-                        }
-                        if (exist == null)
-                        {
-                            ContainerCloneAction cloneAction = ContainerCloneAction.Check;
-                            ToolPanel toolPanel = this.Parent.Parent.ToolPanels.Clone(sourceToolPanelInMenuGroup, null, ref cloneAction);
-                        }
-                    }
-                }
+                Parent.Toolbars.Add(this);
             }
+        }
+        /// <summary>
+        /// The flag argument is ignored; any call through this constructor marks the toolbar as a
+        /// tool panel.
+        /// </summary>
+        internal Toolbar(bool isToolPanel)
+            :this()
+        {
+            _isToolPanel = true;
+        }
+        /// <summary>
+        /// Toolbar Setter
+        /// </summary>
+        internal Toolbar(bool isToolPanel, MenuGroup parent) : base(parent)
+        {
+            // This constructor neither names the toolbar nor adds it to the parent's collection;
+            // the caller must do both.
+            _isToolPanel = true;
+            _toolbarItemCollection = new ToolbarItemCollection(this);
+            _aliases = new AliasCollection(this);
         }
 
         #endregion
 
-        #region " Public properties "
+        #region Properties
 
-        [System.Xml.Serialization.XmlIgnore()]
-        public string FlyoutName
+        /// <summary>
+        /// Gets the alias list for the ToolBar.
+        /// </summary>
+        /// 
+        [XmlElement("Alias", typeof(string))]
+        public AliasCollection Aliases
         {
-            get
-            {
-                return XlateString.ToString(m_flyoutName);
-            }
-            set
-            {
-                // Comparing first keeps an unchanged assignment from bumping the revision.
-                if (FlyoutName != value)
-                {
-                    m_flyoutName = XlateString.Assign(this, m_flyoutName, value);
-                    UpdateRevision();
-                }
-            }
+            get { return _aliases; }
         }
 
         /// <summary>
-        /// This carries the raw translatable string to and from XML. Its setter bypasses the
-        /// revision bump and the translation assignment used by FlyoutName.
+        /// Gets or sets the text description of a the Toolbar.
+        /// 
+        /// http://www.w3.org/TR/REC-xml/; see the XML Recommendation of 10 February 1998.
         /// </summary>
-        [System.Xml.Serialization.XmlElementAttribute("FlyoutName")]
-        internal XlateString SerializedFlyoutName
-        {
-            get
-            {
-                return m_flyoutName;
-            }
-            set
-            {
-                m_flyoutName = value;
-            }
-        }
-
-        [System.Xml.Serialization.XmlIgnore()]
+        /// 
+        [XmlIgnore]
         public string Description
         {
             get
@@ -275,724 +250,20 @@ namespace Autodesk.AutoCAD.Customization
                 }
             }
         }
-
-        [System.Xml.Serialization.XmlElementAttribute("Description")]
+        [XmlElement("Description")]
         internal XlateString SerializedDescription
         {
-            get
-            {
-                return m_description;
-            }
+            get { return m_description; }
             set
             {
                 m_description = value;
             }
         }
-
-        public string SmallImage
-        {
-            get
-            {
-                return m_smallImage;
-            }
-            set
-            {
-                // The event fires after the revision update and carries both the old and new file
-                // names, so listeners can swap cached images.
-                if (m_smallImage != value)
-                {
-                    string oldImage = m_smallImage;
-                    m_smallImage = value;
-                    UpdateRevision();
-                    FireImageUpdated(oldImage, value);
-                }
-            }
-        }
-
-        public string LargeImage
-        {
-            get
-            {
-                return m_largeImage;
-            }
-            set
-            {
-                if (m_largeImage != value)
-                {
-                    string oldImage = m_largeImage;
-                    m_largeImage = value;
-                    UpdateRevision();
-                    FireImageUpdated(oldImage, value);
-                }
-            }
-        }
-
         /// <summary>
-        /// Handlers are invoked on this flyout whenever either image name actually changes.
+        /// Gets or sets the name of the Toolbar.
         /// </summary>
-        public event ImageUpdatedEventHandler ImageUpdated;
-        private void FireImageUpdated(string oldImage, string newImage)
-        {
-            if (ImageUpdated != null)
-            {
-                ImageUpdated(this, new ImageUpdatedEventArgs(oldImage, newImage));
-            }
-        }
-
-        [XmlAttribute()]
-        public bool UseOwnIcon
-        {
-            get
-            {
-                return m_bUseOwnIcon;
-            }
-
-            set
-            {
-                if (m_bUseOwnIcon != value)
-                {
-                    m_bUseOwnIcon = value;
-                    UpdateRevision();
-                }
-            }
-        }
-
-        /// <summary>
-        /// This flag suppresses cloning of the attached toolbar in the copy constructor.
-        /// </summary>
-        public bool IsCircular
-        {
-            get
-            {
-                return m_bIsCircularReference;
-            }
-            set
-            {
-                m_bIsCircularReference = value;
-            }
-        }
-
-        [XmlAttribute()]
-        public string ToolbarReference
-        {
-            get
-            {
-                return m_pTargetAlias;
-            }
-
-            set
-            {
-                string oldValue = m_pTargetAlias;
-                m_pTargetAlias = value;
-                // Without a parent there is no owning menu group to compare against, so the value
-                // stays as given, for example during XML loading.
-                if (Parent != null)
-                {
-                    UnqualifyTarget();
-                }
-                if (oldValue != m_pTargetAlias)
-                {
-                    UpdateRevision();
-                }
-            }
-        }
-
-        public string Loader
-        {
-            get { return _loader; }
-            set { _loader = value; }
-
-        }
-
-        private void UnqualifyTarget()
-        {
-            MenuGroup mnugr = Parent.Parent;
-            // This is a case-insensitive comparison against the prefix, which the MenuGroup
-            // getter uppercases. The prefix is therefore stripped whenever it names the group.
-            if (Util.IsEqualNoCase(mnugr.Name, this.MenuGroup))
-            {
-                m_pTargetAlias = UnqualifiedAlias;
-            }
-        }
-
-        [System.Xml.Serialization.XmlIgnore()]
-        public string MenuGroup
-        {
-            get
-            {
-                // parse out menugroup from alias
-                int i = ToolbarReference.IndexOf(".");
-                if (i != -1)
-                {
-                    return ToolbarReference.Substring(0, i).ToUpper();
-                }
-                MenuGroup mnugr = Parent.Parent;
-                return mnugr.Name;
-            }
-            set
-            {
-                // parse out menugroup from alias
-                int i = ToolbarReference.IndexOf(".");
-                if (i != -1)
-                {
-                    ToolbarReference = value + "." + ToolbarReference.Substring(i + 1);
-                    return;
-                }
-                ToolbarReference = value + "." + ToolbarReference;
-            }
-        }
-
-        [System.Xml.Serialization.XmlIgnore()]
-        public string UnqualifiedAlias
-        {
-            get
-            {
-                // parse out menugroup from alias
-                int i = ToolbarReference.IndexOf(".");
-                if (i != -1)
-                {
-                    return ToolbarReference.Substring(i + 1);
-                }
-                return ToolbarReference;
-            }
-        }
-
-        #endregion
-
-        #region " CustomizationElement Members "
-
-        /// <summary>
-        /// Throws when the item is not a flyout. ToolbarReference is assigned after MenuGroup, so
-        /// the full reference from the source wins in the end.
-        /// </summary>
-        public override void Replace(CustomizationElement item)
-        {
-            ToolbarFlyout ms = item as ToolbarFlyout;
-            if (ms == null)
-            {
-                throw new InvalidCastException(LocalAPIResources.GetString("API_Invalid_Type"));
-            }
-
-            FlyoutName = ms.FlyoutName;
-            MenuGroup = ms.MenuGroup;
-            Description = ms.Description;
-            LargeImage = ms.LargeImage;
-            SmallImage = ms.SmallImage;
-            ToolbarReference = ms.ToolbarReference;
-            UseOwnIcon = ms.UseOwnIcon;
-
-            // The element ID is rewritten only when it differs ignoring case, which avoids
-            // needless revision updates.
-            if (!Util.IsEqualNoCase(ElementID, ms.ElementID))
-            {
-                ElementID = ms.ElementID;
-            }
-        }
-
-        /// <summary>
-        /// The base post-processing runs first so parent links exist before descriptions and the
-        /// target alias are resolved.
-        /// </summary>
-        internal override void PostProcess(ElementBase tb)
-        {
-            if (tb is ToolPanel)
-            {
-                base.PostProcess((ToolPanel)tb);
-            }
-            else
-            {
-                base.PostProcess((Toolbar)tb);
-            }
-
-            CustWrap cuiw = GetCUI();
-            // A migrated help string fills the description only when it is empty. It is assigned
-            // through the serialized property, so no revision update occurs.
-            if (cuiw.IsMigratingHelpStrings() && ElementID != null)
-            {
-                if (Description == null || Description.Length == 0)
-                {
-                    XlateString mhs = cuiw.LookupMigratedHelpString(ElementID);
-                    if (mhs != null)
-                    {
-                        SerializedDescription = mhs;
-                    }
-                }
-            }
-
-            if (!Util.IsEmpty(FlyoutName))
-            {
-                this.CustomizationSection.UIDTable.PostProcessXlateString(m_flyoutName);
-            }
-
-            // This runs after the parent is known, so references loaded with their own group
-            // prefix get stripped.
-            UnqualifyTarget();
-        }
-
-        internal override string GetUIDPrefix()
-        {
-            // This is the prefix for generated element IDs of flyouts.
-            return "TBF" + UserPrefix();
-        }
-
-        public override void FillPropertyBag(IPropertyBag bag)
-        {
-            bag.AddProperty(this, "FlyoutName",
-                LocalAPIResources.GetString("PROP_Name_Name"),
-                typeof(string),
-                Util.PROP_CAT_General,
-                LocalAPIResources.GetString("PROP_DESC_Toolbar_Name"),
-                FlyoutName
-                );
-
-            string name = LocalAPIResources.GetString("NAME_ToolbarFlyout");
-            string desc = string.Format(
-                LocalAPIResources.GetString("PROP_DESC_Description"),
-                name
-                );
-            bag.AddProperty(this, "Description",
-                LocalAPIResources.GetString("PROP_Name_Description"),
-                typeof(string),
-                Util.PROP_CAT_General,
-                desc,
-                Description
-                );
-
-            bag.AddProperty(this, "SmallImage",
-                LocalAPIResources.GetString("PROP_Name_Small_image"),
-                typeof(string),
-                LocalAPIResources.GetString("PROP_Category_Small_image"),
-                LocalAPIResources.GetString("PROP_Description_Small_image"),
-                SmallImage,
-                "Autodesk.AutoCAD.Customization.ImageFileNameEditor",
-                PropertyConverters.NOCONVERTER,
-                "Autodesk.AutoCAD.Customization.ImageFileNameValidator");
-
-            bag.AddProperty(this, "LargeImage",
-                LocalAPIResources.GetString("PROP_Name_Large_image"),
-                typeof(string),
-                LocalAPIResources.GetString("PROP_Category_Large_image"),
-                LocalAPIResources.GetString("PROP_Description_Large_image"),
-                LargeImage,
-                "Autodesk.AutoCAD.Customization.ImageFileNameEditor",
-                PropertyConverters.NOCONVERTER,
-                "Autodesk.AutoCAD.Customization.ImageFileNameValidator");
-
-            bag.AddProperty(this, "UseOwnIcon",
-                LocalAPIResources.GetString("PROP_Name_UseOwnIcon"),
-                typeof(bool),
-                Util.PROP_CAT_Appearance,
-                LocalAPIResources.GetString("PROP_Description_UseOwnIcon"),
-                UseOwnIcon,
-                "", PropertyConverters.LocalizedBooleanConverter
-                );
-
-            // The source toolbar is not offered as a property for flyouts on tool panels.
-            if (!(Parent is ToolPanel))
-            {
-                bag.AddProperty(this, "ToolbarReference",
-                    LocalAPIResources.GetString("PROP_Name_SourceToolbar"),
-                    typeof(XlateString),
-                    Util.PROP_CAT_General,
-                    LocalAPIResources.GetString("PROP_Description_SourceToolbar"),
-                    ToolbarReference,
-                    true
-                    );
-            }
-            // This applies only in the build environment: one boolean row per recorded
-            // modification, showing availability in that product.
-            if (CustomizationSection.IsQuadatorBldEnv() && this.CustomizationSection.mDiffs != null)
-            {
-
-                foreach (CustomizationModification mod in this.CustomizationSection.mDiffs)
-                {
-                    bag.AddProperty(this, "", mod.MenuGroupDisplayName, typeof(bool), Util.PROP_CAT_Internal, "Is this Toolbar Flyout available in " + mod.MenuGroupName + " products?", true, "", PropertyConverters.LocalizedBooleanConverter);
-                }
-            }
-        }
-
-        #endregion
-
-        #region " Private member variables "
-
-        private XlateString m_flyoutName;
-        private XlateString m_description;
-        private string m_smallImage;
-        private string m_largeImage;
-        private bool m_bUseOwnIcon;
-        private bool m_bIsCircularReference;
-        private string m_pTargetAlias;
-        private string _loader;
-
-        #endregion
-    }
-
-    [System.Xml.Serialization.XmlType]
-    public class ToolbarControl : ToolbarItemBase
-    {
-        #region " Constructors/Destructors"
-
-        internal ToolbarControl()
-            : base(null)
-        {
-        }
-
-        public ToolbarControl(ControlType ct)
-            : base(null)
-        {
-            m_control = ct;
-        }
-
-        public ToolbarControl(ControlType ct, Toolbar parent)
-            : base(parent)
-        {
-            m_control = ct;
-            // New custom controls get a default name. Other control types keep it null.
-            if (ct == ControlType.CustomControl)
-            {
-                CustomControlName = "CustomControl";
-            }
-            Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-        }
-
-        public ToolbarControl(ControlType ct, Toolbar parent, int index)
-            : base(parent)
-        {
-            m_control = ct;
-            if (ct == ControlType.CustomControl)
-            {
-                CustomControlName = "CustomControl";
-            }
-            if (index > -1 && index < Parent.ToolbarItems.Count)
-                Parent.ToolbarItems.Insert(index, this);
-            else
-                Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-        }
-
-        public ToolbarControl(ToolbarControl source, Toolbar parent, int index)
-            : base(parent)
-        {
-            // Only custom controls copy their name from the source.
-            m_control = source.ControlType;
-            if (m_control == ControlType.CustomControl)
-            {
-                CustomControlName = source.CustomControlName;
-            }
-            if (index > -1 && index < Parent.ToolbarItems.Count)
-                Parent.ToolbarItems.Insert(index, this);
-            else
-                Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-        }
-
-        #endregion
-
-        #region " Public properties"
-
-        [XmlAttribute()]
-        public ControlType ControlType
-        {
-            get
-            {
-                return m_control;
-            }
-            set
-            {
-                if (m_control != value)
-                {
-                    m_control = value;
-                    UpdateRevision();
-                }
-            }
-        }
-
-        public string Loader
-        {
-            get { return _loader; }
-            set { _loader = value; }
-
-        }
-
-
-        internal string CustomControlName
-        {
-            get
-            {
-                return _customControlName;
-            }
-            set
-            {
-                _customControlName = value;
-            }
-        }
-
-        #endregion
-
-        #region " CustomizationElement Members "
-
-        internal override void PostProcess(ElementBase tb)
-        {
-            if (tb is ToolPanel )
-                base.PostProcess((ToolPanel)tb);
-            else
-                base.PostProcess((Toolbar)tb);
-        }
-    
-        public override void Replace(CustomizationElement item)
-        {
-            ToolbarControl ms = item as ToolbarControl;
-            if (ms == null)
-            {
-                throw new InvalidCastException(LocalAPIResources.GetString("API_Invalid_Type"));
-            }
-
-            ControlType = ms.ControlType;
-            // This uses the control type just copied from the source item.
-            if (m_control == ControlType.CustomControl)
-            {
-                CustomControlName = ms.CustomControlName;
-            }
-
-            if (!Util.IsEqualNoCase(ElementID, ms.ElementID))
-            {
-                ElementID = ms.ElementID;
-            }
-        }
-
-        internal override string GetUIDPrefix()
-        {
-            return "TBC" + UserPrefix();
-        }
-
-
-        public override void FillPropertyBag(IPropertyBag bag)
-        {
-            // Custom controls show no control type. Tool panels and toolbars use different enum
-            // converters, and a control with no parent shows none.
-            if (m_control != ControlType.CustomControl)
-            {
-
-                if (Parent is ToolPanel)
-                {
-                    bag.AddProperty(this, "ControlType",
-                        LocalAPIResources.GetString("PROP_Name_Control"),
-                        typeof(ControlType),
-                        Util.PROP_CAT_General,
-                        LocalAPIResources.GetString("PROP_Description_Control"),
-                        ControlType,
-                        "",
-                        PropertyConverters.EnumDescConverterKnownControlType,
-                        false);
-                }
-                else if (Parent != null)
-                {
-                    bag.AddProperty(this, "ControlType",
-                        LocalAPIResources.GetString("PROP_Name_Control"),
-                        typeof(ControlType),
-                        Util.PROP_CAT_General,
-                        LocalAPIResources.GetString("PROP_Description_Control"),
-                        ControlType,
-                        "",
-                        PropertyConverters.EnumDescConverterToolbarControlType,
-                        false);
-                }
-            }
-            if (CustomizationSection.IsQuadatorBldEnv() && this.CustomizationSection.mDiffs != null)
-            {
-                foreach (CustomizationModification mod in this.CustomizationSection.mDiffs)
-                {
-                    bag.AddProperty(this, "", mod.MenuGroupDisplayName, typeof(bool), Util.PROP_CAT_Internal, "Is this Toolbar Control available in " + mod.MenuGroupName + " products?", true, "", PropertyConverters.LocalizedBooleanConverter);
-                }
-            }
-        }
-
-        /// <summary>
-        /// This shows the same control type as a read-only entry, using the plain enum converter.
-        /// </summary>
-        public void FillReadOnlyPropertyBag(IPropertyBag bag)
-        {
-            if (m_control != ControlType.CustomControl)
-            {
-                bag.AddProperty(this, "ControlType",
-                    LocalAPIResources.GetString("PROP_Name_Control"),
-                    typeof(ControlType),
-                    Util.PROP_CAT_General,
-                    LocalAPIResources.GetString("PROP_Description_Control"),
-                    ControlType,
-                    "",
-                    PropertyConverters.EnumDescConverter,
-                    true);
-            }
-        }
-
-        #endregion
-
-        #region " Private member variables "
-
-        private ControlType m_control;
-        private string _loader;
-        private string _customControlName;
-
-        #endregion
-    }
-
-    [System.Xml.Serialization.XmlType]
-    public class ToolbarButton : ToolbarItemBase, IReference
-    {
-        #region " Constructors/Destructors"
-
-        internal ToolbarButton()
-            : base(null)
-        {
-        }
-
-        public ToolbarButton(Toolbar parent)
-            : base(parent)
-        {
-            _macroID = null;
-            Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-        }
-
-        public ToolbarButton(Toolbar parent, int index)
-            : base(parent)
-        {
-            _macroID = null;
-            if (index > -1 && index < Parent.ToolbarItems.Count)
-                Parent.ToolbarItems.Insert(index, this);
-            else
-                Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-        }
-
-        public ToolbarButton(string macroId, string name, Toolbar parent, int index)
-            : base(parent)
-        {
-            _macroID = macroId;
-            if (name == null)
-            {
-                // When no name is given, it comes from the referenced macro in the UID table, so
-                // macroId must resolve to a MenuMacro.
-                MenuMacro m = (MenuMacro)CustomizationSection.UIDTable[macroId];
-                name = m.macro.Name;
-            }
-            Name = name;
-            if (index > -1 && index < Parent.ToolbarItems.Count)
-                Parent.ToolbarItems.Insert(index, this);
-            else
-                Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-        }
-
-        public ToolbarButton(ToolbarButton source, Toolbar parent, int index)
-            : base(parent)
-        {
-            if (source == null)
-            {
-                return;
-            }
-            
-            // Separators carry no macro. Other buttons get a fresh clone of the source macro
-            // rather than sharing it.
-            if (!source.IsSeparator)
-            {
-                MenuMacro copy = CustomizationSection.CloneMenuMacro(source.MenuMacroReference, false);
-                MacroID = copy.ElementID;
-            }
-            Name = source.Name;
-            IsRowBreak = source.IsRowBreak;
-
-            if (index > -1 && index < Parent.ToolbarItems.Count)
-                Parent.ToolbarItems.Insert(index, this);
-            else
-                Parent.ToolbarItems.Add(this);
-            parent.FireModifiedEvent();
-        }
-
-        #endregion
-
-        #region " Public properties"
-        /// <summary>
-        ///  read-only
-        /// </summary>
-        [XmlAttribute()]
-        public bool IsSeparator
-        {
-            get
-            {
-                // A button with no macro ID counts as a separator. This property has only a
-                // getter.
-                return (MacroID == null);
-            }
-        }
-
-
-        public bool IsRowBreak
-        {
-            get
-            {
-                return m_isRowBreak;
-            }
-            set
-            {
-                m_isRowBreak = value;
-            }
-        }
-
-        public string Loader
-        {
-            get { return m_loader; }
-            set { m_loader = value; }
-
-        }
-
-
-        public bool DrawSeparator
-        {
-            get
-            {
-                return m_drawSeparator;
-            }
-            set
-            {
-                m_drawSeparator = value;
-            }
-        }
-
-
-
-        public virtual string MacroID
-        {
-            get
-            {
-                return _macroID;
-            }
-            set
-            {
-                if (_macroID != value)
-                {
-                    string oldValue = _macroID;
-                    _macroID = value;
-                    // While the file is being parsed, macro references are not updated here.
-                    // PostProcess registers them instead through AddMacroRef.
-                    if (!CustomizationSection.IsParsing)
-                        GetCUI().UpdateMacroRef(oldValue, _macroID, this);
-                    UpdateRevision();
-                }
-            }
-        }
-
-        public MenuMacro MenuMacroReference
-        {
-            get
-            {
-                return (MenuMacro)CustomizationSection.UIDTable[MacroID];
-            }
-        }
-
-        [System.Xml.Serialization.XmlIgnore()]
+        /// 
+        [XmlIgnore]
         public string Name
         {
             get
@@ -1001,229 +272,423 @@ namespace Autodesk.AutoCAD.Customization
             }
             set
             {
+                // An empty name is rejected, so a toolbar can never have its name cleared.
+                if (Util.IsEmpty(value))
+                {
+                    string message = string.Format(LocalAPIResources.GetString("ERROR_value_cannot_be_blank"), "Name");
+                    throw new ArgumentOutOfRangeException(message);
+                }
                 if (Name != value)
                 {
+                    String oldToolbarName = Name;
                     _name = XlateString.Assign(this, _name, value);
                     UpdateRevision();
+                    // Subscribers get the old name after the new one is stored, so they can re-key
+                    // anything indexed by name.
+                    FireToolbarNameChanged(this, oldToolbarName);
                 }
             }
         }
 
+        [XmlElement("Name")]
         internal XlateString SerializedName
         {
-            get
-            {
-                return _name;
-            }
+            get { return _name; }
             set
             {
                 _name = value;
             }
         }
 
-        #endregion
-
-        #region " CustomizationElement Members "
-
-        public override void Replace(CustomizationElement item)
+        /// <summary>
+        /// Gets or sets the collection of ToolbarItems in the Toolbar.
+        /// </summary>
+        /// 
+        [XmlElement("ToolbarButton", typeof(ToolbarButton))]
+        [XmlElement("ToolbarFlyout", typeof(ToolbarFlyout))]
+        [XmlElement("ToolbarControl", typeof(ToolbarControl))]
+        public ToolbarItemCollection ToolbarItems
         {
-            ToolbarButton ms = item as ToolbarButton;
-            if (ms == null)
+            get
             {
-                throw new InvalidCastException(LocalAPIResources.GetString("API_Invalid_Type"));
-            }
-
-            Name = ms.Name;
-            MacroID = ms.MacroID;
-            if (!Util.IsEqualNoCase(ElementID, ms.ElementID))
-            {
-                ElementID = ms.ElementID;
+                return _toolbarItemCollection;
             }
         }
 
-        internal override void PostProcess(ElementBase tb)
+        public CustomizationCollection ContainerCollection
         {
-            if (tb is ToolPanel)
-                base.PostProcess((ToolPanel)tb);
-            else
-                base.PostProcess((Toolbar)tb);
-
-            // Row breaks and separators have no macro name. Others fall back to the macro's name
-            // when none was stored.
-            if(!IsRowBreak && !IsSeparator)
+            get
             {
-                CustWrap cuiw = GetCUI();
-                if (_name == null) 
-                {
-                    MenuMacro menacro = cuiw.getMenuMacro(MacroID);
-                    Name = menacro.macro.Name;
-                }
-                this.CustomizationSection.UIDTable.PostProcessXlateString(_name);
+                return ToolbarItems;
             }
- 
-			// Every button is registered as a macro reference, including separators and row
-			// breaks.
-			CustomizationReference.AddMacroRef(this);
+        }
+
+        /// <summary>
+        /// Gets or sets the Orientation of the Toolbar.
+        /// </summary>
+        /// 
+        [XmlAttribute]
+        public ToolbarOrient ToolbarOrient
+        {
+            get
+            {
+                return m_toolbarOrient;
+            }
+            set
+            {
+                if (m_toolbarOrient != value)
+                {
+                    m_toolbarOrient = value;
+                    UpdateRevision();
+                }
+            }
+        }
+
+        /// <summary>
+        /// Gets or sets the initial visibility of the Toolbar.
+        /// </summary>
+        /// 
+        [XmlAttribute]
+        public ToolbarVisible ToolbarVisible
+        {
+            get
+            {
+                return m_toolbarVisible;
+            }
+            set
+            {
+                if (m_toolbarVisible != value)
+                {
+                    m_toolbarVisible = value;
+                    UpdateRevision();
+                }
+            }
+        }
+
+        /// <summary>
+        /// Gets or sets the initial X location of the Toolbar.
+        /// </summary>
+        /// 
+        [XmlAttribute]
+        public int XCoordinate
+        {
+            get
+            {
+                return m_xval;
+            }
+            set
+            {
+                if (m_xval != value)
+                {
+                    m_xval = value;
+                    UpdateRevision();
+                }
+            }
+        }
+
+        /// <summary>
+        /// Gets or sets the initial Y location of the Toolbar.
+        /// </summary>
+        /// 
+        [XmlAttribute]
+        public int YCoordinate
+        {
+            get
+            {
+                return m_yval;
+            }
+            set
+            {
+                if (m_yval != value)
+                {
+                    m_yval = value;
+                    UpdateRevision();
+                }
+            }
+        }
+
+        /// <summary>
+        /// Gets or sets the row count of the Toolbar.
+        /// </summary>
+        /// 
+        [XmlAttribute]
+        public int Rows
+        {
+            get
+            {
+                return m_rows;
+            }
+            set
+            {
+                if (m_rows != value)
+                {
+                    m_rows = value;
+                    UpdateRevision();
+                }
+            }
+        }
+        /// <summary>
+        /// Gets or sets the MenuGroup this Toolbar is a child of.
+        /// </summary>
+        [XmlIgnore]
+        public MenuGroup Parent
+        {
+            get
+            {
+                return (MenuGroup)base.Parent;
+            }
+
+            set
+            {
+                base.Parent = value;
+            }
+        }
+        #endregion
+
+        public override void SetIsModified()
+        {
+            if (Parent != null)
+            {
+                Parent.SetModifiedItems(MenuGroup.ItemsCollection.Toolbars);
+            }
+        }
+
+        internal bool IsToolPanel { get { return _isToolPanel; } }
+
+        public override void Replace(CustomizationElement element)
+        {
+            Toolbar toolbar = element as Toolbar;
+            if (toolbar == null)
+            {
+                throw new System.InvalidCastException(LocalAPIResources.GetString("API_Invalid_Type"));
+            }
+
+            this.Name = toolbar.Name;
+            this.Description = toolbar.Description;
+
+            // The items are cleared but none are copied from the source, so the replaced toolbar
+            // ends up with no items.
+            this.ToolbarItems.Clear();
+            this.ToolbarOrient = toolbar.ToolbarOrient;
+            this.ToolbarVisible = toolbar.ToolbarVisible;
+            this.XCoordinate = toolbar.XCoordinate;
+            this.YCoordinate = toolbar.YCoordinate;
+            this.Rows = toolbar.Rows;
+
+            // The source's element ID is taken over; a case-only difference is treated as equal
+            // and left alone.
+            if (!Util.IsEqualNoCase(ElementID, toolbar.ElementID))
+            {
+                ElementID = toolbar.ElementID;
+            }
+
+            FireModifiedEvent();
+        }
+
+        #region Events/Delegates
+            public event ToolbarNameChangedEventHandler ToolbarNameChanged;
+
+        private void FireToolbarNameChanged(Toolbar toolbar, string oldToolbarName)
+        {
+            if (ToolbarNameChanged != null)
+            {
+                ToolbarNameChanged(this,
+                    new ToolbarNameChangedEventArgs(toolbar, oldToolbarName));
+            }
+        }
+        #endregion
+
+        #region Other Public Methods
+        /// <summary>
+        /// This function performs the second stage of the two-stage panel
+        /// resolution process. 
+        /// 
+        /// The first stage parsed the file and built up a list of unresolved
+        /// references. This stage
+        /// goes through those references and completes the resolution.
+        /// </summary>
+        /// 
+        internal override void PostProcess(ElementBase tbr)
+        {
+            base.PostProcess(tbr);
+            foreach (CustomizationElement item in ToolbarItems)
+            {
+                item.PostProcess(this);
+            }
+
+            CustWrap cust = GetCUI();
+            // While help strings are migrated, a toolbar with an ID and no description takes the
+            // migrated help text as its description.
+            if (cust.IsMigratingHelpStrings())
+            {
+                if (this.ElementID != null)
+                {
+                    if ((this.Description == null) || (this.Description.Length == 0))
+                    {
+                        XlateString hs = cust.LookupMigratedHelpString(this.ElementID);
+                        if (hs != null)
+                        {
+                            // The serialized field is written directly, so taking the migrated
+                            // text adds no revision.
+                            SerializedDescription = hs;
+                        }
+                    }
+                }
+            }
+
+            // Both the description and the name go through the UID table once items and migration
+            // are complete.
+            this.CustomizationSection.UIDTable.PostProcessXlateString(m_description);
+            this.CustomizationSection.UIDTable.PostProcessXlateString(_name);
         }
 
         internal override string GetUIDPrefix()
         {
-            return "TBB" + UserPrefix();
+            // Element IDs for toolbars start with TB, followed by the user prefix.
+            return "TB" + UserPrefix();
         }
 
         public override void FillPropertyBag(IPropertyBag bag)
         {
-            // Separators show only the read-only flag and stop here, skipping the
-            // build-environment rows.
-            if (IsSeparator)
-            {
-                bag.AddProperty(this, "IsSeparator",
-                  LocalAPIResources.GetString("PROP_Name_Is_separator"),
-                  typeof(bool),
-                  Util.PROP_CAT_General,
-                  LocalAPIResources.GetString("PROP_Description_Is_separator"),
-                  IsSeparator,
-                  "",
-                  PropertyConverters.LocalizedBooleanConverter,
-                  true);
-                return;
-            }
-            else
-            {
-                //  properties on menu item
-                bag.AddProperty(this, "Name",
-                    LocalAPIResources.GetString("PROP_Name_Name"),
-                    typeof(string),
-                    Util.PROP_CAT_Display_Name,
-                    LocalAPIResources.GetString("PROP_Description_MenuItem_Name"),
-                    Name);
+            //Name
+            bag.AddProperty(this,
+                (string)"Name",
+                LocalAPIResources.GetString("PROP_Name_Name"),
+                typeof(string),
+                Util.PROP_CAT_General,
+                LocalAPIResources.GetString("PROP_DESC_Toolbar_Name"),
+                Name);
 
-                addProperties(bag, true, true);
-            }
-            if (CustomizationSection.IsQuadatorBldEnv() && this.CustomizationSection.mDiffs != null)
-            {
-                foreach (CustomizationModification mod in this.CustomizationSection.mDiffs)
-                {
-                    bag.AddProperty(this, "", mod.MenuGroupDisplayName, typeof(bool), Util.PROP_CAT_Internal, "Is this Toolbar Button available in " + mod.MenuGroupName + " products?", true, "", PropertyConverters.LocalizedBooleanConverter);
-                }
-            }
+            string itemTypeS = LocalAPIResources.GetString("NAME_Toolbar");
+            string tipTextS = string.Format(LocalAPIResources.GetString("PROP_DESC_Description"), itemTypeS);
 
-        }
+            //Description
+            bag.AddProperty(this,
+                (string)"Description",
+                LocalAPIResources.GetString("PROP_Name_Description"),
+                typeof(string),
+                Util.PROP_CAT_General,
+                tipTextS,
+                Description);
 
+            bag.AddProperty(this,
+                (string)"ToolbarVisible",
+                LocalAPIResources.GetString("PROP_Name_Visibility"),
+                typeof(ToolbarVisible),
+                Util.PROP_CAT_Appearance,
+                LocalAPIResources.GetString("PROP_Description_Visibility"),
+                ToolbarVisible,
+                "",
+                PropertyConverters.EnumDescConverter);
+            //ToolbarOrient
+            bag.AddProperty(this,
+                (string)"ToolbarOrient",
+                LocalAPIResources.GetString("PROP_Name_Orientation"),
+                typeof(ToolbarOrient),
+                Util.PROP_CAT_Appearance,
+                LocalAPIResources.GetString("PROP_Description_Toolbar_Orientation"),
+                ToolbarOrient,
+                "",
+                PropertyConverters.EnumDescConverter);
+            bag.AddProperty(this,
+                (string)"XCoordinate",
+                LocalAPIResources.GetString("PROP_Name_Default_X_Location"),
+                typeof(int),
+                Util.PROP_CAT_Appearance,
+                LocalAPIResources.GetString("PROP_Description_Default_X_Location"),
+                XCoordinate,
+                "",
+                PropertyConverters.NumberErrorReflector);
+            bag.AddProperty(this,
+                (string)"YCoordinate",
+                LocalAPIResources.GetString("PROP_Name_Default_Y_Location"),
+                typeof(int),
+                Util.PROP_CAT_Appearance,
+                LocalAPIResources.GetString("PROP_Description_Default_Y_Location"),
+                YCoordinate,
+                "",
+                PropertyConverters.NumberErrorReflector);
+            bag.AddProperty(this,
+                (string)"Rows",
+                LocalAPIResources.GetString("PROP_Name_Rows"),
+                typeof(int),
+                Util.PROP_CAT_Appearance,
+                LocalAPIResources.GetString("PROP_Description_Rows"),
+                Rows,
+                "",
+                PropertyConverters.NumberErrorReflector);
+            tipTextS = string.Format(LocalAPIResources.GetString("PROP_Description_Aliases"), itemTypeS);
+            // A read-only section shows Aliases as a single string, while an editable section uses
+            // a string array with the editor.
+            bag.AddProperty(this,
+                (string)"Aliases",
+                LocalAPIResources.GetString("PROP_Name_Aliases"),
+                this.CustomizationSection.ReadOnly ? typeof(string) : typeof(string[]),     //bug 195146
+                Util.PROP_CAT_Advanced,
+                tipTextS,
+                this.Aliases,
+                "Autodesk.AutoCAD.Customization.AliasEditor",
+                PropertyConverters.StringCollectionConverter);
 
-        protected void addProperties(IPropertyBag bag, bool includeImages, bool includeName)
-        {
-            // The macro's own properties come first when the macro resolves. The macro ID is
-            // always shown read-only.
-            MenuMacro mmacro = MenuMacroReference;
-            if (mmacro != null)
-            {
-                mmacro.macro.addProperties(bag, includeImages, includeName);
-            }
-            string desc = string.Format(
-                LocalAPIResources.GetString("PROP_Description_UID"),
-                LocalAPIResources.GetString("NAME_MenuItem")
-                );
-            bag.AddProperty(this, "MacroID",
+            // unique id
+            tipTextS = string.Format(LocalAPIResources.GetString("PROP_Description_UID"), itemTypeS);
+            bag.AddProperty(this,
+                (string)"ElementID",
                 LocalAPIResources.GetString("PROP_Name_UID"),
                 typeof(string),
                 Util.PROP_CAT_Advanced,
-                desc,
-                MacroID,
-                true
-                );
+                tipTextS,
+                ElementID,
+                true);
+            
+            // In the build environment only, one boolean row is added for each difference set,
+            // always shown as true.
+            if (CustomizationSection.IsQuadatorBldEnv()
+                && CustomizationSection.mDiffs != null)
+            {
+                foreach (CustomizationModification mod in CustomizationSection.mDiffs)
+                {
+                    bag.AddProperty(this,
+                        string.Empty,
+                        mod.MenuGroupDisplayName,
+                        typeof(bool),
+                        Util.PROP_CAT_Internal,
+                        "Is this Toolbar available in " + mod.MenuGroupName + " products?",
+                        true,
+                        "",
+                        PropertyConverters.LocalizedBooleanConverter);
+
+                }
+            }
         }
-
-        #endregion
-
-        #region " Private member variables "
-
-        [System.Xml.Serialization.XmlAttribute()]
-        private bool m_isRowBreak;
-        private string m_loader;
 
         /// <summary>
-        /// Buttons draw their separator unless this is turned off.
+        /// Adds image paths of flyout items only, skipping duplicates case-insensitively; buttons
+        /// and controls are not scanned.
         /// </summary>
-        private bool m_drawSeparator = true;
-        private string _macroID;
-        XlateString _name;
-
-        #endregion
-    }
-
-    public class ToolPanelRef : VersionableElement
-    {
-        internal ToolPanelRef()
-            : base(null)
+        internal void FindImages(StringCollection images)
         {
-        }
+            foreach (ToolbarItemBase item in ToolbarItems)
+            {
 
-        public ToolPanelRef(ToolPanel tp, Panel parent, PanelPosition ps) : base(parent)
-        {
-            // The first alias of the tool panel becomes the reference. With no aliases, the
-            // reference stays null.
-            if (tp.Aliases.Count > 0)
-            {
-                PanelReference = tp.Aliases[0];
-            }
-
-            // Only Upper and Lower attach this reference to the panel. Any other position leaves
-            // it unattached.
-            if (PanelPosition.Upper == ps)
-            {
-                parent.UpperPanel = this;
-            }
-            else if (ps == PanelPosition.Lower)
-            {
-                parent.LowerPanel = this;
-            }
-        }
-
-        [System.Xml.Serialization.XmlAttributeAttribute]
-        public string PanelReference
-        {
-            get
-            {
-                return m_pUID;
-            }
-            set
-            {
-                if (m_pUID != value)
+                // The is test is already false for null, so the second check never changes the
+                // result.
+                if (item is ToolbarFlyout && item != null)
                 {
-                    m_pUID = value;
-                    UpdateRevision();
+                    ToolbarFlyout toolbarFlyout = (ToolbarFlyout)item;
+                    if (!Util.IsEmpty(toolbarFlyout.SmallImage) && Util.IsImagePath(toolbarFlyout.SmallImage) &&
+                        !StringArrayUtilities.Contains(images, toolbarFlyout.SmallImage, true))
+                    {
+                        images.Add(toolbarFlyout.SmallImage);
+                    }
+                    if (!Util.IsEmpty(toolbarFlyout.LargeImage) && Util.IsImagePath(toolbarFlyout.LargeImage) &&
+                        !StringArrayUtilities.Contains(images, toolbarFlyout.LargeImage, true))
+                    {
+                        images.Add(toolbarFlyout.LargeImage);
+                    }
                 }
             }
         }
-
-        [System.Xml.Serialization.XmlIgnoreAttribute]
-        public new Panel Parent
-        {
-            get
-            {
-                return (Panel)base.Parent;
-            }
-            set
-            {
-                // Reassigning the same panel does not bump the revision.
-                if (value != Parent)
-                {
-                    base.Parent = value;
-                    UpdateRevision();
-                }
-            }
-        }
-
-        internal override void PostProcess(ElementBase panel)
-        {
-            base.PostProcess(panel);
-        }
-
-        #region Private member variables
-
-        private string m_pUID;
-
         #endregion
     }
 }
