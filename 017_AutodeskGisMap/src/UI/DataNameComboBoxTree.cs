@@ -1,560 +1,414 @@
 using System;
-using System.Text;
+using System.Diagnostics;
+using System.Drawing;
 using System.Windows.Forms;
-using System.Resources;                // for ResourceManager
-using System.Reflection;               // for Assembly.GetExecutingAssembly()
+using System.Collections.Specialized;
+using System.ComponentModel;
+using System.Resources;
+using System.Reflection;
+
+using Autodesk.Gis.Map;
 
 namespace Autodesk.Gis.Map.UI
 {
     /// <summary>
-    /// Base for every entry in the data-source tree: wraps one TreeNode and stores itself in the
-    /// node's Tag, so a selected TreeNode can be mapped back to its DataNode and its qualified
-    /// name.
+    /// To get an overview of the qualified data name settings 
+    /// available for selection form a combobox user-defined control
+    /// that displays a tree (hierarchy) in the dropdown part.
+    /// Just like a Treeview control, a DataNameComboBoxTree control 
+    /// displays a tree of nodes.
     /// </summary>
-    public abstract class DataNode
+    public partial class DataNameComboBoxTree : ComboBoxTree
     {
-        private TreeNode   m_Node;
-
-        protected DataNode(string sName)
-        {
-            m_Node     = new TreeNode(sName);
-            // The Tag back-reference is what lets code holding only a TreeNode reach this object;
-            // clearing or reusing Tag breaks that lookup.
-            m_Node.Tag = this;
-        }
-
-        public virtual string Name
-        {
-            get { return m_Node.Text; }
-        }
+        protected string m_surveyPointsLabel;
+        protected string m_surveyAllPointsNodeName;
+        protected string m_surveyUnclassifiedPointsNodeName;
+        protected string m_surveyUngroupedPointsNodeName;
 
         /// <summary>
-        /// The base throws on both get and set; every subclass that can be selected must override
-        /// the getter, and only FeatureClassNode accepts a set.
+        /// Required designer variable.
         /// </summary>
-        public virtual QualifiedDataName QualifiedName
-        {
-            get { throw new System.FieldAccessException(); }
-            set { throw new System.FieldAccessException(); }
-        }
-
-        public TreeNode Node
-        {
-            get { return(m_Node); }
-        }
-    }
-
-    public class ExtensionNode : DataNode
-    {
-        private FeatureClassNode m_oFeatureClass;
-
-        public ExtensionNode(FeatureClassNode oFeatureClass, string sName) : base(sName)
-        {
-            m_oFeatureClass      = oFeatureClass;
-            // The image indexes used across these nodes refer to the tree's shared ImageList and
-            // must stay in step with it.
-            Node.ImageIndex      = 7;
-            Node.SelectedImageIndex = 7;
-        }
-
-        public FeatureClassNode FeatureClass
-        {
-            get { return m_oFeatureClass; }
-        }
+        private System.ComponentModel.Container components = null;
 
         /// <summary>
-        /// Builds the name from the parent chain each time, so the class, schema and feature source
-        /// must be set when this runs; a null parent throws NullReferenceException.
+        /// Create a new instance of this control.
         /// </summary>
-        public override QualifiedDataName QualifiedName
+        /// <param name="treeWidth"> ref. to SetTreeSize() </param>
+        /// <param name="treeHeight"> ref. to SetTreeSize() </param>
+        public DataNameComboBoxTree(int treeWidth, int treeHeight) : base(treeWidth, treeHeight)
         {
-            get
+            // If setup throws, the half-built control is disposed before the exception is passed
+            // on, so no window handle is left behind.
+            try
             {
-                FeatureClassNode oFeatureClass = m_oFeatureClass;
-                SchemaNode       oSchema       = oFeatureClass.Schema;
+                // This call is required by the Windows.Forms Designer.
+                InitializeComponent();
 
-                return(new ExtensionDataName(oSchema.FeatureSource.Name, oSchema.Name,
-                                             oFeatureClass.Name, Name));
+                // qualified name separator
+                // for use in generated node pathes                
+                BranchSeparator = ":";
+               
+                // load localized resource strings                
+                LoadResources();
+            }
+            catch
+            {
+                // Calls the base disposal directly, because this class's own Dispose would touch
+                // designer components that may never have been created.
+                base.Dispose(true);
+                throw;
             }
         }
-    }
-
-    public class LayerNode : DataNode
-    {
-        private LayerDataName m_dataName;
 
         /// <summary>
-        /// The visible text can differ from the layer's data name; QualifiedName returns the stored
-        /// object itself, not a copy, so changes to it are seen by every caller.
+        /// Create a new instance of this control.
+        /// Treewidth is default (= combobox width)
+        /// TreeHeight is set to 256
         /// </summary>
-        public LayerNode(LayerDataName dataName, string sVisibleName) : base(sVisibleName)
+        public DataNameComboBoxTree() : this(0, 256)
         {
-            m_dataName           = dataName;
-            Node.ImageIndex      = 8;
-            Node.SelectedImageIndex = 8;
-        }
-
-        public override QualifiedDataName QualifiedName
-        {
-            get { return(m_dataName); }
-        }
-    }
-
-    public class LabelNode : DataNode
-    {
-        public LabelNode(string sName, int nImageIndex) : base(sName)
-        {
-            Node.ImageIndex        = nImageIndex;
-            Node.SelectedImageIndex = nImageIndex;
         }
 
         /// <summary>
-        /// A label has no data behind it, so its text becomes the first part of an UnknownDataName
-        /// with an empty second part.
+        /// The strip bitmap is cut into 16x16 images in order, so its width must be a multiple of
+        /// 16 and the image indices used for nodes follow its layout.
         /// </summary>
-        public override QualifiedDataName QualifiedName
+        public virtual void SetImageList()
         {
-            get { return(new UnknownDataName(Name, "")); }
-        }
-    }
+            ResourceManager resManager = new System.Resources.ResourceManager("Autodesk.Gis.Map.UI.DataNameComboBoxTree",System.Reflection.Assembly.GetExecutingAssembly());
+            this.Imagelist = new ImageList();
+            this.Imagelist.ImageSize = new Size(16,16);
 
-    public class FeatureClassNode : DataNode
-    {
-        private SchemaNode m_oSchema;
+            // associate image list
+            Bitmap imageList = (System.Drawing.Bitmap)resManager.GetObject("imagelist");            
+            // ImageSize must be set before AddStrip, since the strip is divided by the size in
+            // effect when it is added.
+            this.Imagelist.Images.AddStrip(imageList);
+
+            // set transparent color
+            this.Imagelist.TransparentColor = Color.Magenta;
+        }
+
         /// <summary>
-        /// Null means the name is rebuilt from the schema chain on each read; once a value is set,
-        /// that stored object is returned instead, even if the node text later changes.
+        /// Currently selected Qualified Data Name.
         /// </summary>
-        private FeatureClassDataName
-                   m_dataName = null; // when null the data name should be derived from other data
-
-        public FeatureClassNode(SchemaNode oSchema, string sName) : base(sName)
+        public virtual QualifiedDataName SelectedDataName
         {
-            m_oSchema               = oSchema;
-            Node.ImageIndex         = 5;
-            Node.SelectedImageIndex = 5;
-        }
-
-        public SchemaNode Schema
-        {
-            get { return m_oSchema; }
-        }
-
-        public ExtensionNode AddExtension(string sName)
-        {
-            ExtensionNode oExtension = new ExtensionNode(this, sName);
-
-            Node.Nodes.Add(oExtension.Node);
-
-            return (oExtension);
-        }
-
-        public override QualifiedDataName QualifiedName
-        {
-            get
-            {
-                // Without an explicit value, a class "Parcels" in schema "S" of source "F" yields
-                // FeatureClassDataName("F", "S", "Parcels").
-                return this.m_dataName ??
-                       new FeatureClassDataName(Schema.FeatureSource.Name, Schema.Name, this.Name);
-            }
             set
             {
-                // Only FeatureClassDataName is accepted; a null value fails the type test and
-                // throws like any other wrong type, so the stored name cannot be cleared through
-                // this setter.
-                if (value is FeatureClassDataName)
+                // A null value clears the displayed text but leaves SelectedNode unchanged, so the
+                // getter can still return the old name.
+                if (value != null)
                 {
-                    m_dataName = value as FeatureClassDataName;
-                    return;
+                    DataNode node = FindDataName(value);
+                    // A name with no matching node is ignored, and the previous selection and text
+                    // stay as they were.
+                    if (node != null && node.Node != null)
+                    {
+                        this.SelectedNode = node.Node;
+                        // The shown text is taken from the node's DataNode, not from the name
+                        // passed in, so it always matches the tree.
+                        this.Text = ((DataNode)this.SelectedNode.Tag).Name;
+                    }                    
                 }
-                // The message text comes from the embedded resource set named here, so the
-                // resource name must match the embedded resources of this assembly.
-                ResourceManager rm = new ResourceManager("Autodesk.Gis.Map.UI.DataNameComboBoxTree", System.Reflection.Assembly.GetExecutingAssembly());
-                throw new Exception(rm.GetString("StringInvalidFeatureClassDataNameType"));
+                else
+                {
+                    this.Text = string.Empty;
+                }
             }
-        }
-    }
-
-    public class DataTableNode : DataNode
-    {
-        private SchemaNode m_oSchema;
-
-        public DataTableNode(SchemaNode oSchema, string sName) : base(sName)
-        {
-            m_oSchema               = oSchema;
-            Node.ImageIndex         = 6;
-            Node.SelectedImageIndex = 6;
-        }
-
-        public SchemaNode Schema
-        {
-            get { return(m_oSchema); }
-        }
-
-        public override QualifiedDataName QualifiedName
-        {
-            get { return(new DataTableDataName(Schema.FeatureSource.Name, Schema.Name, Name)); }
-        }
-    }
-
-    public class SchemaNode : DataNode
-    {
-        private FeatureSourceNode m_oFeatureSource;
-
-        public SchemaNode(FeatureSourceNode oFeatureSource, string sName) : base(sName)
-        {
-            m_oFeatureSource        = oFeatureSource;
-            Node.ImageIndex         = 3;
-            Node.SelectedImageIndex = 3;
-        }
-
-        public FeatureSourceNode FeatureSource
-        {
-            get { return(m_oFeatureSource); }
+            get
+            {
+                if (this.SelectedNode != null)
+                {
+                    // Every selectable node is expected to carry a DataNode in Tag; any other Tag
+                    // type makes this cast throw.
+                    return ((DataNode)SelectedNode.Tag).QualifiedName;
+                }
+                else
+                {
+                    return null;
+                }
+            }
         }
 
         /// <summary>
-        /// A schema is not a concrete data item, so it reports an UnknownDataName of source and
-        /// schema.
+        /// Find a TreeNode object containing an instance of QualifiedDataName, 
+        /// which matches the given instance.
         /// </summary>
-        public override QualifiedDataName QualifiedName
+        /// <param name="qdn"> 
+        /// Qualified data name
+        /// </param>
+        /// <returns> DataNode object or null </returns>
+        public virtual DataNode FindDataName(QualifiedDataName qdn)
         {
-            get { return(new UnknownDataName(m_oFeatureSource.Name, Name)); }
-        }
-
-        public FeatureClassNode AddFeatureClass(string sName)
-        {
-            FeatureClassNode oFeatureClass = new FeatureClassNode(this, sName);
-
-            Node.Nodes.Add(oFeatureClass.Node);
-
-            return (oFeatureClass);
-        }
-
-        public DataTableNode AddDataTable(string sName)
-        {
-            DataTableNode oDataTable = new DataTableNode(this, sName);
-
-            Node.Nodes.Add(oDataTable.Node);
-
-            return (oDataTable);
-        }
-    }
-
-    /// <summary>
-    /// Leaf for survey points; the project, survey and point group may each be null depending on
-    /// which level of the tree created it.
-    /// </summary>
-    public class SurveyPointsNode : DataNode
-    {
-        private bool m_bUnclassified;
-        private SurveyProjectNode m_oProject;
-        private SurveySurveyNode m_oSurvey;
-        private SurveyPointGroupNode m_oPointGroup;
-        private FeatureSourceNode m_oFeatureSource;
-
-        public SurveyPointsNode(FeatureSourceNode oFeatureSource, SurveyProjectNode oProjectSource,
-                                SurveySurveyNode oSurveySource, SurveyPointGroupNode oPointGroupSource,
-                                string sName, bool bUnclassified) : base(sName)
-        {
-            m_bUnclassified = bUnclassified;
-            m_oProject = oProjectSource;
-            m_oSurvey = oSurveySource;
-            m_oPointGroup = oPointGroupSource;
-
-            m_oFeatureSource = oFeatureSource;
-
-            // The unclassified flag picks the icon only at construction; the flag cannot change
-            // afterwards.
-            if (true == m_bUnclassified)
+            // Null returns null rather than throwing, so callers can pass a name that has not been
+            // set yet.
+            if (null == qdn)
             {
-                Node.ImageIndex = 18;
-                Node.SelectedImageIndex = 18;
+                return null;
+            }
+            // Lookup by label text goes through FindTreeNode, which derived classes may override
+            // to search extra branches.
+            TreeNode node = FindTreeNode(qdn);
+
+            if (node != null)
+            {
+                // The node's Tag must hold a DataNode, or this cast throws.
+                return ((DataNode)node.Tag);
+            }
+
+            return null;
+        }
+
+        /// <summary>
+        /// Walks the tree one level at a time, matching each part of the qualified name against
+        /// node text at that depth; any missing level gives null.
+        /// </summary>
+        public virtual TreeNode FindTreeNode(QualifiedDataName qdn)
+        {
+            if (null != qdn)
+            {
+                // resManager is never used in this method.
+                ResourceManager resManager = new System.Resources.ResourceManager("Autodesk.Gis.Map.UI.DataNameComboBoxTree",System.Reflection.Assembly.GetExecutingAssembly());
+                TreeNode featureSourceNode;
+                TreeNode schemaNode;
+                TreeNode dataTableNode;
+                TreeNode featureClassNode;
+                TreeNode extensionNode;
+
+                QualifiedDataName.Type dataNameType = qdn.DataNameType;
+                switch (dataNameType)
+                {
+                    case QualifiedDataName.Type.keFeatureSource:
+                        {
+                            featureSourceNode = FindChildNode(this.Nodes, qdn.FeatureSource);
+                            if (featureSourceNode == null)
+                            {
+                                return null;
+                            }
+
+                            // A feature source name with a schema resolves to the schema node, and
+                            // one without a schema resolves to the source node itself.
+                            if (MapMgdStringUtils.Length(qdn.Schema) > 0)
+                            {
+                                schemaNode = FindChildNode(featureSourceNode.Nodes, qdn.Schema);
+                                if (schemaNode == null)
+                                {
+                                    return null;
+                                }
+
+                                return schemaNode;
+                            }
+
+                            return featureSourceNode;
+                        }
+
+                    case QualifiedDataName.Type.keDataTable:
+                        {
+                            DataTableDataName ddn = (DataTableDataName)qdn;
+                            featureSourceNode = FindChildNode(this.Nodes, ddn.FeatureSource);
+                            if (featureSourceNode == null)
+                            {
+                                return null;
+                            }
+
+                            schemaNode = FindChildNode(featureSourceNode.Nodes, ddn.Schema);
+
+                            if (schemaNode == null)
+                            {
+                                return null;
+                            }
+
+                            dataTableNode = FindChildNode(schemaNode.Nodes, ddn.DataTable);
+                            if (dataTableNode == null)
+                            {
+                                return null;
+                            }
+                                                        
+                            return dataTableNode;
+                        }
+
+                    // A feature class stops at the data table level, because feature classes are
+                    // shown as nodes at that depth.
+                    case QualifiedDataName.Type.keFeatureClass:
+                        {
+                            FeatureClassDataName fdn = (FeatureClassDataName)qdn;
+                            featureSourceNode = FindChildNode(this.Nodes, fdn.FeatureSource);
+                            if (featureSourceNode == null)
+                            {
+                                return null;
+                            }
+
+                            schemaNode = FindChildNode(featureSourceNode.Nodes, fdn.Schema);
+                            if (schemaNode == null)
+                            {
+                                return null;
+                            }
+
+                            dataTableNode = FindChildNode(schemaNode.Nodes, fdn.DataTable);
+                            if (dataTableNode == null)
+                            {
+                                return null;
+                            }
+                            
+                            return dataTableNode;
+                        }
+
+                    // Extensions sit one level deeper, under feature class nodes: source, then
+                    // schema, then class, then extension.
+                    case QualifiedDataName.Type.keExtension:
+                        {
+                            ExtensionDataName edn = (ExtensionDataName)qdn;
+                            featureSourceNode = FindChildNode(this.Nodes, edn.FeatureSource);
+                            if (featureSourceNode == null)
+                            {
+                                return null;
+                            }
+
+                            schemaNode = FindChildNode(featureSourceNode.Nodes, edn.Schema);
+                            if (schemaNode == null)
+                            {
+                                return null;
+                            }
+
+                            featureClassNode = FindChildNode(schemaNode.Nodes, edn.FeatureClass);
+                            if (featureClassNode == null)
+                            {
+                                return null;
+                            }
+
+                            extensionNode = FindChildNode(featureClassNode.Nodes, edn.Extension);
+                            if (extensionNode == null)
+                            {
+                                return null;
+                            }
+                                                    
+                            return extensionNode;
+                        }
+
+                    // Names of other types, survey points among them, are not handled here; in
+                    // debug builds this asserts, and otherwise it returns null.
+                    default:
+                        {
+                            Debug.Assert(false);
+                            break;
+                        }
+                }
+            }
+
+            return null;
+        }
+
+        /// <summary>
+        /// Only direct children are searched, and the first node whose text matches is returned, so
+        /// a duplicate label hides later siblings.
+        /// </summary>
+        protected TreeNode FindChildNode(TreeNodeCollection treeNodes, string sKey)
+        {
+            int count = treeNodes.Count;
+
+            for (int index = 0; index < count; index++)
+            {
+                TreeNode node = treeNodes[index];
+
+                // The match is against the displayed text, so any label added to node.Text, such
+                // as a geometry suffix, stops lookups by the bare name.
+                if (MapMgdStringUtils.Equal(node.Text, sKey))
+                {
+                    return node;
+                }
+            }
+
+            return null;
+        }
+
+        protected FeatureSourceNode AddFeatureSource(TreeNodeCollection nodes, string sName)
+        {
+            FeatureSourceNode newNode = new FeatureSourceNode(sName);
+            nodes.Add(newNode.Node);
+
+            return newNode;
+        }
+
+        /// <summary>
+        /// Called once a feature class node has been added; it returns false and takes the node out
+        /// of the tree if its geometry type is in the filter.
+        /// </summary>
+        protected virtual bool NodeInserted(ref FeatureClassNode newNode, string GeomType, StringCollection GeomFilter)
+        {
+            if (GeomFilter.Contains(GeomType))
+            {
+                newNode.Node.Remove();
+                return false;
+            }
+
+            return true;
+        }
+
+        /// <summary>
+        /// Hook for filtering general data nodes; this base version keeps every node.
+        /// </summary>
+        protected virtual bool NodeInserted(ref DataNode newNode)
+        {
+            return true;
+        }
+
+        /// <summary>
+        /// These labels must equal the text of the survey nodes as built, because lookups compare
+        /// against node text.
+        /// </summary>
+        protected void LoadResources()
+        {
+            ResourceManager resManager = new System.Resources.ResourceManager("Autodesk.Gis.Map.UI.DataNameComboBoxTree",System.Reflection.Assembly.GetExecutingAssembly());
+
+            // Get names of survey point collections from the dialog resources.
+            m_surveyPointsLabel = resManager.GetString("StringSurveys");           
+            m_surveyAllPointsNodeName = resManager.GetString("StringSurveyAllPoints");                     
+            m_surveyUnclassifiedPointsNodeName = resManager.GetString("StringSurveyUnclassifiedPoints");            
+            m_surveyUngroupedPointsNodeName = resManager.GetString("StringSurveyUngroupedPoints");
+        }
+
+        /// <summary> 
+        /// Required method for Designer support - do not modify 
+        /// the contents of this method with the code editor.
+        /// </summary>
+        private void InitializeComponent()
+        {
+            this.SuspendLayout();
+            // 
+            // DataNameComboBoxTree
+            // 
+            this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
+            this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
+            this.Name = "DataNameComboBoxTree";
+            this.ResumeLayout(false);
+        }
+
+        /// <summary>
+        /// Clean up any resources being used.
+        /// </summary>
+        protected override void Dispose(bool disposing)
+        {
+            // Managed components are released only on explicit disposal; the base class is
+            // disposed in both cases.
+            if (disposing)
+            {
+                // finally makes sure the base control is disposed even if releasing the components
+                // throws.
+                try
+                {
+                    if (components != null)
+                    {
+                        components.Dispose();
+                    }
+                }
+                finally
+                {
+                    base.Dispose(true);
+                }
             }
             else
-            {
-                Node.ImageIndex = 16;
-                Node.SelectedImageIndex = 16;
-            }
+            base.Dispose(false);
         }
-
-        public FeatureSourceNode FeatureSource
-        {
-            get { return (m_oFeatureSource); }
-        }
-
-        public SurveyProjectNode Project
-        {
-            get { return (m_oProject); }
-        }
-
-        public SurveySurveyNode Survey
-        {
-            get { return (m_oSurvey); }
-        }
-
-        public SurveyPointGroupNode PointGroup
-        {
-            get { return (m_oPointGroup); }
-        }
-
-        public bool UnclassifiedPoints
-        {
-            get { return (m_bUnclassified); }
-        }
-
-        public override QualifiedDataName QualifiedName
-        {
-            get
-            {
-                // Absent levels become empty strings, so a points node made directly under a
-                // project gives Project = name, Survey = "", PointGroup = "".
-                string sPointGroup;
-                if (null != m_oPointGroup)
-                    sPointGroup = m_oPointGroup.Name;
-                else
-                    sPointGroup = "";
-
-                string sSurvey;
-                if (null != m_oSurvey)
-                    sSurvey = m_oSurvey.Name;
-                else
-                    sSurvey = "";
-
-                string sProject;
-                if (null != m_oProject)
-                    sProject = m_oProject.Name;
-                else
-                    sProject = "";
-
-                bool bUnclassified = m_bUnclassified;
-
-                // The feature source is not null-checked like the other levels; every
-                // AddPointsNode passes one, and a direct constructor call with null throws here.
-                return (new SurveyPointsDataName(m_oFeatureSource.Name,
-                                                        sProject, sSurvey, sPointGroup,
-                                                        bUnclassified));
-            }
-        }
-    }
-
-    /// <summary>
-    /// A point group can sit under a survey or directly under a project; in the second case
-    /// m_oSurvey is null.
-    /// </summary>
-    public class SurveyPointGroupNode : DataNode
-    {
-        private SurveyProjectNode m_oProject;
-        private SurveySurveyNode m_oSurvey;
-
-        public SurveyPointGroupNode(SurveyProjectNode oProjectSource,
-                                    SurveySurveyNode oSurveySource, string sName) : base(sName)
-        {
-            m_oProject = oProjectSource;
-            m_oSurvey = oSurveySource;
-
-            Node.ImageIndex = 15;
-            Node.SelectedImageIndex = 15;
-        }
-
-        public SurveyProjectNode Project
-        {
-            get { return (m_oProject); }
-        }
-
-        public SurveySurveyNode Survey
-        {
-            get { return (m_oSurvey); }
-        }
-
-        public SurveyPointsNode AddPointsNode(string sName, bool bUnclassified)
-        {
-            // The project must not be null; both creation paths (project and survey) pass one.
-            SurveyProjectNode oProject = m_oProject;
-            SurveyPointsNode oPointsNode = new SurveyPointsNode(oProject.FeatureSource,
-                                                                oProject, m_oSurvey, this, sName, bUnclassified);
-
-            Node.Nodes.Add(oPointsNode.Node);
-            return oPointsNode;
-        }
-
-        public override QualifiedDataName QualifiedName
-        {
-            get
-            {
-                string sSurvey;
-                if (null != m_oSurvey)
-                    sSurvey = m_oSurvey.Name;
-                else
-                    sSurvey = "";
-
-                SurveyProjectNode oProject = m_oProject;
-                // A point group never asks for unclassified points, so the flag is always false
-                // here.
-                return (new SurveyPointsDataName(oProject.FeatureSource.Name, oProject.Name,
-                                                    sSurvey, Name, false));
-            }
-        }
-    }
-
-    public class SurveySurveyNode : DataNode
-    {
-        private SurveyProjectNode m_oProject;
-
-        public SurveySurveyNode(SurveyProjectNode oProjectSource, string sName) : base(sName)
-        {
-            m_oProject = oProjectSource;
-
-            Node.ImageIndex = 17;
-            Node.SelectedImageIndex = 17;
-        }
-
-        public SurveyProjectNode Project
-        {
-            get { return (m_oProject); }
-        }
-
-        public SurveyPointGroupNode AddPointGroupNode(string sName)
-        {
-            SurveyPointGroupNode oPointGroup = new SurveyPointGroupNode(m_oProject, this,
-                                                                        sName);
-
-            Node.Nodes.Add(oPointGroup.Node);
-            return oPointGroup;
-        }
-
-        public SurveyPointsNode AddPointsNode(string sName, bool bUnclassified)
-        {
-            SurveyProjectNode oProject = m_oProject;
-            SurveyPointsNode oPointsNode = new SurveyPointsNode(oProject.FeatureSource,
-                                                                oProject, this, null, sName, bUnclassified);
-
-            Node.Nodes.Add(oPointsNode.Node);
-            return oPointsNode;
-        }
-
-        public override QualifiedDataName QualifiedName
-        {
-            get {
-                    SurveyProjectNode oProject = m_oProject;
-                    // Survey level: the point group is empty and unclassified points are off.
-                    return (new SurveyPointsDataName(oProject.FeatureSource.Name, oProject.Name,
-                                                        Name, "", false));
-                }
-        }
-    }
-
-    public class SurveyProjectNode : DataNode
-    {
-        private FeatureSourceNode m_oFeatureSource;
-
-        public SurveyProjectNode(FeatureSourceNode oFeatureSource, string sName) : base(sName)
-        {
-            m_oFeatureSource = oFeatureSource;
-
-            Node.ImageIndex = 19;
-            Node.SelectedImageIndex = 19;
-        }
-
-        public FeatureSourceNode FeatureSource
-        {
-            get { return (m_oFeatureSource); }
-        }
-
-        public SurveySurveyNode AddSurveyNode(string sName)
-        {
-            SurveySurveyNode oSurvey = new SurveySurveyNode(this, sName);
-
-            Node.Nodes.Add(oSurvey.Node);
-            return oSurvey;
-        }
-
-        public SurveyPointGroupNode AddPointGroupNode(string sName)
-        {
-            SurveyPointGroupNode oPointGroup = new SurveyPointGroupNode(this, null, sName);
-
-            Node.Nodes.Add(oPointGroup.Node);
-            return oPointGroup;
-        }
-
-        public SurveyPointsNode AddPointsNode(string sName, bool bUnclassified)
-        {
-            SurveyPointsNode oPointsNode = new SurveyPointsNode(m_oFeatureSource, this,
-                                                                null, null, sName, bUnclassified);
-
-            Node.Nodes.Add(oPointsNode.Node);
-            return oPointsNode;
-        }
-
-        /// <summary>
-        /// Project level: survey and point group stay empty, giving for example "Proj:::0@Source"
-        /// when printed.
-        /// </summary>
-        public override QualifiedDataName QualifiedName
-        {
-            get {
-                    FeatureSourceNode oFeatureSource = m_oFeatureSource;
-                    string sSurvey = "";
-                    string sPointGroup = "";
-                    return (new SurveyPointsDataName(oFeatureSource.Name,
-                                                        Name, sSurvey, sPointGroup, false));
-                }
-        }
-    }
-
-    public class FeatureSourceNode : DataNode
-    {
-        public FeatureSourceNode(string sName) : base(sName)
-        {
-            Node.ImageIndex = 1;
-            Node.SelectedImageIndex = 1;
-        }
-
-        /// <summary>
-        /// Feature sources carry two kinds of children: schemas, and survey projects and points.
-        /// </summary>
-        public SchemaNode AddSchema(string sName)
-        {
-            SchemaNode oSchema = new SchemaNode(this, sName);
-
-            Node.Nodes.Add(oSchema.Node);
-
-            return (oSchema);
-        }
-
-        public SurveyProjectNode AddSurveyProject(string sName)
-        {
-            SurveyProjectNode oSurveyProject = new SurveyProjectNode(this, sName);
-
-            Node.Nodes.Add(oSurveyProject.Node);
-
-            return (oSurveyProject);
-        }
-
-        /// <summary>
-        /// Points added directly under a source have no project, survey or group, so all three
-        /// parts of their name are empty.
-        /// </summary>
-        public SurveyPointsNode AddPointsNode(string sName, bool bUnclassified)
-        {
-            SurveyPointsNode oPointsNode = new SurveyPointsNode(this, null,
-                                                                null, null, sName, bUnclassified);
-
-            Node.Nodes.Add(oPointsNode.Node);
-
-            return (oPointsNode);
-        }
-
-        /// <summary>
-        /// A feature source alone is not selectable data; its UnknownDataName holds only the source
-        /// name.
-        /// </summary>
-        public override QualifiedDataName QualifiedName
-        {
-            get { return(new UnknownDataName(Name, "")); }
-        }
-
-
     }
 }
