@@ -1,8 +1,8 @@
 using System;
 using System.Windows.Forms;
 
-// The entries of the import table that the commands and the join dialog name and the first commit's
-// Module1 lacks: the join of an extension by name (a model read, like the accessors in Module1.cs), and
+// The entries of the import table that the commands and the join dialog name beyond those in
+// Module1.cs: the join of an extension by name (a model read, like the accessors in Module1.cs), and
 // the CAD program's document window and the window focus, answered by the CAD stand-in's window.
 internal static partial class Module1
 {

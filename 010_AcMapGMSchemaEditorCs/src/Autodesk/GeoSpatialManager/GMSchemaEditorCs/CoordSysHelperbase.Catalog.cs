@@ -2,7 +2,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditorCs {
 	using System;
 
 	/// <summary>
-	/// The schema editor's (143) coordinate-system calls that the first commit's helper lacks. The
+	/// The coordinate-system calls of the schema editor (143) that CoordSysHelperbase.cs does not hold. The
 	/// add-on's coordinate-system catalogue is not here: as with the add-on's coordinate-system dialog
 	/// stand-in, a code beginning with LL is latitude/longitude on WGS84 and any other a local system
 	/// in meters, each named by its code.

@@ -2,7 +2,7 @@ namespace NativeTypes { }
 
 namespace ResourceManagement
 {
-    /// <summary>The native resource a MapResource wraps; opaque here (its native half is not in the first commit).</summary>
+    /// <summary>The native resource a MapResource wraps; opaque here (its native half is not here).</summary>
     internal struct IMapResource { }
 }
 
@@ -52,7 +52,7 @@ namespace Autodesk.Gis.Map3d.Resources
 
 internal unsafe partial class Module1
 {
-    /// <summary>The add-on's resource manager (id 0: the current one). Its native half is not in the
-    /// first commit; the managed manager keeps no native state, so there is no pointer to give.</summary>
+    /// <summary>The add-on's resource manager (id 0: the current one). Its native half is not
+    /// here; the managed manager keeps no native state, so there is no pointer to give.</summary>
     internal static void* dmq(long id) { return (void*)0; }
 }

@@ -9,7 +9,7 @@ using FS = Autodesk.Gis.ObjectModels.FeatureSource;
 namespace Autodesk.Gis.Map.UI.DataExtension
 {
     /// <summary>
-    /// The helper's members the commands and dialogs call and the first commit lacks: the map layer a
+    /// The helper's members that the commands and dialogs call: the map layer a
     /// command names by its handle (the current map's layer whose object id it is; an empty handle names
     /// no layer, the data alone), the extension behind a layer, and the calculation prompts.
     /// </summary>

@@ -7,7 +7,7 @@ using FS = Autodesk.Gis.ObjectModels.FeatureSource;
 
 namespace Autodesk.Gis.Map.UI.DataExtension
 {
-    /// <summary>The confirmations' members the first commit lacks: the layers that show an extension,
+    /// <summary>The confirmations' members for dependents: the layers that show an extension,
     /// the calculations a deletion takes with it, and a join's presentation name.</summary>
     public partial class ConfirmUi
     {

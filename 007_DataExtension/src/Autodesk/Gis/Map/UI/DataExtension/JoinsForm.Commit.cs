@@ -8,7 +8,7 @@ using FS = Autodesk.Gis.ObjectModels.FeatureSource;
 namespace Autodesk.Gis.Map.UI.DataExtension
 {
     /// <summary>
-    /// The join dialog's members its designer code and the commands name and the first commit lacks:
+    /// The join dialog's members that its designer code and the commands name:
     /// the command forms of append and edit (by extension name, saving on OK), the secondary table
     /// choice, and OK, which writes the join (attribute relate) into the extension.
     /// </summary>
