@@ -54,5 +54,5 @@ internal unsafe partial class Module1
 {
     /// <summary>The add-on's resource manager (id 0: the current one). Its native half is not
     /// here; the managed manager keeps no native state, so there is no pointer to give.</summary>
-    internal static void* dmq(long id) { return (void*)0; }
+    internal static void* GetResourceManager(long id) { return (void*)0; }
 }

@@ -9,12 +9,12 @@ namespace Autodesk.Gis.Map3d.Resources
         private IntPtr m_pUnmgd;
 
         /// <summary>
-        /// Wraps whatever pointer Module1.dmq(0) returns; each call builds a new wrapper around
+        /// Wraps whatever pointer Module1.GetResourceManager(0) returns; each call builds a new wrapper around
         /// that pointer.
         /// </summary>
         public static unsafe MapResourceManager GetInstance()
         {
-            IntPtr unmgd = new IntPtr((void*) Module1.dmq(0L));
+            IntPtr unmgd = new IntPtr((void*) Module1.GetResourceManager(0L));
             return new MapResourceManager(unmgd);
         }
 
