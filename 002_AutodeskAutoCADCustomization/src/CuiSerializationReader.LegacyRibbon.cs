@@ -739,8 +739,8 @@ namespace Autodesk.AutoCAD.Customization
                 }
                 else if (!flagArray[3] && ((base.Reader.LocalName == this.id_IsFloating) && (base.Reader.NamespaceURI == this.id54_Item)))
                 {
-                    bool flag = XmlConvert.ToBoolean(base.Reader.Value.ToLower());
-                    item.Orientation = flag ? RibbonPanelOrient.Floating : RibbonPanelOrient.Docked;
+                    bool isFloating = XmlConvert.ToBoolean(base.Reader.Value.ToLower());
+                    item.Orientation = isFloating ? RibbonPanelOrient.Floating : RibbonPanelOrient.Docked;
                     flagArray[3] = true;
                 }
                 else if (!flagArray[4] && ((base.Reader.LocalName == this.id_InitialFloatingLocation) && (base.Reader.NamespaceURI == this.id54_Item)))

@@ -34,14 +34,14 @@ namespace Autodesk.AutoCAD.Customization
 				}
 			}
 			string text = "";
-			bool flag = false;
+			bool showText = false;
 			RibbonItemSize size = RibbonItemSize.Standard;
-			string text2 = "";
+			string sourceItemName = "";
 			Orientation orientation = Orientation.Horizontal;
 			double minWidth = double.NaN;
 			double maxWidth = double.NaN;
-			string text3 = "";
-			string text4 = "";
+			string id = "";
+			string uid = "";
 			bool[] array = new bool[19];
 			Revision revision = null;
 			while (Reader.MoveToNextAttribute())
@@ -55,7 +55,7 @@ namespace Autodesk.AutoCAD.Customization
 				{
 					// XmlConvert.ToBoolean accepts only lower-case "true"/"false" (or "1"/"0").
 					// Lower-casing first lets "True" or "FALSE" parse.
-					flag = XmlConvert.ToBoolean(Reader.Value.ToLower());
+					showText = XmlConvert.ToBoolean(Reader.Value.ToLower());
 					array[2] = true;
 				}
 				else if (!array[3] && (object)Reader.LocalName == id_Size && (object)Reader.NamespaceURI == id54_Item)
@@ -65,7 +65,7 @@ namespace Autodesk.AutoCAD.Customization
 				}
 				else if (!array[4] && (object)Reader.LocalName == id_SourceItemName && (object)Reader.NamespaceURI == id54_Item)
 				{
-					text2 = Reader.Value;
+					sourceItemName = Reader.Value;
 					array[4] = true;
 				}
 				else if (!array[5] && (object)Reader.LocalName == id89_Orientation && (object)Reader.NamespaceURI == id54_Item)
@@ -115,7 +115,7 @@ namespace Autodesk.AutoCAD.Customization
 				}
 				else if (!array[14] && (object)Reader.LocalName == id_Id && (object)Reader.NamespaceURI == id54_Item)
 				{
-					text3 = Reader.Value;
+					id = Reader.Value;
 					array[14] = true;
 				}
 				else if (!array[15] && (object)Reader.LocalName == id56_MajorVersion && (object)Reader.NamespaceURI == id54_Item)
@@ -147,7 +147,7 @@ namespace Autodesk.AutoCAD.Customization
 				}
 				else if (!array[18] && (object)Reader.LocalName == id71_UID && (object)Reader.NamespaceURI == id54_Item)
 				{
-					text4 = Reader.Value;
+					uid = Reader.Value;
 					array[18] = true;
 				}
 				else if (!IsXmlnsAttribute(Reader.Name))
@@ -159,12 +159,12 @@ namespace Autodesk.AutoCAD.Customization
 			// Any source name containing "RibbonCommandToggleButton" becomes a toggle button. For
 			// these items the MinWidth and MaxWidth attributes are not applied, and neither is the
 			// Id attribute. Only the control branch below uses them.
-			if (text2.Contains("RibbonCommandToggleButton"))
+			if (sourceItemName.Contains("RibbonCommandToggleButton"))
 			{
 				ribbonItem = new RibbonToggleButton
 				{
-					Id = text2,
-					ButtonStyle = RibbonUtil.GetButtonStyle(flag, size, orientation)
+					Id = sourceItemName,
+					ButtonStyle = RibbonUtil.GetButtonStyle(showText, size, orientation)
 				};
 			}
 			else
@@ -177,31 +177,31 @@ namespace Autodesk.AutoCAD.Customization
 				// then empty.
 				if (name == "IPEToggleButton")
 				{
-					ribbonControl.Id = text3;
+					ribbonControl.Id = id;
 				}
-				else if (text2 == "StrokeButtonRibbonItem")
+				else if (sourceItemName == "StrokeButtonRibbonItem")
 				{
-					ribbonControl.Id = "Ac" + text2;
+					ribbonControl.Id = "Ac" + sourceItemName;
 				}
-				else if (text2 == "WhatToOpenComboRibbonItem")
+				else if (sourceItemName == "WhatToOpenComboRibbonItem")
 				{
-					ribbonControl.Id = "Ac" + text2;
+					ribbonControl.Id = "Ac" + sourceItemName;
 				}
-				else if (text2 == "WindowButtonRibbonItem")
+				else if (sourceItemName == "WindowButtonRibbonItem")
 				{
-					ribbonControl.Id = "Ac" + text2;
+					ribbonControl.Id = "Ac" + sourceItemName;
 				}
-				else if (text2 == "PlotStyleTableComboRibbonItem")
+				else if (sourceItemName == "PlotStyleTableComboRibbonItem")
 				{
-					ribbonControl.Id = "Ac" + text2;
+					ribbonControl.Id = "Ac" + sourceItemName;
 				}
-				else if (text2 == "RibbonContentSearchControl")
+				else if (sourceItemName == "RibbonContentSearchControl")
 				{
-					ribbonControl.Id = "Ac" + text2;
+					ribbonControl.Id = "Ac" + sourceItemName;
 				}
 				else
 				{
-					ribbonControl.Id = text2;
+					ribbonControl.Id = sourceItemName;
 				}
 				// NaN means the attribute was not present. Because of this, the control keeps its
 				// own default width limits unless the file sets them.
@@ -227,7 +227,7 @@ namespace Autodesk.AutoCAD.Customization
 				ribbonItem.Text = text;
 			}
 			// ElementID is always assigned, and it is "" when the UID attribute is missing.
-			ribbonItem.ElementID = text4;
+			ribbonItem.ElementID = uid;
 			// The item is recorded in mRibbonControlItems before its child elements are read.
 			// Children can still change its revision data after it is registered.
 			mRibbonControlItems.Add(ribbonItem);
@@ -708,11 +708,11 @@ namespace Autodesk.AutoCAD.Customization
 					throw CreateUnknownTypeException(xsiType);
 				}
 			}
-			bool flag = true;
-			bool flag2 = false;
+			bool isSplit = true;
+			bool isSynchronizedWithCurrentItem = false;
 			RibbonItemSize standard = RibbonItemSize.Standard;
-			string text = "";
-			string s = "";
+			string listStyle = "";
+			string buttonStyle = "";
 			bool isShowText = false;
 			Orientation orientation = Orientation.Horizontal;
 			RibbonSplitButton ribbonSplitButton = new RibbonSplitButton();
@@ -746,20 +746,20 @@ namespace Autodesk.AutoCAD.Customization
 				}
 				else if (!array[5] && (object)Reader.LocalName == id_ButtonStyle && (object)Reader.NamespaceURI == id54_Item)
 				{
-					s = Reader.Value;
+					buttonStyle = Reader.Value;
 					// This test is case-sensitive. The defaulting step after the loop compares
 					// "Flyout" without regard to case.
-					flag = Reader.Value == "Flyout";
+					isSplit = Reader.Value == "Flyout";
 					array[5] = true;
 				}
 				else if (!array[6] && (object)Reader.LocalName == id_IsSynchronizedWithCurrentItem && (object)Reader.NamespaceURI == id54_Item)
 				{
-					flag2 = XmlConvert.ToBoolean(Reader.Value.ToLower());
+					isSynchronizedWithCurrentItem = XmlConvert.ToBoolean(Reader.Value.ToLower());
 					array[6] = true;
 				}
 				else if (!array[7] && (object)Reader.LocalName == id_ListStyle && (object)Reader.NamespaceURI == id54_Item)
 				{
-					text = Reader.Value;
+					listStyle = Reader.Value;
 					array[7] = true;
 				}
 				else if (!array[8] && (object)Reader.LocalName == id_Size && (object)Reader.NamespaceURI == id54_Item)
@@ -812,20 +812,20 @@ namespace Autodesk.AutoCAD.Customization
 			// A "Gallery" list style maps to Descriptive and skips the synchronisation default.
 			// For any other style, a ButtonStyle of "Flyout" in any case with no
 			// IsSynchronizedWithCurrentItem attribute turns synchronisation on. For example,
-			// ButtonStyle="flyout" alone yields flag false but flag2 true.
-			if (!string.IsNullOrEmpty(text) && text == "Gallery")
+			// ButtonStyle="flyout" alone yields isSplit false but isSynchronizedWithCurrentItem true.
+			if (!string.IsNullOrEmpty(listStyle) && listStyle == "Gallery")
 			{
 				ribbonSplitButton.ListStyle = RibbonSplitButtonListStyle.Descriptive;
 			}
 			else
 			{
-				if (!string.IsNullOrEmpty(text))
+				if (!string.IsNullOrEmpty(listStyle))
 				{
-					ribbonSplitButton.ListStyle = Read_RibbonSplitButtonListStyle(text);
+					ribbonSplitButton.ListStyle = Read_RibbonSplitButtonListStyle(listStyle);
 				}
-				if (!array[6] && string.Compare(s, "Flyout", ignoreCase: true) == 0)
+				if (!array[6] && string.Compare(buttonStyle, "Flyout", ignoreCase: true) == 0)
 				{
-					flag2 = true;
+					isSynchronizedWithCurrentItem = true;
 				}
 			}
 			if (revision != null)
@@ -834,7 +834,7 @@ namespace Autodesk.AutoCAD.Customization
 			}
 			// Behaviour and ButtonStyle are computed before the child elements are read, so
 			// children cannot change them.
-			ribbonSplitButton.Behavior = RibbonUtil.GetSplitButtonBehavior(flag, flag2);
+			ribbonSplitButton.Behavior = RibbonUtil.GetSplitButtonBehavior(isSplit, isSynchronizedWithCurrentItem);
 			ribbonSplitButton.ButtonStyle = RibbonUtil.GetButtonStyle(isShowText, standard, orientation);
 			Reader.MoveToElement();
 			if (Reader.IsEmptyElement)

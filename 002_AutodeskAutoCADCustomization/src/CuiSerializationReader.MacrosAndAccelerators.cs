@@ -46,7 +46,7 @@ namespace Autodesk.AutoCAD.Customization {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
-        MacroGroupCollection a_4 = o.MacroGroups;
+        MacroGroupCollection macroGroups = o.MacroGroups;
         bool[] paramsRead = new bool[5];
         while (Reader.MoveToNextAttribute()) {
             if (!paramsRead[3] && (object)Reader.LocalName == (object)id75_Name &&
@@ -82,11 +82,11 @@ namespace Autodesk.AutoCAD.Customization {
                 if ((object)Reader.LocalName == (object)id40_MacroGroup) {
                     // A null MacroGroups collection means the group does not keep macro groups, so
                     // their elements are skipped whole, keeping the reader in place.
-                    if ((a_4 == null)) {
+                    if ((macroGroups == null)) {
                         Reader.Skip();
                     }
                     else {
-                        a_4.Add(Read24_MacroGroup(false, true));
+                        macroGroups.Add(Read24_MacroGroup(false, true));
                     }
                 }
                 else if ((!paramsRead[2] && (object)Reader.LocalName == (object) id37_MenuRoot))
@@ -126,7 +126,7 @@ namespace Autodesk.AutoCAD.Customization {
         if ((o.MenuMacros == null)) {
             o.MenuMacros = new MenuMacroCollection();
         }
-        MenuMacroCollection a_4 = o.MenuMacros;
+        MenuMacroCollection menuMacros = o.MenuMacros;
         bool[] paramsRead = new bool[5];
         while (Reader.MoveToNextAttribute()) {
             if (!paramsRead[2] && (object)Reader.LocalName == (object)id75_Name &&
@@ -153,16 +153,16 @@ namespace Autodesk.AutoCAD.Customization {
         while (Reader.NodeType != System.Xml.XmlNodeType.EndElement) {
             if (Reader.NodeType == System.Xml.XmlNodeType.Element) {
                 if ((object)Reader.LocalName == (object)id39_MenuMacro) {
-                    if ((a_4 == null)) {
+                    if ((menuMacros == null)) {
                         Reader.Skip();
                         }
                     else {
-                        MenuMacro item_3 = Read25_MenuMacro(false, true);
+                        MenuMacro menuMacro = Read25_MenuMacro(false, true);
                         // A menu macro is kept only if it is compatible with the file version and
                         // still has at least one macro left. After Read25_MenuMacro drops the
                         // incompatible macros, an empty entry is discarded.
-                        if(item_3.IsCompatible && item_3.Macros.Count > 0 )
-                            a_4.Add(item_3);
+                        if(menuMacro.IsCompatible && menuMacro.Macros.Count > 0 )
+                            menuMacros.Add(menuMacro);
                     }
                 }
                 else {
@@ -194,7 +194,7 @@ namespace Autodesk.AutoCAD.Customization {
         if ((o.Macros == null)) {
             o.Macros = new MacroCollection();
         }
-        MacroCollection a_5 = o.Macros;
+        MacroCollection macros = o.Macros;
         bool[] paramsRead = new bool[3];
         while (Reader.MoveToNextAttribute()) {
             if (!paramsRead[2] && (object)Reader.LocalName == (object)id71_UID &&
@@ -232,16 +232,16 @@ namespace Autodesk.AutoCAD.Customization {
                     o.SerializedRevision = Read3_Revision(false, true);
                 }
                 else if ((object)Reader.LocalName == (object)id38_Macro) {
-                    if ((a_5 == null)) {
+                    if ((macros == null)) {
                         Reader.Skip();
                         }
                     else {
-                        Macro item_6 = Read26_Macro(false, true);
+                        Macro macro = Read26_Macro(false, true);
                         // Macros that do not fit the file's version are dropped here, so
                         // MenuMacro.Macros can end up empty. The caller in Read24_MacroGroup
                         // relies on that count.
-                        if(item_6.IsCompatible)
-                            a_5.Add(item_6);
+                        if(macro.IsCompatible)
+                            macros.Add(macro);
                     }
                 }
                 else {
@@ -758,10 +758,9 @@ namespace Autodesk.AutoCAD.Customization {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
-        AcceleratorCollection a_3 = accelerators;
         while (Reader.MoveToNextAttribute()) {
             if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(a_3)));
+                UnknownNode(((object)(accelerators)));
             }
         }
         Reader.MoveToElement();
@@ -774,23 +773,23 @@ namespace Autodesk.AutoCAD.Customization {
         while (Reader.NodeType != System.Xml.XmlNodeType.EndElement) {
             if (Reader.NodeType == System.Xml.XmlNodeType.Element) {
                 if ((object)Reader.LocalName == (object)id35_MenuAccelerator) {
-                    if ((a_3 == null)) {
+                    if ((accelerators == null)) {
                         Reader.Skip();
                     }
                     else {
-                        MenuAccelerator item_2 = Read31_MenuAccelerator(false, true);
+                        MenuAccelerator accelerator = Read31_MenuAccelerator(false, true);
                         // MenuAccelerator entries that do not fit the file's version are dropped
                         // rather than added to the group's accelerators.
-                        if (item_2.IsCompatible)
-                            a_3.Add(item_2);
+                        if (accelerator.IsCompatible)
+                            accelerators.Add(accelerator);
                     }
                 }
                 else {
-                    UnknownNode(((object)(a_3)));
+                    UnknownNode(((object)(accelerators)));
                 }
             }
             else {
-                UnknownNode(((object)(a_3)));
+                UnknownNode(((object)(accelerators)));
             }
             Reader.MoveToContent();
         }

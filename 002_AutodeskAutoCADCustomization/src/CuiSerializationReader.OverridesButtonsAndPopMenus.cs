@@ -182,7 +182,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
   {
     // Counts the OverrideItem children seen so far. The first becomes DownOverride and every later
     // one becomes UpOverride. With three children, the third replaces the second.
-    int num = 0;
+    int overrideItemsRead = 0;
     if (isNullable && this.ReadNull())
       return (TemporaryOverride) null;
     if (checkType)
@@ -257,15 +257,15 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         }
         else if (this.Reader.LocalName.CompareTo(this.id28_OverrideItem) == 0)
         {
-          if (num == 0)
+          if (overrideItemsRead == 0)
           {
             temporaryOverride.DownOverride = this.Read40_OverrideItem(false, true);
-            ++num;
+            ++overrideItemsRead;
           }
           else
           {
             temporaryOverride.UpOverride = this.Read40_OverrideItem(false, true);
-            ++num;
+            ++overrideItemsRead;
           }
         }
         else
@@ -693,7 +693,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     bool[] flagArray = new bool[10];
     // A value of -1 means no mnemonicIndex attribute was present. This sentinel is passed as-is to
     // FixupLegacyName.
-    int num = -1;
+    int mnemonicIndex = -1;
     string label = (string) null;
     string quadaTorDsl = (string) null;
     while (this.Reader.MoveToNextAttribute())
@@ -707,7 +707,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
       {
         // XmlConvert.ToInt32 throws FormatException for non-numeric or out-of-range text, which
         // aborts the whole read.
-        num = XmlConvert.ToInt32(this.Reader.Value);
+        mnemonicIndex = XmlConvert.ToInt32(this.Reader.Value);
         flagArray[7] = true;
       }
       else if (!flagArray[8] && (object) this.Reader.LocalName == (object) this.id71_UID && (object) this.Reader.NamespaceURI == (object) this.id54_Item)
@@ -757,7 +757,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
           XlateString xlateString = this.Read11_XlateString(false, true);
           // The fix-up needs the attribute values. It is safe here only because XML attributes are
           // always read before child elements.
-          xlateString.Text = XlateStringRef.FixupLegacyName(xlateString.Text, num, label, quadaTorDsl);
+          xlateString.Text = XlateStringRef.FixupLegacyName(xlateString.Text, mnemonicIndex, label, quadaTorDsl);
           popMenu.SerializedName = xlateString;
           flagArray[2] = true;
         }
