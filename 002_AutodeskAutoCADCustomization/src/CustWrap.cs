@@ -3814,11 +3814,11 @@ namespace Autodesk.AutoCAD.Customization
 			String menuName = null;
 			String baseName = LocalAPIResources.GetString( "CSTW_DefaultPMName" );
 
-			int num = 1;
+			int number = 1;
 			while ( !foundUniqueName )
 			{
 				// Numbered names are tried from 1 until the menu collection reports one as free.
-				menuName = baseName + (num++).ToString();
+				menuName = baseName + (number++).ToString();
 				foundUniqueName = customizationSection.MenuGroup.PopMenus.IsNameFree( menuName );
 			}
 
@@ -3853,10 +3853,10 @@ namespace Autodesk.AutoCAD.Customization
 			String menuName = null;
 			String baseName = LocalAPIResources.GetString( "CSTW_DefaultSMName" );
 
-			int num = 1;
+			int number = 1;
 			while ( !foundUniqueName )
 			{
-				menuName = baseName + (num++).ToString();
+				menuName = baseName + (number++).ToString();
 				foundUniqueName = customizationSection.MenuGroup.PopMenus.IsNameFree( menuName );
 			}
 

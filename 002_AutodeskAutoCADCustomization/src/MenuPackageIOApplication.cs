@@ -28,15 +28,15 @@ namespace Autodesk.AutoCAD.Customization
 		{
 			// A null name returns the handle of the host process's executable, so the export must
 			// live in the host program itself, not in a loaded DLL.
-			IntPtr ptr	= GetModuleHandle(null);
-			if (ptr == IntPtr.Zero)
+			IntPtr moduleHandle	= GetModuleHandle(null);
+			if (moduleHandle == IntPtr.Zero)
 				throw new Exception("MenuPackageIOApplication.GetDelegate(), unable to obtain module handle");
-			IntPtr ptr2 = GetProcAddress(ptr, "acadiSetMenuPackageInterface");
-			if (ptr2 == IntPtr.Zero)
+			IntPtr procAddress = GetProcAddress(moduleHandle, "acadiSetMenuPackageInterface");
+			if (procAddress == IntPtr.Zero)
 				throw new Exception("MenuPackageIOApplication.GetDelegate(), unable to obtain proc address");
 			// The export is called with the cdecl convention declared on SetMenuPackageDelegate;
 			// the signature must match the native function.
-			SetMenuPackageDelegate del = (SetMenuPackageDelegate)Marshal.GetDelegateForFunctionPointer(ptr2, typeof(SetMenuPackageDelegate));
+			SetMenuPackageDelegate del = (SetMenuPackageDelegate)Marshal.GetDelegateForFunctionPointer(procAddress, typeof(SetMenuPackageDelegate));
 			if (del == null)
 				throw new Exception("MenuPackageIOApplication.GetDelegate(), unable to get delegate");
 			return del;

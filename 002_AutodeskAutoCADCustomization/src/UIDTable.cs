@@ -123,29 +123,29 @@ namespace Autodesk.AutoCAD.Customization
 		// has the same string value as the getID.
 		private string GenerateNewID(Hashtable idTable, string prefix, object item)
 		{
-			object obj = this.m_lastIDForPrefixTable[prefix];
-			int num = 0;
-			if (obj != null)
+			object lastNumber = this.m_lastIDForPrefixTable[prefix];
+			int number = 0;
+			if (lastNumber != null)
 			{
-				num = (int)obj;
+				number = (int)lastNumber;
 			}
 			string newID;
 
 			// Otherwise generate a new unique ID within this UIDTable.
 			do
 			{
-				++num;
-				if (num < 9999)
+				++number;
+				if (number < 9999)
 				{
-					newID = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}_{1:D4}", prefix, num);
+					newID = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}_{1:D4}", prefix, number);
 				}
 				else
 				{
-					newID = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}_{1:D8}", prefix, num);
+					newID = string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0}_{1:D8}", prefix, number);
 				}
 			} while (idTable[newID] != null);
 
-			this.m_lastIDForPrefixTable[prefix] = num;
+			this.m_lastIDForPrefixTable[prefix] = number;
 			idTable.Add(newID, item);
 			if (m_newUIDGeneratedHandler != null)
 				m_newUIDGeneratedHandler(item, newID);
