@@ -839,16 +839,16 @@ namespace Autodesk.AutoCAD.Customization
             if (p == null) return;
             if (p.MemberName == "NumLines")
             {
-                int num = 0;
+                int lineCount = 0;
                 if (e.Value is int)
                 {
-                    num = (int)e.Value;
+                    lineCount = (int)e.Value;
                 }
                 else
                 {
                     try
                     {
-                        num = (int)e.Value;
+                        lineCount = (int)e.Value;
                     }
                     catch
                     {
@@ -858,13 +858,13 @@ namespace Autodesk.AutoCAD.Customization
                 }
                 // The line count must be between 0 and 200. Going below the property's default
                 // value is allowed only after OK is confirmed, and Cancel rejects the edit.
-                if (num < 0 || num > 200)
+                if (lineCount < 0 || lineCount > 200)
                 {
                     e.Invalid = true;
                     String sErr = LocalResources.GetString("MSG_InvalidValue");
                     showErrorMessage(String.Format(sErr, "0", "200"));
                 }
-                else if (num < (int)p.DefaultValue)
+                else if (lineCount < (int)p.DefaultValue)
                 {
                     String message = LocalResources.GetString("MSG_ScreenMenuLinesReduced");
                     DialogResult result = MessageBox.Show(Form.ActiveForm, LocalResources.GetString("MSG_ScreenMenuLinesReduced"),
@@ -944,16 +944,16 @@ namespace Autodesk.AutoCAD.Customization
             if (p == null) return;
             if (p.MemberName == "Rows" || p.MemberName == "Columns")
             {
-                int num = 0;
+                int count = 0;
                 if (e.Value is int)
                 {
-                    num = (int)e.Value;
+                    count = (int)e.Value;
                 }
                 else
                 {
                     try
                     {
-                        num = (int)e.Value;
+                        count = (int)e.Value;
                     }
                     catch
                     {
@@ -966,19 +966,19 @@ namespace Autodesk.AutoCAD.Customization
                 {
                     double newRowsOrCols = 0;
                     int newArea = 0;
-                    if (p.MemberName == "Rows" && (tm.Rows != num))
+                    if (p.MemberName == "Rows" && (tm.Rows != count))
                     {
                         // The product is also taken in double so that a huge count is still
                         // compared correctly against 32766 even where the int product would
                         // overflow. For example, 200 rows by 200 columns gives 40000, which is
                         // rejected.
-                        newRowsOrCols = ((double)num * tm.Columns);
-                        newArea = num * tm.Columns;
+                        newRowsOrCols = ((double)count * tm.Columns);
+                        newArea = count * tm.Columns;
                     }
-                    else if (p.MemberName == "Columns" && (tm.Columns != num))
+                    else if (p.MemberName == "Columns" && (tm.Columns != count))
                     {
-                        newRowsOrCols = ((double)num * tm.Rows);
-                        newArea = num * tm.Rows;
+                        newRowsOrCols = ((double)count * tm.Rows);
+                        newArea = count * tm.Rows;
                     }
                     else
                     {
