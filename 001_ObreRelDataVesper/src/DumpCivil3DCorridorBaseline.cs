@@ -189,15 +189,13 @@ namespace ObreRel.Data.Vesper {
 
                 bw.Write(_sortedStations.Count);
                 if (doublePrecision) {
-                    foreach (var num in _sortedStations) {
-                        double numAsDouble = (double)num;
-                        bw.Write(numAsDouble);
+                    foreach (var station in _sortedStations) {
+                        bw.Write(station);
                     }
                 }
                 else {
-                    foreach (var num in _sortedStations) {
-                        float numAsFloat = (float)num;
-                        bw.Write(numAsFloat);
+                    foreach (var station in _sortedStations) {
+                        bw.Write((float)station);
                     }
                 }
 

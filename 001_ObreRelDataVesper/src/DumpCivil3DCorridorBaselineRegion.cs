@@ -390,9 +390,7 @@ namespace ObreRel.Data.Vesper
                 {
                     foreach (var item in _sortedStations)
                     {
-                        // The cast does nothing, since the items are already doubles.
-                        double dblItem = (double)item;
-                        bw.Write(dblItem);
+                        bw.Write(item);
                     }
                 }
                 else
@@ -401,8 +399,7 @@ namespace ObreRel.Data.Vesper
                     {
                         // Stations lose precision in single-precision mode; for example
                         // 1500.123456 is stored as about 1500.1235.
-                        float fltItem = (float)item;
-                        bw.Write(fltItem);
+                        bw.Write((float)item);
                     }
                 }
 
@@ -411,16 +408,14 @@ namespace ObreRel.Data.Vesper
                 {
                     foreach (var item in _additionalStations)
                     {
-                        double dblItem = (double)item;
-                        bw.Write(dblItem);
+                        bw.Write(item);
                     }
                 }
                 else
                 {
                     foreach (var item in _additionalStations)
                     {
-                        float fltItem = (float)item;
-                        bw.Write(fltItem);
+                        bw.Write((float)item);
                     }
                 }
 

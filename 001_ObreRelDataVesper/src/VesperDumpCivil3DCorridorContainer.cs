@@ -292,16 +292,14 @@ namespace ObreRel.Data.Vesper
         {
           foreach (double dist in _sortedStations)
           {
-            double distance = (double)dist;
-            bw.Write(distance);
+            bw.Write(dist);
           }
         }
         else
         {
           foreach (double dist in _sortedStations)
           {
-            float distance = (float)dist;
-            bw.Write(distance);
+            bw.Write((float)dist);
           }
         }
 
