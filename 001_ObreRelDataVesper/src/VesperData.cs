@@ -186,7 +186,7 @@ namespace ObreRel.Data.Vesper
 		{
 			// Written as an int, so the precision flag takes four bytes, as ReadFileHeader
 			// expects.
-			int flag = 1;
+			int precisionFlag = 1;
 			if (OnWrite != null) {
 				OnWrite(this, new VesperWriteEventArgs(string.Empty, Localizer.Get("EventInfoWriteHeader"), string.Format(CultureInfo.CurrentCulture, "V:{0}, D:{1}", DataVersion, DoublePrecision), bw.BaseStream.Position));
 			}
@@ -201,7 +201,7 @@ namespace ObreRel.Data.Vesper
 				bw.Write('0');
 				bw.Write(DataVersion);
 				if (DoublePrecision) {
-					bw.Write(flag);
+					bw.Write(precisionFlag);
 					// Remember where the index position placeholder sits so WriteIndex can
 					// overwrite it once the index's real location is known.
 					_indexOffsetPosition = bw.BaseStream.Position;
@@ -209,8 +209,8 @@ namespace ObreRel.Data.Vesper
 					// WriteIndex later patches in.
 					bw.Write((long)0);
 				} else {
-					flag = 0;
-					bw.Write(flag);
+					precisionFlag = 0;
+					bw.Write(precisionFlag);
 					_indexOffsetPosition = bw.BaseStream.Position;
 					bw.Write((int)0);
 				}
