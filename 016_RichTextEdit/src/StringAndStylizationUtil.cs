@@ -31,9 +31,9 @@ internal static unsafe class CStylizationUtil
 	internal static bool _GetParameterValue(MdfModel.SimpleSymbolDefinition* pSymbol, std.wstring* inString, std.wstring* outString)
 	{
 		MdfModel.ParameterCollection* parameters = MdfModel.SimpleSymbolDefinition.GetParameters(pSymbol);
-		for (int num = 0; num < MdfModel.ParameterCollection.GetCount(parameters); num++)
+		for (int index = 0; index < MdfModel.ParameterCollection.GetCount(parameters); index++)
 		{
-			MdfModel.Parameter* parameter = MdfModel.ParameterCollection.GetAt(parameters, num);
+			MdfModel.Parameter* parameter = MdfModel.ParameterCollection.GetAt(parameters, index);
 			if (std.wstring.IsEqual(MdfModel.Parameter.GetName(parameter), inString))
 			{
 				std.wstring.Assign(outString, MdfModel.Parameter.GetDefaultValue(parameter));
@@ -50,9 +50,9 @@ internal static unsafe class CStylizationUtil
 	internal static bool _GetParameterOverrideValue(MdfModel.SymbolInstance* pSymbInstance, std.wstring* inString, std.wstring* outString)
 	{
 		MdfModel.OverrideCollection* overrides = MdfModel.SymbolInstance.GetOverrides(pSymbInstance);
-		for (int num = 0; num < MdfModel.OverrideCollection.GetCount(overrides); num++)
+		for (int index = 0; index < MdfModel.OverrideCollection.GetCount(overrides); index++)
 		{
-			MdfModel.Override* mdfOverride = MdfModel.OverrideCollection.GetAt(overrides, num);
+			MdfModel.Override* mdfOverride = MdfModel.OverrideCollection.GetAt(overrides, index);
 			if (std.wstring.IsEqual(MdfModel.Override.GetAttributeName(mdfOverride), inString))
 			{
 				std.wstring.Assign(outString, MdfModel.Override.GetValue(mdfOverride));
