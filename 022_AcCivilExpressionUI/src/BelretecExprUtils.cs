@@ -162,14 +162,14 @@ namespace AcCivilExpressionUI
 			this.mUnManagedString = null;
 		}
 
-		public static implicit operator char*(StringHolder p)
+		public static implicit operator char*(StringHolder holder)
 		{
-			return p.ToUnmanaged();
+			return holder.ToUnmanaged();
 		}
 
-		public static implicit operator string(StringHolder p)
+		public static implicit operator string(StringHolder holder)
 		{
-			return p.ToManaged();
+			return holder.ToManaged();
 		}
 
 		public string NewManagedString
@@ -232,9 +232,9 @@ namespace AcCivilExpressionUI
 		/// Both paths free the native buffer at most once, because the pointer is set to null after
 		/// freeing.
 		/// </summary>
-		protected unsafe virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool p)
+		protected unsafe virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
 		{
-			if (p)
+			if (disposing)
 			{
 				void* ptr = this.mUnManagedString;
 				if (ptr != null)
@@ -343,9 +343,9 @@ namespace AcCivilExpressionUI
 		/// <summary>
 		/// Both the dispose and the finalizer paths end in Close on the reader.
 		/// </summary>
-		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool p)
+		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
 		{
-			if (p)
+			if (disposing)
 			{
 				this.Close();
 				return;
@@ -371,25 +371,25 @@ namespace AcCivilExpressionUI
 		[return: MarshalAs(UnmanagedType.U1)]
 		public override bool ReadNext()
 		{
-			bool flag = base.ReadNext();
-			if (flag)
+			bool hasRow = base.ReadNext();
+			if (hasRow)
 			{
-				object obj;
+				object value;
 				do
 				{
 					// Reads the current row through the base class, which still points at the
 					// underlying reader, not at the cache.
-					obj = base.ReadValue();
+					value = base.ReadValue();
 					// Null values and repeats are skipped. ArrayList.Contains compares with
 					// Equals, so boxed values that are equal count as duplicates, and each check
 					// scans the whole cache.
-					if (obj != null && !this.mCachedObjects.Contains(obj))
+					if (value != null && !this.mCachedObjects.Contains(value))
 					{
 						// Both collections get the new value, so the Hashtable keys and the list
 						// always hold the same set of distinct values.
-						this.mCachedDistObjects.Add(obj, new object());
-						this.mCachedObjects.Add(obj);
-						if (flag)
+						this.mCachedDistObjects.Add(value, new object());
+						this.mCachedObjects.Add(value);
+						if (hasRow)
 						{
 							// mIdx moves to the entry just appended, so ReadValue returns the
 							// value this call accepted.
@@ -397,11 +397,11 @@ namespace AcCivilExpressionUI
 						}
 						break;
 					}
-					flag = base.ReadNext();
+					hasRow = base.ReadNext();
 				}
-				while (flag);
+				while (hasRow);
 			}
-			return flag;
+			return hasRow;
 		}
 
 		/// <summary>
@@ -443,18 +443,18 @@ namespace AcCivilExpressionUI
       this.mDstcsname = null;
       // The flag stays false if any allocation throws. In that case the finally block disposes the
       // base before the exception propagates, so a half-built object does not hold base resources.
-      bool flag = false;
+      bool constructed = false;
       try
       {
         // A placeholder property name is set up front, so the geometry name is never null.
         this.mGeometryPropName = new StringHolder("DUMMYGEOM");
         this.mCachedConnections = new Hashtable();
         this.mConvertors = new ArrayList();
-        flag = true;
+        constructed = true;
       }
       finally
       {
-        if (!flag)
+        if (!constructed)
         {
           base.Dispose(true);
         }
@@ -528,13 +528,13 @@ namespace AcCivilExpressionUI
     {
       // Prefix tests are case-sensitive and ordinal by culture rules. A provider name such as
       // "OSGeo.SDF.3.x" matches the "OSGeo.SDF" prefix.
-      bool flag = provName.StartsWith("OSGeo.ODBC");
-      bool flag2 = provName.StartsWith("OSGeo.MySQL");
-      bool flag3 = provName.StartsWith("OSGeo.SDF");
-      bool flag4 = provName.StartsWith("OSGeo.SQLite");
+      bool isOdbc = provName.StartsWith("OSGeo.ODBC");
+      bool isMySql = provName.StartsWith("OSGeo.MySQL");
+      bool isSdf = provName.StartsWith("OSGeo.SDF");
+      bool isSqlite = provName.StartsWith("OSGeo.SQLite");
       // Every provider except ODBC and MySQL gets the full set: five crossing boundaries, three
       // inside boundaries and, if Within is supported, four buffer boundaries.
-      if (!flag && !flag2)
+      if (!isOdbc && !isMySql)
       {
         if (extCap.SpatialOperations.Contains(SpatialOperations.SpatialOperations_Intersects))
         {
@@ -561,7 +561,7 @@ namespace AcCivilExpressionUI
         if (extCap.SpatialOperations.Contains(SpatialOperations.SpatialOperations_Within))
         {
           // SDF and SQLite never get buffer selections, even when they report Within.
-          if (!flag3 && !flag4)
+          if (!isSdf && !isSqlite)
           {
             SpatialOperationDefinition item9 = new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Point);
             extCap.DefinedSpatialOperations.Add(item9);
@@ -582,7 +582,7 @@ namespace AcCivilExpressionUI
         {
           SpatialOperationDefinition item13 = new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Window);
           extCap.DefinedSpatialOperations.Add(item13);
-          if (flag2)
+          if (isMySql)
           {
             SpatialOperationDefinition item14 = new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Fence);
             extCap.DefinedSpatialOperations.Add(item14);
@@ -597,7 +597,7 @@ namespace AcCivilExpressionUI
         {
           SpatialOperationDefinition item16 = new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Object);
           extCap.DefinedSpatialOperations.Add(item16);
-          if (flag2)
+          if (isMySql)
           {
             SpatialOperationDefinition item17 = new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Line);
             extCap.DefinedSpatialOperations.Add(item17);
@@ -610,9 +610,9 @@ namespace AcCivilExpressionUI
     /// Both paths release the coordinate system data first, and then always run base disposal
     /// through finally, even if the release throws.
     /// </summary>
-    protected override void Dispose([MarshalAs(UnmanagedType.U1)] bool p)
+    protected override void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
     {
-      if (p)
+      if (disposing)
       {
         try
         {
@@ -657,7 +657,7 @@ namespace std
 	internal struct CppValueBlockA
 	{
 		[SpecialName]
-		unsafe public static void CopyFrom(CppValueBlockA* arg_0_1, CppValueBlockA* arg_0_2)
+		unsafe public static void CopyFrom(CppValueBlockA* destination, CppValueBlockA* source)
 		{
 		}
 	}
@@ -668,7 +668,7 @@ namespace std
 	internal struct CppValueBlockB
 	{
 		[SpecialName]
-		unsafe public static void CopyFrom(CppValueBlockB* arg_0_1, CppValueBlockB* arg_0_2)
+		unsafe public static void CopyFrom(CppValueBlockB* destination, CppValueBlockB* source)
 		{
 		}
 	}
@@ -679,7 +679,7 @@ namespace std
 	internal struct CppValueBlockC
 	{
 		[SpecialName]
-		unsafe public static void CopyFrom(CppValueBlockC* arg_0_1, CppValueBlockC* arg_0_2)
+		unsafe public static void CopyFrom(CppValueBlockC* destination, CppValueBlockC* source)
 		{
 		}
 	}
@@ -694,15 +694,15 @@ internal struct FdoStringP
 	private long mValue;
 
 	[SpecialName]
-	unsafe public static void CopyFrom(FdoStringP* arg_0_1, FdoStringP* arg_0_2)
+	unsafe public static void CopyFrom(FdoStringP* destination, FdoStringP* source)
 	{
-		Module1.FdoStringPCopyFrom(arg_0_1, arg_0_2);
+		Module1.FdoStringPCopyFrom(destination, source);
 	}
 
 	[SpecialName]
-	unsafe public static void Release(FdoStringP* arg_0_1)
+	unsafe public static void Release(FdoStringP* value)
 	{
-		Module1.FdoStringPRelease(arg_0_1);
+		Module1.FdoStringPRelease(value);
 	}
 }
 
@@ -714,7 +714,7 @@ namespace std
 	internal struct CppValueBlockD
 	{
 		[SpecialName]
-		unsafe public static void CopyFrom(CppValueBlockD* arg_0_1, CppValueBlockD* arg_0_2)
+		unsafe public static void CopyFrom(CppValueBlockD* destination, CppValueBlockD* source)
 		{
 		}
 	}
@@ -725,7 +725,7 @@ namespace std
 	internal struct CppValueBlockE
 	{
 		[SpecialName]
-		unsafe public static void CopyFrom(CppValueBlockE* arg_0_1, CppValueBlockE* arg_0_2)
+		unsafe public static void CopyFrom(CppValueBlockE* destination, CppValueBlockE* source)
 		{
 		}
 	}
