@@ -157,7 +157,7 @@ namespace AcCivilExpressionUI
 		{
 			if (this.mUnManagedString != null)
 			{
-				Marshal.FreeHGlobal(new IntPtr((void*)this.mUnManagedString));
+				Marshal.FreeHGlobal(new IntPtr(this.mUnManagedString));
 			}
 			this.mUnManagedString = null;
 		}
@@ -187,10 +187,9 @@ namespace AcCivilExpressionUI
 		/// </summary>
 		public unsafe char* ToUnmanaged()
 		{
-			void* ptr = this.mUnManagedString;
-			if (ptr != null)
+			if (this.mUnManagedString != null)
 			{
-				Marshal.FreeHGlobal(new IntPtr(ptr));
+				Marshal.FreeHGlobal(new IntPtr(this.mUnManagedString));
 			}
 			this.mUnManagedString = (char*)Marshal.AllocHGlobal(512).ToPointer();
 			this.mManagedString = null;
@@ -219,10 +218,9 @@ namespace AcCivilExpressionUI
 		{
 			if (this.mManagedString == null)
 			{
-				void* ptr = this.mUnManagedString;
-				if (ptr != null)
+				if (this.mUnManagedString != null)
 				{
-					this.mManagedString = Marshal.PtrToStringUni(new IntPtr(ptr));
+					this.mManagedString = Marshal.PtrToStringUni(new IntPtr(this.mUnManagedString));
 				}
 			}
 			return this.mManagedString;
@@ -236,10 +234,9 @@ namespace AcCivilExpressionUI
 		{
 			if (disposing)
 			{
-				void* ptr = this.mUnManagedString;
-				if (ptr != null)
+				if (this.mUnManagedString != null)
 				{
-					Marshal.FreeHGlobal(new IntPtr(ptr));
+					Marshal.FreeHGlobal(new IntPtr(this.mUnManagedString));
 				}
 				this.mUnManagedString = null;
 				return;
@@ -411,15 +408,14 @@ namespace AcCivilExpressionUI
 		/// </summary>
 		public override object ReadValue()
 		{
-			int num = this.mIdx;
 			object result;
-			if (num == -1)
+			if (this.mIdx == -1)
 			{
 				result = null;
 			}
 			else
 			{
-				result = this.mCachedObjects[num];
+				result = this.mCachedObjects[this.mIdx];
 			}
 			return result;
 		}
@@ -538,39 +534,27 @@ namespace AcCivilExpressionUI
       {
         if (extCap.SpatialOperations.Contains(SpatialOperations.SpatialOperations_Intersects))
         {
-          SpatialOperationDefinition item = new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Window);
-          extCap.DefinedSpatialOperations.Add(item);
-          SpatialOperationDefinition item2 = new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Polygon);
-          extCap.DefinedSpatialOperations.Add(item2);
-          SpatialOperationDefinition item3 = new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Circle);
-          extCap.DefinedSpatialOperations.Add(item3);
-          SpatialOperationDefinition item4 = new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Polyline);
-          extCap.DefinedSpatialOperations.Add(item4);
-          SpatialOperationDefinition item5 = new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Fence);
-          extCap.DefinedSpatialOperations.Add(item5);
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Window));
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Polygon));
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Circle));
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Polyline));
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Fence));
         }
         if (extCap.SpatialOperations.Contains(SpatialOperations.SpatialOperations_Inside))
         {
-          SpatialOperationDefinition item6 = new SpatialOperationDefinition(SelectionType.Inside, BoundaryType.Window);
-          extCap.DefinedSpatialOperations.Add(item6);
-          SpatialOperationDefinition item7 = new SpatialOperationDefinition(SelectionType.Inside, BoundaryType.Circle);
-          extCap.DefinedSpatialOperations.Add(item7);
-          SpatialOperationDefinition item8 = new SpatialOperationDefinition(SelectionType.Inside, BoundaryType.Polygon);
-          extCap.DefinedSpatialOperations.Add(item8);
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Inside, BoundaryType.Window));
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Inside, BoundaryType.Circle));
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Inside, BoundaryType.Polygon));
         }
         if (extCap.SpatialOperations.Contains(SpatialOperations.SpatialOperations_Within))
         {
           // SDF and SQLite never get buffer selections, even when they report Within.
           if (!isSdf && !isSqlite)
           {
-            SpatialOperationDefinition item9 = new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Point);
-            extCap.DefinedSpatialOperations.Add(item9);
-            SpatialOperationDefinition item10 = new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Line);
-            extCap.DefinedSpatialOperations.Add(item10);
-            SpatialOperationDefinition item11 = new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Area);
-            extCap.DefinedSpatialOperations.Add(item11);
-            SpatialOperationDefinition item12 = new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Object);
-            extCap.DefinedSpatialOperations.Add(item12);
+            extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Point));
+            extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Line));
+            extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Area));
+            extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Object));
             // This return only ends the method early. Nothing follows it in this branch.
             return;
           }
@@ -580,27 +564,22 @@ namespace AcCivilExpressionUI
       {
         if (extCap.SpatialOperations.Contains(SpatialOperations.SpatialOperations_Intersects))
         {
-          SpatialOperationDefinition item13 = new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Window);
-          extCap.DefinedSpatialOperations.Add(item13);
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Window));
           if (isMySql)
           {
-            SpatialOperationDefinition item14 = new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Fence);
-            extCap.DefinedSpatialOperations.Add(item14);
+            extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Crossing, BoundaryType.Fence));
           }
         }
         if (extCap.SpatialOperations.Contains(SpatialOperations.SpatialOperations_Inside))
         {
-          SpatialOperationDefinition item15 = new SpatialOperationDefinition(SelectionType.Inside, BoundaryType.Window);
-          extCap.DefinedSpatialOperations.Add(item15);
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Inside, BoundaryType.Window));
         }
         if (extCap.SpatialOperations.Contains(SpatialOperations.SpatialOperations_Within))
         {
-          SpatialOperationDefinition item16 = new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Object);
-          extCap.DefinedSpatialOperations.Add(item16);
+          extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Object));
           if (isMySql)
           {
-            SpatialOperationDefinition item17 = new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Line);
-            extCap.DefinedSpatialOperations.Add(item17);
+            extCap.DefinedSpatialOperations.Add(new SpatialOperationDefinition(SelectionType.Buffer, BoundaryType.Line));
           }
         }
       }
