@@ -112,21 +112,21 @@ public class RedliningExport : BasePage, IRequiresSessionState
                 // Plots the current view centre and scale on an 11 x 8.5 inch page with zero
                 // margins.
                 MgByteReader dwfByteReader = mappingService.GeneratePlot(map, workingCoordinate, map.ViewScale, new MgPlotSpecification(11, 8.5f, "in", 0, 0, 0, 0), new MgLayout(plResourceIdentifier, "", "in"), new MgDwfVersion("6.01", "1.2"));
-                byte[] tmp = new byte[dwfByteReader.GetLength()];
-                byte[] tmp2 = new byte[dwfByteReader.GetLength()];
+                byte[] dwfBytes = new byte[dwfByteReader.GetLength()];
+                byte[] readBuffer = new byte[dwfByteReader.GetLength()];
                 int index = 0;
                 // GetLength reports the bytes still unread, so the loop drains the reader until it
                 // reaches zero.
                 while (dwfByteReader.GetLength() > 0)
                 {
-                    int num = dwfByteReader.Read(tmp2, (int)dwfByteReader.GetLength());
-                    Array.Copy(tmp2, 0, tmp, index, num);
-                    index += num;
+                    int bytesRead = dwfByteReader.Read(readBuffer, (int)dwfByteReader.GetLength());
+                    Array.Copy(readBuffer, 0, dwfBytes, index, bytesRead);
+                    index += bytesRead;
                 }
                 Response.ContentType = "application/octet-stream";
                 Response.AppendHeader("Content-Disposition",
                      "attachment; filename=" + "RedliningExportDwf.dwf");
-                Response.BinaryWrite(tmp);
+                Response.BinaryWrite(dwfBytes);
                 // Ending the response stops the page from appending its own markup to the file.
                 Response.End();
                 break;
@@ -164,16 +164,16 @@ public class RedliningExport : BasePage, IRequiresSessionState
                         {
                             var kmlByteReader = kmlService.GetFeaturesKml(layer, transDataExtent,
                                                                           map.GetDisplayWidth(),
-                                                                          map.GetDisplayHeight(), (double) map.GetDisplayDpi(),
+                                                                          map.GetDisplayHeight(), map.GetDisplayDpi(),
                                                                           0, "KML");
                             var kmlBytes = new byte[kmlByteReader.GetLength()];
                             var tempByte = new byte[kmlByteReader.GetLength()];
                             var readIndex = 0;
                             while (kmlByteReader.GetLength() > 0)
                             {
-                                var num = kmlByteReader.Read(tempByte, (int)kmlByteReader.GetLength());
-                                Array.Copy(tempByte, 0, kmlBytes, readIndex, num);
-                                readIndex += num;
+                                var bytesRead = kmlByteReader.Read(tempByte, (int)kmlByteReader.GetLength());
+                                Array.Copy(tempByte, 0, kmlBytes, readIndex, bytesRead);
+                                readIndex += bytesRead;
                             }
                             var xmlstr = Encoding.Default.GetString(kmlBytes);
                             // The first non-empty layer becomes the base document. An empty one is
