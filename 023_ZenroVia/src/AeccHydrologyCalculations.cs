@@ -74,8 +74,7 @@ namespace ZenroVia
 			// The initial abstraction is taken as 20% of the maximum retention.
 			double dInitAbstraction = 0.2 * MaxRetentionInches;
 
-			bool bOK = RunoffBySCS(RainfallInches, MaxRetentionInches, dInitAbstraction, ref RunoffInches, ref Emsg);
-			return bOK;
+			return RunoffBySCS(RainfallInches, MaxRetentionInches, dInitAbstraction, ref RunoffInches, ref Emsg);
 		}
 
 		public bool RunoffByCurveNumber_AssumedInitial(double RainfallInches, uint CurveNumber, ref double RunoffInches, uint AntecedentWetnessCondition, ref string Emsg)

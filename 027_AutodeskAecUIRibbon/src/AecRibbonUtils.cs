@@ -638,9 +638,7 @@ namespace Autodesk.Aec.UI.Ribbon
 
             // Convert.ToInt16 throws for values outside the short range or for text that is not a
             // number.
-            bool chk = System.Convert.ToInt16(value) > 0;
-
-            return chk;
+            return System.Convert.ToInt16(value) > 0;
         }
     }
     

@@ -1092,9 +1092,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
             return null;
         }
         string webLayout = tbWebClient.GetSharedValue("MgWebLayout").ToString();
-        MgResourceIdentifier mapResourceID = GetMapResourceID(resourceService, webLayout);
-                    
-        return mapResourceID;
+        return GetMapResourceID(resourceService, webLayout);
     }
 
     /// <summary>
@@ -1147,8 +1145,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
     /// </summary>
     private double StringToDouble(string value)
     {
-        double result = double.Parse(value, System.Globalization.CultureInfo.InvariantCulture);
-        return result;
+        return double.Parse(value, System.Globalization.CultureInfo.InvariantCulture);
     }
 
     /// <summary>

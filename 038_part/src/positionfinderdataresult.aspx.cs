@@ -231,8 +231,7 @@ public partial class _Default : BasePage
                 }
             }
 
-            DataView dv = new DataView(dt);
-            return dv;
+            return new DataView(dt);
         }
         catch (Exception ex)
         {

@@ -786,9 +786,7 @@ namespace Autodesk.Civil.Windows
     public static bool IsSameSectionType(Selection selection)
     {
       // True when the selection holds at most one class; see HasMoreThanOneTypes.
-      bool bazo = !HasMoreThanOneTypes(selection);
-
-      return bazo;
+      return !HasMoreThanOneTypes(selection);
     }
 
     /// <summary>
