@@ -134,7 +134,7 @@ namespace Renritor.Web.Site.Tests
 
         /// <summary>
         /// The session's map in UTM zone 32 north (the viewer's map of a session web layout) with a redlining line layer of the
-        /// session, made through the map server's API as the redlining page (not in the first commit) makes it: its KML.
+        /// session, made through the map server's API as the redlining page (not in this code base) makes it: its KML.
         /// </summary>
         [Fact]
         public void RedliningExportWritesTheSessionsRedliningLayersAsKmlInLongitudeAndLatitude()

@@ -1,4 +1,4 @@
-// The map add-on's services the ASCII import calls and the first commit does not hold, written from
+// The map add-on's services the ASCII import calls and this code base does not hold, written from
 // their callers: the error stack (errors go to the command line), the current map's coordinate system,
 // the coordinate-system utilities over the map server's catalog (the add-on's coordinate-system dialog
 // takes the code from the command line, as the stand-in of 011's dialog does) and the file dialog.
