@@ -46,10 +46,10 @@ namespace Autodesk.Interop.ConnectionPoint
       Editor ed = Application.DocumentManager.MdiActiveDocument.Editor;
       // The default keyword reflects the current state, so accepting the default keeps tooltips as
       // they are.
-      string kyeword = Tooltips.IsOn ? LocalResources.IDS_ABC_KEYWORD_ON : LocalResources.IDS_ABC_KEYWORD_OFF;
+      string defaultKeyword = Tooltips.IsOn ? LocalResources.IDS_ABC_KEYWORD_ON : LocalResources.IDS_ABC_KEYWORD_OFF;
 
       PromptKeywordOptions pko = new PromptKeywordOptions (LocalResources.IDS_ABC_TOOLTIPS_PROMPT, LocalResources.IDS_ABC_TOOLTIPS_KEYWORDS);
-      pko.Keywords.Default = kyeword;
+      pko.Keywords.Default = defaultKeyword;
 
       PromptResult pr = ed.GetKeywords (pko);
       string result = pr.StringResult;
@@ -374,7 +374,6 @@ namespace Autodesk.Interop.ConnectionPoint
             return;
 
           Point3d position = blkref.Position;
-          Vector3d normai = blkref.Normal;
           // The reference is reset to the Z normal at the origin before rotating, so the new
           // direction is applied from the same baseline as a fresh insert rather than on top of
           // the old orientation. The saved position is put back afterwards.
