@@ -2700,17 +2700,17 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
         arrowPoints[1, 1] = endCoord.GetY();
         // For a vertical line the angle is ±90 degrees, taking the sign from the Y direction,
         // because atan cannot be computed with DX = 0.
-        double temp = (startCoord.GetY() > endCoord.GetY() ? -1 : 1) * Math.PI / 2;
+        double lineAngle = (startCoord.GetY() > endCoord.GetY() ? -1 : 1) * Math.PI / 2;
         double DY = endCoord.GetY() - startCoord.GetY();
         double DX = endCoord.GetX() - startCoord.GetX();
         if (DX != 0)
         {
-            temp = Math.Atan(DY / DX);
+            lineAngle = Math.Atan(DY / DX);
         }
-        double dt = triangleLen * Math.Sin(temp + OffsetAngle);
+        double dt = triangleLen * Math.Sin(lineAngle + OffsetAngle);
         // dt / tan(a) equals triangleLen·cos(a), so P1 lies triangleLen away from the tip at angle
-        // temp + 20°.
-        double dt1 = dt / Math.Tan(temp + OffsetAngle);
+        // lineAngle + 20°.
+        double dt1 = dt / Math.Tan(lineAngle + OffsetAngle);
         if (index != 0)
         {
             triangleP1X = arrowPoints[pointIndex, 0] + dt1;
@@ -2722,13 +2722,13 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
             triangleP1Y = arrowPoints[pointIndex, 1] - dt;
         }
 
-        dt = Math.Abs(triangleLen * Math.Sin(temp - OffsetAngle));
-        dt1 = Math.Abs(dt / Math.Tan(temp - OffsetAngle));
-        // From here temp is in degrees. The branches below choose the sign for the second corner
-        // at angle temp - 20°, whose components were made positive by Math.Abs.
-        temp = temp * 180.0 / Math.PI;
+        dt = Math.Abs(triangleLen * Math.Sin(lineAngle - OffsetAngle));
+        dt1 = Math.Abs(dt / Math.Tan(lineAngle - OffsetAngle));
+        // From here lineAngle is in degrees. The branches below choose the sign for the second corner
+        // at angle lineAngle - 20°, whose components were made positive by Math.Abs.
+        lineAngle = lineAngle * 180.0 / Math.PI;
         double RP = 20;
-        if ((temp - RP) > 0.0)
+        if ((lineAngle - RP) > 0.0)
         {
             if (index != 0)
             {
@@ -2741,7 +2741,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
                 triangleP2Y = arrowPoints[pointIndex, 1] - dt;
             }
         }
-        else if ((temp - RP) < -90.0)
+        else if ((lineAngle - RP) < -90.0)
         {
             if (index != 0)
             {
