@@ -998,13 +998,13 @@ internal unsafe partial class Module1
     {
         // When no shared object exists, this does nothing and returns false. Callers should exit
         // only when it returned true.
-        bool flag = false;
+        bool entered = false;
         if (HasManagedObject())
         {
             System.Threading.Monitor.Enter(aru());
-            flag = true;
+            entered = true;
         }
-        return flag;
+        return entered;
     }
 
     [DebuggerStepThrough]
@@ -1013,13 +1013,13 @@ internal unsafe partial class Module1
     {
         // This mirrors TryEnterObjectLock. Monitor.Exit throws SynchronizationLockException if the
         // current thread does not own the lock.
-        bool flag = false;
+        bool exited = false;
         if (HasManagedObject())
         {
             System.Threading.Monitor.Exit(aru());
-            flag = true;
+            exited = true;
         }
-        return flag;
+        return exited;
     }
 
     [DebuggerStepThrough]
@@ -1049,11 +1049,11 @@ internal unsafe partial class Module1
     [DebuggerStepThrough]
     internal static unsafe int _initatexit_m()
     {
-        bool flag = EnsureAndCheckManagedObject();
+        bool ready = EnsureAndCheckManagedObject();
         int result = 0;
         // If the shared object could not be made ready, 0 is returned and the list fields are left
         // untouched.
-        if (flag == true)
+        if (ready)
         {
             System.IntPtr intPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(256);
             aew = (delegate*<void>*)_encode_pointer(intPtr.ToPointer());
@@ -1070,8 +1070,8 @@ internal unsafe partial class Module1
     [DebuggerStepThrough]
     internal static unsafe int _initatexit_app_domain()
     {
-        bool flag = EnsureAndCheckManagedObject();
-        if (flag == true)
+        bool ready = EnsureAndCheckManagedObject();
+        if (ready)
         {
             System.IntPtr intPtr = System.Runtime.InteropServices.Marshal.AllocHGlobal(256);
             __onexitbegin_app_domain = (delegate*<void>*)_encode_pointer(intPtr.ToPointer());
@@ -1353,9 +1353,9 @@ internal unsafe partial class Module1
         {
             // The decrement result is captured before the callback runs, so only the caller that
             // dropped the count to zero does the final release.
-            bool flag = System.Threading.Interlocked.Decrement(ref abc) == 0;
+            bool lastRelease = System.Threading.Interlocked.Decrement(ref abc) == 0;
             _app_exit_callback();
-            if (flag)
+            if (lastRelease)
             {
                 arb();
             }
@@ -1371,9 +1371,9 @@ internal unsafe partial class Module1
     {
         try
         {
-            bool flag = System.Threading.Interlocked.Decrement(ref abc) == 0;
+            bool lastRelease = System.Threading.Interlocked.Decrement(ref abc) == 0;
             InvokeAppExitCallback();
-            if (flag)
+            if (lastRelease)
             {
                 arb();
             }
@@ -1387,7 +1387,7 @@ internal unsafe partial class Module1
     [ReliabilityContract(Consistency.WillNotCorruptState, Cer.Success), DebuggerStepThrough]
     internal static unsafe void InitializeNativeModule(b.LanguageSupport* c)
     {
-        bool flag = false;
+        bool countRaised = false;
         System.Runtime.CompilerServices.RuntimeHelpers.PrepareConstrainedRegions();
         try
         {
@@ -1396,12 +1396,12 @@ internal unsafe partial class Module1
             SetGcHandleTarget((LongValue*)c, "The C++ module failed to load.\n");
             System.Runtime.CompilerServices.RuntimeHelpers.PrepareConstrainedRegions();
             // The count is raised inside an empty try's finally block. An abort therefore cannot
-            // leave the count raised while flag stays false.
+            // leave the count raised while countRaised stays false.
             try { }
             finally
             {
                 System.Threading.Interlocked.Increment(ref abc);
-                flag = true;
+                countRaised = true;
             }
             aqy(c);
         }
@@ -1409,7 +1409,7 @@ internal unsafe partial class Module1
         {
             // The load count is undone only if it was actually raised. Without this check, a
             // failure before the increment would push the count below its real value.
-            if (flag)
+            if (countRaised)
             {
                 ReleaseLoadLockOnFailure(c, ccinternal);
             }
