@@ -123,8 +123,7 @@ public partial class Main : BasePage
                                 if (Regex.IsMatch(webLayout, "weblayout$", RegexOptions.IgnoreCase))
                                 {
 
-                                    int iWebViewerType = (int)WebViewerType.WebViewerDWF;
-                                    iWebViewerType = (int)webViewerType;
+                                    int iWebViewerType = (int)webViewerType;
 
                                     Response.Write("<frameset rows='0,*,0' frameborder='NO' border='0' framespacing='0'>");
                                     Response.Write("\n");
