@@ -416,11 +416,7 @@ namespace ZenroVia
         /// </summary>
         public bool GetDurationData(double Frequency, out Dictionary<double, double> DurationData)
         {
-            bool bRetValue = false;
-
-            bRetValue = m_RainfallData.TryGetValue(Frequency, out DurationData);
-
-            return bRetValue;
+            return m_RainfallData.TryGetValue(Frequency, out DurationData);
         }
         /// <summary>
         /// Both keys must match exactly; Rainfall is 0.0 when either is missing.

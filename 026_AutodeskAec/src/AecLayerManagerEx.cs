@@ -416,9 +416,7 @@ namespace Autodesk.Aec
                 for (int i = 0; i < nLayerStandards; i++)
                 {
                     String LayerStandardName;
-                    int index = 0;
-                    index = i;
-                    IntPtr npLayerStandardName = getLayerStandardName(index);
+                    IntPtr npLayerStandardName = getLayerStandardName(i);
                     if (npLayerStandardName == IntPtr.Zero)
                     {
                         transTop.Abort();

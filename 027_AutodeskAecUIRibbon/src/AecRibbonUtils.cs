@@ -362,11 +362,9 @@ namespace Autodesk.Aec.UI.Ribbon
             if (typeMvBlkRefUtils != null)
             {
                 IDataItem selItem = selection as IDataItem;
-                ObjectId objId = ObjectId.Null;
-
                 // Assumes the selection item is an IDataItem; any other object gives a null
                 // selItem here.
-                objId = selItem.ObjectId;
+                ObjectId objId = selItem.ObjectId;
 
                 object[] parms = { objId };
                 object result = typeMvBlkRefUtils.InvokeMember("IsMvBlockRefATag",
@@ -610,13 +608,9 @@ namespace Autodesk.Aec.UI.Ribbon
     {
         protected override Boolean IsChecked(Object value)
         {
-            bool chk = false;
-
             // Convert.ToBoolean gives false for null, true for any nonzero number, and parses only
             // "True" or "False" strings, throwing otherwise.
-            chk = System.Convert.ToBoolean(value);
-
-            return chk;
+            return System.Convert.ToBoolean(value);
         }
     }
 
