@@ -161,8 +161,8 @@ Partial Public Class MainMenu
         YMAXV = Fix(YMAXV + 1)
         YMINV = Fix(YMINV)
 
-        DATUM = CType(YMINV, Single)
-        HT = CType(YMAXV, Single)
+        DATUM = YMINV
+        HT = YMAXV
 
         Dim J As Short
         Dim M As Short
@@ -253,7 +253,7 @@ Partial Public Class MainMenu
             SX1 = CType(XMINV - 0.16 * PADX, Single)
             SY1 = CType(StartY + 1.2 * (YSCALE * YScaleTicks), Single)
             SX2 = CType(XMAXV + 0.18 * PADX, Single)
-            SY2 = CType(Bottom_Renamed, Single)
+            SY2 = Bottom_Renamed
             SetScroll()
         End If
         Select Case ImZoomed

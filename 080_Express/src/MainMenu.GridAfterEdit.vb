@@ -454,7 +454,7 @@ Partial Public Class MainMenu
                         End If
                     Case 13
                         If HHVal(Grid.Text) <= 0.0! Then
-                            GUTTERNV(Sc) = CSng(DGutterNv)
+                            GUTTERNV(Sc) = DGutterNv
                             Grid.Text = VB.Format(DGutterNv, "0.000")
                         Else
                             GUTTERNV(Sc) = CSng(HHVal(Grid.Text))

@@ -209,8 +209,8 @@ Partial Public Class MainMenu
 
             ' The loop runs through HydNPoints inclusive. ProgressBar.Maximum must be at least
             ' HydNPoints, or setting Value throws.
-            For i = 0 To CShort(HydNPoints)
-                ProgressBar.Value = CInt(i)
+            For i = 0 To HydNPoints
+                ProgressBar.Value = i
                 GridCR.Row = i + 3
                 GridCR.RowHeight(i + 3) = (GridRowHt * HMDFfactor)
                 'Col 0 - Time

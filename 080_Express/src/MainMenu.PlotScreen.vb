@@ -236,7 +236,7 @@ Partial Public Class MainMenu
         Pic1.DrawWidth = 1
 
         ' Indices start at XMINV / SCX, so the labels are multiples of SCX.
-        For X1 = CShort(XMINV / SCX) To CShort(LIMIT)
+        For X1 = CShort(XMINV / SCX) To LIMIT
             Pic1.Line(X1 * SCX, StartY + 0.01 * Pic1.ScaleHeight, X1 * SCX, StartY + (YSCALE * YScaleTicks), RGB(0, 0, 0), False, False)
             Pic1.CurrentX = X1 * SCX
             If Task = 2 And ChType(Sc) = ExpressEnums.EnumChType.ExpressApp_User_defined Then
@@ -315,7 +315,7 @@ Partial Public Class MainMenu
         Pic1.Font = FontChangeBold(Pic1.Font, False)
         ''' Y-GRID
 
-        For X1 = CShort(0) To CShort(YScaleTicks)
+        For X1 = 0 To YScaleTicks
 
             ' Each y gridline overhangs both sides by 2% of the scale width to form ticks.
             Pic1.Line(XMINV - 0.02 * Pic1.ScaleWidth, StartY + X1 * YSCALE, LIMIT * SCX + (0.02 * Pic1.ScaleWidth), StartY + X1 * YSCALE, RGB(0, 0, 0), False, False)

@@ -457,7 +457,7 @@ Partial Public Class MainMenu
         ' A second click on the zoom button finishes the zoom through the same path as releasing
         ' the mouse on the plot.
         If ZoomOn Then
-            Pic1_MouseUp(CType(eventSender, Object), If(TryCast(eventArgs, MouseEventArgs), New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0)))
+            Pic1_MouseUp(eventSender, If(TryCast(eventArgs, MouseEventArgs), New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0)))
             Cursor = System.Windows.Forms.Cursors.Default
         Else
             'Start zooming

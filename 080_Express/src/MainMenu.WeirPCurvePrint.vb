@@ -102,7 +102,7 @@ Partial Public Class MainMenu
 		Printer.PSet(H, K, PCurveOcColor)
 
 		'Connect Points with lines
-		Printer.DrawWidth = CShort(LineWidth)
+		Printer.DrawWidth = LineWidth
 		For J = 1 To WeirNPoints Step 1
 			H = WeirQ(J).EngValue
 			K = WeirDepth(J).EngValue
