@@ -181,14 +181,14 @@ Partial Friend Class IDFCOEFF
         PADX = (XMAXV) - (XMINV)
         ' Margin below StartY is 12% of twice the axis height, room for the duration labels.
         ' YSCALE 2 with 7 ticks puts it 3.36 below StartY.
-        Bottom_Renamed = StartY - (0.12 * ((StartY + ((2 * YSCALE) * YScaleTicks)) - (StartY)))
+        PlotBottom = StartY - (0.12 * ((StartY + ((2 * YSCALE) * YScaleTicks)) - (StartY)))
         ' A 14% left margin keeps the intensity labels in view; the 25% right margin holds the
         ' legend, drawn from LIMIT * SCX + 8.
         SX1 = XMINV - 0.14 * (PADX)
         ' Top is 20% above the last tick. Passing the larger Y first makes intensity grow upward.
         SY1 = (StartY + 1.2 * ((YSCALE * YScaleTicks)))
         SX2 = XMAXV + 0.25 * (PADX)
-        SY2 = Bottom_Renamed
+        SY2 = PlotBottom
         Pic.Scale(SX1, SY1, SX2, SY2)
         Pic.ForeColor = QBColor(0)
         Pic.DrawWidth = 1

@@ -65,7 +65,7 @@ Partial Friend Class IDFCOEFF
 	Dim Edited As Boolean
 
     Dim YMAXV, YMINV, XMINV, XMAXV As Single
-    Dim DATUM, HT, Ix, Iy, Bottom_Renamed As Single
+    Dim DATUM, HT, Ix, Iy, PlotBottom As Single
     Dim SX1, SY1, SY2, SX2, IncV, YScaleTicks, YSCALE As Single
     Dim F, D, B, E, LnTCX As Single
     Dim LColor As System.Drawing.Color

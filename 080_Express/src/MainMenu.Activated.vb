@@ -24,9 +24,9 @@ Partial Public Class MainMenu
             Exit Sub
         End If
 
-        ' Activate_Renamed is True only while this handler lays out controls. It is set after the
+        ' Activating is True only while this handler lays out controls. It is set after the
         ' early exit and cleared again just before the final focus call.
-        Activate_Renamed = True
+        Activating = True
 
         ' Only the culvert task refills the tip text below; the other tasks leave it empty.
         Tips.Text = String.Empty
@@ -582,7 +582,7 @@ Partial Public Class MainMenu
         Tips.Width = Grid.Width
         Tips.BorderStyle = BorderStyle.None
         ' The flag is cleared before the grid is focused, so it is already False when focus moves.
-        Activate_Renamed = False
+        Activating = False
 
 
         'Set the focus on the Grid for this task

@@ -324,10 +324,10 @@ Partial Public Class MainMenu
         'Go here if gridrowrecalc(sc) is called
         If GetChannelData = True Then
             ' When GetChannelData is set, the cursor goes to the row after SaveRow. Clearing
-            ' Activate_Renamed then skips the jump to row 1 below.
+            ' Activating then skips the jump to row 1 below.
             Grid.Row = SaveRow + 1
             GetChannelData = False
-            Activate_Renamed = False
+            Activating = False
         End If
         Grid.Col = 2
 
@@ -335,7 +335,7 @@ Partial Public Class MainMenu
 
         ' On activation the cursor starts at row 1 with its tip shown. The tip label is placed
         ' above the progress bar with a gap of a quarter of the bar's height.
-        If Activate_Renamed = True Then
+        If Activating = True Then
             Grid.Row = 1
             Tips.Text = GetTips(CShort(Grid.Row))
             Tips.Top = VB6.TwipsToPixelsY((VB6.PixelsToTwipsY(ProgressBar.Top) - (VB6.PixelsToTwipsY(ProgressBar.Height) * 0.25)) - VB6.PixelsToTwipsY(Tips.Height))

@@ -95,7 +95,7 @@ Partial Public Class MainMenu
             OutlineBut.Enabled = False
         Else
             InterYScale = 0 : PADX = 0 : YScaleTicks = 0
-            Bottom_Renamed = 0 : DATUM = 0 : HT = 0 : IncV = 0 : SideSlopeD = 0 : SideSlopeU = 0 : LIMIT = 0
+            PlotBottom = 0 : DATUM = 0 : HT = 0 : IncV = 0 : SideSlopeD = 0 : SideSlopeU = 0 : LIMIT = 0
             XMINV = 0
             Pic1.CreateHydroScreenGraphics()
 

@@ -129,7 +129,7 @@ Partial Public Class MainMenu
         InterYScale = 0
         PADX = 0
         YScaleTicks = 0
-        Bottom_Renamed = 0
+        PlotBottom = 0
         DATUM = 0
         HT = 0
         IncV = 0
@@ -247,13 +247,13 @@ Partial Public Class MainMenu
 
         ' StartY cancels inside the brackets, so this is StartY minus 0.22 of the axis height: 6
         ' ticks of 5 put the bottom 6.6 below StartY.
-        Bottom_Renamed = CType(StartY - 0.11 * (StartY + 2 * (YSCALE * YScaleTicks) - StartY), Single)
+        PlotBottom = CType(StartY - 0.11 * (StartY + 2 * (YSCALE * YScaleTicks) - StartY), Single)
         ' The window is kept while zoomed, so a zoom or scroll position survives a redraw.
         If Not ZoomOn And Not ImZoomed Then
             SX1 = CType(XMINV - 0.16 * PADX, Single)
             SY1 = CType(StartY + 1.2 * (YSCALE * YScaleTicks), Single)
             SX2 = CType(XMAXV + 0.18 * PADX, Single)
-            SY2 = Bottom_Renamed
+            SY2 = PlotBottom
             SetScroll()
         End If
         Select Case ImZoomed

@@ -163,7 +163,7 @@ Partial Public Class MainMenu
 
     Private Sub DiagBut_ClickEvent(ByVal eventSender As System.Object, ByVal e As System.EventArgs) Handles DiagBut.Click
         ' Nothing is drawn while this flag is set.
-        If Activate_Renamed Then Exit Sub
+        If Activating Then Exit Sub
         ' Clears the zoom state so the diagram redraws at full view.
         ZoomOn = False
         ImZoomed = False

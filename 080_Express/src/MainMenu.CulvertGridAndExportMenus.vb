@@ -191,7 +191,7 @@ Partial Public Class MainMenu
         Grid.Focus()
         ' Row 1 is selected last so the tip shown matches the first input row, not the header.
         Grid.Row = 1
-        If Activate_Renamed Then
+        If Activating Then
             Tips.Text = GetTips(CShort(Grid.Row))
             ' The tip label sits above the progress bar, separated by a quarter of the bar's
             ' height.

@@ -16,7 +16,7 @@ Partial Public Class MainMenu
 
         PADX = 0
         YScaleTicks = 0
-        Bottom_Renamed = 0
+        PlotBottom = 0
         DATUM = 0
         HT = 0
         IncV = 0
@@ -112,7 +112,7 @@ Partial Public Class MainMenu
 
         ' StartY cancels out, so the bottom margin is 22% of the Y span, e.g. 2.2 units for a span
         ' of 10.
-        Bottom_Renamed = StartY - (0.11 * (StartY + (2 * (YSCALE * YScaleTicks)) - StartY))
+        PlotBottom = StartY - (0.11 * (StartY + (2 * (YSCALE * YScaleTicks)) - StartY))
 
         ' The window is only reset when not zoomed, so a zoomed view keeps its corners across
         ' redraws.
@@ -122,7 +122,7 @@ Partial Public Class MainMenu
             SX1 = CSng(XMINV - (0.16 * PADX))
             SY1 = CSng(StartY + (1.2 * (YSCALE * YScaleTicks)))
             SX2 = CSng(XMAXV + (0.18 * PADX))
-            SY2 = Bottom_Renamed
+            SY2 = PlotBottom
             SetScroll()
         End If
         ' Sizes are set under the default scale, and the user scale is applied again after

@@ -113,7 +113,7 @@ Partial Public Class MainMenu
 
         ' While the page is being entered, the hints, editability and pictures are left as they
         ' are.
-        If Activate_Renamed Then Exit Sub
+        If Activating Then Exit Sub
 
         'To display tooltips
         Tips.Text = GetTips(CShort(Grid.Row))
@@ -185,7 +185,7 @@ Partial Public Class MainMenu
     End Sub
 
     Private Sub Grid_Enter(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles Grid.Enter
-        If Activate_Renamed Then Exit Sub
+        If Activating Then Exit Sub
         Tips.Text = GetTips(CShort(Grid.Row))
         Tips.Top = TwipsToPixelsY(PixelsToTwipsY(ProgressBar.Top) - PixelsToTwipsY(ProgressBar.Height) * 0.25 - PixelsToTwipsY(Tips.Height))
     End Sub

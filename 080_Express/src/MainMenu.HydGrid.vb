@@ -172,7 +172,7 @@ Partial Public Class MainMenu
 		If GetChannelData Then
 			GetChannelData = False
 			' Clearing this also skips the tips placement below.
-			Activate_Renamed = False
+			Activating = False
 			Select Case SaveRow
 				Case 3
 					Grid.Row = SaveRow + 1
@@ -189,7 +189,7 @@ Partial Public Class MainMenu
 			Grid.Row = 1
         End If
         Grid.Focus()
-		If Activate_Renamed Then
+		If Activating Then
 			Grid.Row = 1
             Tips.Text = GetTips(CShort(Grid.Row))
             ' The tips label sits above the progress bar, with a gap of a quarter of the bar's

@@ -14,7 +14,7 @@ Partial Public Class MainMenu
         InterYScale = 0
         PADX = 0
         YScaleTicks = 0
-        Bottom_Renamed = 0
+        PlotBottom = 0
         DATUM = 0
         HT = 0
         IncV = 0
@@ -113,7 +113,7 @@ Partial Public Class MainMenu
         PADX = XMAXV - XMINV
         ' Reduces to StartY - 0.22 * YSCALE * YScaleTicks, a bottom margin of 22% of the plotted
         ' height. With YSCALE 2 and 5 ticks it sits 2.2 below StartY.
-        Bottom_Renamed = StartY - 0.11 * (StartY + 2 * (YSCALE * YScaleTicks) - StartY)
+        PlotBottom = StartY - 0.11 * (StartY + 2 * (YSCALE * YScaleTicks) - StartY)
         ' A zoom window is kept across redraws. Only the unzoomed view recomputes the window and
         ' the scroll bars.
         If ZoomOn = False And ImZoomed = False Then
@@ -122,7 +122,7 @@ Partial Public Class MainMenu
             ' higher.
             SY1 = StartY + 1.2 * (YSCALE * YScaleTicks)
             SX2 = XMAXV + 0.18 * PADX
-            SY2 = Bottom_Renamed
+            SY2 = PlotBottom
             SetScroll()
         End If
 

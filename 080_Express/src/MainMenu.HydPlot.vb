@@ -186,7 +186,7 @@ Partial Public Class MainMenu
             PADX = XMAXV - XMINV
 
             ' Reserves a third of the axis height below StartY for time labels and legends.
-            Bottom_Renamed = StartY - 0.33 * (YSCALE * YScaleTicks)
+            PlotBottom = StartY - 0.33 * (YSCALE * YScaleTicks)
 
             '(XMin , YMin , XMax , Ymax)
             SX1 = XMINV - 0.14 * PADX
@@ -194,7 +194,7 @@ Partial Public Class MainMenu
             ' Because of this, TextHeight comes back negative, hence the Math.Abs calls.
             SY1 = StartY + 1.25 * (YSCALE * YScaleTicks)
             SX2 = XMAXV + 0.15 * PADX
-            SY2 = Bottom_Renamed
+            SY2 = PlotBottom
 
         End If
 

@@ -227,7 +227,7 @@ Partial Public Class MainMenu
     Grid.Editable = C1.Win.C1FlexGrid.Classic.EditableSettings.flexEDNone
     Grid.Focus()
     ' The tip label is placed above the progress bar with a gap of a quarter of the bar's height.
-    If Activate_Renamed Then Me.Tips.Text = GetTips(CShort(Grid.Row)) : Me.Tips.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(ProgressBar.Top) - VB6.PixelsToTwipsY(ProgressBar.Height) * 0.25 - VB6.PixelsToTwipsY(Tips.Height))
+    If Activating Then Me.Tips.Text = GetTips(CShort(Grid.Row)) : Me.Tips.Top = VB6.TwipsToPixelsY(VB6.PixelsToTwipsY(ProgressBar.Top) - VB6.PixelsToTwipsY(ProgressBar.Height) * 0.25 - VB6.PixelsToTwipsY(Tips.Height))
     Grid.Redraw = C1.Win.C1FlexGrid.Classic.RedrawSettings.flexRDDirect
   End Sub
 

@@ -8,7 +8,7 @@ Imports Microsoft.VisualBasic.PowerPacks
 Partial Public Class MainMenu
     Inherits System.Windows.Forms.UserControl
 
-    Private Sub Form_Initialize_Renamed()
+    Private Sub Form_Initialize()
         InitCommonControls()
     End Sub
     '*************************************************************************

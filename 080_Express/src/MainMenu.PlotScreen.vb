@@ -148,7 +148,7 @@ Partial Public Class MainMenu
         PADX = XMAXV - XMINV
         ' The StartY terms cancel, leaving StartY - 0.2 * span. A span of 24 puts the bottom 4.8
         ' below the axis, which leaves room for the labels and legend.
-        Bottom_Renamed = CSng(StartY - 0.1 * ((StartY) + 2 * (YSCALE * YScaleTicks) - StartY))
+        PlotBottom = CSng(StartY - 0.1 * ((StartY) + 2 * (YSCALE * YScaleTicks) - StartY))
 
         '#102 : 6/25/2013 - Do not reset the scrollbars and picture area when Panelmoves are toggled.
         If Not ZoomOn And Not ImZoomed Then
@@ -157,7 +157,7 @@ Partial Public Class MainMenu
             ' 20% headroom above the top gridline.
             SY1 = StartY + 1.2 * (YSCALE * YScaleTicks)
             SX2 = XMAXV + 0.16 * PADX
-            SY2 = Me.Bottom_Renamed
+            SY2 = Me.PlotBottom
             If Task = 2 And (ChType(Sc) = ExpressEnums.EnumChType.ExpressApp_Circular) Then
                 SX1 = XMINV - (2 * SCX)
                 ' The x extent is matched to the control's aspect ratio so a unit is the same

@@ -24,13 +24,13 @@ Partial Public Class MainMenu
         ' The diagnostics button stays disabled until a branch finishes. Each branch re-enables it
         ' only when its CurrentCalc flag ends up True, so a rejected or failed run leaves it off.
         Tips.Text = String.Empty
-        Activate_Renamed = True
+        Activating = True
 
         'Reset the 'Diagnostics' button to be unchecked
         DiagBut.Checked = False
         'Once pressed, Flags messages can be shown.
         DiagBut.Enabled = False
-        Activate_Renamed = False
+        Activating = False
 
         Dim Xif As Single
         Dim Dcrit As Single
@@ -47,12 +47,12 @@ Partial Public Class MainMenu
                 ' Rows are read in order, and later rows use values stored by earlier ones.
                 Grid.Col = 2
                 For I = 1 To Grid.Rows - 1
-                    ' Activate_Renamed is True only while the row moves and False while the cell
+                    ' Activating is True only while the row moves and False while the cell
                     ' is read and validated. The same pattern is used around every row move and
                     ' report call below.
-                    Activate_Renamed = True
+                    Activating = True
                     Grid.Row = I
-                    Activate_Renamed = False
+                    Activating = False
                     Select Case I
                         Case 1
                             If HHVal(Grid.Text) <= 0.0! Then
@@ -375,7 +375,7 @@ Partial Public Class MainMenu
                 ProgressBar.Value = ProgressBar.Minimum
                 ' The flag stays raised while the report and grid are built and is lowered
                 ' afterwards.
-                Activate_Renamed = True
+                Activating = True
                 CulvReport()    'Report header
                 CulvGridSet()
                 'Change tips if the Culvert design is achieved.
@@ -385,15 +385,15 @@ Partial Public Class MainMenu
                     Tips.Text = String.Empty
                     DiagBut.Enabled = True
                 End If
-                Activate_Renamed = False
+                Activating = False
             Case 2 'Execute the Channel analysis.
                 ChCurrentCalc(Sc) = False 'Set 'False' before starting the 1st trial.
                 Grid.Col = 2
                 ' This branch starts at row 2 and never reads row 1.
                 For I = 2 To Grid.Rows - 1
-                    Activate_Renamed = True
+                    Activating = True
                     Grid.Row = I
-                    Activate_Renamed = False
+                    Activating = False
                     Select Case I
                         Case 2
                             BWidth(Sc).Value = HHVal(Grid.Text)
@@ -783,7 +783,7 @@ Partial Public Class MainMenu
                 End Select
                 ChNPoints = K
                 ProgressBar.Value = ProgressBar.Minimum
-                Activate_Renamed = True
+                Activating = True
                 ChannelReport() 'Report header
                 ChannelGridSet() 'Report grid set.
                 If ChCurrentCalc(Sc) = True Then
@@ -792,14 +792,14 @@ Partial Public Class MainMenu
                     Application.DoEvents()
                     Tips.Text = String.Empty
                 End If
-                Activate_Renamed = False
+                Activating = False
             Case 3 'Execute Inlet
                 InCurrentCalc(Sc) = False 'Set for the start
                 Grid.Col = 2
                 For I = 2 To Grid.Rows - 1
-                    Activate_Renamed = True
+                    Activating = True
                     Grid.Row = I
-                    Activate_Renamed = False
+                    Activating = False
                     Select Case I
                         Case 2
                             INLSAG(Sc) = CType(EnumFuncs.StringToEnum(GetType(ExpressEnums.EnumINLSAG), Grid.Text, True), ExpressEnums.EnumINLSAG)
@@ -1051,7 +1051,7 @@ Partial Public Class MainMenu
                     End If
                 End If
                 ProgressBar.Value = ProgressBar.Minimum
-                Activate_Renamed = True
+                Activating = True
                 InletReport()
                 InletGridSet()
                 If InCurrentCalc(Sc) = True Then
@@ -1060,15 +1060,15 @@ Partial Public Class MainMenu
                     Application.DoEvents()
                     Tips.Text = String.Empty
                 End If
-                Activate_Renamed = False
+                Activating = False
             Case 4 'Execute the Hydrograph - Design storm analysis
                 HydCurrentCalc(Sc) = False
                 DUR(Sc) = 1 'Prevent from problems related to data input.
                 Grid.Col = 2
                 For I = 2 To Grid.Rows - 1
-                    Activate_Renamed = True
+                    Activating = True
                     Grid.Row = I
-                    Activate_Renamed = False
+                    Activating = False
                     Select Case I
                         Case 2
                             If HHVal(Grid.Text) <= 0 Then
@@ -1368,7 +1368,7 @@ Partial Public Class MainMenu
                 End If
                 ProgressBar.Minimum = 0
                 ProgressBar.Maximum = CInt(HydNPoints)
-                Activate_Renamed = True
+                Activating = True
                 HydReport() 'Running Hydrographs.
                 ProgressBar.Value = ProgressBar.Minimum
                 HydGridSet()
@@ -1381,14 +1381,14 @@ Partial Public Class MainMenu
                     Application.DoEvents()
                     Tips.Text = String.Empty
                 End If
-                Activate_Renamed = False
+                Activating = False
             Case 5 'Execute Weir.
                 WeirCurrentCalc(Sc) = False 'Set for the start.
                 Grid.Col = 2
                 For I = 2 To Grid.Rows - 1
-                    Activate_Renamed = True
+                    Activating = True
                     Grid.Row = I
-                    Activate_Renamed = False
+                    Activating = False
                     Select Case I
                         Case 2
                             WeirCrest(Sc) = CType(EnumFuncs.StringToEnum(GetType(ExpressEnums.EnumWeirCrest), Grid.Text, True), ExpressEnums.EnumWeirCrest)
@@ -1621,7 +1621,7 @@ Partial Public Class MainMenu
                 ' The bar is reused to show report progress over WeirNPoints.
                 ProgressBar.Minimum = 0
                 ProgressBar.Maximum = WeirNPoints
-                Activate_Renamed = True
+                Activating = True
                 WeirReport()
                 ProgressBar.Value = ProgressBar.Minimum
                 WeirGridSet()
@@ -1632,7 +1632,7 @@ Partial Public Class MainMenu
                     Application.DoEvents()
                     Tips.Text = String.Empty
                 End If
-                Activate_Renamed = False
+                Activating = False
         End Select
         ' Reached only when no validation failure returned early.
         RunButClicked = True

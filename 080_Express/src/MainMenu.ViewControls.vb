@@ -106,8 +106,8 @@ Partial Public Class MainMenu
         If Not SectionBut(Index).Checked Then
             Exit Sub
         End If
-        ' Activate_Renamed is held True for the whole reset and cleared at the end.
-        Activate_Renamed = True
+        ' Activating is held True for the whole reset and cleared at the end.
+        Activating = True
         DiagBut.Checked = False
         DiagBut.Enabled = False
         Select Case Index
@@ -234,7 +234,7 @@ Partial Public Class MainMenu
             PlotWeir()
         End If
         RunButClicked = False
-        Activate_Renamed = False
+        Activating = False
     End Sub
 
     ''' <summary>

@@ -262,7 +262,7 @@ Partial Public Class MainMenu
 
         ' Row 1 is selected before the tip is read, so the tip describes the weir type row.
         Grid.Row = 1 : Grid.Focus()
-        If Activate_Renamed = True Then
+        If Activating = True Then
             Tips.Text = GetTips(CShort(Grid.Row))
             ' Puts the tip label just above the progress bar, leaving a gap of a quarter of the
             ' bar's height.

@@ -92,7 +92,7 @@ Partial Public Class MainMenu
         InterYScale = 0
         PADX = 0
         YScaleTicks = 0
-        Bottom_Renamed = 0
+        PlotBottom = 0
         DATUM = 0
         HT = 0
         IncV = 0

@@ -32,7 +32,7 @@ Partial Public Class MainMenu
 
         ' Any runtime error in the layout or drawing goes to the message box below instead of
         ' reaching the caller.
-        On Error GoTo Err_Renamed
+        On Error GoTo ErrHandler
 
         Printer.Orientation = PrinterObjectConstants.vbPRORPortrait
 
@@ -702,7 +702,7 @@ Partial Public Class MainMenu
         On Error GoTo 0
         Exit Sub
 
-Err_Renamed:
+ErrHandler:
         ' Shows a message and restores the default cursor. The error is not rethrown, and any
         ' partly printed page stays as it is.
         Module1.Msg = My.Resources.MainMenu_An_error_occurred_while_trying_to_print__Please_check_data_

@@ -15,7 +15,7 @@ Partial Class MainMenu
         InterYScale = 0
         PADX = 0
         YScaleTicks = 0
-        Bottom_Renamed = 0
+        PlotBottom = 0
         DATUM = 0
         HT = 0
         IncV = 0
@@ -137,13 +137,13 @@ Partial Class MainMenu
         PADX = XMAXV - XMINV
         ' This works out to StartY - 0.22 * span. A span of 16 leaves 3.52 units below StartY for
         ' the axis labels.
-        Bottom_Renamed = StartY - 0.11 * (StartY + 2 * (YSCALE * YScaleTicks) - StartY)
+        PlotBottom = StartY - 0.11 * (StartY + 2 * (YSCALE * YScaleTicks) - StartY)
         'bottom of pic1.height
         If Not ZoomOn And Not ImZoomed Then
             SX1 = XMINV - 0.16 * PADX
             SY1 = StartY + 1.2 * (YSCALE * YScaleTicks)
             SX2 = XMAXV + 0.18 * PADX
-            SY2 = Bottom_Renamed
+            SY2 = PlotBottom
             SetScroll()
         End If
 

@@ -135,7 +135,7 @@ Imports Microsoft.VisualBasic.Compatibility
     ''' </summary>
     Private Const SW_SHOWNORMAL As Short = &H1S
     Private Dim Task As String
-    Private Dim Activate_Renamed As Boolean
+    Private Dim Activating As Boolean
     Private Dim GridText As String
     Private Dim EmbankColor As Integer
     Private Dim EmbankFill As Integer
@@ -193,7 +193,7 @@ Imports Microsoft.VisualBasic.Compatibility
     Private Dim InterYScale As Single
     Private Dim PADX As Single
     Private Dim YScaleTicks As Short
-    Private Dim Bottom_Renamed As Single
+    Private Dim PlotBottom As Single
     Private Dim DATUM As Single
     Private Dim HT As Single
     Private Dim IncV As Single
@@ -301,7 +301,7 @@ Imports Microsoft.VisualBasic.Compatibility
         MyBase.New()
 
         ' The shared field is set before InitializeComponent and the call to
-        ' Form_Initialize_Renamed. Anything reached during that setup that reads _currentInstance
+        ' Form_Initialize. Anything reached during that setup that reads _currentInstance
         ' therefore gets this control and not an earlier one. Building a second MainMenu replaces
         ' the reference, so only the most recently built instance is reachable this way.
         _currentInstance = Me
@@ -311,7 +311,7 @@ Imports Microsoft.VisualBasic.Compatibility
 
         'Add any initialization after the InitializeComponent() call
 
-        Call Form_Initialize_Renamed()
+        Call Form_Initialize()
 
     End Sub
 
