@@ -106,8 +106,8 @@ Partial Public Class MainMenu
         If Not SectionBut(Index).Checked Then
             Exit Sub
         End If
-        ' Activate_Renamed is held True for the whole reset and cleared at the end.
-        Activate_Renamed = True
+        ' Activating is held True for the whole reset and cleared at the end.
+        Activating = True
         DiagBut.Checked = False
         DiagBut.Enabled = False
         Select Case Index
@@ -234,7 +234,7 @@ Partial Public Class MainMenu
             PlotWeir()
         End If
         RunButClicked = False
-        Activate_Renamed = False
+        Activating = False
     End Sub
 
     ''' <summary>
@@ -457,7 +457,7 @@ Partial Public Class MainMenu
         ' A second click on the zoom button finishes the zoom through the same path as releasing
         ' the mouse on the plot.
         If ZoomOn Then
-            Pic1_MouseUp(CType(eventSender, Object), If(TryCast(eventArgs, MouseEventArgs), New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0)))
+            Pic1_MouseUp(eventSender, If(TryCast(eventArgs, MouseEventArgs), New MouseEventArgs(MouseButtons.None, 0, 0, 0, 0)))
             Cursor = System.Windows.Forms.Cursors.Default
         Else
             'Start zooming

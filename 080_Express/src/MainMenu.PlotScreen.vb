@@ -148,7 +148,7 @@ Partial Public Class MainMenu
         PADX = XMAXV - XMINV
         ' The StartY terms cancel, leaving StartY - 0.2 * span. A span of 24 puts the bottom 4.8
         ' below the axis, which leaves room for the labels and legend.
-        Bottom_Renamed = CSng(StartY - 0.1 * ((StartY) + 2 * (YSCALE * YScaleTicks) - StartY))
+        PlotBottom = CSng(StartY - 0.1 * ((StartY) + 2 * (YSCALE * YScaleTicks) - StartY))
 
         '#102 : 6/25/2013 - Do not reset the scrollbars and picture area when Panelmoves are toggled.
         If Not ZoomOn And Not ImZoomed Then
@@ -157,7 +157,7 @@ Partial Public Class MainMenu
             ' 20% headroom above the top gridline.
             SY1 = StartY + 1.2 * (YSCALE * YScaleTicks)
             SX2 = XMAXV + 0.16 * PADX
-            SY2 = Me.Bottom_Renamed
+            SY2 = Me.PlotBottom
             If Task = 2 And (ChType(Sc) = ExpressEnums.EnumChType.ExpressApp_Circular) Then
                 SX1 = XMINV - (2 * SCX)
                 ' The x extent is matched to the control's aspect ratio so a unit is the same
@@ -236,7 +236,7 @@ Partial Public Class MainMenu
         Pic1.DrawWidth = 1
 
         ' Indices start at XMINV / SCX, so the labels are multiples of SCX.
-        For X1 = CShort(XMINV / SCX) To CShort(LIMIT)
+        For X1 = CShort(XMINV / SCX) To LIMIT
             Pic1.Line(X1 * SCX, StartY + 0.01 * Pic1.ScaleHeight, X1 * SCX, StartY + (YSCALE * YScaleTicks), RGB(0, 0, 0), False, False)
             Pic1.CurrentX = X1 * SCX
             If Task = 2 And ChType(Sc) = ExpressEnums.EnumChType.ExpressApp_User_defined Then
@@ -315,7 +315,7 @@ Partial Public Class MainMenu
         Pic1.Font = FontChangeBold(Pic1.Font, False)
         ''' Y-GRID
 
-        For X1 = CShort(0) To CShort(YScaleTicks)
+        For X1 = 0 To YScaleTicks
 
             ' Each y gridline overhangs both sides by 2% of the scale width to form ticks.
             Pic1.Line(XMINV - 0.02 * Pic1.ScaleWidth, StartY + X1 * YSCALE, LIMIT * SCX + (0.02 * Pic1.ScaleWidth), StartY + X1 * YSCALE, RGB(0, 0, 0), False, False)
