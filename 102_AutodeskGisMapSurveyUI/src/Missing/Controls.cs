@@ -1,4 +1,4 @@
-// The survey panel's own controls that its files use and the first commit does not hold, written
+// The survey panel's own controls that its files use, written
 // from their callers: the tree node with a three-state check box, the help panel of the export
 // dialog, the tree's image indexes and the file dialogs' event arguments.
 using System;

@@ -1,4 +1,4 @@
-// The map add-on's services that the survey panel calls and the first commit does not hold, written
+// The map add-on's services that the survey panel calls, written
 // from their callers: the error stack (errors go to the command line), the current map's coordinate system,
 // the coordinate-system picker (a code typed in a small dialog; a code's WKT and description from the map
 // server's coordinate system catalog, which holds the library codes), the progress
