@@ -8,7 +8,6 @@ using Autodesk.Civil.DatabaseServices.Styles;
 using Autodesk.AutoCAD.ApplicationServices;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using System.IO;
 using Application = Autodesk.AutoCAD.ApplicationServices.Core.Application;
@@ -59,7 +58,6 @@ namespace ExportForConstruction
                 {
                     using var docLock = C3DFunctions.QuadatorDoc.LockDocument();
                     using var tr = Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction();
-                    var collection = C3DFunctions.CivilDoc.CorridorCollection;
                     foreach (ObjectId objId in C3DFunctions.CivilDoc.CorridorCollection)
                     {
                         var myCorrido = (Corridor)tr.GetObject(objId, OpenMode.ForRead);
@@ -120,7 +118,6 @@ namespace ExportForConstruction
                 {
                     using var docLock = C3DFunctions.QuadatorDoc.LockDocument();
                     using var tr = Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction();
-                    var collection = C3DFunctions.CivilDoc.CorridorCollection;
                     
                     if (!Equals(CBO_Corridors.SelectedItem, "All Corridors")) {
                         foreach (ObjectId objId in C3DFunctions.CivilDoc.CorridorCollection)
@@ -153,7 +150,7 @@ namespace ExportForConstruction
                                     // codes times the list size; this is fine for typical code
                                     // counts.
                                     bool found = false;
-                                    for (int i = 0, loopTo = checked(LST_Codes.Items.Count - 1); i <= loopTo; i++)
+                                    for (int i = 0; i < LST_Codes.Items.Count; i++)
                                     {
                                         string itemText = LST_Codes.Items[i].Text;
                                         if (featureLineCode.CodeName == itemText)
@@ -223,7 +220,6 @@ namespace ExportForConstruction
                     // Model space is opened for writing, but the exported polylines arrive from
                     // ExportAsPolyline3dCollection and are not added here.
                     var blk = (BlockTableRecord)tr.GetObject(blkTbl[BlockTableRecord.ModelSpace], OpenMode.ForWrite);
-                    var collection = C3DFunctions.CivilDoc.CorridorCollection;
                     foreach (ObjectId objId in C3DFunctions.CivilDoc.CorridorCollection)
                     {
                         int j = 0;
@@ -234,7 +230,7 @@ namespace ExportForConstruction
                         {
                             if (myCorrido.Name == CBO_Corridors.SelectedItem.ToString())
                             {
-                                for (int i = 0, loopTo = checked(LST_Codes.Items.Count - 1); i <= loopTo; i++)
+                                for (int i = 0; i < LST_Codes.Items.Count; i++)
                                 {
                                     if (LST_Codes.Items[i].Checked)
                                     {
@@ -294,7 +290,7 @@ namespace ExportForConstruction
                         }
                         else
                         {
-                            for (int i = 0, loopTo1 = checked(LST_Codes.Items.Count - 1); i <= loopTo1; i++)
+                            for (int i = 0; i < LST_Codes.Items.Count; i++)
                             {
                                 if (LST_Codes.Items[i].Checked)
                                 {
@@ -382,7 +378,7 @@ namespace ExportForConstruction
                             using var tr = Application.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction();
                             Editor ed = Application.DocumentManager.MdiActiveDocument.Editor;
                             Autodesk.AutoCAD.DatabaseServices.Entity ent1 = (Autodesk.AutoCAD.DatabaseServices.Entity)tr.GetObject(id, OpenMode.ForRead);
-                            for (int i = 0, loopTo2 = checked(polyPlineCollection.Count - 1); i <= loopTo2; i++)
+                            for (int i = 0; i < polyPlineCollection.Count; i++)
                             {
                                 try
                                 {
@@ -487,10 +483,10 @@ namespace ExportForConstruction
                             if (File.Exists(TXT_NewDWG.Text))
                             {
                                 acDocMgr.Open(TXT_NewDWG.Text, false);
-                                object quadatorApp = RuntimeHelpers.GetObjectValue(Autodesk.AutoCAD.ApplicationServices.Application.QuadatorApplication);
+                                object quadatorApp = Autodesk.AutoCAD.ApplicationServices.Application.QuadatorApplication;
                                 // ZoomExtents is late-bound on the application's COM object so no
                                 // COM interop assembly needs to be referenced.
-                                NewLateBinding.LateCall(quadatorApp, (Type)null, "ZoomExtents", new object[] { }, (string[])null, (Type[])null, (bool[])null, true);
+                                NewLateBinding.LateCall(quadatorApp, null, "ZoomExtents", new object[] { }, null, null, null, true);
                             }
                             else
                             {
