@@ -12,7 +12,7 @@ Public Class AeccHECRASImport
         Try
             ' The default site is created before the site list is loaded, so it appears among the
             ' choices.
-            Dim T As Boolean = AddSite(m_DefaultSiteName)
+            AddSite(m_DefaultSiteName)
             Dim LoadedList As String()
             Dim lalignstyles As String()
             Dim lalignlabs As String()

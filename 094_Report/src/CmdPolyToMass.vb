@@ -140,8 +140,7 @@ Public Class CmdPolyToMass
         ' the cast to Polyline below holds.
         filList(0) = New TypedValue(0, "LWPOLYLINE")
         Dim selFilter As SelectionFilter = New SelectionFilter(filList)
-        Dim rés As PromptSelectionResult = ed.GetSelection(pso, selFilter)
-        Return rés
+        Return ed.GetSelection(pso, selFilter)
     End Function
 
     Private Shared Sub ConvertPolylinesToMassElement(ed As Editor, db As Database, sset As PromptSelectionResult, idStyle As ObjectId, surf As AecLand.Land.AeccSurface)
