@@ -7,33 +7,7 @@ namespace Autodesk.UUDM.Embedded {
               RemoveZeros   = 1,
         }
 
-        private Progress dataProcessed;
-
-        public event Progress DataProcessed {
-            add {
-                // Lock-free subscribe: retry Combine until CompareExchange sees that no other
-                // thread changed the field in between.
-                Progress progress = dataProcessed;
-                Progress progress2;
-                do {
-                    progress2 = progress;
-                    Progress value2 = (Progress)System.Delegate.Combine(progress2, value);
-                    progress = System.Threading.Interlocked.CompareExchange(ref dataProcessed, value2, progress2);
-                }
-                while ((object)progress != progress2);
-            }
-            remove {
-                // Same compare-and-retry loop as add, using Remove.
-                Progress progress = dataProcessed;
-                Progress progress2;
-                do {
-                    progress2 = progress;
-                    Progress value2 = (Progress)System.Delegate.Remove(progress2, value);
-                    progress = System.Threading.Interlocked.CompareExchange(ref dataProcessed, value2, progress2);
-                }
-                while ((object)progress != progress2);
-            }
-        }
+        public event Progress DataProcessed;
 
         /// <summary>
         /// dbLength is -1 when the header's page count cannot be relied on, and 0 before any header
@@ -760,7 +734,7 @@ namespace Autodesk.UUDM.Embedded {
 
         private void OnDataProcessed()
         {
-            var d = dataProcessed;
+            var d = DataProcessed;
             if (!object.ReferenceEquals(null, d))
                 d(this.dbPosition, this.dbLength);
         }
