@@ -613,7 +613,7 @@ internal partial class Module1
     [DllImport("msvcr100.dll", SetLastError = true, CallingConvention = CallingConvention.Cdecl)]
     public unsafe static extern void* _encoded_null();
 
-    internal unsafe static void BufferErrorHandler(int num, sbyte* msg)
+    internal unsafe static void BufferErrorHandler(int errorNumber, sbyte* msg)
     {
         // Turns a buffer failure reported by the geometry library into a BufferOperationException.
         // The message is copied from the native string, so the caller's buffer may be released
@@ -676,13 +676,13 @@ internal partial class Module1
         return a;
     }
 
-    internal unsafe static void DifferenceErrorHandler(int num, sbyte* msg)
+    internal unsafe static void DifferenceErrorHandler(int errorNumber, sbyte* msg)
     {
-        // Same conversion as the buffer handler, but for difference operations. num is not used.
+        // Same conversion as the buffer handler, but for difference operations. errorNumber is not used.
         throw new DifferenceOperationException(new string(msg));
     }
 
-    internal unsafe static void IntersectionErrorHandler(int num, sbyte* msg)
+    internal unsafe static void IntersectionErrorHandler(int errorNumber, sbyte* msg)
     {
         // Intersection failures become IntersectionOperationException. The native message text is
         // kept.
@@ -699,14 +699,14 @@ internal partial class Module1
     internal unsafe static bool MoveNext(bd* S, void** p)
     {
         // The cursor holds the current link as a raw 64-bit value. Zero means the walk is over.
-        ulong num = *(ulong*)p;
+        ulong link = *(ulong*)p;
         // This returns true when a current item existed, then steps to its successor. Example: for
         // a list A->B, a cursor on A becomes B and returns true. A cursor on B becomes 0 and
         // returns true. The next call sees 0 and returns false. Callers therefore read the item
         // before advancing.
-        if (num != 0)
+        if (link != 0)
         {
-            *(ulong*)p = (ulong)afx((dlist*)S, (dlink*)num);
+            *(ulong*)p = (ulong)afx((dlist*)S, (dlink*)link);
             return true;
         }
         return false;
@@ -717,10 +717,10 @@ internal partial class Module1
     {
         // Same stepping rule as the bd overload. The cursor must point into S, because afx looks
         // up the successor in that list.
-        ulong num = *(ulong*)p;
-        if (num != 0)
+        ulong link = *(ulong*)p;
+        if (link != 0)
         {
-            *(ulong*)p = (ulong)afx((dlist*)S, (dlink*)num);
+            *(ulong*)p = (ulong)afx((dlist*)S, (dlink*)link);
             return true;
         }
         return false;
@@ -756,9 +756,9 @@ internal partial class Module1
         afn((dlist*)a);
     }
 
-    internal unsafe static void TransformErrorHandler(int num, sbyte* msg)
+    internal unsafe static void TransformErrorHandler(int errorNumber, sbyte* msg)
     {
-        // Transform failures become GeometryTransformException. num is not used.
+        // Transform failures become GeometryTransformException. errorNumber is not used.
         throw new GeometryTransformException(new string(msg));
     }
 
@@ -832,9 +832,9 @@ internal partial class Module1
         return afa((dlist*)a);
     }
 
-    internal unsafe static void UnionErrorHandler(int num, sbyte* msg)
+    internal unsafe static void UnionErrorHandler(int errorNumber, sbyte* msg)
     {
-        // Union failures become UnionOperationException. num is not used.
+        // Union failures become UnionOperationException. errorNumber is not used.
         throw new UnionOperationException(new string(msg));
     }
 
@@ -990,9 +990,9 @@ internal partial class Module1
         // callbacks run, so the last domain to leave is decided by the decrement alone.
         if (initialized != 0 && Interlocked.Exchange(ref uninitialized, 1) == 0)
         {
-            bool flag = Interlocked.Decrement(ref ty) == 0;
+            bool lastDomain = Interlocked.Decrement(ref ty) == 0;
             _app_exit_callback();
-            if (flag)
+            if (lastDomain)
             {
                 adl();
             }
@@ -1007,9 +1007,9 @@ internal partial class Module1
         {
             // Only the caller that takes ty down to zero runs adl. Earlier domains just run their
             // own app-domain exit list.
-            bool num = Interlocked.Decrement(ref ty) == 0;
+            bool lastDomain = Interlocked.Decrement(ref ty) == 0;
             UninitializeAppDomain();
-            if (num)
+            if (lastDomain)
             {
                 adl();
             }
@@ -1026,7 +1026,7 @@ internal partial class Module1
     [ReliabilityContract(Consistency.WillNotCorruptState, Cer.Success)]
     internal unsafe static void Initialize(LanguageSupport* a)
     {
-        bool flag = false;
+        bool countRaised = false;
         RuntimeHelpers.PrepareConstrainedRegions();
         try
         {
@@ -1043,13 +1043,13 @@ internal partial class Module1
                 // This way an asynchronous abort cannot leave ty raised without the flag. Cleanup
                 // then undoes the increment only if it really happened.
                 Interlocked.Increment(ref ty);
-                flag = true;
+                countRaised = true;
             }
             adi(a);
         }
         catch (Exception ex)
         {
-            if (flag)
+            if (countRaised)
             {
                 Cleanup(a, ex);
             }
@@ -1088,8 +1088,7 @@ internal partial class Module1
     {
         // The handle must come from AllocateMessage and be freed only once. The slot is zeroed
         // afterwards so a stale handle is not reused.
-        nint num = new nint(*(long*)a);
-        GCHandle gCHandle = (GCHandle)num;
+        GCHandle gCHandle = (GCHandle)new nint(*(long*)a);
         gCHandle.Free();
         *(long*)a = 0L;
     }
@@ -1097,8 +1096,7 @@ internal partial class Module1
     [DebuggerStepThrough]
     internal unsafe static hu* SetMessage(hu* a, string t)
     {
-        nint num = new nint(*(long*)a);
-        GCHandle gCHandle = (GCHandle)num;
+        GCHandle gCHandle = (GCHandle)new nint(*(long*)a);
         // The same handle is retargeted, so repeated calls allocate no new handles.
         gCHandle.Target = t;
         return a;
@@ -1106,8 +1104,7 @@ internal partial class Module1
 
     internal unsafe static string GetMessage(hu* a)
     {
-        nint num = new nint(*(long*)a);
-        GCHandle gCHandle = (GCHandle)num;
+        GCHandle gCHandle = (GCHandle)new nint(*(long*)a);
         // Returns null if no message has been set since allocation.
         return (string)gCHandle.Target;
     }
@@ -1124,9 +1121,8 @@ internal partial class Module1
 
     internal unsafe static void _Fac_tidy_m()
     {
-        int num = 0;
-        bool flag = false;
-        num = 0;
+        int lockId = 0;
+        bool locked = false;
         RuntimeHelpers.PrepareConstrainedRegions();
         try
         {
@@ -1139,8 +1135,8 @@ internal partial class Module1
                 // The increment runs inside a finally block of an empty try, so a thread abort
                 // cannot split it from setting the flag. ahz below runs only when ahy actually
                 // ran, which keeps the two calls paired.
-                ahy(num);
-                flag = true;
+                ahy(lockId);
+                locked = true;
             }
             // Nodes are popped from the head. The next pointer is read from the first field of a
             // node before that node is deleted, since it cannot be read afterwards. The loop ends
@@ -1154,10 +1150,10 @@ internal partial class Module1
         }
         finally
         {
-            if (flag)
+            if (locked)
             {
-                // Releases what ahy(num) took, even if deleting a node threw.
-                ahz(num);
+                // Releases what ahy(lockId) took, even if deleting a node threw.
+                ahz(lockId);
             }
         }
     }
@@ -1307,9 +1303,8 @@ internal partial class Module1
     [DebuggerStepThrough]
     internal unsafe static int _initatexit_m()
     {
-        bool flag = true;
         int result = 0;
-        if (InitializeLock() == flag)
+        if (InitializeLock())
         {
             // 256 bytes hold 32 function pointers of 8 bytes each, which matches wf = 32. The
             // start is stored encoded and must be decoded before use. Begin equal to end means the
@@ -1327,8 +1322,7 @@ internal partial class Module1
     [DebuggerStepThrough]
     internal unsafe static int _initatexit_app_domain()
     {
-        bool flag = true;
-        if (InitializeLock() == flag)
+        if (InitializeLock())
         {
             IntPtr hGlobal = Marshal.AllocHGlobal(256);
             // Same layout as the module list: 256 bytes, 32 slots of 8 bytes, encoded start, and
