@@ -547,28 +547,28 @@ Partial Public Class DialogBase
             ' unknown codes are skipped and repeated codes print twice.
             selectedSection = Split(My.Settings.ReportSections, ",")
 
-            Dim str2 As String = ""
+            Dim sectionText As String = ""
 
             For Each str In selectedSection
                 Select Case str
                     Case "1"
-                        htmlString = htmlString & g_Traverse.PrintClosureReport(str2)
-                        textString = textString & str2
+                        htmlString = htmlString & g_Traverse.PrintClosureReport(sectionText)
+                        textString = textString & sectionText
                     Case "2"
-                        htmlString = htmlString & g_Traverse.PrintPointInformation(str2)
-                        textString = textString & str2
+                        htmlString = htmlString & g_Traverse.PrintPointInformation(sectionText)
+                        textString = textString & sectionText
                     Case "3"
-                        htmlString = htmlString & g_Traverse.PrintRawValues(str2)
-                        textString = textString & str2
+                        htmlString = htmlString & g_Traverse.PrintRawValues(sectionText)
+                        textString = textString & sectionText
                     Case "4"
-                        htmlString = htmlString & g_Traverse.PrintRecordData(str2, False)
-                        textString = textString & str2
+                        htmlString = htmlString & g_Traverse.PrintRecordData(sectionText, False)
+                        textString = textString & sectionText
                     Case "5"
                         ' The adjustment runs only when section 5 is listed, just before its
                         ' report, using the method selected at that moment.
                         g_Traverse.Adjust(AdjustementDropDownList.SelectedItem)
-                        htmlString = htmlString & g_Traverse.PrintAdjustmentReport(str2)
-                        textString = textString & str2
+                        htmlString = htmlString & g_Traverse.PrintAdjustmentReport(sectionText)
+                        textString = textString & sectionText
                 End Select
 
             Next

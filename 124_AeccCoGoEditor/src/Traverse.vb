@@ -131,12 +131,12 @@ Partial Public Class Traverse
             Dim k As Integer = oRow.Index + 1
             Dim bHoldSide As Boolean
             Dim tLeg As TraverseLeg
-            Dim s1 = Trim(oRow.Cells(0).Value.ToString)
-            Dim s2 = Trim(oRow.Cells(1).Value.ToString)
-            Dim s3 = Trim(oRow.Cells(2).Value.ToString)
-            Dim s4 = Trim(oRow.Cells(3).Value.ToString)
-            Dim s5 = Trim(oRow.Cells(4).Value.ToString)
-            Dim s6 = Trim(oRow.Cells(5).Value.ToString)
+            Dim code = Trim(oRow.Cells(0).Value.ToString)
+            Dim rawAngle = Trim(oRow.Cells(1).Value.ToString)
+            Dim rawDistance = Trim(oRow.Cells(2).Value.ToString)
+            Dim rawRadius = Trim(oRow.Cells(3).Value.ToString)
+            Dim rawDelta = Trim(oRow.Cells(4).Value.ToString)
+            Dim description = Trim(oRow.Cells(5).Value.ToString)
 
             bHoldSide = oRow.Cells(6).Value
             tLeg = Nothing
@@ -147,26 +147,26 @@ Partial Public Class Traverse
                 tLeg = DirectCast(cLegs(k), TraverseLeg)
                 ' A changed code needs a different leg class, so the leg is rebuilt and its
                 ' old graphics erased instead of editing values.
-                If tLeg.sCode <> s1 Then
+                If tLeg.sCode <> code Then
                     tLeg.EraseGraphics(False)
-                    tLeg = SetLegType(k, s1, s2, s3, s4, s5, s6, bHoldSide)
+                    tLeg = SetLegType(k, code, rawAngle, rawDistance, rawRadius, rawDelta, description, bHoldSide)
                     cLegs.Remove(k)
                     ' Add appends at the end, so the sort is needed to restore side order.
                     cLegs.Add(tLeg, k.ToString)
                     SortTraverseLegs()
                 Else
-                    tLeg.SetRawAngle(s2)
-                    tLeg.SetRawDistance(s3)
-                    tLeg.SetRawRadius(s4)
-                    tLeg.SetRawDelta(s5)
-                    tLeg.sDesc = s6
+                    tLeg.SetRawAngle(rawAngle)
+                    tLeg.SetRawDistance(rawDistance)
+                    tLeg.SetRawRadius(rawRadius)
+                    tLeg.SetRawDelta(rawDelta)
+                    tLeg.sDesc = description
                     tLeg.bHoldSide = bHoldSide
                 End If
                 tLeg.Calculate()
             Else
                 ' An unrecognised code makes SetLegType return Nothing, and Calculate then
                 ' throws into the handler.
-                tLeg = SetLegType(k, s1, s2, s3, s4, s5, s6, bHoldSide)
+                tLeg = SetLegType(k, code, rawAngle, rawDistance, rawRadius, rawDelta, description, bHoldSide)
                 cLegs.Add(tLeg, tLeg.iSide.ToString)
                 SortTraverseLegs()
                 tLeg.Calculate()
@@ -260,20 +260,20 @@ Partial Public Class Traverse
     ''' <summary>
     ''' Maps the localized type name in column 0 to a leg class. Any other text returns Nothing.
     ''' </summary>
-    Private Function SetLegType(ByVal i As Integer, ByVal s1 As String, ByVal s2 As String, ByVal s3 As String, ByVal s4 As String, ByVal s5 As String, ByVal s6 As String, ByVal b1 As Boolean) As TraverseLeg
+    Private Function SetLegType(ByVal i As Integer, ByVal code As String, ByVal rawAngle As String, ByVal rawDistance As String, ByVal rawRadius As String, ByVal rawDelta As String, ByVal description As String, ByVal holdSide As Boolean) As TraverseLeg
         Try
             Dim tLeg As TraverseLeg = Nothing
-            Select Case s1
+            Select Case code
                 Case My.Resources.AECCTRT_STR_LINE
-                    tLeg = New TraverseLeg(i, s1, s2, s3, s4, s5, s6, b1, Me)
+                    tLeg = New TraverseLeg(i, code, rawAngle, rawDistance, rawRadius, rawDelta, description, holdSide, Me)
                 Case My.Resources.AECCTRT_STR_SIDE_SHOT
-                    tLeg = New TraverseLegSideShot(i, s1, s2, s3, s4, s5, s6, b1, Me)
+                    tLeg = New TraverseLegSideShot(i, code, rawAngle, rawDistance, rawRadius, rawDelta, description, holdSide, Me)
                 Case My.Resources.AECCTRT_STR_CHORD_CURVE
-                    tLeg = New TraverseLegCurveChord(i, s1, s2, s3, s4, s5, s6, b1, Me)
+                    tLeg = New TraverseLegCurveChord(i, code, rawAngle, rawDistance, rawRadius, rawDelta, description, holdSide, Me)
                 Case My.Resources.AECCTRT_STR_TANGENT_CURVE
-                    tLeg = New TraverseLegCurveTangent(i, s1, s2, s3, s4, s5, s6, b1, Me)
+                    tLeg = New TraverseLegCurveTangent(i, code, rawAngle, rawDistance, rawRadius, rawDelta, description, holdSide, Me)
                 Case My.Resources.AECCTRT_STR_RADIAL_CURVE
-                    tLeg = New TraverseLegCurveRadial(i, s1, s2, s3, s4, s5, s6, b1, Me)
+                    tLeg = New TraverseLegCurveRadial(i, code, rawAngle, rawDistance, rawRadius, rawDelta, description, holdSide, Me)
             End Select
 
             Return tLeg

@@ -39,9 +39,9 @@ Public Class TraverseLeg
   Protected gHost As Traverse
   Protected ic As IntegerCollection
 
-  Public Sub New(ByVal i As Integer, ByVal s1 As String, ByVal s2 As String, _
-                 ByVal s3 As String, ByVal s4 As String, _
-                  ByVal s5 As String, ByVal s6 As String, ByVal b1 As Boolean, _
+  Public Sub New(ByVal i As Integer, ByVal code As String, ByVal rawAngle As String, _
+                 ByVal rawDistance As String, ByVal rawRadius As String, _
+                  ByVal rawDelta As String, ByVal description As String, ByVal holdSide As Boolean, _
                   ByRef host As Traverse)
 
     Dim tm As TransientManager
@@ -52,21 +52,21 @@ Public Class TraverseLeg
       gHost = host
 
       iSide = i
-      sCode = s1
+      sCode = code
 
       ' Set through the setters so the angle type and length are parsed now. gHost must already be
       ' assigned, because both setters mark cell errors on gHost.g_Dialog.
-      SetRawAngle(s2)
+      SetRawAngle(rawAngle)
 
-      SetRawDistance(s3)
-      sRawRadius = s4
-      sRawDelta = s5
-      sDesc = s6
-      bHoldSide = b1
+      SetRawDistance(rawDistance)
+      sRawRadius = rawRadius
+      sRawDelta = rawDelta
+      sDesc = description
+      bHoldSide = holdSide
 
 
       ' A code that matches none of these resource strings keeps the eLine default.
-      Select Case s1
+      Select Case code
         Case My.Resources.AECCTRT_STR_LINE
           eSideType = SideType.eLine
         Case My.Resources.AECCTRT_STR_TANGENT_CURVE

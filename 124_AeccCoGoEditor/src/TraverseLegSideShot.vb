@@ -12,8 +12,8 @@ Public Class TraverseLegSideShot
     Inherits TraverseLeg
     Private dShotDirection As Double = 0
     Public ePtSideShot As Point3d
-    Public Sub New(ByVal i As Integer, ByVal s1 As String, ByVal s2 As String, ByVal s3 As String, ByVal s4 As String, ByVal s5 As String, ByVal s6 As String, ByVal b1 As Boolean, ByRef host As Traverse)
-        MyBase.New(i, s1, s2, s3, s4, s5, s6, b1, host)
+    Public Sub New(ByVal i As Integer, ByVal code As String, ByVal rawAngle As String, ByVal rawDistance As String, ByVal rawRadius As String, ByVal rawDelta As String, ByVal description As String, ByVal holdSide As Boolean, ByRef host As Traverse)
+        MyBase.New(i, code, rawAngle, rawDistance, rawRadius, rawDelta, description, holdSide, host)
     End Sub
     Public Overloads Sub SetAngle(ByVal lastAng As Double, ByVal bLastAngleUnknown As Boolean)
         '
