@@ -44,8 +44,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 				// The indexer is read twice, once for this check and once for the write. An edit
 				// on a slot with no field note is dropped silently, with no error and no new note
 				// created.
-				bool flag = base[0] != null;
-				if (flag)
+				if (base[0] != null)
 				{
 					// The value is stored on the existing field-note object in that slot, so the
 					// change shows up wherever that object is referenced.
@@ -87,8 +86,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[1] != null;
-				if (flag)
+				if (base[1] != null)
 				{
 					base[1].Note = value;
 				}
@@ -116,8 +114,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[2] != null;
-				if (flag)
+				if (base[2] != null)
 				{
 					base[2].Note = value;
 				}
@@ -145,8 +142,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[3] != null;
-				if (flag)
+				if (base[3] != null)
 				{
 					base[3].Note = value;
 				}
@@ -174,8 +170,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[4] != null;
-				if (flag)
+				if (base[4] != null)
 				{
 					base[4].Note = value;
 				}
@@ -207,8 +202,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[5] != null;
-				if (flag)
+				if (base[5] != null)
 				{
 					base[5].Note = value;
 				}
@@ -236,8 +230,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[6] != null;
-				if (flag)
+				if (base[6] != null)
 				{
 					base[6].Note = value;
 				}
@@ -265,8 +258,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[7] != null;
-				if (flag)
+				if (base[7] != null)
 				{
 					base[7].Note = value;
 				}
@@ -294,8 +286,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[8] != null;
-				if (flag)
+				if (base[8] != null)
 				{
 					base[8].Note = value;
 				}
@@ -323,8 +314,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[9] != null;
-				if (flag)
+				if (base[9] != null)
 				{
 					base[9].Note = value;
 				}
@@ -352,8 +342,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[10] != null;
-				if (flag)
+				if (base[10] != null)
 				{
 					base[10].Note = value;
 				}
@@ -381,8 +370,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[11] != null;
-				if (flag)
+				if (base[11] != null)
 				{
 					base[11].Note = value;
 				}
@@ -410,8 +398,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[12] != null;
-				if (flag)
+				if (base[12] != null)
 				{
 					base[12].Note = value;
 				}
@@ -439,8 +426,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[13] != null;
-				if (flag)
+				if (base[13] != null)
 				{
 					base[13].Note = value;
 				}
@@ -468,8 +454,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[14] != null;
-				if (flag)
+				if (base[14] != null)
 				{
 					base[14].Note = value;
 				}
@@ -497,8 +482,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[15] != null;
-				if (flag)
+				if (base[15] != null)
 				{
 					base[15].Note = value;
 				}
@@ -526,8 +510,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[16] != null;
-				if (flag)
+				if (base[16] != null)
 				{
 					base[16].Note = value;
 				}
@@ -555,8 +538,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[17] != null;
-				if (flag)
+				if (base[17] != null)
 				{
 					base[17].Note = value;
 				}
@@ -584,8 +566,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[18] != null;
-				if (flag)
+				if (base[18] != null)
 				{
 					base[18].Note = value;
 				}
@@ -613,8 +594,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[19] != null;
-				if (flag)
+				if (base[19] != null)
 				{
 					base[19].Note = value;
 				}
@@ -642,8 +622,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[20] != null;
-				if (flag)
+				if (base[20] != null)
 				{
 					base[20].Note = value;
 				}
@@ -671,8 +650,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[21] != null;
-				if (flag)
+				if (base[21] != null)
 				{
 					base[21].Note = value;
 				}
@@ -700,8 +678,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[22] != null;
-				if (flag)
+				if (base[22] != null)
 				{
 					base[22].Note = value;
 				}
@@ -729,8 +706,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[23] != null;
-				if (flag)
+				if (base[23] != null)
 				{
 					base[23].Note = value;
 				}
@@ -762,8 +738,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
 			}
 			set
 			{
-				bool flag = base[24] != null;
-				if (flag)
+				if (base[24] != null)
 				{
 					base[24].Note = value;
 				}

@@ -27,14 +27,11 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
             get {
                 // The slot is read twice, once for the null test and once for the Note access.
                 // This assumes the indexer returns the same entry both times.
-                bool flag = this[0] == null;
                 SurveyProperty result = null;
-                // The "true &&" has no effect, so this branch runs only when the slot holds a
-                // note.
-                if (!(true && flag))
+                // This branch runs only when the slot holds a note.
+                if (this[0] != null)
                 {
-                    SurveyProperty result2 = this[0].Note;
-                    result = result2;
+                    result = this[0].Note;
                 }
                 // Null for a missing slot, which the grid shows as an empty value.
                 return result;
@@ -42,8 +39,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
             set {
                 // The setter repeats the null test so that an edit to a missing slot is dropped
                 // without an exception and without creating a note.
-                bool flag2 = this[0] == null;
-                if (!(true && flag2))
+                if (this[0] != null)
                 {
                     // A null value passes through unchanged; only a missing slot blocks the
                     // assignment.
@@ -62,19 +58,16 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         public SurveyProperty Note2 {
             get {
                 // Same pattern as Note1: a null slot reads as null.
-                bool flag3 = this[1] == null;
                 SurveyProperty result = null;
-                if (!(true && flag3))
+                if (this[1] != null)
                 {
-                    SurveyProperty result2 = this[1].Note;
-                    result = result2;
+                    result = this[1].Note;
                 }
                 return result;
             }
             set {
                 // An edit to a missing slot is ignored here as well.
-                bool flag4 = this[1] == null;
-                if (!(true && flag4))
+                if (this[1] != null)
                 {
                     this[1].Note = value;
                 }
@@ -86,18 +79,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note3 {
             get {
-                bool flag5 = this[2] == null;
                 SurveyProperty result = null;
-                if (!(true && flag5))
+                if (this[2] != null)
                 {
-                    SurveyProperty result2 = this[2].Note;
-                    result = result2;
+                    result = this[2].Note;
                 }
                 return result;
             }
             set {
-                bool flag6 = this[2] == null;
-                if (!(true && flag6))
+                if (this[2] != null)
                 {
                     this[2].Note = value;
                 }
@@ -109,18 +99,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note4 {
             get {
-                bool flag7 = this[3] == null;
                 SurveyProperty result = null;
-                if (!(true && flag7))
+                if (this[3] != null)
                 {
-                    SurveyProperty result2 = this[3].Note;
-                    result = result2;
+                    result = this[3].Note;
                 }
                 return result;
             }
             set {
-                bool flag8 = this[3] == null;
-                if (!(true && flag8))
+                if (this[3] != null)
                 {
                     this[3].Note = value;
                 }
@@ -132,18 +119,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [PropertyOrder(4)]
         public SurveyProperty Note5 {
             get {
-                bool flag9 = this[4] == null;
                 SurveyProperty result = null;
-                if (!(true && flag9))
+                if (this[4] != null)
                 {
-                    SurveyProperty result2 = this[4].Note;
-                    result = result2;
+                    result = this[4].Note;
                 }
                 return result;
             }
             set {
-                bool flag10 = this[4] == null;
-                if (!(true && flag10))
+                if (this[4] != null)
                 {
                     this[4].Note = value;
                 }
@@ -155,18 +139,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note6 {
             get {
-                bool flag11 = this[5] == null;
                 SurveyProperty result = null;
-                if (!(true && flag11))
+                if (this[5] != null)
                 {
-                    SurveyProperty result2 = this[5].Note;
-                    result = result2;
+                    result = this[5].Note;
                 }
                 return result;
             }
             set {
-                bool flag12 = this[5] == null;
-                if (!(true && flag12))
+                if (this[5] != null)
                 {
                     this[5].Note = value;
                 }
@@ -178,18 +159,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note7 {
             get {
-                bool flag13 = this[6] == null;
                 SurveyProperty result = null;
-                if (!(true && flag13))
+                if (this[6] != null)
                 {
-                    SurveyProperty result2 = this[6].Note;
-                    result = result2;
+                    result = this[6].Note;
                 }
                 return result;
             }
             set {
-                bool flag14 = this[6] == null;
-                if (!(true && flag14))
+                if (this[6] != null)
                 {
                     this[6].Note = value;
                 }
@@ -201,18 +179,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note8 {
             get {
-                bool flag15 = this[7] == null;
                 SurveyProperty result = null;
-                if (!(true && flag15))
+                if (this[7] != null)
                 {
-                    SurveyProperty result2 = this[7].Note;
-                    result = result2;
+                    result = this[7].Note;
                 }
                 return result;
             }
             set {
-                bool flag16 = this[7] == null;
-                if (!(true && flag16))
+                if (this[7] != null)
                 {
                     this[7].Note = value;
                 }
@@ -224,18 +199,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [PropertyOrder(8)]
         public SurveyProperty Note9 {
             get {
-                bool flag17 = this[8] == null;
                 SurveyProperty result = null;
-                if (!(true && flag17))
+                if (this[8] != null)
                 {
-                    SurveyProperty result2 = this[8].Note;
-                    result = result2;
+                    result = this[8].Note;
                 }
                 return result;
             }
             set {
-                bool flag18 = this[8] == null;
-                if (!(true && flag18))
+                if (this[8] != null)
                 {
                     this[8].Note = value;
                 }
@@ -247,18 +219,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note10 {
             get {
-                bool flag19 = this[9] == null;
                 SurveyProperty result = null;
-                if (!(true && flag19))
+                if (this[9] != null)
                 {
-                    SurveyProperty result2 = this[9].Note;
-                    result = result2;
+                    result = this[9].Note;
                 }
                 return result;
             }
             set {
-                bool flag20 = this[9] == null;
-                if (!(true && flag20))
+                if (this[9] != null)
                 {
                     this[9].Note = value;
                 }
@@ -270,18 +239,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [PropertyOrder(10)]
         public SurveyProperty Note11 {
             get {
-                bool flag21 = this[10] == null;
                 SurveyProperty result = null;
-                if (!(true && flag21))
+                if (this[10] != null)
                 {
-                    SurveyProperty result2 = this[10].Note;
-                    result = result2;
+                    result = this[10].Note;
                 }
                 return result;
             }
             set {
-                bool flag22 = this[10] == null;
-                if (!(true && flag22))
+                if (this[10] != null)
                 {
                     this[10].Note = value;
                 }
@@ -293,18 +259,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note12 {
             get {
-                bool flag23 = this[11] == null;
                 SurveyProperty result = null;
-                if (!(true && flag23))
+                if (this[11] != null)
                 {
-                    SurveyProperty result2 = this[11].Note;
-                    result = result2;
+                    result = this[11].Note;
                 }
                 return result;
             }
             set {
-                bool flag24 = this[11] == null;
-                if (!(true && flag24))
+                if (this[11] != null)
                 {
                     this[11].Note = value;
                 }
@@ -316,18 +279,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note13 {
             get {
-                bool flag25 = this[12] == null;
                 SurveyProperty result = null;
-                if (!(true && flag25))
+                if (this[12] != null)
                 {
-                    SurveyProperty result2 = this[12].Note;
-                    result = result2;
+                    result = this[12].Note;
                 }
                 return result;
             }
             set {
-                bool flag26 = this[12] == null;
-                if (!(true && flag26))
+                if (this[12] != null)
                 {
                     this[12].Note = value;
                 }
@@ -339,18 +299,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [PropertyOrder(13)]
         public SurveyProperty Note14 {
             get {
-                bool flag27 = this[13] == null;
                 SurveyProperty result = null;
-                if (!(true && flag27))
+                if (this[13] != null)
                 {
-                    SurveyProperty result2 = this[13].Note;
-                    result = result2;
+                    result = this[13].Note;
                 }
                 return result;
             }
             set {
-                bool flag28 = this[13] == null;
-                if (!(true && flag28))
+                if (this[13] != null)
                 {
                     this[13].Note = value;
                 }
@@ -362,18 +319,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [PropertyOrder(14)]
         public SurveyProperty Note15 {
             get {
-                bool flag29 = this[14] == null;
                 SurveyProperty result = null;
-                if (!(true && flag29))
+                if (this[14] != null)
                 {
-                    SurveyProperty result2 = this[14].Note;
-                    result = result2;
+                    result = this[14].Note;
                 }
                 return result;
             }
             set {
-                bool flag30 = this[14] == null;
-                if (!(true && flag30))
+                if (this[14] != null)
                 {
                     this[14].Note = value;
                 }
@@ -385,18 +339,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note16 {
             get {
-                bool flag31 = this[15] == null;
                 SurveyProperty result = null;
-                if (!(true && flag31))
+                if (this[15] != null)
                 {
-                    SurveyProperty result2 = this[15].Note;
-                    result = result2;
+                    result = this[15].Note;
                 }
                 return result;
             }
             set {
-                bool flag32 = this[15] == null;
-                if (!(true && flag32))
+                if (this[15] != null)
                 {
                     this[15].Note = value;
                 }
@@ -408,18 +359,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note17 {
             get {
-                bool flag33 = this[16] == null;
                 SurveyProperty result = null;
-                if (!(true && flag33))
+                if (this[16] != null)
                 {
-                    SurveyProperty result2 = this[16].Note;
-                    result = result2;
+                    result = this[16].Note;
                 }
                 return result;
             }
             set {
-                bool flag34 = this[16] == null;
-                if (!(true && flag34))
+                if (this[16] != null)
                 {
                     this[16].Note = value;
                 }
@@ -431,18 +379,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note18 {
             get {
-                bool flag35 = this[17] == null;
                 SurveyProperty result = null;
-                if (!(true && flag35))
+                if (this[17] != null)
                 {
-                    SurveyProperty result2 = this[17].Note;
-                    result = result2;
+                    result = this[17].Note;
                 }
                 return result;
             }
             set {
-                bool flag36 = this[17] == null;
-                if (!(true && flag36))
+                if (this[17] != null)
                 {
                     this[17].Note = value;
                 }
@@ -454,18 +399,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note19 {
             get {
-                bool flag37 = this[18] == null;
                 SurveyProperty result = null;
-                if (!(true && flag37))
+                if (this[18] != null)
                 {
-                    SurveyProperty result2 = this[18].Note;
-                    result = result2;
+                    result = this[18].Note;
                 }
                 return result;
             }
             set {
-                bool flag38 = this[18] == null;
-                if (!(true && flag38))
+                if (this[18] != null)
                 {
                     this[18].Note = value;
                 }
@@ -477,18 +419,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [PropertyOrder(19)]
         public SurveyProperty Note20 {
             get {
-                bool flag39 = this[19] == null;
                 SurveyProperty result = null;
-                if (!(true && flag39))
+                if (this[19] != null)
                 {
-                    SurveyProperty result2 = this[19].Note;
-                    result = result2;
+                    result = this[19].Note;
                 }
                 return result;
             }
             set {
-                bool flag40 = this[19] == null;
-                if (!(true && flag40))
+                if (this[19] != null)
                 {
                     this[19].Note = value;
                 }
@@ -500,18 +439,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [PropertyOrder(20)]
         public SurveyProperty Note21 {
             get {
-                bool flag41 = this[20] == null;
                 SurveyProperty result = null;
-                if (!(true && flag41))
+                if (this[20] != null)
                 {
-                    SurveyProperty result2 = this[20].Note;
-                    result = result2;
+                    result = this[20].Note;
                 }
                 return result;
             }
             set {
-                bool flag42 = this[20] == null;
-                if (!(true && flag42))
+                if (this[20] != null)
                 {
                     this[20].Note = value;
                 }
@@ -523,18 +459,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [PropertyOrder(21)]
         public SurveyProperty Note22 {
             get {
-                bool flag43 = this[21] == null;
                 SurveyProperty result = null;
-                if (!(true && flag43))
+                if (this[21] != null)
                 {
-                    SurveyProperty result2 = this[21].Note;
-                    result = result2;
+                    result = this[21].Note;
                 }
                 return result;
             }
             set {
-                bool flag44 = this[21] == null;
-                if (!(true && flag44))
+                if (this[21] != null)
                 {
                     this[21].Note = value;
                 }
@@ -546,18 +479,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note23 {
             get {
-                bool flag45 = this[22] == null;
                 SurveyProperty result = null;
-                if (!(true && flag45))
+                if (this[22] != null)
                 {
-                    SurveyProperty result2 = this[22].Note;
-                    result = result2;
+                    result = this[22].Note;
                 }
                 return result;
             }
             set {
-                bool flag46 = this[22] == null;
-                if (!(true && flag46))
+                if (this[22] != null)
                 {
                     this[22].Note = value;
                 }
@@ -569,18 +499,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note24 {
             get {
-                bool flag47 = this[23] == null;
                 SurveyProperty result = null;
-                if (!(true && flag47))
+                if (this[23] != null)
                 {
-                    SurveyProperty result2 = this[23].Note;
-                    result = result2;
+                    result = this[23].Note;
                 }
                 return result;
             }
             set {
-                bool flag48 = this[23] == null;
-                if (!(true && flag48))
+                if (this[23] != null)
                 {
                     this[23].Note = value;
                 }
@@ -592,18 +519,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note25 {
             get {
-                bool flag49 = this[24] == null;
                 SurveyProperty result = null;
-                if (!(true && flag49))
+                if (this[24] != null)
                 {
-                    SurveyProperty result2 = this[24].Note;
-                    result = result2;
+                    result = this[24].Note;
                 }
                 return result;
             }
             set {
-                bool flag50 = this[24] == null;
-                if (!(true && flag50))
+                if (this[24] != null)
                 {
                     this[24].Note = value;
                 }
@@ -615,18 +539,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note26 {
             get {
-                bool flag51 = this[25] == null;
                 SurveyProperty result = null;
-                if (!(true && flag51))
+                if (this[25] != null)
                 {
-                    SurveyProperty result2 = this[25].Note;
-                    result = result2;
+                    result = this[25].Note;
                 }
                 return result;
             }
             set {
-                bool flag52 = this[25] == null;
-                if (!(true && flag52))
+                if (this[25] != null)
                 {
                     this[25].Note = value;
                 }
@@ -638,18 +559,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note27 {
             get {
-                bool flag53 = this[26] == null;
                 SurveyProperty result = null;
-                if (!(true && flag53))
+                if (this[26] != null)
                 {
-                    SurveyProperty result2 = this[26].Note;
-                    result = result2;
+                    result = this[26].Note;
                 }
                 return result;
             }
             set {
-                bool flag54 = this[26] == null;
-                if (!(true && flag54))
+                if (this[26] != null)
                 {
                     this[26].Note = value;
                 }
@@ -661,18 +579,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note28 {
             get {
-                bool flag55 = this[27] == null;
                 SurveyProperty result = null;
-                if (!(true && flag55))
+                if (this[27] != null)
                 {
-                    SurveyProperty result2 = this[27].Note;
-                    result = result2;
+                    result = this[27].Note;
                 }
                 return result;
             }
             set {
-                bool flag56 = this[27] == null;
-                if (!(true && flag56))
+                if (this[27] != null)
                 {
                     this[27].Note = value;
                 }
@@ -684,18 +599,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [System.ComponentModel.Editor(typeof(Autodesk.Gis.Map.Survey.UI.Utils.StringCollectionEditor), typeof(System.Drawing.Design.UITypeEditor))]
         public SurveyProperty Note29 {
             get {
-                bool flag57 = this[28] == null;
                 SurveyProperty result = null;
-                if (!(true && flag57))
+                if (this[28] != null)
                 {
-                    SurveyProperty result2 = this[28].Note;
-                    result = result2;
+                    result = this[28].Note;
                 }
                 return result;
             }
             set {
-                bool flag58 = this[28] == null;
-                if (!(true && flag58))
+                if (this[28] != null)
                 {
                     this[28].Note = value;
                 }
@@ -707,18 +619,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note30 {
             get {
-                bool flag59 = this[29] == null;
                 SurveyProperty result = null;
-                if (!(true && flag59))
+                if (this[29] != null)
                 {
-                    SurveyProperty result2 = this[29].Note;
-                    result = result2;
+                    result = this[29].Note;
                 }
                 return result;
             }
             set {
-                bool flag60 = this[29] == null;
-                if (!(true && flag60))
+                if (this[29] != null)
                 {
                     this[29].Note = value;
                 }
@@ -730,18 +639,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [GlobalizedDescription("SurveyFieldNoteDesc")]
         public SurveyProperty Note31 {
             get {
-                bool flag61 = this[30] == null;
                 SurveyProperty result = null;
-                if (!(true && flag61))
+                if (this[30] != null)
                 {
-                    SurveyProperty result2 = this[30].Note;
-                    result = result2;
+                    result = this[30].Note;
                 }
                 return result;
             }
             set {
-                bool flag62 = this[30] == null;
-                if (!(true && flag62))
+                if (this[30] != null)
                 {
                     this[30].Note = value;
                 }
@@ -753,18 +659,15 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
         [PropertyOrder(31)]
         public SurveyProperty Note32 {
             get {
-                bool flag63 = this[31] == null;
                 SurveyProperty result = null;
-                if (!(true && flag63))
+                if (this[31] != null)
                 {
-                    SurveyProperty result2 = this[31].Note;
-                    result = result2;
+                    result = this[31].Note;
                 }
                 return result;
             }
             set {
-                bool flag64 = this[31] == null;
-                if (!(true && flag64))
+                if (this[31] != null)
                 {
                     this[31].Note = value;
                 }
@@ -782,19 +685,16 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals {
             get {
                 // Slot 32 needs an array of at least thirty-three entries. What happens with a
                 // shorter array depends on the base indexer.
-                bool flag65 = this[32] == null;
                 SurveyProperty result = null;
-                if (!(true && flag65))
+                if (this[32] != null)
                 {
-                    SurveyProperty result2 = this[32].Note;
-                    result = result2;
+                    result = this[32].Note;
                 }
                 return result;
             }
             set {
                 // As with the other slots, a null slot makes this assignment a no-op.
-                bool flag66 = this[32] == null;
-                if (!(true && flag66))
+                if (this[32] != null)
                 {
                     this[32].Note = value;
                 }
