@@ -24,11 +24,9 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(0)]
         public SurveyProperty Note1
         {
-            // The cast to object forces a reference comparison, which bypasses any == operator the
-            // item type might overload, so only a missing item counts as absent. An absent item
-            // yields a null SurveyProperty, which the grid shows as an empty value instead of
-            // throwing.
-            get { return (((object)(this[0])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[0])).Note); }
+            // Only a missing item counts as absent. An absent item yields a null SurveyProperty,
+            // which the grid shows as an empty value instead of throwing.
+            get { return this[0] == null ? null : this[0].Note; }
             // The value is not checked here. Whatever the editor hands back, including null, goes
             // straight to the item's Note.
             set
@@ -36,7 +34,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
                 // This is the same reference check as the getter. When the item at this slot is
                 // absent, the assigned value is dropped without error. The next read still returns
                 // null, so an edit to an absent entry appears to undo itself.
-                if (((object)(this[0])) != null)
+                if (this[0] != null)
                     this[0].Note = value;
             }
         }
@@ -50,12 +48,12 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(1)]
         public SurveyProperty Note2
         {
-            // The getter casts to SurveyFieldNoteExp before reading Note. The setter uses
-            // this[1].Note directly, so both must keep pointing at the same slot.
-            get { return (((object)(this[1])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[1])).Note); }
+            // The getter and the setter both use this[1].Note, so both must keep pointing at the
+            // same slot.
+            get { return this[1] == null ? null : this[1].Note; }
             set
             {
-                if (((object)(this[1])) != null)
+                if (this[1] != null)
                     this[1].Note = value;
             }
         }
@@ -64,10 +62,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(2)]
         public SurveyProperty Note3
         {
-            get { return (((object)(this[2])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[2])).Note); }
+            get { return this[2] == null ? null : this[2].Note; }
             set
             {
-                if (((object)(this[2])) != null)
+                if (this[2] != null)
                     this[2].Note = value;
             }
         }
@@ -76,10 +74,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(3)]
         public SurveyProperty Note4
         {
-            get { return (((object)(this[3])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[3])).Note); }
+            get { return this[3] == null ? null : this[3].Note; }
             set
             {
-                if (((object)(this[3])) != null)
+                if (this[3] != null)
                     this[3].Note = value;
             }
         }
@@ -88,10 +86,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(4)]
         public SurveyProperty Note5
         {
-            get { return (((object)(this[4])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[4])).Note); }
+            get { return this[4] == null ? null : this[4].Note; }
             set
             {
-                if (((object)(this[4])) != null)
+                if (this[4] != null)
                     this[4].Note = value;
             }
         }
@@ -100,10 +98,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(5)]
         public SurveyProperty Note6
         {
-            get { return (((object)(this[5])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[5])).Note); }
+            get { return this[5] == null ? null : this[5].Note; }
             set
             {
-                if (((object)(this[5])) != null)
+                if (this[5] != null)
                     this[5].Note = value;
             }
         }
@@ -112,10 +110,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(6)]
         public SurveyProperty Note7
         {
-            get { return (((object)(this[6])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[6])).Note); }
+            get { return this[6] == null ? null : this[6].Note; }
             set
             {
-                if (((object)(this[6])) != null)
+                if (this[6] != null)
                     this[6].Note = value;
             }
         }
@@ -124,10 +122,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(7)]
         public SurveyProperty Note8
         {
-            get { return (((object)(this[7])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[7])).Note); }
+            get { return this[7] == null ? null : this[7].Note; }
             set
             {
-                if (((object)(this[7])) != null)
+                if (this[7] != null)
                     this[7].Note = value;
             }
         }
@@ -136,10 +134,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(8)]
         public SurveyProperty Note9
         {
-            get { return (((object)(this[8])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[8])).Note); }
+            get { return this[8] == null ? null : this[8].Note; }
             set
             {
-                if (((object)(this[8])) != null)
+                if (this[8] != null)
                     this[8].Note = value;
             }
         }
@@ -148,10 +146,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(9)]
         public SurveyProperty Note10
         {
-            get { return (((object)(this[9])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[9])).Note); }
+            get { return this[9] == null ? null : this[9].Note; }
             set
             {
-                if (((object)(this[9])) != null)
+                if (this[9] != null)
                     this[9].Note = value;
             }
         }
@@ -160,10 +158,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(10)]
         public SurveyProperty Note11
         {
-            get { return (((object)(this[10])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[10])).Note); }
+            get { return this[10] == null ? null : this[10].Note; }
             set
             {
-                if (((object)(this[10])) != null)
+                if (this[10] != null)
                     this[10].Note = value;
             }
         }
@@ -172,10 +170,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(11)]
         public SurveyProperty Note12
         {
-            get { return (((object)(this[11])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[11])).Note); }
+            get { return this[11] == null ? null : this[11].Note; }
             set
             {
-                if (((object)(this[11])) != null)
+                if (this[11] != null)
                     this[11].Note = value;
             }
         }
@@ -184,10 +182,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(12)]
         public SurveyProperty Note13
         {
-            get { return (((object)(this[12])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[12])).Note); }
+            get { return this[12] == null ? null : this[12].Note; }
             set
             {
-                if (((object)(this[12])) != null)
+                if (this[12] != null)
                     this[12].Note = value;
             }
         }
@@ -196,10 +194,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(13)]
         public SurveyProperty Note14
         {
-            get { return (((object)(this[13])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[13])).Note); }
+            get { return this[13] == null ? null : this[13].Note; }
             set
             {
-                if (((object)(this[13])) != null)
+                if (this[13] != null)
                     this[13].Note = value;
             }
         }
@@ -208,10 +206,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(14)]
         public SurveyProperty Note15
         {
-            get { return (((object)(this[14])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[14])).Note); }
+            get { return this[14] == null ? null : this[14].Note; }
             set
             {
-                if (((object)(this[14])) != null)
+                if (this[14] != null)
                     this[14].Note = value;
             }
         }
@@ -220,10 +218,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(15)]
         public SurveyProperty Note16
         {
-            get { return (((object)(this[15])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[15])).Note); }
+            get { return this[15] == null ? null : this[15].Note; }
             set
             {
-                if (((object)(this[15])) != null)
+                if (this[15] != null)
                     this[15].Note = value;
             }
         }
@@ -232,10 +230,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(16)]
         public SurveyProperty Note17
         {
-            get { return (((object)(this[16])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[16])).Note); }
+            get { return this[16] == null ? null : this[16].Note; }
             set
             {
-                if (((object)(this[16])) != null)
+                if (this[16] != null)
                     this[16].Note = value;
             }
         }
@@ -244,10 +242,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(17)]
         public SurveyProperty Note18
         {
-            get { return (((object)(this[17])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[17])).Note); }
+            get { return this[17] == null ? null : this[17].Note; }
             set
             {
-                if (((object)(this[17])) != null)
+                if (this[17] != null)
                     this[17].Note = value;
             }
         }
@@ -257,10 +255,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         public SurveyProperty Note19
         {
             // Note19 reads and writes slot 18, the same index as its PropertyOrder.
-            get { return (((object)(this[18])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[18])).Note); }
+            get { return this[18] == null ? null : this[18].Note; }
             set
             {
-                if (((object)(this[18])) != null)
+                if (this[18] != null)
                     this[18].Note = value;
             }
         }
@@ -269,10 +267,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(19)]
         public SurveyProperty Note20
         {
-            get { return (((object)(this[19])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[19])).Note); }
+            get { return this[19] == null ? null : this[19].Note; }
             set
             {
-                if (((object)(this[19])) != null)
+                if (this[19] != null)
                     this[19].Note = value;
             }
         }
@@ -281,10 +279,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(20)]
         public SurveyProperty Note21
         {
-            get { return (((object)(this[20])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[20])).Note); }
+            get { return this[20] == null ? null : this[20].Note; }
             set
             {
-                if (((object)(this[20])) != null)
+                if (this[20] != null)
                     this[20].Note = value;
             }
         }
@@ -293,10 +291,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(21)]
         public SurveyProperty Note22
         {
-            get { return (((object)(this[21])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[21])).Note); }
+            get { return this[21] == null ? null : this[21].Note; }
             set
             {
-                if (((object)(this[21])) != null)
+                if (this[21] != null)
                     this[21].Note = value;
             }
         }
@@ -305,10 +303,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(22)]
         public SurveyProperty Note23
         {
-            get { return (((object)(this[22])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[22])).Note); }
+            get { return this[22] == null ? null : this[22].Note; }
             set
             {
-                if (((object)(this[22])) != null)
+                if (this[22] != null)
                     this[22].Note = value;
             }
         }
@@ -317,10 +315,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(23)]
         public SurveyProperty Note24
         {
-            get { return (((object)(this[23])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[23])).Note); }
+            get { return this[23] == null ? null : this[23].Note; }
             set
             {
-                if (((object)(this[23])) != null)
+                if (this[23] != null)
                     this[23].Note = value;
             }
         }
@@ -329,10 +327,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(24)]
         public SurveyProperty Note25
         {
-            get { return (((object)(this[24])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[24])).Note); }
+            get { return this[24] == null ? null : this[24].Note; }
             set
             {
-                if (((object)(this[24])) != null)
+                if (this[24] != null)
                     this[24].Note = value;
             }
         }
@@ -341,10 +339,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(25)]
         public SurveyProperty Note26
         {
-            get { return (((object)(this[25])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[25])).Note); }
+            get { return this[25] == null ? null : this[25].Note; }
             set
             {
-                if (((object)(this[25])) != null)
+                if (this[25] != null)
                     this[25].Note = value;
             }
         }
@@ -353,10 +351,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(26)]
         public SurveyProperty Note27
         {
-            get { return (((object)(this[26])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[26])).Note); }
+            get { return this[26] == null ? null : this[26].Note; }
             set
             {
-                if (((object)(this[26])) != null)
+                if (this[26] != null)
                     this[26].Note = value;
             }
         }
@@ -365,10 +363,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(27)]
         public SurveyProperty Note28
         {
-            get { return (((object)(this[27])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[27])).Note); }
+            get { return this[27] == null ? null : this[27].Note; }
             set
             {
-                if (((object)(this[27])) != null)
+                if (this[27] != null)
                     this[27].Note = value;
             }
         }
@@ -377,10 +375,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(28)]
         public SurveyProperty Note29
         {
-            get { return (((object)(this[28])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[28])).Note); }
+            get { return this[28] == null ? null : this[28].Note; }
             set
             {
-                if (((object)(this[28])) != null)
+                if (this[28] != null)
                     this[28].Note = value;
             }
         }
@@ -389,10 +387,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(29)]
         public SurveyProperty Note30
         {
-            get { return (((object)(this[29])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[29])).Note); }
+            get { return this[29] == null ? null : this[29].Note; }
             set
             {
-                if (((object)(this[29])) != null)
+                if (this[29] != null)
                     this[29].Note = value;
             }
         }
@@ -401,10 +399,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(30)]
         public SurveyProperty Note31
         {
-            get { return (((object)(this[30])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[30])).Note); }
+            get { return this[30] == null ? null : this[30].Note; }
             set
             {
-                if (((object)(this[30])) != null)
+                if (this[30] != null)
                     this[30].Note = value;
             }
         }
@@ -413,10 +411,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(31)]
         public SurveyProperty Note32
         {
-            get { return (((object)(this[31])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[31])).Note); }
+            get { return this[31] == null ? null : this[31].Note; }
             set
             {
-                if (((object)(this[31])) != null)
+                if (this[31] != null)
                     this[31].Note = value;
             }
         }
@@ -425,10 +423,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(32)]
         public SurveyProperty Note33
         {
-            get { return (((object)(this[32])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[32])).Note); }
+            get { return this[32] == null ? null : this[32].Note; }
             set
             {
-                if (((object)(this[32])) != null)
+                if (this[32] != null)
                     this[32].Note = value;
             }
         }
@@ -437,10 +435,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(33)]
         public SurveyProperty Note34
         {
-            get { return (((object)(this[33])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[33])).Note); }
+            get { return this[33] == null ? null : this[33].Note; }
             set
             {
-                if (((object)(this[33])) != null)
+                if (this[33] != null)
                     this[33].Note = value;
             }
         }
@@ -449,10 +447,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(34)]
         public SurveyProperty Note35
         {
-            get { return (((object)(this[34])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[34])).Note); }
+            get { return this[34] == null ? null : this[34].Note; }
             set
             {
-                if (((object)(this[34])) != null)
+                if (this[34] != null)
                     this[34].Note = value;
             }
         }
@@ -461,10 +459,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         [GlobalizedDescription("SurveyFieldNoteDesc"), PropertyOrder(35)]
         public SurveyProperty Note36
         {
-            get { return (((object)(this[35])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[35])).Note); }
+            get { return this[35] == null ? null : this[35].Note; }
             set
             {
-                if (((object)(this[35])) != null)
+                if (this[35] != null)
                     this[35].Note = value;
             }
         }
@@ -478,10 +476,10 @@ namespace Autodesk.Gis.Map.Survey.UI.Utils.Internals
         {
             // Note37 reads slot 36, the highest index this class touches. A thirty-eighth entry
             // would need a Note38 property using PropertyOrder(37) and this[37] in both accessors.
-            get { return (((object)(this[36])) == null ? ((SurveyProperty)(null)) : ((SurveyFieldNoteExp)(this[36])).Note); }
+            get { return this[36] == null ? null : this[36].Note; }
             set
             {
-                if (((object)(this[36])) != null)
+                if (this[36] != null)
                     this[36].Note = value;
             }
         }
