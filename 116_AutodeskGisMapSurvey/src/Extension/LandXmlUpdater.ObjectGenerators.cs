@@ -11,49 +11,49 @@ namespace Autodesk.Gis.Map.Survey.Extension
     /// </summary>
     public abstract partial class LandXmlUpdater
     {
-        public static void UpdateFromTo(SurveyUnits a, SurveyUnits b)
+        public static void UpdateFromTo(SurveyUnits source, SurveyUnits target)
         {
             // Each field is copied only when the source has it set, so a partially filled source
             // leaves the target's existing values in place. Fields that are null in the source are
             // never cleared in the target.
-            if (!a.IsNull("WidthUnit")) b.WidthUnit = a.WidthUnit;
-            if (!a.IsNull("VolumeUnit")) b.VolumeUnit = a.VolumeUnit;
-            if (!a.IsNull("VelocityUnit")) b.VelocityUnit = a.VelocityUnit;
-            if (!a.IsNull("TemperatureUnit")) b.TemperatureUnit = a.TemperatureUnit;
-            if (!a.IsNull("PressureUnit")) b.PressureUnit = a.PressureUnit;
-            if (!a.IsNull("LinearUnit")) b.LinearUnit = a.LinearUnit;
-            if (!a.IsNull("LatLongAngularUnit")) b.LatLongAngularUnit = a.LatLongAngularUnit;
-            if (!a.IsNull("HeightUnit")) b.HeightUnit = a.HeightUnit;
-            if (!a.IsNull("FlowUnit")) b.FlowUnit = a.FlowUnit;
-            if (!a.IsNull("ElevationUnit")) b.ElevationUnit = a.ElevationUnit;
-            if (!a.IsNull("DirectionUnit")) b.DirectionUnit = a.DirectionUnit;
-            if (!a.IsNull("DiameterUnit")) b.DiameterUnit = a.DiameterUnit;
-            if (!a.IsNull("AreaUnit")) b.AreaUnit = a.AreaUnit;
-            if (!a.IsNull("AngularUnit")) b.AngularUnit = a.AngularUnit;
+            if (!source.IsNull("WidthUnit")) target.WidthUnit = source.WidthUnit;
+            if (!source.IsNull("VolumeUnit")) target.VolumeUnit = source.VolumeUnit;
+            if (!source.IsNull("VelocityUnit")) target.VelocityUnit = source.VelocityUnit;
+            if (!source.IsNull("TemperatureUnit")) target.TemperatureUnit = source.TemperatureUnit;
+            if (!source.IsNull("PressureUnit")) target.PressureUnit = source.PressureUnit;
+            if (!source.IsNull("LinearUnit")) target.LinearUnit = source.LinearUnit;
+            if (!source.IsNull("LatLongAngularUnit")) target.LatLongAngularUnit = source.LatLongAngularUnit;
+            if (!source.IsNull("HeightUnit")) target.HeightUnit = source.HeightUnit;
+            if (!source.IsNull("FlowUnit")) target.FlowUnit = source.FlowUnit;
+            if (!source.IsNull("ElevationUnit")) target.ElevationUnit = source.ElevationUnit;
+            if (!source.IsNull("DirectionUnit")) target.DirectionUnit = source.DirectionUnit;
+            if (!source.IsNull("DiameterUnit")) target.DiameterUnit = source.DiameterUnit;
+            if (!source.IsNull("AreaUnit")) target.AreaUnit = source.AreaUnit;
+            if (!source.IsNull("AngularUnit")) target.AngularUnit = source.AngularUnit;
             
         }
-        public static void UpdateFromTo(SurveyInstrumentDetails a, SurveyInstrumentDetails b)
+        public static void UpdateFromTo(SurveyInstrumentDetails source, SurveyInstrumentDetails target)
         {
             // Same rule as for units: only set fields overwrite the target. Adding a property to
             // SurveyInstrumentDetails needs a matching line here, or it is silently never copied.
-            if (!a.IsNull("ZenithAnglePrecision")) b.ZenithAnglePrecision = a.ZenithAnglePrecision;
-            if (!a.IsNull("VerticalCollimation")) b.VerticalCollimation = a.VerticalCollimation;
-            if (!a.IsNull("StadiaFactor")) b.StadiaFactor = a.StadiaFactor;
-            if (!a.IsNull("OriginalId")) b.OriginalId = a.OriginalId;
-            if (!a.IsNull("SerialNumber")) b.SerialNumber = a.SerialNumber;
-            if (!a.IsNull("RefractiveIndex")) b.RefractiveIndex = a.RefractiveIndex;
-            if (!a.IsNull("Model")) b.Model = a.Model;
-            if (!a.IsNull("Manufacturer")) b.Manufacturer = a.Manufacturer;
-            if (!a.IsNull("HorizontalCollimation")) b.HorizontalCollimation = a.HorizontalCollimation;
-            if (!a.IsNull("HorizontalAnglePrecision")) b.HorizontalAnglePrecision = a.HorizontalAnglePrecision;
-            if (!a.IsNull("EdmVerticalOffset")) b.EdmVerticalOffset = a.EdmVerticalOffset;
-            if (!a.IsNull("EdmAccuracyPPM")) b.EdmAccuracyPPM = a.EdmAccuracyPPM;
-            if (!a.IsNull("EdmAccuracyConstant")) b.EdmAccuracyConstant = a.EdmAccuracyConstant;
-            if (!a.IsNull("CarrierWavelength")) b.CarrierWavelength = a.CarrierWavelength;
-            if (!a.IsNull("RefractionCoefficient")) b.RefractionCoefficient = a.RefractionCoefficient;
-            if (!a.IsNull("ApplyRefractionCoefficient")) b.ApplyRefractionCoefficient = a.ApplyRefractionCoefficient;
-            if (!a.IsNull("Sphericity")) b.Sphericity = a.Sphericity;
-            if (!a.IsNull("PrismEccentricity")) b.PrismEccentricity = a.PrismEccentricity;
+            if (!source.IsNull("ZenithAnglePrecision")) target.ZenithAnglePrecision = source.ZenithAnglePrecision;
+            if (!source.IsNull("VerticalCollimation")) target.VerticalCollimation = source.VerticalCollimation;
+            if (!source.IsNull("StadiaFactor")) target.StadiaFactor = source.StadiaFactor;
+            if (!source.IsNull("OriginalId")) target.OriginalId = source.OriginalId;
+            if (!source.IsNull("SerialNumber")) target.SerialNumber = source.SerialNumber;
+            if (!source.IsNull("RefractiveIndex")) target.RefractiveIndex = source.RefractiveIndex;
+            if (!source.IsNull("Model")) target.Model = source.Model;
+            if (!source.IsNull("Manufacturer")) target.Manufacturer = source.Manufacturer;
+            if (!source.IsNull("HorizontalCollimation")) target.HorizontalCollimation = source.HorizontalCollimation;
+            if (!source.IsNull("HorizontalAnglePrecision")) target.HorizontalAnglePrecision = source.HorizontalAnglePrecision;
+            if (!source.IsNull("EdmVerticalOffset")) target.EdmVerticalOffset = source.EdmVerticalOffset;
+            if (!source.IsNull("EdmAccuracyPPM")) target.EdmAccuracyPPM = source.EdmAccuracyPPM;
+            if (!source.IsNull("EdmAccuracyConstant")) target.EdmAccuracyConstant = source.EdmAccuracyConstant;
+            if (!source.IsNull("CarrierWavelength")) target.CarrierWavelength = source.CarrierWavelength;
+            if (!source.IsNull("RefractionCoefficient")) target.RefractionCoefficient = source.RefractionCoefficient;
+            if (!source.IsNull("ApplyRefractionCoefficient")) target.ApplyRefractionCoefficient = source.ApplyRefractionCoefficient;
+            if (!source.IsNull("Sphericity")) target.Sphericity = source.Sphericity;
+            if (!source.IsNull("PrismEccentricity")) target.PrismEccentricity = source.PrismEccentricity;
         }       
     }
 
@@ -62,11 +62,11 @@ namespace Autodesk.Gis.Map.Survey.Extension
           Autodesk.Gis.Map.Survey.ImportExport.Utils.IObjectUpdater
     {
         public ObjectUpdater() { }
-        public void UpdateFromTo(object a, object b)
+        public void UpdateFromTo(object source, object target)
         {
             // A null source or target is rejected with the same localized exception as an
             // unsupported type pair, so callers cannot tell the two cases apart.
-            if (a != null && b != null)
+            if (source != null && target != null)
             {
                 // Overload resolution uses the exact runtime types of both arguments, so only a
                 // pair of the same record type matches an UpdateFromTo overload here, such as two
@@ -77,13 +77,13 @@ namespace Autodesk.Gis.Map.Survey.Extension
                        System.Reflection.BindingFlags.NonPublic |
                        System.Reflection.BindingFlags.Public |
                        System.Reflection.BindingFlags.Static,
-                       null, new Type[] { a.GetType(), b.GetType() }, null);
+                       null, new Type[] { source.GetType(), target.GetType() }, null);
                 if (m != null)
                 {
                     // Static method, so the target is null. An exception thrown inside
                     // UpdateFromTo arrives wrapped in a TargetInvocationException, not as its
                     // original type.
-                    m.Invoke(null, new Object[] { (Object)a, (Object)b });
+                    m.Invoke(null, new Object[] { source, target });
                 }
                 else
                     throw new System.Exception(
@@ -199,12 +199,12 @@ namespace Autodesk.Gis.Map.Survey.Extension
                       as Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject : null;
         }
 
-        public Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject GenerateIoObject(object a, bool b)
+        public Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject GenerateIoObject(object obj, bool readOnly)
         {
             System.Reflection.ConstructorInfo ci = null;
-            if (a != null)
+            if (obj != null)
             {
-                Type t = ioTypes[a.GetType()] as System.Type;
+                Type t = ioTypes[obj.GetType()] as System.Type;
                 if (t != null)
                 {
                     // Needs an (Object, bool) constructor on the wrapper. Wrappers that lack this
@@ -214,17 +214,17 @@ namespace Autodesk.Gis.Map.Survey.Extension
             }
 
             return ci != null ?
-                   ci.Invoke(new Object[] { a,  b})
+                   ci.Invoke(new Object[] { obj,  readOnly})
                       as Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject : null;
         }
 
         // <to use coordinates converter>
-        public Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject GenerateIoObject(Object a, Autodesk.Gis.Map.Survey.ImportExport.ICoordUnitsConverter b, bool c)
+        public Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject GenerateIoObject(Object obj, Autodesk.Gis.Map.Survey.ImportExport.ICoordUnitsConverter converter, bool readOnly)
         {
             System.Reflection.ConstructorInfo ci = null;
-            if (a != null)
+            if (obj != null)
             {
-                Type t = ioTypes[a.GetType()] as System.Type;
+                Type t = ioTypes[obj.GetType()] as System.Type;
                 if (t != null)
                 {
                     // Looks for an (Object, ICoordUnitsConverter, bool) constructor. A null
@@ -235,17 +235,17 @@ namespace Autodesk.Gis.Map.Survey.Extension
                 }
             }
             return ci != null ?
-                   ci.Invoke(new Object[] { a, b, c})
+                   ci.Invoke(new Object[] { obj, converter, readOnly})
                       as Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject : null;
         }
 
-        public Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject GenerateIoObject(Object a, 
-             Autodesk.Gis.Map.Survey.ImportExport.ICoordUnitsConverter b)
+        public Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject GenerateIoObject(Object obj, 
+             Autodesk.Gis.Map.Survey.ImportExport.ICoordUnitsConverter converter)
         {
             System.Reflection.ConstructorInfo ci = null;
-            if (a != null)
+            if (obj != null)
             {
-                Type t = ioTypes[a.GetType()] as System.Type;
+                Type t = ioTypes[obj.GetType()] as System.Type;
                 if (t != null)
                 {
                     // Looks for an (Object, ICoordUnitsConverter) constructor. It is matched by
@@ -257,7 +257,7 @@ namespace Autodesk.Gis.Map.Survey.Extension
                 }
             }
             return ci != null ?
-                   ci.Invoke(new Object[] { a, b})
+                   ci.Invoke(new Object[] { obj, converter})
                       as Autodesk.Gis.Map.Survey.ImportExport.SurveyIoObject : null;
         }
     }
