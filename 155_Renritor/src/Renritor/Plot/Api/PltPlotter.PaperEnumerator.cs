@@ -3,7 +3,6 @@ using Autodesk.AutoCAD.DatabaseServices;
 
 namespace Renritor.Plot.Api
 {
-    // The constructor, PlotterName and Equals stand fuller in PltPlotter.2.cs (kept there once).
     public partial class PltPlotter : IEquatable<PltPlotter>
     {
         /// <summary>
