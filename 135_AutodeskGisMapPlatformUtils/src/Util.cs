@@ -2039,8 +2039,8 @@ namespace Autodesk.Gis.Map.Platform.Utils
                     }
                 }
             }
-            char[] flag = { ':' };
-            string[] fcs = fc.Split(flag);
+            char[] separator = { ':' };
+            string[] fcs = fc.Split(separator);
             // After that lookup, fc must contain a colon, or fcs[1] is out of range.
             string schema = fcs[0], fcName = fcs[1];
             if (vectDef != null)
