@@ -147,16 +147,16 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
 
         protected virtual void OnSelectedValueChanged(int oldValue, int newValue)
         {
-            // With flag set, SetSelectedIndex only updates the visuals. It does not write
+            // With updatingFromSelectedValue set, SetSelectedIndex only updates the visuals. It does not write
             // SelectedValue back or open the expression builder, which avoids re-entering this
             // callback.
-            flag = true;
+            updatingFromSelectedValue = true;
             //select index with new value
             SetSelectedIndex(newValue);
-            flag = false; ;
+            updatingFromSelectedValue = false;
         }
         #endregion
-        private bool flag;
+        private bool updatingFromSelectedValue;
         public string ValueExpression { get; set; }
         /// <summary>
         /// A null tooltip means go back to the static tooltip.
@@ -177,13 +177,13 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
             this.Check2.Visibility = System.Windows.Visibility.Hidden;
             this.Check3.Visibility = System.Windows.Visibility.Hidden;
 
-            // Starts from the current value so that, while flag is set, the default branch can
+            // Starts from the current value so that, while updatingFromSelectedValue is set, the default branch can
             // inspect the bound expression as it is.
             string value = this.SelectedValue;
             switch (index)
             {
                 case 0:
-                    if (!flag)
+                    if (!updatingFromSelectedValue)
                     {
                         value = "'Left'";
                     }
@@ -192,7 +192,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                     this.ControlImage.Source = horizontalAlignLeft;
                     break;
                 case 1:
-                    if (!flag)
+                    if (!updatingFromSelectedValue)
                     {
                         value = "'Center'";
                     }
@@ -201,7 +201,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                     this.ControlImage.Source = horizontalAlignCenter;
                     break;
                 case 2:
-                    if (!flag)
+                    if (!updatingFromSelectedValue)
                     {
                         value = "'Right'";
                     }
@@ -210,7 +210,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                     this.ControlImage.Source = horizontalAlignRight;
                     break;
                 default:
-                    if (!flag)
+                    if (!updatingFromSelectedValue)
                     {
                         // Cancelling the builder, or returning an empty expression, leaves value
                         // unchanged, so the previous selection is redrawn.
@@ -251,8 +251,8 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                     break;
             }
             // Writing back here raises SelectedValueChanged, which calls this method again with
-            // flag set.
-            if (!flag)
+            // updatingFromSelectedValue set.
+            if (!updatingFromSelectedValue)
             {
                 this.SelectedValue = value;
             }
