@@ -105,9 +105,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         form.ValueList = valueList.ConstraintValueList;
                         if (Object.Equals(form.ShowDialog(), DialogResult.OK))
                         {
-                            bool flag = valueList.IsUpdated(form.ValueList);
-
-                            if (flag)
+                            if (valueList.IsUpdated(form.ValueList))
                             {
                                 valueList.ConstraintValueList = form.ValueList;
                                 valueList.updateStringLength = form.IsNeedUpdateStringLength;
@@ -129,9 +127,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                         form.ValueList = valueList.ConstraintValueList;
                         if (Object.Equals(form.ShowDialog(), DialogResult.OK))
                         {
-                            bool flag = valueList.IsUpdated(form.ValueList);
-
-                            if (flag)
+                            if (valueList.IsUpdated(form.ValueList))
                             {
                                 valueList.ConstraintValueList = form.ValueList;
                                 context.OnComponentChanged();

@@ -831,9 +831,9 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                     if (objCls.Parent.Name + "." + objCls.Name != schema.Name + "." + cls.Name &&
                         cls.Type != OSGeo.FDO.Schema.ClassType.ClassType_FeatureClass)
                     {
-                        String item1 = schema.Name + "." + cls.Name;
-                        this.stringList.Add(item1);
-                        this.valueList.Add(item1);
+                        String qualifiedClassName = schema.Name + "." + cls.Name;
+                        this.stringList.Add(qualifiedClassName);
+                        this.valueList.Add(qualifiedClassName);
                     }
 
                 }
