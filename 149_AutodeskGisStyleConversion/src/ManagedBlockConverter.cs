@@ -11,11 +11,11 @@ namespace Autodesk.Gis.StyleConversion {
 		}
 
 		public ObjectModels.SymbolDefinition.SymbolDefinitionBase Convert(string blockName) {
-			double num = 0.0;
-			double num2 = 0.0;
+			double height = 0.0;
+			double width = 0.0;
 			// Both ref values start at zero, and whatever the overload writes back is discarded;
 			// only the symbol definition is returned.
-			return this.Convert(blockName, ref num2, ref num);
+			return this.Convert(blockName, ref width, ref height);
 		}
 
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
