@@ -35,16 +35,14 @@ namespace Renritor.GeometryConverter.AutoCAD
         existingPolyline.Reset(false, 0);
 
         LinePoint point = lineString[ 0 ];
-        Autodesk.AutoCAD.Geometry.Point2d pt1 = new Autodesk.AutoCAD.Geometry.Point2d( point.X, point.Y );
-        Autodesk.AutoCAD.Geometry.Point2d ActPoint = pt1;
+        Autodesk.AutoCAD.Geometry.Point2d ActPoint = new Autodesk.AutoCAD.Geometry.Point2d( point.X, point.Y );
 
         int i = 1;
         int j = 0;
         while ( i < iToDo )
         {
           point = lineString[ i ];
-          Autodesk.AutoCAD.Geometry.Point2d pt2 = new Autodesk.AutoCAD.Geometry.Point2d( point.X, point.Y );
-          Autodesk.AutoCAD.Geometry.Point2d NextPoint = pt2;
+          Autodesk.AutoCAD.Geometry.Point2d NextPoint = new Autodesk.AutoCAD.Geometry.Point2d( point.X, point.Y );
           double bulge = 0.0;
           // An Arc-marked point is the middle of an arc; the point after it is the arc's end, so
           // two input points are consumed here.
@@ -52,8 +50,7 @@ namespace Renritor.GeometryConverter.AutoCAD
           {
             // If the arc point is the last entry, this index runs past the end of the line string.
             point = lineString[ ++i ];
-            Autodesk.AutoCAD.Geometry.Point2d pt3 = new Autodesk.AutoCAD.Geometry.Point2d( point.X, point.Y );
-            Autodesk.AutoCAD.Geometry.Point2d ArcPoint = pt3;
+            Autodesk.AutoCAD.Geometry.Point2d ArcPoint = new Autodesk.AutoCAD.Geometry.Point2d( point.X, point.Y );
             // Bulge is computed from start, mid and end point; the mid point never becomes a
             // vertex.
             bulge = this.Calculate( ActPoint, NextPoint, ArcPoint );
@@ -84,8 +81,6 @@ namespace Renritor.GeometryConverter.AutoCAD
     public QuadatorEntity Convert( Renritor.Graphic.LineString lineString )
     {
 
-      // iToDo is not used here.
-      int iToDo = lineString.Count;
       QuadatorPolyline aPoly = new QuadatorPolyline();
       this.Convert( aPoly, lineString );
       return aPoly;
@@ -288,29 +283,29 @@ namespace Renritor.GeometryConverter.AutoCAD
     {
 
       double r;
-      bool flag;
+      bool positiveBulge;
       double num3;
       double num4;
       double num8;
       double num10;
-      double num11;
-      double num12;
+      double centerX;
+      double centerY;
 
-      double num = ArcPoint.X - PointN1.X;
-      double num2 = ArcPoint.Y - PointN1.Y;
+      double arcDx = ArcPoint.X - PointN1.X;
+      double arcDy = ArcPoint.Y - PointN1.Y;
       // A vertical or horizontal start-to-middle line has an infinite or zero slope, so the side
       // test is done directly.
-      if ( num == 0.0 )
+      if ( arcDx == 0.0 )
       {
-        // flag records on which side of the start-to-middle line the end point lies, which sets
+        // positiveBulge records on which side of the start-to-middle line the end point lies, which sets
         // the bulge sign.
-        flag = ( ( PointN1.Y < ArcPoint.Y ) ^ ( PointN1.X > PointN2.X ) );
+        positiveBulge = ( ( PointN1.Y < ArcPoint.Y ) ^ ( PointN1.X > PointN2.X ) );
       }
       else
       {
-        if ( num2 == 0.0 )
+        if ( arcDy == 0.0 )
         {
-          flag = ( ( PointN1.X < ArcPoint.X ) ^ ( PointN1.Y < PointN2.Y ) );
+          positiveBulge = ( ( PointN1.X < ArcPoint.X ) ^ ( PointN1.Y < PointN2.Y ) );
         }
         else
         {
@@ -318,7 +313,7 @@ namespace Renritor.GeometryConverter.AutoCAD
           double num6;
           // General case: the end point is projected onto the start-to-middle line, and its Y
           // there is compared with the end point.
-          num8 = num2 / num;
+          num8 = arcDy / arcDx;
           double num7 = -1.0 / num8;
           double num9 = PointN1.X * num8;
           double x = num9 - PointN1.Y;
@@ -328,53 +323,53 @@ namespace Renritor.GeometryConverter.AutoCAD
           num4 = PointN1.Y + num5;
           if ( PointN1.X < ArcPoint.X )
           {
-            flag = ( PointN2.Y < num4 );
+            positiveBulge = ( PointN2.Y < num4 );
           }
           else
           {
             if ( PointN1.X > ArcPoint.X )
             {
-              flag = ( PointN2.Y > num4 );
+              positiveBulge = ( PointN2.Y > num4 );
             }
             else
             {
-              flag = ( ( PointN1.Y < ArcPoint.Y ) ^ ( num6 > PointN2.X ) );
+              positiveBulge = ( ( PointN1.Y < ArcPoint.Y ) ^ ( num6 > PointN2.X ) );
             }
           }
         }
       }
-      double num13 = ( PointN1.X + PointN2.X ) * 0.5;
-      double num14 = ( PointN1.Y + PointN2.Y ) * 0.5;
+      double chordMidX = ( PointN1.X + PointN2.X ) * 0.5;
+      double chordMidY = ( PointN1.Y + PointN2.Y ) * 0.5;
       double num15 = PointN1.X - PointN2.X;
       // Slope of the perpendicular bisector of start to end; it is infinite when both Y values are
       // equal.
-      double num16 = num15 / ( PointN2.Y - PointN1.Y );
-      double num17 = ( PointN2.X + ArcPoint.X ) * 0.5;
-      double num18 = ( PointN2.Y + ArcPoint.Y ) * 0.5;
+      double chordBisectorSlope = num15 / ( PointN2.Y - PointN1.Y );
+      double endArcMidX = ( PointN2.X + ArcPoint.X ) * 0.5;
+      double endArcMidY = ( PointN2.Y + ArcPoint.Y ) * 0.5;
       double num19 = PointN2.X - ArcPoint.X;
-      double num20 = num19 / ( ArcPoint.Y - PointN2.Y );
+      double endArcBisectorSlope = num19 / ( ArcPoint.Y - PointN2.Y );
       // The centre lies where the two perpendicular bisectors meet; the vertical bisector cases
       // are handled apart.
-      if ( double.IsInfinity( num16 ) )
+      if ( double.IsInfinity( chordBisectorSlope ) )
       {
-        num11 = num13;
-        num12 = ( ( num13 - num17 ) * num20 ) + num18;
+        centerX = chordMidX;
+        centerY = ( ( chordMidX - endArcMidX ) * endArcBisectorSlope ) + endArcMidY;
       }
       else
       {
         double num21;
-        if ( double.IsInfinity( num20 ) )
+        if ( double.IsInfinity( endArcBisectorSlope ) )
         {
-          num21 = num17;
+          num21 = endArcMidX;
         }
         else
         {
-          num21 = ( ( ( num13 * num16 ) - num14 ) - ( num17 * num20 ) + num18 ) / ( num16 - num20 );
+          num21 = ( ( ( chordMidX * chordBisectorSlope ) - chordMidY ) - ( endArcMidX * endArcBisectorSlope ) + endArcMidY ) / ( chordBisectorSlope - endArcBisectorSlope );
         }
-        num11 = num21;
-        num12 = ( ( num11 - num13 ) * num16 ) + num14;
+        centerX = num21;
+        centerY = ( ( centerX - chordMidX ) * chordBisectorSlope ) + chordMidY;
       }
-      if ( flag )
+      if ( positiveBulge )
       {
         num4 = ArcPoint.Y - PointN1.Y;
         num3 = PointN1.X - ArcPoint.X;
@@ -384,17 +379,17 @@ namespace Renritor.GeometryConverter.AutoCAD
         num4 = PointN1.Y - ArcPoint.Y;
         num3 = ArcPoint.X - PointN1.X;
       }
-      double num22 = System.Math.Sqrt( ( num3 * num3 ) + ( num4 * num4 ) );
-      num10 = num12 - PointN2.Y;
-      num8 = num11 - PointN2.X;
+      double startArcLength = System.Math.Sqrt( ( num3 * num3 ) + ( num4 * num4 ) );
+      num10 = centerY - PointN2.Y;
+      num8 = centerX - PointN2.X;
       // Ratio of the radius to the distance between start and middle.
-      double num23 = System.Math.Sqrt( ( num10 * num10 ) + ( num8 * num8 ) ) / num22;
-      num8 = ( ( ( ( PointN1.X + ArcPoint.X ) * 0.5 ) - ( ( num23 * num4 ) + num11 ) ) );
-      num10 = ( ( ( ( PointN1.Y + ArcPoint.Y ) * 0.5 ) - ( ( num23 * num3 ) + num12 ) ) );
-      if ( flag )
+      double radiusRatio = System.Math.Sqrt( ( num10 * num10 ) + ( num8 * num8 ) ) / startArcLength;
+      num8 = ( ( ( ( PointN1.X + ArcPoint.X ) * 0.5 ) - ( ( radiusRatio * num4 ) + centerX ) ) );
+      num10 = ( ( ( ( PointN1.Y + ArcPoint.Y ) * 0.5 ) - ( ( radiusRatio * num3 ) + centerY ) ) );
+      if ( positiveBulge )
       {
         // r is the signed distance from the centre to the chord between start and middle; positive
-        // when flag is set.
+        // when positiveBulge is set.
         r = System.Math.Sqrt( ( num10 * num10 ) + ( num8 * num8 ) );
       }
       else
@@ -403,7 +398,7 @@ namespace Renritor.GeometryConverter.AutoCAD
       }
 
       // Bulge equals twice that distance over the length of the start-to-middle chord.
-      return ( r * 2.0 ) / System.Math.Sqrt( ( num2 * num2 ) + ( num * num ) );
+      return ( r * 2.0 ) / System.Math.Sqrt( ( arcDy * arcDy ) + ( arcDx * arcDx ) );
     }
 	}
 }
