@@ -149,27 +149,24 @@ namespace Renritor.GeometryConverter.Fdo
 				throw new ArgumentNullException("geometry");
 			}
 			PolygonRingReader fdoGeometryFactory = new PolygonRingReader();
-			fdoGeometryFactory._Deleted = dimensionality;
+			fdoGeometryFactory.Dimensionality = dimensionality;
 			// Polygon is tested before LineString and Point; any other geometry type yields null.
 			Polygon polygon = geometry as Polygon;
 			if (null != polygon)
 			{
 				// The native pointer is boxed as an IntPtr; the caller receives the object, not a
 				// managed geometry.
-				IntPtr value = new IntPtr((void*)fdoGeometryFactory.ConvertPolygon(polygon));
-				return value;
+				return new IntPtr((void*)fdoGeometryFactory.ConvertPolygon(polygon));
 			}
 			LineString lineString = geometry as LineString;
 			if (null != lineString)
 			{
-				IntPtr value2 = new IntPtr((void*)fdoGeometryFactory.ConvertLineString(lineString));
-				return value2;
+				return new IntPtr((void*)fdoGeometryFactory.ConvertLineString(lineString));
 			}
 			Point point = geometry as Point;
 			if (null != point)
 			{
-				IntPtr value3 = new IntPtr((void*)fdoGeometryFactory.ConvertPoint(point));
-				return value3;
+				return new IntPtr((void*)fdoGeometryFactory.ConvertPoint(point));
 			}
 			return null;
 		}

@@ -12,7 +12,7 @@ namespace Renritor.GeometryConverter.Fdo
     {
         private Renritor.GeometryConverter.API.Dimensionality _dimensionality = Renritor.GeometryConverter.API.Dimensionality.ALL;
 
-        public Renritor.GeometryConverter.API.Dimensionality _Deleted
+        public Renritor.GeometryConverter.API.Dimensionality Dimensionality
         {
             get { return _dimensionality; }
             set { _dimensionality = value; }
@@ -25,7 +25,7 @@ namespace Renritor.GeometryConverter.Fdo
         /// </summary>
         private Renritor.Graphic.Interpretations CalculatePolygonSegment(Renritor.Graphic.LineString source, List<Renritor.Graphic.LinePoint> substring, ref int start, bool onlyCurves)
         {
-            bool flag = false;
+            bool isArcBegin = false;
             Renritor.Graphic.Interpretations result;
             Renritor.Graphic.LinePoint item = source[start];
             Renritor.Graphic.Interpretations interpretation = item.Interpretation;
@@ -64,12 +64,12 @@ namespace Renritor.GeometryConverter.Fdo
                         // is still added, so runs and arcs share their joining point.
                         if (item.Interpretation != Renritor.Graphic.Interpretations.Straight)
                         {
-                            flag = item.Interpretation == Renritor.Graphic.Interpretations.ArcBegin;
-                            if (!flag && !onlyCurves)
+                            isArcBegin = item.Interpretation == Renritor.Graphic.Interpretations.ArcBegin;
+                            if (!isArcBegin && !onlyCurves)
                             { break; }
                         }
                         substring.Add(item);
-                        if (flag && !onlyCurves)
+                        if (isArcBegin && !onlyCurves)
                         {
                             break;
                         }
