@@ -89,29 +89,29 @@ namespace Renritor.Map.Gws
 		[return: MarshalAs(UnmanagedType.U1)]
 		private bool IsSelectionTooLarge(SelectionSet selectionSet)
 		{
-			int num;
+			int subentityCount;
 			int i;
 			SelectedSubObject[] array;
 			bool result;
 			SelectedObject selectedObject = null;
 			array = null;
-			num = 0;
+			subentityCount = 0;
 			for (i = 0; i < selectionSet.Count; i++)
 			{
 				selectedObject = selectionSet[i];
 				array = selectedObject.GetSubentities();
 				if (null != array)
 				{
-					num += array.Length;
+					subentityCount += array.Length;
 				}
 				else
 				{
 					// An object without sub-objects counts as one; one object with 998 sub-objects
 					// plus two plain objects totals 1000.
-					num++;
+					subentityCount++;
 				}
 			}
-			if (num > SelectionHighlighter.MaxSubentityCount)
+			if (subentityCount > SelectionHighlighter.MaxSubentityCount)
 			{
 				result = true;
 			}

@@ -13,7 +13,7 @@ namespace Renritor.Map.Gws
    internal class MouseMessageFilter : IMessageFilter
    {
       private IntPtr _QuadatorWindowHandle;
-      private bool _IsDeleted;
+      private bool _isBlocking;
       /// <summary>
       /// A window message number that is blocked along with mouse input while the filter is active.
       /// </summary>
@@ -23,7 +23,7 @@ namespace Renritor.Map.Gws
       /// Collects every descendant window of the given window, since EnumChildWindows walks nested
       /// children too.
       /// </summary>
-      static private List<IntPtr> _CheckNeedDisable(IntPtr hwnd)
+      static private List<IntPtr> GetChildWindows(IntPtr hwnd)
       {
          List<IntPtr> childWindowHandles = null;
          childWindowHandles = new List<IntPtr>();
@@ -33,7 +33,7 @@ namespace Renritor.Map.Gws
          GCHandle gcHandle = GCHandle.Alloc(childWindowHandles);
          try
          {
-            EnumWindowProc enumChildCallback = new EnumWindowProc(_CheckNeedDisable);
+            EnumWindowProc enumChildCallback = new EnumWindowProc(AddChildWindow);
             IntPtr param = GCHandle.ToIntPtr(gcHandle);
             EnumChildWindows(hwnd, enumChildCallback, param);
          }
@@ -51,7 +51,7 @@ namespace Renritor.Map.Gws
       /// <summary>
       /// Called once for each child window; returning true keeps the enumeration going.
       /// </summary>
-      static private bool _CheckNeedDisable(IntPtr hwnd, IntPtr lParam)
+      static private bool AddChildWindow(IntPtr hwnd, IntPtr lParam)
       {
          List<IntPtr> childWindowHandles = null;
          GCHandle gcHandle = GCHandle.FromIntPtr(lParam);
@@ -72,7 +72,7 @@ namespace Renritor.Map.Gws
       public MouseMessageFilter(IntPtr handle)
       {
          _QuadatorWindowHandle = handle;
-         _IsDeleted = false;
+         _isBlocking = false;
       }
 
       #region IMessageFilter Members
@@ -80,8 +80,8 @@ namespace Renritor.Map.Gws
       [SecurityPermission(SecurityAction.LinkDemand, Flags = SecurityPermissionFlag.UnmanagedCode)]
       public virtual bool PreFilterMessage(ref Message m)
       {
-         // The filter only blocks anything while _Deleted is true; otherwise every message passes.
-         if (!_IsDeleted)
+         // The filter only blocks anything while IsBlocking is true; otherwise every message passes.
+         if (!_isBlocking)
          {
             return false;
          }
@@ -94,7 +94,7 @@ namespace Renritor.Map.Gws
 
          // The child windows are listed again for every message, so windows created after the
          // filter was installed are also let through.
-         foreach (IntPtr hwnd in _CheckNeedDisable(_QuadatorWindowHandle))
+         foreach (IntPtr hwnd in GetChildWindows(_QuadatorWindowHandle))
          {
             if (m.HWnd == hwnd)
             {
@@ -124,10 +124,10 @@ namespace Renritor.Map.Gws
       /// Setting this to true starts blocking, and setting it to false stops it without removing
       /// the filter.
       /// </summary>
-      public bool _Deleted
+      public bool IsBlocking
       {
-         get { return _IsDeleted; }
-         set { _IsDeleted = value; }
+         get { return _isBlocking; }
+         set { _isBlocking = value; }
       }
 
       #endregion

@@ -6,11 +6,11 @@ namespace Renritor.Map.Gws
 
     internal class ResourceIdWrapper : IEquatable<ResourceIdWrapper>, IDisposable
     {
-        private MgResourceIdentifier _deleted;
+        private MgResourceIdentifier _resourceIdentifier;
 
         public ResourceIdWrapper(string resourceIdentifierString)
         {
-            this._deleted = null;
+            this._resourceIdentifier = null;
             if (null == resourceIdentifierString)
             {
                 throw new ArgumentNullException("resourceIdentifierString");
@@ -30,15 +30,15 @@ namespace Renritor.Map.Gws
         /// </summary>
         public ResourceIdWrapper(MgResourceIdentifier resourceIdentifier)
         {
-            this._deleted = null;
+            this._resourceIdentifier = null;
             this._SetResourceIdentifier(resourceIdentifier);
         }
 
-        public MgResourceIdentifier _Deleted
+        public MgResourceIdentifier ResourceIdentifier
         {
             get
             {
-                return this._deleted;
+                return this._resourceIdentifier;
             }
         }
 
@@ -48,29 +48,28 @@ namespace Renritor.Map.Gws
             ResourceIdWrapper wrapper = null;
             // Null or any other type becomes null here and compares unequal.
             wrapper = otherObject as ResourceIdWrapper;
-            bool flag = this.Equals(wrapper);
-            return flag;
+            return this.Equals(wrapper);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public virtual bool Equals(ResourceIdWrapper otherResourceIdWrapper)
         {
-            MgResourceIdentifier identifier;
-            MgResourceIdentifier identifier2 = null;
-            identifier = null;
+            MgResourceIdentifier otherIdentifier;
+            MgResourceIdentifier ownIdentifier = null;
+            otherIdentifier = null;
             int num;
-            bool flag;
+            bool isEqual;
             if (null == otherResourceIdWrapper)
             {
-                flag = false;
+                isEqual = false;
             }
             else
             {
-                identifier2 = this._deleted;
-                identifier = otherResourceIdWrapper._deleted;
+                ownIdentifier = this._resourceIdentifier;
+                otherIdentifier = otherResourceIdWrapper._resourceIdentifier;
                 // Both identifiers must be present, so a disposed wrapper equals nothing, not even
                 // itself.
-                if ((null != identifier2) && (null != identifier) && identifier2.Equals(identifier))
+                if ((null != ownIdentifier) && (null != otherIdentifier) && ownIdentifier.Equals(otherIdentifier))
                 {
                     num = 1;
                 }
@@ -78,35 +77,35 @@ namespace Renritor.Map.Gws
                 {
                     num = 0;
                 }
-                flag = num != 0;
+                isEqual = num != 0;
             }
-            return flag;
+            return isEqual;
         }
 
         public override int GetHashCode()
         {
-            int num;
+            int hashCode;
             // A disposed wrapper hashes to -1, so its hash changes on disposal; remove it from
             // hashed collections before disposing it.
-            if (null == this._deleted)
+            if (null == this._resourceIdentifier)
             {
-                num = -1;
+                hashCode = -1;
             }
             else
             {
-                num = this._deleted.GetHashCode();
+                hashCode = this._resourceIdentifier.GetHashCode();
             }
-            return num;
+            return hashCode;
         }
 
         private void _DisposeInternal()
         {
-            if (null == this._deleted)
+            if (null == this._resourceIdentifier)
             {
             }
             else
             {
-                IDisposable disposable = this._deleted as IDisposable;
+                IDisposable disposable = this._resourceIdentifier as IDisposable;
                 int num;
                 if (null != disposable)
                 {
@@ -118,7 +117,7 @@ namespace Renritor.Map.Gws
                     num = 0;
                 }
                 // Clearing the field makes a repeated Dispose do nothing.
-                this._deleted = null;
+                this._resourceIdentifier = null;
             }
         }
 
@@ -128,7 +127,7 @@ namespace Renritor.Map.Gws
             {
                 throw new ArgumentNullException("resourceIdentifier");
             }
-            this._deleted = resourceIdentifier;
+            this._resourceIdentifier = resourceIdentifier;
         }
 
         protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)

@@ -32,7 +32,7 @@ namespace Renritor.Map.MapServices.ModificationService
             Point point3d;
             MText text = null;
             point3d = null;
-            double num;
+            double rotation;
             Renritor.Data.Attribute attribute;
             Renritor.Data.Attribute attribute2 = null;
             attribute = null;
@@ -83,16 +83,16 @@ namespace Renritor.Map.MapServices.ModificationService
             attribute = feature.Attributes["ORIENTATION"];
             if (attribute != null)
             {
-                num = attribute.ValueDouble;
+                rotation = attribute.ValueDouble;
                 // Uses the same azimuth conversion as point symbols, so labels and symbols rotate
                 // alike.
-                num = Conversion.BetweenAzimuths(num,
+                rotation = Conversion.BetweenAzimuths(rotation,
                                                  feature.FeatureClass.Connection.GetUnit(
                                                      MeasuringUnitType.Azimuth),
                                                  Math.PI / 2,
                                                  MeasuringUnit.Grad,
                                                  0);
-                text.Rotation = num;
+                text.Rotation = rotation;
             }
         }
 

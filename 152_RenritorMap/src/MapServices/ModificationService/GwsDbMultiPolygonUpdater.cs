@@ -34,7 +34,7 @@ namespace Renritor.Map.MapServices.ModificationService
             dictionary = null;
             IEnumerator<Entity> enumerator = null;
             IEnumerator<long> enumerator2;
-            List<long> list2 = null;
+            List<long> outerRingKeys = null;
 
             if (null == entities)
             {
@@ -58,7 +58,7 @@ namespace Renritor.Map.MapServices.ModificationService
                 {
                     list = null;
                     dictionary = new Dictionary<long, List<Entity>>();
-                    list2 = new List<long>();
+                    outerRingKeys = new List<long>();
                     enumerator = entities.GetEnumerator();
                     try
                     {
@@ -69,8 +69,8 @@ namespace Renritor.Map.MapServices.ModificationService
                             // hole is keyed by its parent's id, so each group collects one
                             // polygon's rings.
                             GwsXDataHandler handler = new GwsXDataHandler(entity);
-                            bool flag = 0 == handler.RingNumber;
-                            long key = flag ? handler.ObjectId : handler.ParentObjectId;
+                            bool isOuterRing = 0 == handler.RingNumber;
+                            long key = isOuterRing ? handler.ObjectId : handler.ParentObjectId;
                             if (dictionary.ContainsKey(key))
                             {
                                 list = dictionary[key];
@@ -83,12 +83,12 @@ namespace Renritor.Map.MapServices.ModificationService
                                 list.Add(null);
                                 dictionary.Add(key, list);
                             }
-                            if (flag)
+                            if (isOuterRing)
                             {
                                 list[0] = entity;
                                 // Keys are recorded in the order outer rings are met, and this
                                 // order is paired with the polygon order in the geometry.
-                                list2.Add(key);
+                                outerRingKeys.Add(key);
                             }
                             else
                             {
@@ -112,8 +112,8 @@ namespace Renritor.Map.MapServices.ModificationService
                     }
                     else
                     {
-                        enumerator2 = list2.GetEnumerator();
-                        bool flag2 = true;
+                        enumerator2 = outerRingKeys.GetEnumerator();
+                        bool hasRingGroup = true;
                         bool rebuilt = false;
 
                         // The first pass only validates; nothing is changed until every polygon
@@ -127,10 +127,10 @@ namespace Renritor.Map.MapServices.ModificationService
                             else
                             {
                                 list = new List<Entity>();
-                                flag2 = false;
+                                hasRingGroup = false;
                             }
 
-                            if (!flag2 || !ValidatePolygon(polygon, list))
+                            if (!hasRingGroup || !ValidatePolygon(polygon, list))
                             {
                                 RebuildEntities(modService, transactionContext, entities, feature.FID, feature.FeatureClass);
                                 rebuilt = true;
@@ -140,20 +140,20 @@ namespace Renritor.Map.MapServices.ModificationService
 
                         if (!rebuilt)
                         {
-                            bool flag3 = false;
+                            bool ringGroupsUsedUp = false;
                             // A fresh enumerator is taken, because the first pass already consumed
                             // the old one.
-                            enumerator2 = list2.GetEnumerator();
+                            enumerator2 = outerRingKeys.GetEnumerator();
                             foreach (Polygon polygon2 in multiPolygon)
                             {
-                                if (!flag3 && enumerator2.MoveNext())
+                                if (!ringGroupsUsedUp && enumerator2.MoveNext())
                                 {
                                     list = dictionary[enumerator2.Current];
                                 }
                                 else
                                 {
                                     list = new List<Entity>();
-                                    flag3 = true;
+                                    ringGroupsUsedUp = true;
                                 }
 
                                 base.UpdateEntity(transactionContext, list, feature, polygon2);

@@ -36,7 +36,7 @@ namespace Renritor.Map.MapServices.ModificationService
             Point point3d;
             BlockReference ref2 = null;
             point3d = null;
-            double num;
+            double rotation;
             Renritor.Data.Attribute attribute = null;
 
             if (entities == null)
@@ -82,15 +82,15 @@ namespace Renritor.Map.MapServices.ModificationService
             attribute = feature.Attributes["ORIENTATION"];
             if (attribute != null)
             {
-                num = attribute.ValueDouble;
+                rotation = attribute.ValueDouble;
                 // Converts from the connection's azimuth unit and convention into radians measured
                 // from a different zero direction, which AutoCAD rotation expects.
-                num = Conversion.BetweenAzimuths(num,
+                rotation = Conversion.BetweenAzimuths(rotation,
                                                  feature.FeatureClass.Connection.GetUnit(
                                                      MeasuringUnitType.Azimuth),
                                                  Math.PI / 2, MeasuringUnit.Grad,
                                                  0);
-                ref2.Rotation = num;
+                ref2.Rotation = rotation;
             }
         }
 

@@ -33,7 +33,7 @@ namespace Renritor.Map.MapServices.ModificationService
         protected bool ValidatePolygon(Polygon polygon, IList<Entity> entities)
         {
             IEnumerator<Entity> enumerator = null;
-            bool flag;
+            bool isValid;
             Type type;
             Entity entity = null;
             type = null;
@@ -60,13 +60,13 @@ namespace Renritor.Map.MapServices.ModificationService
                         enumerator.Dispose();
                     }
                 }
-                flag = true;
+                isValid = true;
             }
             else
             {
-                flag = false;
+                isValid = false;
             }
-            return flag;
+            return isValid;
         }
 
         /// <summary>
