@@ -240,12 +240,11 @@ namespace Renritor.Plot.Api
 					{
 						if (null == specialLayer)
 						{
-							long fID = featureId;
 							// The resource string is a format with the feature id as {0}; the
 							// invariant culture keeps the digits free of grouping or locale
 							// symbols.
-							string value = string.Format(PltResources.Instance.GetString("string_exportDefaultLayer"), fID.ToString(CultureInfo.InvariantCulture));
-							specialLayer = AddNewLayer(database, value);
+							string newLayerName = string.Format(PltResources.Instance.GetString("string_exportDefaultLayer"), featureId.ToString(CultureInfo.InvariantCulture));
+							specialLayer = AddNewLayer(database, newLayerName);
 						}
 						objectId = specialLayer.ObjectId;
 					}
@@ -253,9 +252,8 @@ namespace Renritor.Plot.Api
 					{
 						if (null == zeroLayer)
 						{
-							long fID2 = featureId;
-							string value2 = string.Format(PltResources.Instance.GetString("string_exportZeroLayer"), fID2.ToString(CultureInfo.InvariantCulture));
-							zeroLayer = AddNewLayer(database, value2);
+							string newLayerName = string.Format(PltResources.Instance.GetString("string_exportZeroLayer"), featureId.ToString(CultureInfo.InvariantCulture));
+							zeroLayer = AddNewLayer(database, newLayerName);
 						}
 						objectId = zeroLayer.ObjectId;
 					}
@@ -268,9 +266,8 @@ namespace Renritor.Plot.Api
 						}
 						if (null == defpointsLayer)
 						{
-							long fID3 = featureId;
-							string value3 = string.Format(PltResources.Instance.GetString("string_exportDefPointsLayer"), fID3.ToString(CultureInfo.InvariantCulture));
-							defpointsLayer = AddNewLayer(database, value3);
+							string newLayerName = string.Format(PltResources.Instance.GetString("string_exportDefPointsLayer"), featureId.ToString(CultureInfo.InvariantCulture));
+							defpointsLayer = AddNewLayer(database, newLayerName);
 						}
 						objectId = defpointsLayer.ObjectId;
 					}
@@ -299,14 +296,14 @@ namespace Renritor.Plot.Api
 			while (true)
 			{
 				HashSet<BlockTableRecord> hashSet = new HashSet<BlockTableRecord>();
-				bool flag = true;
+				bool noneNested = true;
 				ICollection<BlockTableRecord> allBlocks = PltApiUtils.GetAllBlocks(exportedDatabase);
 				using (IEnumerator<BlockTableRecord> enumerator = allBlocks.GetEnumerator())
 				{
 					while (enumerator.MoveNext())
 					{
 						BlockTableRecord current = enumerator.Current;
-						bool flag2 = false;
+						bool isNested = false;
 						IEnumerator enumerator2 = current.GetBlockReferenceIds(true, false).GetEnumerator();
 						try
 						{
@@ -323,7 +320,7 @@ namespace Renritor.Plot.Api
 								// pass.
 								if (blockReference.BlockId != blockModelSpaceId)
 								{
-									flag2 = true;
+									isNested = true;
 									continue;
 								}
 								HashSet<Entity> hashSet2 = MapEntities(transactionManager, blockReference);
@@ -339,13 +336,13 @@ namespace Renritor.Plot.Api
 								disposable.Dispose();
 							}
 						}
-						if (!flag2)
+						if (!isNested)
 						{
 							hashSet.Put(current);
 						}
 						// The loop ends only once every definition in this pass was free of nested
 						// references.
-						flag = (flag && !flag2);
+						noneNested = (noneNested && !isNested);
 					}
 				}
 				HashSet<BlockTableRecord>.Enumerator enumerator3 = hashSet.GetEnumerator();
@@ -354,7 +351,7 @@ namespace Renritor.Plot.Api
 					BlockTableRecord current2 = enumerator3.Current;
 					current2.Erase();
 				}
-				if (flag)
+				if (noneNested)
 				{
 					break;
 				}
