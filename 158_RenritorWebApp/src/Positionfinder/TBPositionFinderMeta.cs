@@ -92,13 +92,13 @@ namespace Renritor.Web.App.Positionfinder
         {
             get
             {
-                int num = 0;
-                if (this._StatementTitle1 != null) num++;
-                if (this._StatementTitle2 != null) num++;
-                if (this._StatementTitle3 != null) num++;
-                if (this._StatementTitle4 != null) num++;
+                int count = 0;
+                if (this._StatementTitle1 != null) count++;
+                if (this._StatementTitle2 != null) count++;
+                if (this._StatementTitle3 != null) count++;
+                if (this._StatementTitle4 != null) count++;
 
-                return num;
+                return count;
             }
         }
 
