@@ -4,7 +4,7 @@ using System.Runtime.CompilerServices;
 // The native side of this mixed-mode part: the opaque native types its pointers point at and the
 // native functions its managed halves call (the drawing's coordinate-system code read and set
 // through the map add-on's host services, a surface's elevation at a point). Their code is native,
-// compiled into the part's own module, and not in the first commit: declarations only.
+// compiled into the part's own module: declarations only.
 namespace ManagedInternal
 {
     [System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, Size = 1)]

@@ -12,8 +12,8 @@ using DialogResult = System.Windows.Forms.DialogResult;
 namespace Renritor.Plot.Web.Components
 {
     /// <summary>
-    /// The capture of one map place holder of the template a new plot is made from (not in the first commit; written
-    /// from the create-plot form that opens it): the world point the place holder shows, the world's rotation in it,
+    /// The capture of one map place holder of the template a new plot is made from (the create-plot form opens it):
+    /// the world point the place holder shows, the world's rotation in it,
     /// the scale (typed, or chosen from the connection's scales) and the display model map it is drawn with. What the
     /// template already defines is shown and kept. On Create the values go into the capture info and display model
     /// info the form was given, which the create-plot form keeps for the place holder.

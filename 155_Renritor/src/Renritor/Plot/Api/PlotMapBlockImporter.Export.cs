@@ -7,7 +7,7 @@ using Renritor.Display.GraphicsGeneration;
 namespace Renritor.Plot.Api
 {
     /// <summary>
-    /// The export half of the importer (native code, not in the first commit), written here: a
+    /// The export half of the importer (native code in the product): a
     /// display model map is drawn by the map renderer into a new drawing, which gets the export's
     /// target layer and is saved under a new temporary name.
     /// </summary>

@@ -5,7 +5,7 @@ using TransactionManager = Autodesk.AutoCAD.DatabaseServices.TransactionManager;
 
 namespace Renritor.Plot.Api
 {
-    // The drawing's half that was native code (not in the first commit), written here: the plot's layout.
+    // The drawing's half that was native code in the product: the plot's layout.
     public partial class PltPlotDwg
     {
         /// <summary>The key of the plot's settings record in its layout's extension dictionary.</summary>

@@ -11,7 +11,7 @@ using TransactionManager = Autodesk.AutoCAD.DatabaseServices.TransactionManager;
 
 namespace Renritor.Plot.Api
 {
-    // The layout's halves that were native code (not in the first commit), written here: the plot
+    // The layout's halves that were native code in the product: the plot
     // rotation, the switch that refreshes the layout, sending it to the plot engine, and the map
     // viewports with the world window each shows.
     public partial class PltPlotLayout

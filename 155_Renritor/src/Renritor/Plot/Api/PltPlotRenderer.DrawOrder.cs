@@ -6,7 +6,7 @@ using Renritor.Plot.Data;
 
 namespace Renritor.Plot.Api
 {
-    // The renderer's half that was native code (not in the first commit), written here.
+    // The renderer's half that was native code in the product.
     public partial class PltPlotRenderer
     {
         /// <summary>

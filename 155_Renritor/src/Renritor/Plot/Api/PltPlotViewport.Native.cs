@@ -4,7 +4,7 @@ using Autodesk.AutoCAD.DatabaseServices;
 
 namespace Renritor.Plot.Api
 {
-    // The viewport's half that was native code (not in the first commit), written here.
+    // The viewport's half that was native code in the product.
     public partial class PltPlotViewport
     {
         /// <summary>
