@@ -78,8 +78,7 @@ namespace ClrMarshalling
 
         private bool IsValid()
         {
-            bool result = transaction != null;
-            return result;
+            return transaction != null;
         }
 
         /// <summary>

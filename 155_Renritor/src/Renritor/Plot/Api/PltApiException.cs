@@ -118,8 +118,7 @@ namespace Renritor.Plot.Api
         {
             get
             {
-                string ret = _pLayerName;
-                return ret;
+                return _pLayerName;
             }
         }
         /// <summary>

@@ -181,29 +181,25 @@ namespace Renritor.Plot.Api
         {
             // Two different instances are equal when their plotters are equal and their canonical
             // paper names match exactly. The localized name and the size are not compared.
-            bool result = (null != other) && (this == other || other.plotter.Equals(this.plotter) && other.paperName.Equals(this.paperName));
-            return result;
+            return (null != other) && (this == other || other.plotter.Equals(this.plotter) && other.paperName.Equals(this.paperName));
         }
 
         public override bool Equals(object other)
         {
-            bool result = Equals(other as PltPaper);
-            return result;
+            return Equals(other as PltPaper);
         }
 
         public override int GetHashCode()
         {
             // Uses only the paper name, which equal papers always share, so hashing stays
             // consistent with Equals.
-            int result = this.paperName.GetHashCode();
-            return result;
+            return this.paperName.GetHashCode();
         }
 
         public override string ToString()
         {
             // Triggers the localized-name lookup, so ToString can throw PaperNotFoundException.
-            string result = this.LocalPapername;
-            return result;
+            return this.LocalPapername;
         }
 
         /// <summary>
@@ -216,8 +212,7 @@ namespace Renritor.Plot.Api
             get
             {
                 // Always false, and the setter discards its value.
-                const bool result = false;
-                return result;
+                return false;
             }
             set
             {

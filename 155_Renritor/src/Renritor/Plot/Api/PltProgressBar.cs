@@ -129,8 +129,7 @@ namespace Renritor.Plot.Api
 			[return: MarshalAs(UnmanagedType.U1)]
 			get
 			{
-				bool result = cancelClicked;
-				return result;
+				return cancelClicked;
 			}
 		}
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
