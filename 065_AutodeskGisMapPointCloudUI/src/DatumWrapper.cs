@@ -5,7 +5,7 @@ using System.Linq;
 
 namespace Autodesk.Gis.Map.PointCloud.UI
 {
-#if IDATUMWRAPPER_SECOND_COPY // built from Utility.2.cs (README)
+#if IDATUMWRAPPER_SECOND_COPY // built from IDatumWrapper.cs (README)
     /// <summary>
     /// all implementations of DatumWrapper is used for receiving data from Manager.PointCloud_Datum & Manager.GridSurface_Datam externally,
     /// while all of these implementations are uesd to communicate with internal(in the UI project) implementation (ItemImp)
