@@ -18,7 +18,7 @@ namespace Autodesk.Gis.Map.CoordinateSystem.Commands
     }
 }
 
-/// <summary>The part's native helpers (not in the first commit).</summary>
+/// <summary>The part's native helpers.</summary>
 internal static class Module1
 {
     /// <summary>

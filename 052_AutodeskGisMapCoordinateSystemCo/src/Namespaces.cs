@@ -1,4 +1,4 @@
-// Namespaces the command imports whose members are not in the first commit and not used by it:
+// Namespaces the command imports whose members are not here and not used by it:
 // declared so that the imports resolve.
 namespace Autodesk.Gis.UI.CoordinateSystem.Controls { }
 namespace Autodesk.Gis.UI.CoordinateSystem.ViewModel { }

@@ -1,4 +1,4 @@
-// The typed DataSet of the survey data store (the part the first commit lacks): one table per
+// The typed DataSet of the survey data store: one table per
 // feature class of the survey schema, named after it, with one column per property; a point's
 // geometry is kept as its X, Y, Z columns. Typed getters throw on a null value, as generated
 // typed DataSets do. A new row's ObjectId counts down from -1 until the store gives it its own; a new

@@ -1,5 +1,5 @@
 // FGDC content standard (FGDC-STD-001-1998) elements that the catalog fills from files, data stores and coordinate
-// systems (060, Autodesk.Map.Catalog.Resource) and no file of the first commit holds: XmlSerializer classes with only
+// systems (060, Autodesk.Map.Catalog.Resource) and no other file holds: XmlSerializer classes with only
 // the elements those parts write.
 using System.Xml.Serialization;
 

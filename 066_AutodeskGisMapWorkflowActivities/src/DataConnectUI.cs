@@ -1,5 +1,5 @@
 // The map add-on's data-connect UI plug-ins (Autodesk.Gis.Map.DataConnect.UI) as the connect
-// activity's parameter editor uses them; the first commit holds only their calls. Each provider's
+// activity's parameter editor uses them. Each provider's
 // plug-in edits the provider's connection parameters with the data-connect parameter grid
 // (GenericProviderConnectionPlugin of the data-connect plug-ins) on a panel that also has the
 // connection-name row and the connect button, which the workflow editor hides. The web-service

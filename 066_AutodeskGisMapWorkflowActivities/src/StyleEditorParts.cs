@@ -1,5 +1,5 @@
 // Pieces of the map add-on's style editor that the symbology step (ChangeGisLayerSymbology and its
-// input editor) uses and the first commit does not hold, written from their callers: the colour
+// input editor) uses, written from their callers: the colour
 // text of layer definitions (AARRGGBB hex) and back, the default mark and block symbols, the symbol
 // picker dialog (mark shapes and the blocks of the active drawing), the line-style combo box, the
 // transparency slider, and the symbol preview of the editor. The preview keeps the rule it shows;

@@ -1,4 +1,4 @@
-// Namespaces the files import whose members are not in the first commit and not used by them:
+// Namespaces the files import whose members are not here and not used by them:
 // declared so that the imports resolve.
 namespace Autodesk.Gis.Map.DisplayManagement { }
 namespace Autodesk.Gis.Map.DisplayManagement.Constants { }

@@ -1,5 +1,5 @@
-// The survey add-on's own enums and interfaces that its files use and the first commit does not
-// hold, written from their callers (members only as far as they are called).
+// The survey add-on's own enums and interfaces that its files use, written from their callers
+// (members only as far as they are called).
 using System;
 using System.Collections;
 using Autodesk.Gis.Map.Shared.AsciiImport;

@@ -1,4 +1,4 @@
-// 058's viewer: the members its callers use that the first commit does not hold (the first showing's setup, the
+// 058's viewer: the members its callers use that its other files do not hold (the first showing's setup, the
 // selection's handler, the release of the document reactor), written from the viewer's own fields and handlers.
 using System;
 using System.Collections.Generic;

@@ -1,4 +1,4 @@
-// 058's native half, mended onto the CAD program stand-in (CadHost): the document reactor that tells the catalog
+// 058's native half, on the CAD program stand-in (CadHost): the document reactor that tells the catalog
 // viewer of drawings becoming current and going away, the drawing database it names by pointer, and the module's path.
 using System;
 using System.Collections.Generic;

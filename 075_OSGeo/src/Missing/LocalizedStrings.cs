@@ -1,5 +1,5 @@
 // The bulk copy program's string table (LocalizedStrings.resx beside this file): the texts its code
-// looks up by key; the first commit holds no table, so each key of its code stands as its own text.
+// looks up by key; each key of its code stands as its own text.
 using System.Resources;
 
 namespace OSGeo.Map.BulkCopyManager

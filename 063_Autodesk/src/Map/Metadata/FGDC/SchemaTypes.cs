@@ -1,5 +1,5 @@
-// FGDC content standard (FGDC-STD-001-1998) elements that the handler's dialogs read and write and no file of the
-// first commit holds: XmlSerializer classes with only those elements, and the dialogs' list-bound forms of them.
+// FGDC content standard (FGDC-STD-001-1998) elements that the handler's dialogs read and write and no other file
+// holds: XmlSerializer classes with only those elements, and the dialogs' list-bound forms of them.
 using System.Collections.Generic;
 using System.Xml.Serialization;
 

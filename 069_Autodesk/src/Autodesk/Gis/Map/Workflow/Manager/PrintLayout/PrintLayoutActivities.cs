@@ -1,5 +1,5 @@
 // The print-layout activities the maps-in-viewports window puts into its workflow (AttachMap,
-// CreateViewport); the first commit holds only their calls. Both associate a map of the drawing
+// CreateViewport). Both associate a map of the drawing
 // with a layout viewport through the map platform's print-layout service (the map's viewport
 // definition, with the layers to hide, becomes a session resource the service attaches to the
 // viewport); CreateViewport first has the CAD program draw the viewport (its MVIEW command).

@@ -1,7 +1,7 @@
 // The print-layout commands of the map workflow (managemapsinvps, creategrids, createlegend) and the
-// display manager's map list the maps-in-viewports window reads; the first commit holds only their
-// calls. Managing maps in viewports runs the workflow the window writes; grids, graticules and
-// legends are drawn by the add-on's native print-layout engine, which is not here.
+// display manager's map list the maps-in-viewports window reads. Managing maps in viewports runs
+// the workflow the window writes; grids, graticules and legends are drawn by the add-on's native
+// print-layout engine, which is not here.
 using System;
 using System.Windows.Media.Imaging;
 using Autodesk.Gis.Map.Workflow.Services.Runtime;
