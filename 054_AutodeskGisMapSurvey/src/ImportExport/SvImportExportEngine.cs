@@ -223,7 +223,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
 
     public bool Import(SvObjectWriter handler, string fileName, ISvIoFormat format)
     {
-      bool flag = false;
+      bool imported = false;
       exceptions = null;
       ISvImportExportHandler iep = this.GetHandlerFromFormat(format);
       if (iep != null)
@@ -231,7 +231,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
         try
         {
           iep.AccumulateExceptions = accumulateExceptions;
-          flag = iep.Import(handler, fileName, format);
+          imported = iep.Import(handler, fileName, format);
           exceptions = iep.Exceptions;
         }
         finally
@@ -239,37 +239,37 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
           format.CancelHandler = null;
         }
       }
-      return flag;
+      return imported;
     }
 
     public IPreviewDataReader ImportPreview(string fileName, ISvIoFormat format)
 	{
 		IPreviewDataReader previewDataReader = null;
 		exceptions = null;
-		ISvImportExportHandler exportHandlerFromFormat = this.GetHandlerFromFormat(format);
-		if (exportHandlerFromFormat != null)
+		ISvImportExportHandler formatHandler = this.GetHandlerFromFormat(format);
+		if (formatHandler != null)
 		{
 			if (!format.SupportsPreview)
 				throw new Exception(LocalizedStrings.GetString("ExcNoPreviewFormat"));
-			exportHandlerFromFormat.AccumulateExceptions = this.accumulateExceptions;
-			previewDataReader = exportHandlerFromFormat.ImportPreview(fileName, format);
-			this.exceptions = exportHandlerFromFormat.Exceptions;
+			formatHandler.AccumulateExceptions = this.accumulateExceptions;
+			previewDataReader = formatHandler.ImportPreview(fileName, format);
+			this.exceptions = formatHandler.Exceptions;
 		}
 		return previewDataReader;
 	}
 
 	public bool Export(SvObjectReader handler, string fileName, ISvIoFormat format)
 	{
-		bool flag = false;
+		bool exported = false;
 		this.exceptions = null;
-		ISvImportExportHandler exportHandlerFromFormat = this.GetHandlerFromFormat(format);
-		if (exportHandlerFromFormat != null)
+		ISvImportExportHandler formatHandler = this.GetHandlerFromFormat(format);
+		if (formatHandler != null)
 		{
 			try
 			{
-				exportHandlerFromFormat.AccumulateExceptions = this.accumulateExceptions;
-				flag = exportHandlerFromFormat.Export(handler, fileName, format);
-				this.exceptions = exportHandlerFromFormat.Exceptions;
+				formatHandler.AccumulateExceptions = this.accumulateExceptions;
+				exported = formatHandler.Export(handler, fileName, format);
+				this.exceptions = formatHandler.Exceptions;
 			}
 			finally
 			{
@@ -283,7 +283,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
 				format.CancelHandler = null;
 			}
 		}
-		return flag;
+		return exported;
 	}
 
     public bool GetFileMeasures(string fileName, ISvIoFormat format, ref SvUnits units, ref SvCoordinateSystem coordSys)

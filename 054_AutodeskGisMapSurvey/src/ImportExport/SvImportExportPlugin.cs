@@ -146,11 +146,11 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
     {
         public int Compare(object x, object y)
         {
-            string str1 = (x as ISvIoFormat).Info;
-            string str2 = (y as ISvIoFormat).Info;
+            string xInfo = (x as ISvIoFormat).Info;
+            string yInfo = (y as ISvIoFormat).Info;
             // The arguments are swapped, so the sort is by Info in descending, case-insensitive
             // order. A null or non-ISvIoFormat argument throws.
-            return new System.Collections.CaseInsensitiveComparer().Compare(str2, str1);
+            return new System.Collections.CaseInsensitiveComparer().Compare(yInfo, xInfo);
         }
     }
 }
