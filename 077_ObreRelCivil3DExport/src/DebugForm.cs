@@ -299,21 +299,21 @@ namespace ObreRel.Civil3D.Export
         /// <summary>
         /// Enables / Disables controls.
         /// </summary>
-        /// <param name="flag">True to enable, otherwise False.</param>
-        private void EnableControls(bool flag)
+        /// <param name="enable">True to enable, otherwise False.</param>
+        private void EnableControls(bool enable)
         {
             // These are the commands that need a loaded container. The File menu and its Load item
             // are never disabled, so a container can always be loaded.
-            tsmiSaveExportContainer.Enabled = flag;
-            tsmiViewExportContainer.Enabled = flag;
-            tsddbVesper.Enabled = flag;
-            tsddbAnalysis.Enabled = flag;
-            tstbTopCode.Enabled = flag;
-            tstbFindString.Enabled = flag;
-            tsLabelCorridorCode.Enabled = flag;
-            tsddbFilter.Enabled = flag;
-            tsLabelFind.Enabled = flag;
-            tsddbProcess.Enabled = flag;
+            tsmiSaveExportContainer.Enabled = enable;
+            tsmiViewExportContainer.Enabled = enable;
+            tsddbVesper.Enabled = enable;
+            tsddbAnalysis.Enabled = enable;
+            tstbTopCode.Enabled = enable;
+            tstbFindString.Enabled = enable;
+            tsLabelCorridorCode.Enabled = enable;
+            tsddbFilter.Enabled = enable;
+            tsLabelFind.Enabled = enable;
+            tsddbProcess.Enabled = enable;
         }
 
         /// <summary>

@@ -189,10 +189,10 @@ namespace ObreRel.Civil3D.Export
 			}
 		}
 
-		private void EnableControls(bool flag)
+		private void EnableControls(bool enable)
 		{
-			this.btnExport.Enabled = flag;
-			this.tvSelector.Enabled = flag;
+			this.btnExport.Enabled = enable;
+			this.tvSelector.Enabled = enable;
 		}
 
 		/// <summary>
@@ -1555,20 +1555,20 @@ namespace ObreRel.Civil3D.Export
 			// Regions are counted only when a corridor is selected. That count also fills
 			// GapAssemblyNames, which Extract(ExportBaseLineRegion) reads, and regions are
 			// extracted only in the same case.
-			bool flag = false;
+			bool corridorSelected = false;
 
 			for (int i = 0; i < this.exportContainer.Elements.Count; i++)
 			{
 				if (this.exportContainer.Elements[i].IsSelected && 
 					this.exportContainer.Elements[i].ElementType == ExportElementType.C3DCorridor)
 				{
-					flag = true;
+					corridorSelected = true;
 
 					break;
 				}
 			}
 
-			if (flag)
+			if (corridorSelected)
 			{
 				// The maximum must cover every increment made during extraction, or the Value
 				// setter throws ArgumentOutOfRangeException. There is one step per selected
