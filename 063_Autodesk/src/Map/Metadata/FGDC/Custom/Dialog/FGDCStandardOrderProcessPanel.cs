@@ -655,44 +655,44 @@ namespace Autodesk.Map.Metadata.FGDC.Custom.Dialog
         /// in the loaded digtopt array is not kept on save. The method returns null only when both
         /// lists are null or empty, so the digtopt element is then left out.
         /// </summary>
-        private object[] ListToOptArray(List<onlinoptBindType> list1, List<offoptnBindType> list2)
+        private object[] ListToOptArray(List<onlinoptBindType> onlineOptions, List<offoptnBindType> offlineOptions)
         {
-            if ((list1 == null) || (list1.Count <= 0))
+            if ((onlineOptions == null) || (onlineOptions.Count <= 0))
             {
-                if ((list2 == null) || (list2.Count <= 0))
+                if ((offlineOptions == null) || (offlineOptions.Count <= 0))
                     return null;
             }
 
             // Online options are always written, even when accinstr, oncomp and computer are all
             // empty. Only a computer list that converts to null is dropped.
             List<object> ret = new List<object>();
-            if ((list1 != null) && (list1.Count > 0))
+            if ((onlineOptions != null) && (onlineOptions.Count > 0))
             {
-                for (int i = 0; i < list1.Count; i++)
+                for (int i = 0; i < onlineOptions.Count; i++)
                 {
                     onlinoptType item = new onlinoptType();
-                    item.accinstr = list1[i].accinstr;
-                    item.oncomp = list1[i].oncomp;
-                    item.computer = ListToComputerArray(list1[i].computer);
+                    item.accinstr = onlineOptions[i].accinstr;
+                    item.oncomp = onlineOptions[i].oncomp;
+                    item.computer = ListToComputerArray(onlineOptions[i].computer);
                     ret.Add(item);
                 }
             }
 
-            if ((list2 != null) && (list2.Count > 0))
+            if ((offlineOptions != null) && (offlineOptions.Count > 0))
             {
-                for (int i = 0; i < list2.Count; i++)
+                for (int i = 0; i < offlineOptions.Count; i++)
                 {
                     offoptnType item = new offoptnType();
-                    item.compat = list2[i].compat;
-                    item.offmedia = list2[i].offmedia;
+                    item.compat = offlineOptions[i].compat;
+                    item.offmedia = offlineOptions[i].offmedia;
 
                     item.reccap = new reccapType();
-                    item.reccap.recdenu = list2[i].recdenu;
-                    item.recfmt = Helper.ListToStringCollection(list2[i].recfmt);
+                    item.reccap.recdenu = offlineOptions[i].recdenu;
+                    item.recfmt = Helper.ListToStringCollection(offlineOptions[i].recfmt);
                     List<FGDCString> recdenValues = new List<FGDCString>();
-                    for (int j = 0; j < list2[i].recden.Count; j++)
+                    for (int j = 0; j < offlineOptions[i].recden.Count; j++)
                     {
-                        recdenValues.Add(list2[i].recden[j]);
+                        recdenValues.Add(offlineOptions[i].recden[j]);
                     }
                     item.reccap.recden = Helper.ListToStringCollection(recdenValues);
                     // reccap is dropped only when the density list converts to null and the units
