@@ -23,14 +23,14 @@ internal struct CAcMapCmdStorage
 
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern unsafe void Flush(CAcMapCmdStorage* p0);
+    public static extern unsafe void Flush(CAcMapCmdStorage* storage);
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern unsafe void Free(CAcMapCmdStorage* p0);
+    public static extern unsafe void Free(CAcMapCmdStorage* storage);
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern unsafe void Delete(CAcMapCmdStorage* p0);
+    public static extern unsafe void Delete(CAcMapCmdStorage* storage);
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern unsafe void Clear(CAcMapCmdStorage* p0, StorageType p1);
+    public static extern unsafe void Clear(CAcMapCmdStorage* storage, StorageType type);
 }

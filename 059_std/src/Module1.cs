@@ -9,16 +9,16 @@ internal static unsafe class Module1
 {
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern void ConcatFdoStrings(FdoStringP* p0, FdoStringP* p1);
+    public static extern void ConcatFdoStrings(FdoStringP* target, FdoStringP* source);
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern void FreeFdoString(FdoStringP* p0);
+    public static extern void FreeFdoString(FdoStringP* target);
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern void CopyBuffer(std.Buffer* p0, std.Buffer* p1);
+    public static extern void CopyBuffer(std.Buffer* target, std.Buffer* source);
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern void AppendStringHandle(std.Handle* p0, std.Handle* p1);
+    public static extern void AppendStringHandle(std.Handle* target, std.Handle* source);
 }
 
 /// <summary>The drawing's native object id (eight bytes), kept by the map and layer resources.</summary>
