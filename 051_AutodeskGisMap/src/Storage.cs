@@ -17,11 +17,10 @@ namespace Autodesk.Gis.Map
       [return: MarshalAs(UnmanagedType.U1)]
       public unsafe bool FlushRegistryStorage()
       {
-        CAcMapCmdStorage* temp = m_pStorage;
         // A null pointer means no native storage or an already released one, and then nothing is
         // flushed.
-        if (temp != null)
-          CAcMapCmdStorage.Flush(temp);
+        if (m_pStorage != null)
+          CAcMapCmdStorage.Flush(m_pStorage);
 
         return false;
       }
@@ -49,15 +48,14 @@ namespace Autodesk.Gis.Map
       /// </summary>
       private unsafe void Release()
       {
-        CAcMapCmdStorage* pThis = m_pStorage;
-        if (pThis != null)
+        if (m_pStorage != null)
         {
           // Free runs before Delete because Free still uses the object that Delete removes from
           // the heap.
-          CAcMapCmdStorage.Free(pThis);
+          CAcMapCmdStorage.Free(m_pStorage);
   
           // delete from heap
-          CAcMapCmdStorage.Delete(pThis);
+          CAcMapCmdStorage.Delete(m_pStorage);
         }
   
         // Nulling the pointer makes a repeat call skip the native calls instead of freeing the
@@ -70,13 +68,12 @@ namespace Autodesk.Gis.Map
       /// </summary>
       private unsafe void ReleaseThis()
       {
-        CAcMapCmdStorage* temp = m_pStorage;
-        if (temp != null)
+        if (m_pStorage != null)
         {
-          CAcMapCmdStorage.Free(temp);
+          CAcMapCmdStorage.Free(m_pStorage);
   
           // delete from heap
-          CAcMapCmdStorage.Delete(temp);
+          CAcMapCmdStorage.Delete(m_pStorage);
         }
   
         m_pStorage = null;
@@ -84,11 +81,10 @@ namespace Autodesk.Gis.Map
   
       public unsafe void Clear()
       {
-        CAcMapCmdStorage* temp = m_pStorage;
         // The enum is cast by number, so Parameter 0, PerDocument 1, PerSession 2 and
         // PerWinUserPersist 3 must keep these values.
-        if (temp != null)
-          CAcMapCmdStorage.Clear(temp, (CAcMapCmdStorage.StorageType)m_type);    
+        if (m_pStorage != null)
+          CAcMapCmdStorage.Clear(m_pStorage, (CAcMapCmdStorage.StorageType)m_type);    
 
       }
 
@@ -115,12 +111,11 @@ namespace Autodesk.Gis.Map
         if (disposing)
         {
           // Releease native storage
-          CAcMapCmdStorage* temp = m_pStorage;
-          if (temp != null)
+          if (m_pStorage != null)
           {
-            CAcMapCmdStorage.Free(temp);
+            CAcMapCmdStorage.Free(m_pStorage);
             // delete from heap
-            CAcMapCmdStorage.Delete(temp);
+            CAcMapCmdStorage.Delete(m_pStorage);
           }
 
           m_pStorage = null;
