@@ -83,13 +83,13 @@ internal partial class MapApiPINVOKE {
   /// a single entry, because keys compare by the wrapper's Equals and GetHashCode.
   /// </summary>
   public static void RegisterWrapper(IntPtr cPtr, object wrapper) {
-    Hashtable thingies = (Hashtable)cppToWrappers[cPtr];
+    Hashtable wrappers = (Hashtable)cppToWrappers[cPtr];
     // The first wrapper registered for a pointer creates its set on demand.
-    if (thingies == null) {
-      thingies = new Hashtable();
-      cppToWrappers[cPtr] = thingies;
+    if (wrappers == null) {
+      wrappers = new Hashtable();
+      cppToWrappers[cPtr] = wrappers;
     }
-    thingies[wrapper] = true;
+    wrappers[wrapper] = true;
   }
 
   /// <summary>
@@ -97,15 +97,15 @@ internal partial class MapApiPINVOKE {
   /// or a pointer that has no set, does nothing.
   /// </summary>
   public static void UnregisterWrapper(IntPtr cPtr, object wrapper) {
-    Hashtable thingies = (Hashtable)cppToWrappers[cPtr];
-    if (thingies == null)
+    Hashtable wrappers = (Hashtable)cppToWrappers[cPtr];
+    if (wrappers == null)
       return;
 
-    thingies.Remove(wrapper);
+    wrappers.Remove(wrapper);
     // The pointer's entry is dropped once its set is empty. This keeps the null check in the event
     // handlers as the only test for "no listeners", and stops a later native object that reuses
     // the same address from finding a stale empty set.
-    if (thingies.Count == 0)
+    if (wrappers.Count == 0)
       cppToWrappers.Remove(cPtr);
   }
 
