@@ -409,7 +409,7 @@ namespace ObreRel.Civil3D.Export
 			root.Tag = new ExportNodeParent(Gio.AeccDoc.Name);
 			// State image 0 is the checked icon, and SelectorNodeToSelection treats that index as
 			// selected, so listed objects start out checked.
-			root.StateImageIndex = 0;
+			root.StateImageIndex = (int)ProspectorNodeState.Checked;
 
 			// Add all the elements of the drawing.
 			try
@@ -470,7 +470,7 @@ namespace ObreRel.Civil3D.Export
 			TreeNode root = new TreeNode(Localizer.Get("TreeNodeCorridorsName"), ImageSelectorCorridor, ImageSelectorCorridor);
 
 			root.Tag = new ExportNodeParent(Localizer.Get("TreeNodeCorridorsName"));
-			root.StateImageIndex = 0;
+			root.StateImageIndex = (int)ProspectorNodeState.Checked;
 
 			// Add all the elements of the drawing.
 			try
@@ -513,7 +513,7 @@ namespace ObreRel.Civil3D.Export
 						node.ImageIndex = ImageSelectorCorridorOutOfDate;
 						node.SelectedImageIndex = ImageSelectorCorridorOutOfDate;
 						node.ForeColor = Color.LightGray;
-						node.StateImageIndex = 1;
+						node.StateImageIndex = (int)ProspectorNodeState.UnChecked;
 						node.Tag = null;
 					}
 					else
@@ -522,7 +522,7 @@ namespace ObreRel.Civil3D.Export
 
 						node.ImageIndex = ImageSelectorCorridor;
 						node.SelectedImageIndex = ImageSelectorCorridor;
-						node.StateImageIndex = 0;
+						node.StateImageIndex = (int)ProspectorNodeState.Checked;
 
             objectIds.Add(corridorExport);
 						node.Tag = corridorExport;
@@ -563,7 +563,7 @@ namespace ObreRel.Civil3D.Export
 			TreeNode root = new TreeNode(Localizer.Get("TreeNodePointGroupsName"), ImageSelectorPointGroup, ImageSelectorPointGroup);
 
 			root.Tag = new ExportNodeParent(Localizer.Get("TreeNodePointGroupsName"));
-			root.StateImageIndex = 0;
+			root.StateImageIndex = (int)ProspectorNodeState.Checked;
 
 			// Add all the elements of the drawing.
 			try
@@ -595,7 +595,7 @@ namespace ObreRel.Civil3D.Export
 
 					node.ImageIndex = ImageSelectorPointGroup;
 					node.SelectedImageIndex = ImageSelectorPointGroup;
-					node.StateImageIndex = 0;
+					node.StateImageIndex = (int)ProspectorNodeState.Checked;
 
 					objectIds.Add(pointGroupExport);
 					node.Tag = pointGroupExport;
@@ -634,7 +634,7 @@ namespace ObreRel.Civil3D.Export
 			TreeNode root = new TreeNode(Localizer.Get("TreeNodeSurfacesName"), ImageSelectorSurface, ImageSelectorSurface);
 
 			root.Tag = new ExportNodeParent(Localizer.Get("TreeNodeSurfacesName"));
-			root.StateImageIndex = 0;
+			root.StateImageIndex = (int)ProspectorNodeState.Checked;
 
 			// Add all the elements of the drawing.
 			try
@@ -711,7 +711,7 @@ namespace ObreRel.Civil3D.Export
 
 					node.ImageIndex = ImageSelectorSurface;
 					node.SelectedImageIndex = ImageSelectorSurface;
-					node.StateImageIndex = 0;
+					node.StateImageIndex = (int)ProspectorNodeState.Checked;
 
 					ExportSurface surfaceExport = new ExportSurface(surfaceCom.DisplayName, surfaceCom.Handle, surfaceCom.Description, surfaceCom.Layer, surfaceCom.Material, surfaceType);
 
@@ -750,7 +750,7 @@ namespace ObreRel.Civil3D.Export
 			TreeNode root = new TreeNode(Localizer.Get("TreeNodeSitesName"), ImageSelectorSite, ImageSelectorSite);
 
 			root.Tag = new ExportNodeParent(Localizer.Get("TreeNodeSitesName"));
-			root.StateImageIndex = 0;
+			root.StateImageIndex = (int)ProspectorNodeState.Checked;
 
 			try
 			{
@@ -769,7 +769,7 @@ namespace ObreRel.Civil3D.Export
 
 					node.ImageIndex = ImageSelectorSite;
 					node.SelectedImageIndex = ImageSelectorSite;
-					node.StateImageIndex = 0;
+					node.StateImageIndex = (int)ProspectorNodeState.Checked;
 
 					ExportSite siteExport = new ExportSite(siteCom.DisplayName, siteCom.Handle, siteCom.Description, siteCom.Layer);
 
@@ -816,7 +816,7 @@ namespace ObreRel.Civil3D.Export
 
 			if (exportElement != null && exportElement.ElementType != ExportElementType.NodeParent)
 			{
-				exportElement.IsSelected = node.StateImageIndex == 0;
+				exportElement.IsSelected = node.StateImageIndex == (int)ProspectorNodeState.Checked;
 			}
 
 			// Run through the child nodes.
