@@ -24,8 +24,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXML12 {
 				System.Text.StringBuilder text = new System.Text.StringBuilder();
 			    foreach(double point in points)
 			    {
-			       double num = (double) point;
-			       text.Append(num.ToString(System.Globalization.CultureInfo.InvariantCulture));
+			       text.Append(point.ToString(System.Globalization.CultureInfo.InvariantCulture));
 			       text.Append(' ');
 			    }
 			    return new string[] { text.ToString()};
