@@ -37,7 +37,7 @@ namespace ObreRel.Civil3D.Export
                 bw.Write(stationOffsetElevation[i]);
 
             // now write out the variable length list of feature codes
-            bw.Write((int)roadwayCodes.Count);
+            bw.Write(roadwayCodes.Count);
             for (int i = 0; i < roadwayCodes.Count; i++)
                 ExportElement.WriteBinString(bw, roadwayCodes[i]);
         }
