@@ -315,16 +315,16 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.Utils
     /// <summary>Copies the values of one survey object (or file object) onto another.</summary>
     public interface IObjectUpdater
     {
-        void UpdateFromTo(object a, object b);
+        void UpdateFromTo(object source, object target);
     }
 
     /// <summary>Wraps survey objects for import/export (the extension assembly's generator).</summary>
     public interface IImportExportObjectCreator
     {
         SurveyIoObject GenerateIoObject(object obj);
-        SurveyIoObject GenerateIoObject(object a, bool b);
-        SurveyIoObject GenerateIoObject(object a, ICoordUnitsConverter b, bool c);
-        SurveyIoObject GenerateIoObject(object a, ICoordUnitsConverter b);
+        SurveyIoObject GenerateIoObject(object obj, bool readOnly);
+        SurveyIoObject GenerateIoObject(object obj, ICoordUnitsConverter converter, bool readOnly);
+        SurveyIoObject GenerateIoObject(object obj, ICoordUnitsConverter converter);
     }
 
     /// <summary>The extension assembly's factory, found by this interface's name.</summary>
