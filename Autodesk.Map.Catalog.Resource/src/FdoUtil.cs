@@ -1,5 +1,5 @@
 // Autodesk.Map.Catalog.Resource: the map add-on's catalog resource core (a data store's structure read through its FDO
-// connection), written from its callers in 060.
+// connection), for its callers in 060.
 using System;
 using System.Collections.Generic;
 using Autodesk.Map.Metadata;

@@ -1,5 +1,5 @@
 // Autodesk.Map.Catalog.Resource: the map add-on's catalog resource core (the resources a catalog storage holds, their
-// addresses and kinds), written from its callers in 058-060 with the members they use.
+// addresses and kinds), with the members its callers in 058-060 use.
 using System;
 using System.Collections.Generic;
 using Autodesk.Map.Metadata.Common;

@@ -1,6 +1,6 @@
 // Autodesk.Map.Catalog.Resource: the map add-on's catalog resource core (the storages that hold resources, their events,
 // the kinds of storage the catalog knows and the folders it keeps connected, the metadata a storage keeps for its
-// resources), written from their callers in 058 and 059.
+// resources), for their callers in 058 and 059.
 using System;
 using System.Collections.Generic;
 using System.IO;

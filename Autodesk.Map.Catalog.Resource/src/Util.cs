@@ -1,4 +1,4 @@
-// Autodesk.Map.Catalog.Resource: the map add-on's catalog resource core (what a file is), written from its callers in 058-060.
+// Autodesk.Map.Catalog.Resource: the map add-on's catalog resource core (what a file is), for its callers in 058-060.
 using System;
 using System.IO;
 

@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (commands of a window: each runs from the
-// tool strip buttons and menu items bound to it, which follow its Enabled and Checked state), written from their
+// tool strip buttons and menu items bound to it, which follow its Enabled and Checked state), for their
 // callers in 058.
 using System;
 using System.Collections;

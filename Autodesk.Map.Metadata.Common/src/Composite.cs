@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (a tree of composite items, the catalog's
-// shared constants and paths), written from their callers in 058-060.
+// shared constants and paths), for their callers in 058-060.
 using System;
 using System.Collections.ObjectModel;
 using System.IO;

@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (a node's tool buttons, the tab strip, the
-// popup window), written from their callers in 058-063 and 123.
+// popup window), for their callers in 058-063 and 123.
 using System;
 using System.Collections.ObjectModel;
 using System.Drawing;

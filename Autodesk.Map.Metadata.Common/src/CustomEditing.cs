@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (the grid's custom editing controls: a value
-// shown as text and kept as an XML element, edited in a dialog that a button of the cell opens), written from their
+// shown as text and kept as an XML element, edited in a dialog that a button of the cell opens), for their
 // callers in 062, 063 and 123.
 using System;
 using System.Collections.Generic;

@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (the property grid's date and number
-// editing controls, and the text and choice editors whose value a standard builds), written from their callers in 063 and 123.
+// editing controls, and the text and choice editors whose value a standard builds), for their callers in 063 and 123.
 using System;
 using System.Globalization;
 using System.Windows.Forms;

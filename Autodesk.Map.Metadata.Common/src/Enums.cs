@@ -1,4 +1,4 @@
-// Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (its enumerations), written from its callers in 058-063 and 123.
+// Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (its enumerations), for its callers in 058-063 and 123.
 namespace Autodesk.Map.Metadata.Common.UI
 {
     /// <summary>

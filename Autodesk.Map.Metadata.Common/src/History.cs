@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (the values a complex cell's list offers again,
-// kept per element name for the session), written from its callers in 063 and 123.
+// kept per element name for the session), for its callers in 063 and 123.
 using System.Collections.Generic;
 
 namespace Autodesk.Map.Metadata.Common.UI

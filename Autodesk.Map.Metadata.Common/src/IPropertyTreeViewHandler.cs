@@ -1,4 +1,4 @@
-// Autodesk.Map.Metadata.Common: the map add-on's shared metadata library, written from its callers in 058-063 and 123.
+// Autodesk.Map.Metadata.Common: the map add-on's shared metadata library, for its callers in 058-063 and 123.
 using System;
 using System.Windows.Forms;
 

@@ -1,6 +1,6 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (record navigators over a list shown in a
 // small popup, the expandable page container, the list popup of complex values),
-// written from their callers in 063 and 123.
+// for their callers in 063 and 123.
 using System;
 using System.Collections;
 using System.Drawing;

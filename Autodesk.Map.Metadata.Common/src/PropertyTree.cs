@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (the property tree: a grid whose rows are the
-// expanded nodes of a tree, name and value columns), written from its callers in 058-063 and 123.
+// expanded nodes of a tree, name and value columns), for its callers in 058-063 and 123.
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;

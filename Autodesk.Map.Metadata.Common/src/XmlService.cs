@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (XML of a metadata standard over its schema),
-// written from its callers in 058-063 and 123.
+// for its callers in 058-063 and 123.
 using System;
 using System.Collections.Generic;
 using System.Text;
