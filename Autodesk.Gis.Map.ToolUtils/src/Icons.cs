@@ -1,5 +1,5 @@
 // The map add-on's product icons, shown by its Windows Forms and WPF windows. The icon itself is a
-// blank placeholder (Map.ico): no image came with the first commit.
+// blank placeholder (Map.ico).
 using System.IO;
 using System.Windows.Media;
 using System.Windows.Media.Imaging;
