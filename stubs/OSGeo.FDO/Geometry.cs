@@ -369,8 +369,7 @@ namespace OSGeo.FDO.Geometry
         internal static IGeometry Parse(string text)
         {
             int pos = 0;
-            var g = ParseTagged(text, ref pos);
-            return g;
+            return ParseTagged(text, ref pos);
         }
 
         static string Word(string s, ref int pos)

@@ -50,8 +50,8 @@ namespace Report.Org.Mentalis.Files
 		public string ReadString(string section, string key, string defVal)
 		{
 			List<string> lines = Lines();
-			int header, line, end;
-			Find(lines, section, key, out header, out line, out end);
+			int line;
+			Find(lines, section, key, out _, out line, out _);
 			return line < 0 ? defVal : lines[line].Substring(lines[line].IndexOf('=') + 1).Trim();
 		}
 

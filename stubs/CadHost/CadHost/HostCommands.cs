@@ -142,7 +142,7 @@ namespace CadHost
                     return Selection.Current.Count > 0 ? Selection.Current[0] : null;
                 string text = editor.GetString(p.Name + ": ").StringResult ?? "";
                 if (p.ParameterType == typeof(bool))
-                    return (object)bool.Parse(text);
+                    return bool.Parse(text);
                 if (p.ParameterType == typeof(string[]))
                     return text.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
                 return text;

@@ -74,8 +74,7 @@ namespace CivilHost
             foreach (double s in new[] { (-qb - Math.Sqrt(discriminant)) / (2 * qa), (-qb + Math.Sqrt(discriminant)) / (2 * qa) }.Distinct())
             {
                 Point2d p = a.Start + s * d;
-                double offset;
-                if (Within(s, aBefore, aAfter, tolerance) && !double.IsNaN(b.Project(p, out offset)))
+                if (Within(s, aBefore, aAfter, tolerance) && !double.IsNaN(b.Project(p, out _)))
                     yield return p;
             }
         }
