@@ -37,7 +37,7 @@ namespace Autodesk.Map.Metadata.Common.UI
     {
         public double MinValue { get; set; } = double.MinValue;
         public double MaxValue { get; set; } = double.MaxValue;
-        public int Precision { get; set; } = 6;
+        public int Precision { get; set; } = CommonUtility.PRECISION;
 
         protected override void OnValidating(System.ComponentModel.CancelEventArgs e)
         {
