@@ -60,7 +60,7 @@ namespace OSGeo.MapGuide
             if (geometry is IMultiPoint)
                 return Enumerable.Range(0, ((IMultiPoint)geometry).Count).Select(i => ((IMultiPoint)geometry).GetItem(i).Position);
             if (geometry is IMultiLineString)
-                return Enumerable.Range(0, ((IMultiLineString)geometry).Count).SelectMany(i => (IEnumerable<IDirectPosition>)((IMultiLineString)geometry).GetItem(i).Positions);
+                return Enumerable.Range(0, ((IMultiLineString)geometry).Count).SelectMany(i => ((IMultiLineString)geometry).GetItem(i).Positions);
             if (geometry is IMultiPolygon)
                 return Enumerable.Range(0, ((IMultiPolygon)geometry).Count).SelectMany(i => Positions(((IMultiPolygon)geometry).GetItem(i)));
             return new IDirectPosition[0];
