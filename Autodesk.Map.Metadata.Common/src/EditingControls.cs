@@ -1,5 +1,5 @@
 // Autodesk.Map.Metadata.Common: the map add-on's shared metadata library (the property grid's date and number
-// editing controls, and the text and choice editors whose value a standard builds), written from their callers in 063 and 123.
+// editing controls, and the text and choice editors whose value a standard builds), for their callers in 063 and 123.
 using System;
 using System.Globalization;
 using System.Windows.Forms;
@@ -37,7 +37,7 @@ namespace Autodesk.Map.Metadata.Common.UI
     {
         public double MinValue { get; set; } = double.MinValue;
         public double MaxValue { get; set; } = double.MaxValue;
-        public int Precision { get; set; } = 6;
+        public int Precision { get; set; } = CommonUtility.PRECISION;
 
         protected override void OnValidating(System.ComponentModel.CancelEventArgs e)
         {
