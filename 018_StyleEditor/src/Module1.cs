@@ -7,19 +7,19 @@ using System;
 internal partial class Module1
 {
     [FixedAddressValueType]
-    internal static b.Progress.State ProgressStateA;
+    internal static CrtImplementationDetails.Progress.State ProgressStateA;
     [FixedAddressValueType]
     internal static bool ProgressFlag;
     [FixedAddressValueType]
-    internal static b.Progress.State ProgressStateC;
+    internal static CrtImplementationDetails.Progress.State ProgressStateC;
     [FixedAddressValueType]
-    internal static b.Progress.State ProgressStateB;
+    internal static CrtImplementationDetails.Progress.State ProgressStateB;
     [FixedAddressValueType]
     internal static int ExitCallbackGuard;
     [FixedAddressValueType]
     internal static int ExitCallbackCount;
     [FixedAddressValueType]
-    internal static b.Progress.State ProgressStateD;
+    internal static CrtImplementationDetails.Progress.State ProgressStateD;
     [FixedAddressValueType]
     internal static ulong __exit_list_size_app_domain;
     [FixedAddressValueType]
@@ -1815,27 +1815,27 @@ internal partial class Module1
     }
     internal static void ResetProgressStateA()
     {
-        ProgressStateA = b.Progress.State.NotBegun;
+        ProgressStateA = CrtImplementationDetails.Progress.State.NotBegun;
     }
     internal static void ResetProgressStateB()
     {
-        ProgressStateB = b.Progress.State.NotBegun;
+        ProgressStateB = CrtImplementationDetails.Progress.State.NotBegun;
     }
     internal static void ResetProgressStateD()
     {
-        ProgressStateD = b.Progress.State.NotBegun;
+        ProgressStateD = CrtImplementationDetails.Progress.State.NotBegun;
     }
     internal static void ResetProgressStateC()
     {
-        ProgressStateC = b.Progress.State.NotBegun;
+        ProgressStateC = CrtImplementationDetails.Progress.State.NotBegun;
     }
-    internal static unsafe void InitializeDefaultAppDomain(b.LanguageSupport* h)
+    internal static unsafe void InitializeDefaultAppDomain(CrtImplementationDetails.LanguageSupport* h)
     {
         SetHandleMessage(((bdz*)(h)), "The C++ module failed to load while attempting to initialize the default appdomain.\n");
         dvb();
     }
     [System.Diagnostics.DebuggerStepThrough]
-    internal static unsafe void RegisterUnloadEvents(b.LanguageSupport* h)
+    internal static unsafe void RegisterUnloadEvents(CrtImplementationDetails.LanguageSupport* h)
     {
         SetHandleMessage(((bdz*)(h)), "The C++ module failed to load during registration for the unload events.\n");
         RegisterModuleUninitializer(new System.EventHandler(OnDomainUnload));
@@ -1882,7 +1882,7 @@ internal partial class Module1
     }
     [System.Diagnostics.DebuggerStepThrough]
     [ReliabilityContract(Consistency.WillNotCorruptState, Cer.Success)]
-    internal static unsafe void OnModuleLoadFailure(b.LanguageSupport* h, System.Exception innerException)
+    internal static unsafe void OnModuleLoadFailure(CrtImplementationDetails.LanguageSupport* h, System.Exception innerException)
     {
         try
         {
@@ -1905,7 +1905,7 @@ internal partial class Module1
 
     [System.Diagnostics.DebuggerStepThrough]
     [ReliabilityContract(Consistency.WillNotCorruptState, Cer.Success)]
-    internal static unsafe void InitializeManagedModule(b.LanguageSupport* h)
+    internal static unsafe void InitializeManagedModule(CrtImplementationDetails.LanguageSupport* h)
     {
         bool cleanupWasRegistered = false;
         System.Runtime.CompilerServices.RuntimeHelpers.PrepareConstrainedRegions();
@@ -1950,12 +1950,12 @@ internal partial class Module1
         }
     }
 
-    internal static unsafe b.LanguageSupport* CreateManagedHandle(b.LanguageSupport* h)
+    internal static unsafe CrtImplementationDetails.LanguageSupport* CreateManagedHandle(CrtImplementationDetails.LanguageSupport* h)
     {
         AllocManagedHandle(((bdz*)(h)));
         return h;
     }
-    internal static unsafe void FreeManagedHandle(b.LanguageSupport* h)
+    internal static unsafe void FreeManagedHandle(CrtImplementationDetails.LanguageSupport* h)
     {
         FreeHandleTarget(((bdz*)(h)));
     }
@@ -2211,7 +2211,7 @@ internal partial class Module1
     [System.Diagnostics.DebuggerStepThrough]
     internal static System.ModuleHandle GetThisModuleHandle()
     {
-        return typeof(b.ThisModule).Module.ModuleHandle;
+        return typeof(CrtImplementationDetails.ThisModule).Module.ModuleHandle;
     }
     /// <summary>
     /// The function-pointer argument actually carries a metadata token. It is resolved against this

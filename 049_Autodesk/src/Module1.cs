@@ -13,16 +13,16 @@ internal unsafe partial class Module1
     /// domain, so native code can hold a pointer to it across garbage collections.
     /// </summary>
     [FixedAddressValueType]
-    internal static b.Progress.State CurrentProgress;
+    internal static CrtImplementationDetails.Progress.State CurrentProgress;
 
     [FixedAddressValueType]
     internal static bool IsInitialized;
 
     [FixedAddressValueType]
-    internal static b.Progress.State ShutdownProgress;
+    internal static CrtImplementationDetails.Progress.State ShutdownProgress;
 
     [FixedAddressValueType]
-    internal static b.Progress.State LoadProgress;
+    internal static CrtImplementationDetails.Progress.State LoadProgress;
 
     [FixedAddressValueType]
     internal static int ExitCallbackEntered;
@@ -31,7 +31,7 @@ internal unsafe partial class Module1
     internal static int ExitRegistered;
 
     [FixedAddressValueType]
-    internal static b.Progress.State ExecuteProgress;
+    internal static CrtImplementationDetails.Progress.State ExecuteProgress;
 
     /// <summary>
     /// This is a count of slots, not bytes. The domain init code sets it to 32, which matches a
@@ -1094,7 +1094,7 @@ internal unsafe partial class Module1
     [DebuggerStepThrough]
     internal static System.ModuleHandle GetThisModuleHandle()
     {
-        System.Type type = typeof(b.ThisModule);
+        System.Type type = typeof(CrtImplementationDetails.ThisModule);
         return type.Module.ModuleHandle;
     }
 
@@ -1108,7 +1108,7 @@ internal unsafe partial class Module1
         System.IntPtr functionPointer;
         System.RuntimeMethodHandle handle;
         System.ModuleHandle moduleHandle = GetThisModuleHandle();
-        // The token must belong to the module of b.ThisModule. Otherwise ResolveMethodHandle
+        // The token must belong to the module of CrtImplementationDetails.ThisModule. Otherwise ResolveMethodHandle
         // throws.
         handle = moduleHandle.ResolveMethodHandle((int)(nint)methodToken);
         functionPointer = handle.GetFunctionPointer();
@@ -1287,32 +1287,32 @@ internal unsafe partial class Module1
 
     internal static void ResetCurrentProgress()
     {
-        CurrentProgress = (b.Progress.State)0;
+        CurrentProgress = (CrtImplementationDetails.Progress.State)0;
     }
 
     internal static void ResetLoadProgress()
     {
-        LoadProgress = (b.Progress.State)0;
+        LoadProgress = (CrtImplementationDetails.Progress.State)0;
     }
 
     internal static void ResetExecuteProgress()
     {
-        ExecuteProgress = (b.Progress.State)0;
+        ExecuteProgress = (CrtImplementationDetails.Progress.State)0;
     }
 
     internal static void ResetShutdownProgress()
     {
-        ShutdownProgress = (b.Progress.State)0;
+        ShutdownProgress = (CrtImplementationDetails.Progress.State)0;
     }
 
-    internal static unsafe void ReportAppDomainInitFailure(b.LanguageSupport* c)
+    internal static unsafe void ReportAppDomainInitFailure(CrtImplementationDetails.LanguageSupport* c)
     {
         SetGcHandleTarget((LongValue*)c, "The C++ module failed to load while attempting to initialize the default appdomain.\n");
         aqk();
     }
 
     [DebuggerStepThrough]
-    internal static unsafe void RegisterUnloadEvents(b.LanguageSupport* c)
+    internal static unsafe void RegisterUnloadEvents(CrtImplementationDetails.LanguageSupport* c)
     {
         SetGcHandleTarget((LongValue*)c, "The C++ module failed to load during registration for the unload events.\n");
         EventHandler handler = new EventHandler(OnAppDomainUnload);
@@ -1367,7 +1367,7 @@ internal unsafe partial class Module1
     /// exceptions are reported together, so the original cause is kept.
     /// </summary>
     [ReliabilityContract(Consistency.WillNotCorruptState, Cer.Success), DebuggerStepThrough]
-    internal static unsafe void ReleaseLoadLockOnFailure(b.LanguageSupport* c, Exception innerException)
+    internal static unsafe void ReleaseLoadLockOnFailure(CrtImplementationDetails.LanguageSupport* c, Exception innerException)
     {
         try
         {
@@ -1385,7 +1385,7 @@ internal unsafe partial class Module1
     }
 
     [ReliabilityContract(Consistency.WillNotCorruptState, Cer.Success), DebuggerStepThrough]
-    internal static unsafe void InitializeNativeModule(b.LanguageSupport* c)
+    internal static unsafe void InitializeNativeModule(CrtImplementationDetails.LanguageSupport* c)
     {
         bool countRaised = false;
         System.Runtime.CompilerServices.RuntimeHelpers.PrepareConstrainedRegions();
@@ -1418,13 +1418,13 @@ internal unsafe partial class Module1
         }
     }
 
-    internal static unsafe b.LanguageSupport* CreateGcHandleHolder(b.LanguageSupport* c)
+    internal static unsafe CrtImplementationDetails.LanguageSupport* CreateGcHandleHolder(CrtImplementationDetails.LanguageSupport* c)
     {
         AllocGcHandle((LongValue*)c);
         return c;
     }
 
-    internal static unsafe void FreeGcHandleHolder(b.LanguageSupport* c)
+    internal static unsafe void FreeGcHandleHolder(CrtImplementationDetails.LanguageSupport* c)
     {
         FreeGcHandle((LongValue*)c);
     }

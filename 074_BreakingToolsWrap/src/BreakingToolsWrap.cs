@@ -315,7 +315,7 @@ namespace std
 	}
 }
 
-namespace b
+namespace CrtImplementationDetails
 {
 	[MiscellaneousBits(64)]
 	[DebugInfoInPDB]

@@ -2,7 +2,7 @@ using Microsoft.VisualC;
 using System.Runtime.InteropServices;
 using System.Runtime.CompilerServices;
 
-namespace b
+namespace CrtImplementationDetails
 {
 	/// <summary>
 	/// Size pins the footprint at 24 bytes to match the native layout.
