@@ -386,11 +386,11 @@ Partial Friend Class PXYImportForm_FeatureLines
     ''' argument because it is ByRef. For example, " 1234.56 " becomes "1234,56". The asterisk only
     ''' holds the dot's place during the trim.
     ''' </summary>
-    Private Function DeleteStartAndEndSpaces(ByRef str_Renamed As String) As String
-        str_Renamed = Replace(str_Renamed, ".", "*")
-        str_Renamed = Trim(str_Renamed)
-        str_Renamed = Replace(str_Renamed, "*", ",")
-        DeleteStartAndEndSpaces = str_Renamed
+    Private Function DeleteStartAndEndSpaces(ByRef text As String) As String
+        text = Replace(text, ".", "*")
+        text = Trim(text)
+        text = Replace(text, "*", ",")
+        DeleteStartAndEndSpaces = text
     End Function
 
     ''' <summary>
