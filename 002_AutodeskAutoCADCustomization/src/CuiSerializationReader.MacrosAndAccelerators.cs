@@ -42,7 +42,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id5_MenuGroup))))) {
+                        && (!((object)xsiType.Name == (object)(id5_MenuGroup))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -116,7 +116,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id40_MacroGroup))))) {
+                        && (!((object)xsiType.Name == (object)(id40_MacroGroup))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -184,7 +184,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id39_MenuMacro))))) {
+                        && (!((object)xsiType.Name == (object)(id39_MenuMacro))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -263,7 +263,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id38_Macro))))) {
+                        && (!((object)xsiType.Name == (object)(id38_Macro))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -376,7 +376,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id61_Image))))) {
+                        && (!((object)xsiType.Name == (object)(id61_Image))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -422,7 +422,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id_ToolTip))))) {
+                        && (!((object)xsiType.Name == (object)(id_ToolTip))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -500,7 +500,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id_TTExtendedContent))))) {
+                        && (!((object)xsiType.Name == (object)(id_TTExtendedContent))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -589,7 +589,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id37_MenuRoot))))) {
+                        && (!((object)xsiType.Name == (object)(id37_MenuRoot))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -754,7 +754,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id36_AcceleratorRoot))))) {
+                        && (!((object)xsiType.Name == (object)(id36_AcceleratorRoot))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -802,7 +802,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id35_MenuAccelerator))))) {
+                        && (!((object)xsiType.Name == (object)(id35_MenuAccelerator))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -867,7 +867,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id34_Accelerator))))) {
+                        && (!((object)xsiType.Name == (object)(id34_Accelerator))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }
@@ -927,7 +927,7 @@ namespace Autodesk.AutoCAD.Customization {
         if (checkType) {
             xsiType = GetXsiType();
             if (((xsiType != null) 
-                        && (!((object)((object)(xsiType.Name)) == (object)(id60_AccelKeyCombo))))) {
+                        && (!((object)xsiType.Name == (object)(id60_AccelKeyCombo))))) {
                 throw CreateUnknownTypeException(xsiType);
             }
         }

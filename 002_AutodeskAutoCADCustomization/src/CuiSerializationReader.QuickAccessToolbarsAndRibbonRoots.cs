@@ -15,7 +15,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType != null) 
-                            && ((object)((object)(xsiType.Name)) != (object)(id_QuickAccessToolbar)))) {
+                            && ((object)xsiType.Name != (object)(id_QuickAccessToolbar)))) {
                     throw CreateUnknownTypeException(xsiType);
                 }
             }
@@ -28,7 +28,7 @@ namespace Autodesk.AutoCAD.Customization {
                 // carrying another namespace falls through to UnknownNode. The paramsRead flags
                 // keep the first occurrence of each attribute; a repeated one is reported as
                 // unknown rather than overwriting the value.
-                if (!paramsRead[0] && ((object)((object)(Reader.LocalName)) == (object)(id71_UID)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                if (!paramsRead[0] && ((object)Reader.LocalName == (object)(id71_UID)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     qatToolbar.ElementID = Reader.Value;
                     paramsRead[0] = true;
                 }
@@ -52,31 +52,31 @@ namespace Autodesk.AutoCAD.Customization {
             // that, this loop would never reach the EndElement.
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType == System.Xml.XmlNodeType.Element)) {
-                    if (!paramsRead[1] && ((object)((object)(Reader.LocalName)) == (object)(id3_ModifiedRev))) {
+                    if (!paramsRead[1] && ((object)Reader.LocalName == (object)(id3_ModifiedRev))) {
                         qatToolbar.SerializedRevision = Read3_Revision(false, true);
                         paramsRead[1] = true;
                     }
-                    else if (((object)((object)(Reader.LocalName)) == (object)(id123_Alias))) {
+                    else if (((object)Reader.LocalName == (object)(id123_Alias))) {
                         // Aliases are not flagged in paramsRead because a toolbar may carry any
                         // number of them; each Alias element adds one entry in document order.
                         qatToolbar.Aliases.Add(Reader.ReadElementString());
                     }
-                    else if (!paramsRead[2] && ((object)((object)(Reader.LocalName)) == (object)(id75_Name))) {
+                    else if (!paramsRead[2] && ((object)Reader.LocalName == (object)(id75_Name))) {
                         qatToolbar.SerializedName = Read11_XlateString(false, true);
                         paramsRead[2] = true;
                     }
-                    else if (!paramsRead[3] && ((object)((object)(Reader.LocalName)) == (object)(id80_Description))) {
+                    else if (!paramsRead[3] && ((object)Reader.LocalName == (object)(id80_Description))) {
                         qatToolbar.SerializedDescription = Read11_XlateString(false, true);
                         paramsRead[3] = true;
                     }
-                    else if (((object)((object)(Reader.LocalName)) == (object)(id_QuickAccessToolbarStandardItem)) 
-                                || ((object)((object)(Reader.LocalName)) == (object)(id_RibbonToggleButton)) 
-                                || ((object)((object)(Reader.LocalName)) == (object)(id_RibbonCommandButton)) 
-                                || ((object)((object)(Reader.LocalName)) == (object)(id_RibbonButton)) 
-                                || ((object)((object)(Reader.LocalName)) == (object)(id_RibbonSplitButton)) 
-                                || ((object)((object)(Reader.LocalName)) == (object)(id_RibbonSeparator)) 
-                                || ((object)((object)(Reader.LocalName)) == (object)(id_RibbonControl)) 
-                                || ((object)((object)(Reader.LocalName)) == (object)(id_RibbonDataBoundDropDown))) {
+                    else if (((object)Reader.LocalName == (object)(id_QuickAccessToolbarStandardItem)) 
+                                || ((object)Reader.LocalName == (object)(id_RibbonToggleButton)) 
+                                || ((object)Reader.LocalName == (object)(id_RibbonCommandButton)) 
+                                || ((object)Reader.LocalName == (object)(id_RibbonButton)) 
+                                || ((object)Reader.LocalName == (object)(id_RibbonSplitButton)) 
+                                || ((object)Reader.LocalName == (object)(id_RibbonSeparator)) 
+                                || ((object)Reader.LocalName == (object)(id_RibbonControl)) 
+                                || ((object)Reader.LocalName == (object)(id_RibbonDataBoundDropDown))) {
 
                         // Skip advances past the current element, but the read below still runs on
                         // whatever node follows; this relies on RibbonItems never being null for a
@@ -111,7 +111,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType != null) 
-                            && ((object)((object)(xsiType.Name)) != (object)(id_QuickAccessToolbarRoot)))) {
+                            && ((object)xsiType.Name != (object)(id_QuickAccessToolbarRoot)))) {
                     throw CreateUnknownTypeException(xsiType);
                 }
             }
@@ -126,7 +126,7 @@ namespace Autodesk.AutoCAD.Customization {
             Reader.MoveToContent();
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType == System.Xml.XmlNodeType.Element)) {
-                    if (((object)((object)(Reader.LocalName)) == (object)(id_QuickAccessToolbar))) {
+                    if (((object)Reader.LocalName == (object)(id_QuickAccessToolbar))) {
                         QuickAccessToolbar qatToolbar = Read_QATToolbar(false, true, menuGroup);
                         if (qatToolbar.IsCompatible)
                             menuGroup.QuickAccessToolbars.Add(qatToolbar);
@@ -152,17 +152,17 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType != null) 
-                            && ((object)((object)(xsiType.Name)) != (object)(id_QuickAccessToolbarItems)))) {
+                            && ((object)xsiType.Name != (object)(id_QuickAccessToolbarItems)))) {
                     throw CreateUnknownTypeException(xsiType);
                 }
             }
             Boolean[] paramsRead = new Boolean[2];
             while (Reader.MoveToNextAttribute()) {
-                if (!paramsRead[0] && ((object)((object)(Reader.LocalName)) == (object)(id_ToolbarId))) {
+                if (!paramsRead[0] && ((object)Reader.LocalName == (object)(id_ToolbarId))) {
                     data.Id = Reader.Value;
                     paramsRead[0] = true;
                 }
-                else if (!paramsRead[1] && ((object)((object)(Reader.LocalName)) == (object)(id89_Orientation))) {
+                else if (!paramsRead[1] && ((object)Reader.LocalName == (object)(id89_Orientation))) {
                     data.Orientation = Read_QuickAccessToolbarOrientation(Reader.Value);
                     paramsRead[1] = true;
                 }
@@ -200,7 +200,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType != null) 
-                            && ((object)((object)(xsiType.Name)) != (object)(id_WSQuickAccessToolbarRoot)))) {
+                            && ((object)xsiType.Name != (object)(id_WSQuickAccessToolbarRoot)))) {
                     throw CreateUnknownTypeException(xsiType);
                 }
             }
@@ -215,7 +215,7 @@ namespace Autodesk.AutoCAD.Customization {
             Reader.MoveToContent();
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType == System.Xml.XmlNodeType.Element)) {
-                    if (((object)((object)(Reader.LocalName)) == (object)(id_WSQuickAccessToolbarReference))) {
+                    if (((object)Reader.LocalName == (object)(id_WSQuickAccessToolbarReference))) {
                         WorkspaceQuickAccessToolbar wsQATToolbar = Read_WSQuickAccessToolbarReference(false, true);
                         if(wsQATToolbar.IsCompatible)
                         ws.WorkspaceQuickAccessToolbar = wsQATToolbar;
@@ -252,26 +252,26 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType != null) 
-                            && ((object)((object)(xsiType.Name)) != (object)(id_WSQuickAccessToolbarReference)))) {
+                            && ((object)xsiType.Name != (object)(id_WSQuickAccessToolbarReference)))) {
                     throw CreateUnknownTypeException(xsiType);
                 }
             }
             Autodesk.AutoCAD.Customization.WorkspaceQuickAccessToolbar wsQATReference = new Autodesk.AutoCAD.Customization.WorkspaceQuickAccessToolbar();
             Boolean[] paramsRead = new Boolean[5];
             while (Reader.MoveToNextAttribute()) {
-                if (!paramsRead[0] && ((object)((object)(Reader.LocalName)) == (object)(id5_MenuGroup))) {
+                if (!paramsRead[0] && ((object)Reader.LocalName == (object)(id5_MenuGroup))) {
                     wsQATReference.MenuGroup = Reader.Value;
                     paramsRead[0] = true;
                 }
-                else if (!paramsRead[1] && ((object)((object)(Reader.LocalName)) == (object)(id_ToolbarId))) {
+                else if (!paramsRead[1] && ((object)Reader.LocalName == (object)(id_ToolbarId))) {
                     wsQATReference.ToolbarId = Reader.Value;
                     paramsRead[1] = true;
                 }
-                else if (!paramsRead[2] && ((object)((object)(Reader.LocalName)) == (object)(id89_Orientation))) {
+                else if (!paramsRead[2] && ((object)Reader.LocalName == (object)(id89_Orientation))) {
                     wsQATReference.Orientation = Read_QuickAccessToolbarOrientation(Reader.Value);
                     paramsRead[2] = true;
                 }
-                else if (!paramsRead[3] && ((object)((object)(Reader.LocalName)) == (object)(id71_UID))) {
+                else if (!paramsRead[3] && ((object)Reader.LocalName == (object)(id71_UID))) {
                     wsQATReference.ElementID = Reader.Value;
                     paramsRead[3] = true;
                 }
@@ -288,7 +288,7 @@ namespace Autodesk.AutoCAD.Customization {
             Reader.MoveToContent();
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType == System.Xml.XmlNodeType.Element)) {
-                    if (!paramsRead[4] && ((object)((object)(Reader.LocalName)) == (object)(id3_ModifiedRev))) {
+                    if (!paramsRead[4] && ((object)Reader.LocalName == (object)(id3_ModifiedRev))) {
                         wsQATReference.SerializedRevision = Read3_Revision(false, true);
                         paramsRead[4] = true;
                     }
@@ -333,7 +333,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType == null) 
-                            || ((object)((object)(xsiType.Name)) == (object)(id_WSRibbonRoot)))) {
+                            || ((object)xsiType.Name == (object)(id_WSRibbonRoot)))) {
                     NullStatement();
                 }
                 else {
@@ -343,24 +343,24 @@ namespace Autodesk.AutoCAD.Customization {
             Boolean[] paramsRead = new Boolean[8];
             // Slot 0 is for Revision, and slots 6 and 7 are never used.
             while (Reader.MoveToNextAttribute()) {
-                if (!paramsRead[2] && ((object)((object)(Reader.LocalName)) == (object)(id_AutoHideMode)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                if (!paramsRead[2] && ((object)Reader.LocalName == (object)(id_AutoHideMode)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     o.AutoHideMode = Read_RibbonAutoHideMode(Reader.Value);
                     paramsRead[2] = true;
                 }
-                else if (!paramsRead[3] && ((object)((object)(Reader.LocalName)) == (object)(id_LockMode)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[3] && ((object)Reader.LocalName == (object)(id_LockMode)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     // Enum.Parse is case-sensitive here and throws ArgumentException on an unknown
                     // or empty value, unlike the tolerant switch-based readers; comma-separated
                     // flag names are accepted.
                     o.LockMode = ((RibbonLockModes)(Enum.Parse(typeof(RibbonLockModes), Reader.Value)));
                     paramsRead[3] = true;
                 }
-                else if (!paramsRead[4] && ((object)((object)(Reader.LocalName)) == (object)(id_ShowPanelTitleInHorizontalOrientation)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[4] && ((object)Reader.LocalName == (object)(id_ShowPanelTitleInHorizontalOrientation)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     // Lowercasing first lets "True" and "TRUE" parse, since XmlConvert.ToBoolean
                     // accepts only "true", "false", "1" and "0" with surrounding whitespace.
                     o.ShowPanelTitleInHorizontalOrientation = System.Xml.XmlConvert.ToBoolean(Reader.Value.ToLower());
                     paramsRead[4] = true;
                 }
-                else if (!paramsRead[5] && ((object)((object)(Reader.LocalName)) == (object)(id_ShowPanelTitleInVerticalOrientation)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[5] && ((object)Reader.LocalName == (object)(id_ShowPanelTitleInVerticalOrientation)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     o.ShowPanelTitleInVerticalOrientation = System.Xml.XmlConvert.ToBoolean(Reader.Value.ToLower());
                     paramsRead[5] = true;
                 }
@@ -381,7 +381,7 @@ namespace Autodesk.AutoCAD.Customization {
                     // Revision element, so it goes to SerializedRevision; newer files use Revision
                     // for the compatibility revision and carry the modification revision in a
                     // separate ModifiedRev element.
-                    if (!paramsRead[0] && ((object)((object)(Reader.LocalName)) == (object)(id3_Revision))) {
+                    if (!paramsRead[0] && ((object)Reader.LocalName == (object)(id3_Revision))) {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
                             o.SerializedRevision = Read3_Revision(false, true);
@@ -393,12 +393,12 @@ namespace Autodesk.AutoCAD.Customization {
                             paramsRead[0] = true;
                         }
                     }
-                    else if (((object)((object)(Reader.LocalName)) == (object)(id_WSRibbonTabSourceReference))) {
+                    else if (((object)Reader.LocalName == (object)(id_WSRibbonTabSourceReference))) {
                         WSRibbonTabSourceReference item = Read_WSRibbonTabSourceReference(false, true);
                         if (item.IsCompatible) 
                             o.WorkspaceTabs.Add(item);
                     }
-                    else if (!paramsRead[1] && ((object)((object)(Reader.LocalName)) == (object)(id3_ModifiedRev))) {
+                    else if (!paramsRead[1] && ((object)Reader.LocalName == (object)(id3_ModifiedRev))) {
                         o.SerializedRevision = Read3_Revision(false, true);
                     }
                     else {
@@ -422,7 +422,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType == null) 
-                            || ((object)((object)(xsiType.Name)) == (object)(id_WSRibbonTabSourceReference)))) {
+                            || ((object)xsiType.Name == (object)(id_WSRibbonTabSourceReference)))) {
                     NullStatement();
                 }
                 else {
@@ -433,25 +433,25 @@ namespace Autodesk.AutoCAD.Customization {
             wSRibbonTabSourceReference = new Autodesk.AutoCAD.Customization.WSRibbonTabSourceReference();
             Boolean[] paramsRead = new Boolean[7];
             while (Reader.MoveToNextAttribute()) { 
-                if (!paramsRead[1] && ((object)((object)(Reader.LocalName)) == (object)(id5_MenuGroup)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                if (!paramsRead[1] && ((object)Reader.LocalName == (object)(id5_MenuGroup)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonTabSourceReference.MenuGroup = Reader.Value;
                     paramsRead[1] = true;
                 }
-                else if (!paramsRead[2] && ((object)((object)(Reader.LocalName)) == (object)(id_TabId)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[2] && ((object)Reader.LocalName == (object)(id_TabId)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonTabSourceReference.TabId = Reader.Value;
                     paramsRead[2] = true;
                 }
-                else if (!paramsRead[3] && ((object)((object)(Reader.LocalName)) == (object)(id_Show)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[3] && ((object)Reader.LocalName == (object)(id_Show)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     // No lowercasing is done here, so "True" throws FormatException, in contrast
                     // to the panel-title flags on the ribbon root.
                     wSRibbonTabSourceReference.Show = System.Xml.XmlConvert.ToBoolean(Reader.Value);
                     paramsRead[3] = true;
                 }
-                else if (!paramsRead[4] && ((object)((object)(Reader.LocalName)) == (object)(id_IsActive)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[4] && ((object)Reader.LocalName == (object)(id_IsActive)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonTabSourceReference.IsActive = System.Xml.XmlConvert.ToBoolean(Reader.Value);
                     paramsRead[4] = true;
                 }
-                else if (!paramsRead[5] && ((object)((object)(Reader.LocalName)) == (object)(id71_UID)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[5] && ((object)Reader.LocalName == (object)(id71_UID)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonTabSourceReference.ElementID = Reader.Value;
                     paramsRead[5] = true;
                 }
@@ -468,7 +468,7 @@ namespace Autodesk.AutoCAD.Customization {
             Reader.MoveToContent();
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType == System.Xml.XmlNodeType.Element)) {
-                    if (!paramsRead[0] && ((object)((object)(Reader.LocalName)) == (object)(id3_Revision))) {
+                    if (!paramsRead[0] && ((object)Reader.LocalName == (object)(id3_Revision))) {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
                             wSRibbonTabSourceReference.SerializedRevision = Read3_Revision(false, true);
@@ -480,15 +480,15 @@ namespace Autodesk.AutoCAD.Customization {
                             paramsRead[0] = true;
                         }
                     }
-                    else if (((object)((object)(Reader.LocalName)) == (object)(id3_ModifiedRev))) {
+                    else if (((object)Reader.LocalName == (object)(id3_ModifiedRev))) {
                         wSRibbonTabSourceReference.SerializedRevision = Read3_Revision(false, true);
                     }
-                    else if (((object)((object)(Reader.LocalName)) == (object)(id_WSRibbonPanelSourceReference))) {
+                    else if (((object)Reader.LocalName == (object)(id_WSRibbonPanelSourceReference))) {
                         WSRibbonPanelSourceReference item = Read_WSRibbonPanelSourceReference(false, true);
                         if (item.IsCompatible)
                             wSRibbonTabSourceReference.Panels.Add(item);
                     }
-                    else if (((object)((object)(Reader.LocalName)) == (object)(id_ToolPaletteGroup))) {
+                    else if (((object)Reader.LocalName == (object)(id_ToolPaletteGroup))) {
                         // Repeated ToolPaletteGroup elements each overwrite the name, so the last
                         // one wins.
                         wSRibbonTabSourceReference.SerializedToolPaletteGroupName = Read11_XlateString(false, false);
@@ -562,7 +562,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType == null) 
-                            || ((object)((object)(xsiType.Name)) == (object)(id_WSRibbonPanelSourceReference)))) {
+                            || ((object)xsiType.Name == (object)(id_WSRibbonPanelSourceReference)))) {
                     NullStatement();
                 }
                 else {
@@ -573,44 +573,44 @@ namespace Autodesk.AutoCAD.Customization {
             wSRibbonPanelSourceReference = new Autodesk.AutoCAD.Customization.WSRibbonPanelSourceReference();
             Boolean[] paramsRead = new Boolean[11];
             while (Reader.MoveToNextAttribute()) {
-                if (!paramsRead[1] && ((object)((object)(Reader.LocalName)) == (object)(id_PanelId)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                if (!paramsRead[1] && ((object)Reader.LocalName == (object)(id_PanelId)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonPanelSourceReference.PanelId = Reader.Value;
                     paramsRead[1] = true;
                 }
-                else if (!paramsRead[2] && ((object)((object)(Reader.LocalName)) == (object)(id89_Orientation)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[2] && ((object)Reader.LocalName == (object)(id89_Orientation)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonPanelSourceReference.Orientation = Read_RibbonPanelOrient(Reader.Value);
                     paramsRead[2] = true;
                 }
-                else if (!paramsRead[3] && ((object)((object)(Reader.LocalName)) == (object)(id_Show)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[3] && ((object)Reader.LocalName == (object)(id_Show)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonPanelSourceReference.Show = System.Xml.XmlConvert.ToBoolean(Reader.Value);
                     paramsRead[3] = true;
                 }
-                else if (!paramsRead[4] && ((object)((object)(Reader.LocalName)) == (object)(id83_xval)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[4] && ((object)Reader.LocalName == (object)(id83_xval)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     // For example, "-120" gives -120, while "12.5" or "3000000000" throws.
                     wSRibbonPanelSourceReference.XCoordinate = System.Xml.XmlConvert.ToInt32(Reader.Value);
                     paramsRead[4] = true;
                 }
-                else if (!paramsRead[5] && ((object)((object)(Reader.LocalName)) == (object)(id84_yval)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[5] && ((object)Reader.LocalName == (object)(id84_yval)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonPanelSourceReference.YCoordinate = System.Xml.XmlConvert.ToInt32(Reader.Value);
                     paramsRead[5] = true;
                 }
-                else if (!paramsRead[6] && ((object)((object)(Reader.LocalName)) == (object)(id71_UID)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[6] && ((object)Reader.LocalName == (object)(id71_UID)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonPanelSourceReference.ElementID = Reader.Value;
                     paramsRead[6] = true;
                 }
-                else if (!paramsRead[7] && ((object)((object)(Reader.LocalName)) == (object)(id_FloatingGroup)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[7] && ((object)Reader.LocalName == (object)(id_FloatingGroup)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonPanelSourceReference.FloatingGroup = System.Xml.XmlConvert.ToInt32(Reader.Value);
                     paramsRead[7] = true;
                 }
-                else if (!paramsRead[8] && ((object)((object)(Reader.LocalName)) == (object)(id_FloatingOrder)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[8] && ((object)Reader.LocalName == (object)(id_FloatingOrder)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonPanelSourceReference.FloatingOrder = System.Xml.XmlConvert.ToInt32(Reader.Value);
                     paramsRead[8] = true;
                 }
-                else if (!paramsRead[9] && ((object)((object)(Reader.LocalName)) == (object)(id_FloatingOrientation)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[9] && ((object)Reader.LocalName == (object)(id_FloatingOrientation)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonPanelSourceReference.FloatingOrientation = Read_RibbonPanelFloatingOrientation(Reader.Value);
                     paramsRead[9] = true;
                 }
-                else if (!paramsRead[10] && ((object)((object)(Reader.LocalName)) == (object)(id_PanelResizeOrder)) && ((object)((object)(Reader.NamespaceURI)) == (object)(id54_Item))) {
+                else if (!paramsRead[10] && ((object)Reader.LocalName == (object)(id_PanelResizeOrder)) && ((object)Reader.NamespaceURI == (object)(id54_Item))) {
                     wSRibbonPanelSourceReference.PanelResizeOrder = System.Xml.XmlConvert.ToInt32(Reader.Value);
                     paramsRead[10] = true;
                 }
@@ -627,7 +627,7 @@ namespace Autodesk.AutoCAD.Customization {
             Reader.MoveToContent();
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType == System.Xml.XmlNodeType.Element)) {
-                    if (!paramsRead[0] && ((object)((object)(Reader.LocalName)) == (object)(id3_Revision))) {
+                    if (!paramsRead[0] && ((object)Reader.LocalName == (object)(id3_Revision))) {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
                             wSRibbonPanelSourceReference.SerializedRevision = Read3_Revision(false, true);
@@ -639,7 +639,7 @@ namespace Autodesk.AutoCAD.Customization {
                             paramsRead[0] = true;
                         }
                     }
-                    else if (((object)((object)(Reader.LocalName)) == (object)(id3_ModifiedRev))) {
+                    else if (((object)Reader.LocalName == (object)(id3_ModifiedRev))) {
                         wSRibbonPanelSourceReference.SerializedRevision = Read3_Revision(false, true);
                     }
                     else {
@@ -664,7 +664,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType == null) 
-                            || ((object)((object)(xsiType.Name)) == (object)(id_RibbonRoot)))) {
+                            || ((object)xsiType.Name == (object)(id_RibbonRoot)))) {
                     NullStatement();
                 }
                 else {
@@ -682,13 +682,13 @@ namespace Autodesk.AutoCAD.Customization {
             Reader.MoveToContent();
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType== System.Xml.XmlNodeType.Element)) {
-                    if (((object)((object)(Reader.LocalName)) == (object)(id_RibbonPanelSourceCollection))) {
+                    if (((object)Reader.LocalName == (object)(id_RibbonPanelSourceCollection))) {
                         Read_RibbonPanelSourceCollection(false, true, o);
                     }
-                    else if (((object)((object)(Reader.LocalName)) == (object)(id_RibbonTabSourceCollection))) {
+                    else if (((object)Reader.LocalName == (object)(id_RibbonTabSourceCollection))) {
                         Read_RibbonTabSourceCollection(false, true, o);
                     }
-                    else if (((object)((object)(Reader.LocalName)) == (object)(id_RibbonTabSelectors))) {
+                    else if (((object)Reader.LocalName == (object)(id_RibbonTabSelectors))) {
                         Read_RibbonTabSelectors(false, true, o);
                     }
                     else {
@@ -708,7 +708,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType == null) 
-                            || ((object)((object)(xsiType.Name)) == (object)(id_RibbonPanelSourceCollection)))) {
+                            || ((object)xsiType.Name == (object)(id_RibbonPanelSourceCollection)))) {
                     NullStatement();
                 }
                 else {
@@ -726,7 +726,7 @@ namespace Autodesk.AutoCAD.Customization {
             Reader.MoveToContent();
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType== System.Xml.XmlNodeType.Element)) {
-                    if (((object)((object)(Reader.LocalName)) == (object)(id_RibbonPanelSource))) {
+                    if (((object)Reader.LocalName == (object)(id_RibbonPanelSource))) {
                         // The panel is read using the root's MenuGroup, so RibbonRoot.MenuGroup
                         // must already be set before reading starts.
                         RibbonPanelSource panelSource = Read_RibbonPanelSource(false, true, ribbonRoot.MenuGroup);
@@ -749,7 +749,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType == null) 
-                            || ((object)((object)(xsiType.Name)) == (object)(id_RibbonTabSourceCollection)))) {
+                            || ((object)xsiType.Name == (object)(id_RibbonTabSourceCollection)))) {
                     NullStatement();
                 }
                 else {
@@ -768,7 +768,7 @@ namespace Autodesk.AutoCAD.Customization {
             Reader.MoveToContent();
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType== System.Xml.XmlNodeType.Element)) {
-                    if (((object)((object)(Reader.LocalName)) == (object)(id_RibbonTabSource))) {
+                    if (((object)Reader.LocalName == (object)(id_RibbonTabSource))) {
                         RibbonTabSource tabSource = Read_RibbonTabSource(false, true, ribbonRoot.MenuGroup);
                         if (tabSource.IsCompatible)
                             ribbonRoot.RibbonTabSources.Add(tabSource);
@@ -789,7 +789,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType) {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
                 if (((xsiType == null) 
-                            || ((object)((object)(xsiType.Name)) == (object)(id_RibbonTabSelectors)))) {
+                            || ((object)xsiType.Name == (object)(id_RibbonTabSelectors)))) {
                     NullStatement();
                 }
                 else {
@@ -808,7 +808,7 @@ namespace Autodesk.AutoCAD.Customization {
             Reader.MoveToContent();
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType== System.Xml.XmlNodeType.Element)) {
-                    if (((object)((object)(Reader.LocalName)) == (object)(id_RibbonTabSelector))) {
+                    if (((object)Reader.LocalName == (object)(id_RibbonTabSelector))) {
                         RibbonTabSelector tabSelector = Read_RibbonTabSelector(false, true, ribbonRoot.MenuGroup);
                         if (tabSelector.IsCompatible)
                             ribbonRoot.RibbonTabSelectors.Add(tabSelector);

@@ -23,7 +23,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_RibbonRowPanel))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_RibbonRowPanel))
                 {
                     NullStatement();
                 }
@@ -42,12 +42,12 @@ namespace Autodesk.AutoCAD.Customization {
                 // reader's name table atomizes LocalName and NamespaceURI, and the id fields hold
                 // the same atomized strings. A name string built any other way would never match,
                 // and the attribute would fall through to UnknownNode.
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonRowPanel.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_ResizeStyle) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_ResizeStyle) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     // A blank attribute leaves the constructor's default ResizeStyle instead of
                     // passing an empty string to the enum reader.
@@ -57,7 +57,7 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[2] = true;
                 }
-                else if (!array[3] && (object)((object)Reader.LocalName) == (object)(id_ResizePriority) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[3] && (object)Reader.LocalName == (object)(id_ResizePriority) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -68,7 +68,7 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[3] = true;
                 }
-                else if (!array[4] && (object)((object)Reader.LocalName) == (object)(id_TopJustify) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[4] && (object)Reader.LocalName == (object)(id_TopJustify) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -108,7 +108,7 @@ namespace Autodesk.AutoCAD.Customization {
                 {
                     // Slot 0 records that a Revision element has already been read. Only the first
                     // Revision is taken; a second one fails this test and goes to UnknownNode.
-                    if (!array[0] && (object)((object)Reader.LocalName) == (object)(id3_Revision))
+                    if (!array[0] && (object)Reader.LocalName == (object)(id3_Revision))
                     {
                         // Files older than PostRioFileVer kept the element's own revision under
                         // Revision, so it becomes SerializedRevision. Newer files keep it under
@@ -125,7 +125,7 @@ namespace Autodesk.AutoCAD.Customization {
                             array[0] = true;
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id_RibbonRow))
+                    else if ((object)Reader.LocalName == (object)(id_RibbonRow))
                     {
                         RibbonRow ribbonRow = Read_RibbonRow(false, true, menugroup);
                         // Rows that report themselves incompatible are read in full, so the reader
@@ -135,7 +135,7 @@ namespace Autodesk.AutoCAD.Customization {
                             ribbonRowPanel.Items.Add(ribbonRow);
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    else if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         // ModifiedRev always writes SerializedRevision and is not guarded by a
                         // slot, so the last one in document order wins. In a file older than
@@ -177,7 +177,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_RibbonFoldPanel))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_RibbonFoldPanel))
                 {
                     NullStatement();
                 }
@@ -193,12 +193,12 @@ namespace Autodesk.AutoCAD.Customization {
             bool[] array = new bool[8];
             while (Reader.MoveToNextAttribute())
             {
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonFoldPanel.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_ResizeStyle) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_ResizeStyle) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -206,7 +206,7 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[2] = true;
                 }
-                else if (!array[3] && (object)((object)Reader.LocalName) == (object)(id_ResizePriority) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[3] && (object)Reader.LocalName == (object)(id_ResizePriority) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -214,7 +214,7 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[3] = true;
                 }
-                else if (!array[4] && (object)((object)Reader.LocalName) == (object)(id_TopJustify) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[4] && (object)Reader.LocalName == (object)(id_TopJustify) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -222,7 +222,7 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[4] = true;
                 }
-                else if (!array[5] && (object)((object)Reader.LocalName) == (object)(id_DefaultSize) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[5] && (object)Reader.LocalName == (object)(id_DefaultSize) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -232,7 +232,7 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[5] = true;
                 }
-                else if (!array[6] && (object)((object)Reader.LocalName) == (object)(id_MaximumSize) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[6] && (object)Reader.LocalName == (object)(id_MaximumSize) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -240,7 +240,7 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[6] = true;
                 }
-                else if (!array[7] && (object)((object)Reader.LocalName) == (object)(id_MinimumSize) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[7] && (object)Reader.LocalName == (object)(id_MinimumSize) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -268,7 +268,7 @@ namespace Autodesk.AutoCAD.Customization {
                     // Unlike the other readers, a fold panel has no Revision branch, so slot 0 is
                     // never set here. Only ModifiedRev supplies its revision; a Revision child
                     // goes to Read_RibbonItem.
-                    if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         ribbonFoldPanel.SerializedRevision = Read3_Revision(false, true);
                     }
@@ -340,7 +340,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_RibbonGalleryControl))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_RibbonGalleryControl))
                 {
                     NullStatement();
                 }
@@ -354,17 +354,17 @@ namespace Autodesk.AutoCAD.Customization {
             bool[] array = new bool[10];
             while (Reader.MoveToNextAttribute())
             {
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonGalleryControl.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_Id) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_Id) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonGalleryControl.Id = Reader.Value;
                     array[2] = true;
                 }
-                else if (!array[3] && (object)((object)Reader.LocalName) == (object)(id_Text) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[3] && (object)Reader.LocalName == (object)(id_Text) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     // A blank Text keeps the default, while Id, images and KeyTip take the
                     // attribute as written, even when it is empty.
@@ -374,34 +374,34 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[3] = true;
                 }
-                else if (!array[4] && (object)((object)Reader.LocalName) == (object)(id108_SmallImage) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[4] && (object)Reader.LocalName == (object)(id108_SmallImage) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonGalleryControl.SmallImage = Reader.Value;
                     array[4] = true;
                 }
-                else if (!array[5] && (object)((object)Reader.LocalName) == (object)(id109_LargeImage) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[5] && (object)Reader.LocalName == (object)(id109_LargeImage) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonGalleryControl.LargeImage = Reader.Value;
                     array[5] = true;
                 }
-                else if (!array[6] && (object)((object)Reader.LocalName) == (object)(id_KeyTip) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[6] && (object)Reader.LocalName == (object)(id_KeyTip) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonGalleryControl.KeyTip = Reader.Value;
                     array[6] = true;
                 }
-                else if (!array[7] && (object)((object)Reader.LocalName) == (object)(id_DisplayMode) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[7] && (object)Reader.LocalName == (object)(id_DisplayMode) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     // Any value not matched by Read_RibbonGalleryDisplayMode, including an empty
                     // one, becomes Window.
                     ribbonGalleryControl.DisplayMode = Read_RibbonGalleryDisplayMode(Reader.Value);
                     array[7] = true;
                 }
-                else if (!array[8] && (object)((object)Reader.LocalName) == (object)(id_MinWidth) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[8] && (object)Reader.LocalName == (object)(id_MinWidth) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonGalleryControl.MinWidth = System.Xml.XmlConvert.ToDouble(Reader.Value);
                     array[8] = true;
                 }
-                else if (!array[9] && (object)((object)Reader.LocalName) == (object)(id_MaxWidth) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[9] && (object)Reader.LocalName == (object)(id_MaxWidth) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     // Same as MinWidth: an empty or non-numeric MaxWidth throws.
                     ribbonGalleryControl.MaxWidth = System.Xml.XmlConvert.ToDouble(Reader.Value);
@@ -424,7 +424,7 @@ namespace Autodesk.AutoCAD.Customization {
             {
                 if (Reader.NodeType == System.Xml.XmlNodeType.Element)
                 {
-                    if (!array[0] && (object)((object)Reader.LocalName) == (object)(id3_Revision))
+                    if (!array[0] && (object)Reader.LocalName == (object)(id3_Revision))
                     {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
@@ -437,7 +437,7 @@ namespace Autodesk.AutoCAD.Customization {
                             array[0] = true;
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    else if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         ribbonGalleryControl.SerializedRevision = Read3_Revision(false, true);
                     }
@@ -469,7 +469,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_QuickAccessToolbarStandardItem))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_QuickAccessToolbarStandardItem))
                 {
                     NullStatement();
                 }
@@ -485,12 +485,12 @@ namespace Autodesk.AutoCAD.Customization {
             // over without being reported.
             while (Reader.MoveToNextAttribute())
             {
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     quickAccessToolbarStandardItem.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_Id) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_Id) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     quickAccessToolbarStandardItem.Id = Reader.Value;
                     array[2] = true;
@@ -508,7 +508,7 @@ namespace Autodesk.AutoCAD.Customization {
             {
                 if (Reader.NodeType == System.Xml.XmlNodeType.Element)
                 {
-                    if (!array[0] && (object)((object)Reader.LocalName) == (object)(id3_Revision))
+                    if (!array[0] && (object)Reader.LocalName == (object)(id3_Revision))
                     {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
@@ -521,7 +521,7 @@ namespace Autodesk.AutoCAD.Customization {
                             array[0] = true;
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    else if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         quickAccessToolbarStandardItem.SerializedRevision = Read3_Revision(false, true);
                     }
@@ -547,7 +547,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_RibbonControlBase))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_RibbonControlBase))
                 {
                     NullStatement();
                 }
@@ -562,12 +562,12 @@ namespace Autodesk.AutoCAD.Customization {
             // UnknownNode.
             while (Reader.MoveToNextAttribute())
             {
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonControlBase.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_Id) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_Id) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonControlBase.Id = Reader.Value;
                     array[2] = true;
@@ -585,7 +585,7 @@ namespace Autodesk.AutoCAD.Customization {
             {
                 if (Reader.NodeType == System.Xml.XmlNodeType.Element)
                 {
-                    if (!array[0] && (object)((object)Reader.LocalName) == (object)(id3_Revision))
+                    if (!array[0] && (object)Reader.LocalName == (object)(id3_Revision))
                     {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
@@ -598,7 +598,7 @@ namespace Autodesk.AutoCAD.Customization {
                             array[0] = true;
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    else if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         ribbonControlBase.SerializedRevision = Read3_Revision(false, true);
                     }
@@ -624,7 +624,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_RibbonControl))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_RibbonControl))
                 {
                     NullStatement();
                 }
@@ -638,17 +638,17 @@ namespace Autodesk.AutoCAD.Customization {
             bool[] array = new bool[9];
             while (Reader.MoveToNextAttribute())
             {
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonControl.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_Id) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_Id) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonControl.Id = Reader.Value;
                     array[2] = true;
                 }
-                else if (!array[3] && (object)((object)Reader.LocalName) == (object)(id_Text) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[3] && (object)Reader.LocalName == (object)(id_Text) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     // A blank Text keeps the default label instead of replacing it with an empty
                     // string.
@@ -658,27 +658,27 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[3] = true;
                 }
-                else if (!array[4] && (object)((object)Reader.LocalName) == (object)(id108_SmallImage) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[4] && (object)Reader.LocalName == (object)(id108_SmallImage) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonControl.SmallImage = Reader.Value;
                     array[4] = true;
                 }
-                else if (!array[5] && (object)((object)Reader.LocalName) == (object)(id109_LargeImage) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[5] && (object)Reader.LocalName == (object)(id109_LargeImage) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonControl.LargeImage = Reader.Value;
                     array[5] = true;
                 }
-                else if (!array[6] && (object)((object)Reader.LocalName) == (object)(id_KeyTip) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[6] && (object)Reader.LocalName == (object)(id_KeyTip) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonControl.KeyTip = Reader.Value;
                     array[6] = true;
                 }
-                else if (!array[7] && (object)((object)Reader.LocalName) == (object)(id_MinWidth) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[7] && (object)Reader.LocalName == (object)(id_MinWidth) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonControl.MinWidth = System.Xml.XmlConvert.ToDouble(Reader.Value);
                     array[7] = true;
                 }
-                else if (!array[8] && (object)((object)Reader.LocalName) == (object)(id_MaxWidth) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[8] && (object)Reader.LocalName == (object)(id_MaxWidth) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonControl.MaxWidth = System.Xml.XmlConvert.ToDouble(Reader.Value);
                     array[8] = true;
@@ -700,7 +700,7 @@ namespace Autodesk.AutoCAD.Customization {
             {
                 if (Reader.NodeType == System.Xml.XmlNodeType.Element)
                 {
-                    if (!array[0] && (object)((object)Reader.LocalName) == (object)(id3_Revision))
+                    if (!array[0] && (object)Reader.LocalName == (object)(id3_Revision))
                     {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
@@ -713,7 +713,7 @@ namespace Autodesk.AutoCAD.Customization {
                             array[0] = true;
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    else if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         ribbonControl.SerializedRevision = Read3_Revision(false, true);
                     }
@@ -757,7 +757,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_RibbonSeparator))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_RibbonSeparator))
                 {
                     NullStatement();
                 }
@@ -771,17 +771,17 @@ namespace Autodesk.AutoCAD.Customization {
             bool[] array = new bool[4];
             while (Reader.MoveToNextAttribute())
             {
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonSeparator.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_Id) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_Id) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonSeparator.Id = Reader.Value;
                     array[2] = true;
                 }
-                else if (!array[3] && (object)((object)Reader.LocalName) == (object)(id_SeparatorStyle) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[3] && (object)Reader.LocalName == (object)(id_SeparatorStyle) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     // An unrecognised SeparatorStyle is not reported; it silently becomes Line.
                     ribbonSeparator.SeparatorStyle = Read_RibbonSeparatorStyle(Reader.Value);
@@ -804,7 +804,7 @@ namespace Autodesk.AutoCAD.Customization {
             {
                 if (Reader.NodeType == System.Xml.XmlNodeType.Element)
                 {
-                    if (!array[0] && (object)((object)Reader.LocalName) == (object)(id3_Revision))
+                    if (!array[0] && (object)Reader.LocalName == (object)(id3_Revision))
                     {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
@@ -817,7 +817,7 @@ namespace Autodesk.AutoCAD.Customization {
                             array[0] = true;
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    else if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         ribbonSeparator.SerializedRevision = Read3_Revision(false, true);
                     }
@@ -843,7 +843,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_RibbonPanelBreak))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_RibbonPanelBreak))
                 {
                     NullStatement();
                 }
@@ -857,12 +857,12 @@ namespace Autodesk.AutoCAD.Customization {
             bool[] array = new bool[4];
             while (Reader.MoveToNextAttribute())
             {
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonPanelBreak.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_Id) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_Id) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonPanelBreak.Id = Reader.Value;
                     array[2] = true;
@@ -884,7 +884,7 @@ namespace Autodesk.AutoCAD.Customization {
             {
                 if (Reader.NodeType == System.Xml.XmlNodeType.Element)
                 {
-                    if (!array[0] && (object)((object)Reader.LocalName) == (object)(id3_Revision))
+                    if (!array[0] && (object)Reader.LocalName == (object)(id3_Revision))
                     {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
@@ -897,7 +897,7 @@ namespace Autodesk.AutoCAD.Customization {
                             array[0] = true;
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    else if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         ribbonPanelBreak.SerializedRevision = Read3_Revision(false, true);
                     }
@@ -930,7 +930,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_RibbonCommandButton))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_RibbonCommandButton))
                 {
                     NullStatement();
                 }
@@ -943,17 +943,17 @@ namespace Autodesk.AutoCAD.Customization {
             bool[] array = new bool[12];
             while (Reader.MoveToNextAttribute())
             {
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonCommandButton.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_Id) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_Id) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonCommandButton.Id = Reader.Value;
                     array[2] = true;
                 }
-                else if (!array[3] && (object)((object)Reader.LocalName) == (object)(id_Text) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[3] && (object)Reader.LocalName == (object)(id_Text) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -961,21 +961,21 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[3] = true;
                 }
-                else if (!array[4] && (object)((object)Reader.LocalName) == (object)(id119_MenuMacroID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[4] && (object)Reader.LocalName == (object)(id119_MenuMacroID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     // The attribute matched by id119_MenuMacroID is stored as MacroID, as written,
                     // without a blank check.
                     ribbonCommandButton.MacroID = Reader.Value;
                     array[4] = true;
                 }
-                else if (!array[5] && (object)((object)Reader.LocalName) == (object)(id_ButtonStyle) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[5] && (object)Reader.LocalName == (object)(id_ButtonStyle) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     // ButtonStyle goes to Read_RibbonButtonStyle without the blank check used for
                     // Text.
                     ribbonCommandButton.ButtonStyle = Read_RibbonButtonStyle(Reader.Value);
                     array[5] = true;
                 }
-                else if (!array[6] && (object)((object)Reader.LocalName) == (object)(id_KeyTip) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[6] && (object)Reader.LocalName == (object)(id_KeyTip) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonCommandButton.KeyTip = Reader.Value;
                     array[6] = true;
@@ -997,7 +997,7 @@ namespace Autodesk.AutoCAD.Customization {
             {
                 if (Reader.NodeType == System.Xml.XmlNodeType.Element)
                 {
-                    if (!array[0] && (object)((object)Reader.LocalName) == (object)(id3_Revision))
+                    if (!array[0] && (object)Reader.LocalName == (object)(id3_Revision))
                     {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
@@ -1010,18 +1010,18 @@ namespace Autodesk.AutoCAD.Customization {
                             array[0] = true;
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    else if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         ribbonCommandButton.SerializedRevision = Read3_Revision(false, true);
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id_GroupName))
+                    else if ((object)Reader.LocalName == (object)(id_GroupName))
                     {
                         // GroupName is localizable text, read through Read11_XlateString with
                         // isNullable and checkType both false. Each occurrence replaces the
                         // previous one.
                         ribbonCommandButton.SerializedGroupName = Read11_XlateString(false, false);
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id_TooltipTitle))
+                    else if ((object)Reader.LocalName == (object)(id_TooltipTitle))
                     {
                         // A repeated TooltipTitle replaces the earlier value; there is no
                         // once-only slot for it.
@@ -1056,7 +1056,7 @@ namespace Autodesk.AutoCAD.Customization {
             if (checkType)
             {
                 System.Xml.XmlQualifiedName xsiType = GetXsiType();
-                if (xsiType == null || (object)((object)xsiType.Name) == (object)(id_RibbonButton))
+                if (xsiType == null || (object)xsiType.Name == (object)(id_RibbonButton))
                 {
                     NullStatement();
                 }
@@ -1071,17 +1071,17 @@ namespace Autodesk.AutoCAD.Customization {
             bool[] array = new bool[6];
             while (Reader.MoveToNextAttribute())
             {
-                if (!array[1] && (object)((object)Reader.LocalName) == (object)(id71_UID) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                if (!array[1] && (object)Reader.LocalName == (object)(id71_UID) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonButton.ElementID = Reader.Value;
                     array[1] = true;
                 }
-                else if (!array[2] && (object)((object)Reader.LocalName) == (object)(id_Id) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[2] && (object)Reader.LocalName == (object)(id_Id) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonButton.Id = Reader.Value;
                     array[2] = true;
                 }
-                else if (!array[3] && (object)((object)Reader.LocalName) == (object)(id_Text) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[3] && (object)Reader.LocalName == (object)(id_Text) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     if (!string.IsNullOrEmpty(Reader.Value))
                     {
@@ -1089,12 +1089,12 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                     array[3] = true;
                 }
-                else if (!array[4] && (object)((object)Reader.LocalName) == (object)(id_ButtonStyle) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[4] && (object)Reader.LocalName == (object)(id_ButtonStyle) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonButton.ButtonStyle = Read_RibbonButtonStyle(Reader.Value);
                     array[4] = true;
                 }
-                else if (!array[5] && (object)((object)Reader.LocalName) == (object)(id_KeyTip) && (object)((object)Reader.NamespaceURI) == (object)(id54_Item))
+                else if (!array[5] && (object)Reader.LocalName == (object)(id_KeyTip) && (object)Reader.NamespaceURI == (object)(id54_Item))
                 {
                     ribbonButton.KeyTip = Reader.Value;
                     array[5] = true;
@@ -1116,7 +1116,7 @@ namespace Autodesk.AutoCAD.Customization {
             {
                 if (Reader.NodeType == System.Xml.XmlNodeType.Element)
                 {
-                    if (!array[0] && (object)((object)Reader.LocalName) == (object)(id3_Revision))
+                    if (!array[0] && (object)Reader.LocalName == (object)(id3_Revision))
                     {
                         if (CUIParser.currentFileVersion < PostRioFileVer)
                         {
@@ -1129,11 +1129,11 @@ namespace Autodesk.AutoCAD.Customization {
                             array[0] = true;
                         }
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id3_ModifiedRev))
+                    else if ((object)Reader.LocalName == (object)(id3_ModifiedRev))
                     {
                         ribbonButton.SerializedRevision = Read3_Revision(false, true);
                     }
-                    else if ((object)((object)Reader.LocalName) == (object)(id_GroupName))
+                    else if ((object)Reader.LocalName == (object)(id_GroupName))
                     {
                         // A plain ribbon button accepts GroupName but not TooltipTitle; a
                         // TooltipTitle child here goes to UnknownNode.
