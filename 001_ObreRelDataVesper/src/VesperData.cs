@@ -212,7 +212,7 @@ namespace ObreRel.Data.Vesper
 					precisionFlag = 0;
 					bw.Write(precisionFlag);
 					_indexOffsetPosition = bw.BaseStream.Position;
-					bw.Write((int)0);
+					bw.Write(0);
 				}
 			} catch (Exception ex) {
 				throw new VesperException(Localizer.Get("ExceptionWritingHeader"), ex, VesperExceptionReason.FileIO);

@@ -14,7 +14,7 @@ namespace ObreRel.Data.Vesper {
                 bw.Write((long)0);
             }
             else {
-                bw.Write((int)0);
+                bw.Write(0);
             }
         }
 
@@ -75,7 +75,7 @@ namespace ObreRel.Data.Vesper {
         /// </summary>
         public static void WriteBinString(BinaryWriter bw, string text) {
             if (string.IsNullOrEmpty(text)) {
-                bw.Write((int)0);
+                bw.Write(0);
             }
             else {
                 // The count is in chars, not bytes. ReadBinString relies on ReadChars using the

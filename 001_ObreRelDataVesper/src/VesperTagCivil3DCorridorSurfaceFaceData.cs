@@ -270,7 +270,7 @@ namespace ObreRel.Data.Vesper
                 {
                     // Placeholder zeros reserve one 4-byte slot per face; for 3 faces that is 12
                     // bytes, backfilled below.
-                    bw.Write((int) 0);
+                    bw.Write(0);
                 }
 
                 if (doublePrecision)
@@ -396,7 +396,7 @@ namespace ObreRel.Data.Vesper
                 // _offsets is filled only by a prior Read or Write; faces without a known offset
                 // show "-" instead.
                 buffer.AppendFormat(CultureInfo.CurrentCulture, "[{0}] {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}\n", i,
-                                    i < _offsets.Count ? (object) _offsets[i] : "-", _appliedMaterialId[i], _tiling[i].X, _tiling[i].Y, _isSpanMapped[i],
+                                    i < _offsets.Count ? _offsets[i] : "-", _appliedMaterialId[i], _tiling[i].X, _tiling[i].Y, _isSpanMapped[i],
                                     _station[i], _subAssemblyName[i], _subAssemblyClassName[i], _linkCodes[i]);
             }
 

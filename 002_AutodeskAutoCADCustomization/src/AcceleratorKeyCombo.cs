@@ -55,7 +55,7 @@ namespace Autodesk.AutoCAD.Customization
             string s = keyString;
             char[] delim = { '+' };
             string[] parts = s.Split(delim);
-            int len = (int)parts.Length;
+            int len = parts.Length;
             int lastItem = len - 1;
 
             // The modifier comes from the whole string, while the key is always the text after the
@@ -164,7 +164,7 @@ namespace Autodesk.AutoCAD.Customization
             string s = keys;
             char[] delim = { '+' };
             stringParts = s.Split(delim);
-            len = (int)stringParts.Length;
+            len = stringParts.Length;
             lastItem = len - 1;
 
             mdKey = FindModifierKey(keys);

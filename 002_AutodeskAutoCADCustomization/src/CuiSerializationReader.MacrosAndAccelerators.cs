@@ -65,7 +65,7 @@ namespace Autodesk.AutoCAD.Customization {
                 paramsRead[4] = true;
             }
             else if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
         }
         Reader.MoveToElement();
@@ -97,11 +97,11 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[2] = true;
                 }
                 else {
-                    UnknownNode(((object)(o)));
+                    UnknownNode(o);
                 }
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             // MoveToContent skips whitespace and comments so the loop tests only elements and the
             // closing tag.
@@ -140,7 +140,7 @@ namespace Autodesk.AutoCAD.Customization {
                 paramsRead[3] = true;
             }
             else if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
         }
         Reader.MoveToElement();
@@ -166,11 +166,11 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                 }
                 else {
-                    UnknownNode(((object)(o)));
+                    UnknownNode(o);
                 }
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             Reader.MoveToContent();
         }
@@ -203,7 +203,7 @@ namespace Autodesk.AutoCAD.Customization {
                 paramsRead[2] = true;
             }
             else if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
         }
         Reader.MoveToElement();
@@ -245,11 +245,11 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                 }
                 else {
-                    UnknownNode(((object)(o)));
+                    UnknownNode(o);
                 }
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             Reader.MoveToContent();
         }
@@ -276,7 +276,7 @@ namespace Autodesk.AutoCAD.Customization {
                 paramsRead[8] = true;
             }
             else if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
         }
         Reader.MoveToElement();
@@ -354,11 +354,11 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[7] = true;
                 }
                 else {
-                    UnknownNode(((object)(o)));
+                    UnknownNode(o);
                 }
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             Reader.MoveToContent();
         }
@@ -389,7 +389,7 @@ namespace Autodesk.AutoCAD.Customization {
                 paramsRead[3] = true;
             }
             else if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(resultName)));
+                UnknownNode(resultName);
             }
         }
         Reader.MoveToElement();
@@ -401,10 +401,10 @@ namespace Autodesk.AutoCAD.Customization {
         Reader.MoveToContent();
         while (Reader.NodeType != System.Xml.XmlNodeType.EndElement) {
             if (Reader.NodeType == System.Xml.XmlNodeType.Element) {
-                UnknownNode(((object)(resultName)));
+                UnknownNode(resultName);
             }
             else {
-                UnknownNode(((object)(resultName)));
+                UnknownNode(resultName);
             }
             Reader.MoveToContent();
         }
@@ -451,7 +451,7 @@ namespace Autodesk.AutoCAD.Customization {
                 paramsRead[5] = true;
             }
             else if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
         }
         Reader.MoveToElement();
@@ -478,11 +478,11 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[1] = true;
                 }
                 else {
-                    UnknownNode(((object)(o)));
+                    UnknownNode(o);
                 }
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             Reader.MoveToContent();
         }
@@ -518,7 +518,7 @@ namespace Autodesk.AutoCAD.Customization {
                 paramsRead[3] = true;
             }
             else if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
         }
         Reader.MoveToElement();
@@ -530,10 +530,10 @@ namespace Autodesk.AutoCAD.Customization {
         Reader.MoveToContent();
         while (Reader.NodeType != System.Xml.XmlNodeType.EndElement) {
             if (Reader.NodeType == System.Xml.XmlNodeType.Element) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             Reader.MoveToContent();
         }
@@ -602,7 +602,7 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[17] = true;
             }
             else if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(menuGroup)));
+                UnknownNode(menuGroup);
             }
         }
         Reader.MoveToElement();
@@ -736,11 +736,11 @@ namespace Autodesk.AutoCAD.Customization {
                 paramsRead[19] = true;
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
         }
         else {
-            UnknownNode(((object)(o)));
+            UnknownNode(o);
         }
     }
     
@@ -760,7 +760,7 @@ namespace Autodesk.AutoCAD.Customization {
         }
         while (Reader.MoveToNextAttribute()) {
             if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(accelerators)));
+                UnknownNode(accelerators);
             }
         }
         Reader.MoveToElement();
@@ -785,11 +785,11 @@ namespace Autodesk.AutoCAD.Customization {
                     }
                 }
                 else {
-                    UnknownNode(((object)(accelerators)));
+                    UnknownNode(accelerators);
                 }
             }
             else {
-                UnknownNode(((object)(accelerators)));
+                UnknownNode(accelerators);
             }
             Reader.MoveToContent();
         }
@@ -815,7 +815,7 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[2] = true;
             }
             else if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
         }
         Reader.MoveToElement();
@@ -849,11 +849,11 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[1] = true;
                 }
                 else {
-                    UnknownNode(((object)(o)));
+                    UnknownNode(o);
                 }
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             Reader.MoveToContent();
         }
@@ -874,7 +874,7 @@ namespace Autodesk.AutoCAD.Customization {
         bool[] paramsRead = new bool[4];
         while (Reader.MoveToNextAttribute()) {
             if (!IsXmlnsAttribute(Reader.Name)) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
         }
         Reader.MoveToElement();
@@ -910,11 +910,11 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[2] = true;
                 }
                 else {
-                    UnknownNode(((object)(o)));
+                    UnknownNode(o);
                 }
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             Reader.MoveToContent();
         }
@@ -980,11 +980,11 @@ namespace Autodesk.AutoCAD.Customization {
         Reader.MoveToContent();
         while (Reader.NodeType != System.Xml.XmlNodeType.EndElement) {
             if (Reader.NodeType == System.Xml.XmlNodeType.Element) {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
 
             }
             else {
-                UnknownNode(((object)(o)));
+                UnknownNode(o);
             }
             Reader.MoveToContent();
         }

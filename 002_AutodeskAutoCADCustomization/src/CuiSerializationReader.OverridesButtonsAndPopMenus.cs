@@ -15,7 +15,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
   private string ReadMacroID(bool isNullable, bool checkType)
   {
     if (isNullable && this.ReadNull())
-      return (string) null;
+      return null;
     if (checkType)
     {
       XmlQualifiedName xsiType = this.GetXsiType();
@@ -25,7 +25,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
       if (xsiType != (XmlQualifiedName) null && (object) xsiType.Name != (object) this.id33_MenuItem)
         throw this.CreateUnknownTypeException(xsiType);
     }
-    string str = (string) null;
+    string str = null;
     // Only index 1 is used. It lets the first MacroRef win, and any later MacroRef goes to
     // UnknownNode.
     bool[] flagArray = new bool[3]{ false, false, false };
@@ -34,7 +34,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     while (this.Reader.MoveToNextAttribute())
     {
       if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) str);
+        this.UnknownNode(str);
     }
     this.Reader.MoveToElement();
     // Empty elements have no end tag, so they must be skipped here. Calling ReadEndElement on one
@@ -56,10 +56,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
           flagArray[1] = true;
         }
         else
-          this.UnknownNode((object) str);
+          this.UnknownNode(str);
       }
       else
-        this.UnknownNode((object) str);
+        this.UnknownNode(str);
       // MoveToContent steps past comments, whitespace and processing instructions, so the loop
       // sees only elements, text or the end tag.
       this.Reader.MoveToContent();
@@ -75,14 +75,14 @@ internal partial class CuiSerializationReader : XmlSerializationReader
   private string ReadMacroRef(bool isNullable, bool checkType)
   {
     if (isNullable && this.ReadNull())
-      return (string) null;
+      return null;
     if (checkType)
     {
       XmlQualifiedName xsiType = this.GetXsiType();
       if (xsiType != (XmlQualifiedName) null && (object) xsiType.Name != (object) this.id32_MacroRef)
         throw this.CreateUnknownTypeException(xsiType);
     }
-    string str = (string) null;
+    string str = null;
     bool[] flagArray = new bool[2]{ false, false };
     while (this.Reader.MoveToNextAttribute())
     {
@@ -94,7 +94,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[1] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) str);
+        this.UnknownNode(str);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -106,7 +106,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     this.Reader.MoveToContent();
     while (this.Reader.NodeType != XmlNodeType.EndElement)
     {
-      this.UnknownNode((object) str);
+      this.UnknownNode(str);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -133,7 +133,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     while (this.Reader.MoveToNextAttribute())
     {
       if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) o);
+        this.UnknownNode(o);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -164,10 +164,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
             }
           }
           else
-            this.UnknownNode((object) o);
+            this.UnknownNode(o);
         }
         else
-          this.UnknownNode((object) o);
+          this.UnknownNode(o);
         this.Reader.MoveToContent();
       }
       this.ReadEndElement();
@@ -209,7 +209,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[4] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) temporaryOverride);
+        this.UnknownNode(temporaryOverride);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -269,10 +269,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
           }
         }
         else
-          this.UnknownNode((object) temporaryOverride);
+          this.UnknownNode(temporaryOverride);
       }
       else
-        this.UnknownNode((object) temporaryOverride);
+        this.UnknownNode(temporaryOverride);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -294,7 +294,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
       if (xsiType != (XmlQualifiedName) null && (object) xsiType.Name != (object) this.id29_OverrideKey)
         throw this.CreateUnknownTypeException(xsiType);
     }
-    string code = (string) null;
+    string code = null;
     bool[] flagArray = new bool[2]{ false, false };
     while (this.Reader.MoveToNextAttribute())
     {
@@ -304,7 +304,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[1] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) null);
+        this.UnknownNode(null);
     }
     OverrideKey o = new OverrideKey(code);
     this.Reader.MoveToElement();
@@ -317,7 +317,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     this.Reader.MoveToContent();
     while (this.Reader.NodeType != XmlNodeType.EndElement)
     {
-      this.UnknownNode((object) o);
+      this.UnknownNode(o);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -354,7 +354,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[2] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) overrideItem);
+        this.UnknownNode(overrideItem);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -374,10 +374,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
           flagArray[1] = true;
         }
         else
-          this.UnknownNode((object) overrideItem);
+          this.UnknownNode(overrideItem);
       }
       else
-        this.UnknownNode((object) overrideItem);
+        this.UnknownNode(overrideItem);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -419,7 +419,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     while (this.Reader.MoveToNextAttribute())
     {
       if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) o);
+        this.UnknownNode(o);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -451,10 +451,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
             }
           }
           else
-            this.UnknownNode((object) o);
+            this.UnknownNode(o);
         }
         else
-          this.UnknownNode((object) o);
+          this.UnknownNode(o);
         this.Reader.MoveToContent();
       }
       this.ReadEndElement();
@@ -491,7 +491,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[3] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) buttonGroup);
+        this.UnknownNode(buttonGroup);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -538,10 +538,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
           }
         }
         else
-          this.UnknownNode((object) buttonGroup);
+          this.UnknownNode(buttonGroup);
       }
       else
-        this.UnknownNode((object) buttonGroup);
+        this.UnknownNode(buttonGroup);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -577,7 +577,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[3] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) buttonItem);
+        this.UnknownNode(buttonItem);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -612,10 +612,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
           flagArray[1] = true;
         }
         else
-          this.UnknownNode((object) buttonItem);
+          this.UnknownNode(buttonItem);
       }
       else
-        this.UnknownNode((object) buttonItem);
+        this.UnknownNode(buttonItem);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -639,7 +639,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     while (this.Reader.MoveToNextAttribute())
     {
       if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) o);
+        this.UnknownNode(o);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -663,10 +663,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
               o.Add(pm);
           }
           else
-            this.UnknownNode((object) o);
+            this.UnknownNode(o);
         }
         else
-          this.UnknownNode((object) o);
+          this.UnknownNode(o);
         this.Reader.MoveToContent();
       }
       this.ReadEndElement();
@@ -694,8 +694,8 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     // A value of -1 means no mnemonicIndex attribute was present. This sentinel is passed as-is to
     // FixupLegacyName.
     int mnemonicIndex = -1;
-    string label = (string) null;
-    string quadaTorDsl = (string) null;
+    string label = null;
+    string quadaTorDsl = null;
     while (this.Reader.MoveToNextAttribute())
     {
       if (!flagArray[6] && (object) this.Reader.LocalName == (object) this.id126_mnemonic && (object) this.Reader.NamespaceURI == (object) this.id54_Item)
@@ -721,7 +721,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[9] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) popMenu);
+        this.UnknownNode(popMenu);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -794,10 +794,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
           }
         }
         else
-          this.UnknownNode((object) popMenu);
+          this.UnknownNode(popMenu);
       }
       else
-        this.UnknownNode((object) popMenu);
+        this.UnknownNode(popMenu);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -849,7 +849,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[9] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) popMenuItem);
+        this.UnknownNode(popMenuItem);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -889,10 +889,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
           flagArray[8] = true;
         }
         else
-          this.UnknownNode((object) popMenuItem);
+          this.UnknownNode(popMenuItem);
       }
       else
-        this.UnknownNode((object) popMenuItem);
+        this.UnknownNode(popMenuItem);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -934,7 +934,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[2] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) xlateStringRef);
+        this.UnknownNode(xlateStringRef);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -948,16 +948,16 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     {
       // The accumulator is reset on every pass. If text is split by an unknown node, only the last
       // text run is kept in Text.
-      string str = (string) null;
+      string str = null;
       if (this.Reader.NodeType == XmlNodeType.Element)
-        this.UnknownNode((object) xlateStringRef);
+        this.UnknownNode(xlateStringRef);
       else if (this.Reader.NodeType == XmlNodeType.Text || this.Reader.NodeType == XmlNodeType.CDATA || this.Reader.NodeType == XmlNodeType.Whitespace || this.Reader.NodeType == XmlNodeType.SignificantWhitespace)
       {
         str = this.ReadString(str);
         xlateStringRef.Text = str;
       }
       else
-        this.UnknownNode((object) xlateStringRef);
+        this.UnknownNode(xlateStringRef);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -992,7 +992,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         flagArray[2] = true;
       }
       else if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) popMenuRef);
+        this.UnknownNode(popMenuRef);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -1022,10 +1022,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
         else if ((object) this.Reader.LocalName == (object) this.id3_ModifiedRev)
           popMenuRef.SerializedRevision = this.Read3_Revision(false, true);
         else
-          this.UnknownNode((object) popMenuRef);
+          this.UnknownNode(popMenuRef);
       }
       else
-        this.UnknownNode((object) popMenuRef);
+        this.UnknownNode(popMenuRef);
       this.Reader.MoveToContent();
     }
     this.ReadEndElement();
@@ -1049,7 +1049,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     while (this.Reader.MoveToNextAttribute())
     {
       if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) o);
+        this.UnknownNode(o);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -1071,10 +1071,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
               o.Add(str);
           }
           else
-            this.UnknownNode((object) o);
+            this.UnknownNode(o);
         }
         else
-          this.UnknownNode((object) o);
+          this.UnknownNode(o);
         this.Reader.MoveToContent();
         // An empty element other than LSPFile reached after an item is skipped here, before the
         // loop test. Empty LSPFile elements reach Read_LSPFile in any position.
@@ -1092,7 +1092,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
   private string Read_LSPFile(bool isNullable, bool checkType)
   {
     if (isNullable && this.ReadNull())
-      return (string) null;
+      return null;
     if (checkType)
     {
       XmlQualifiedName xsiType = this.GetXsiType();
@@ -1120,7 +1120,7 @@ internal partial class CuiSerializationReader : XmlSerializationReader
     while (this.Reader.MoveToNextAttribute())
     {
       if (!this.IsXmlnsAttribute(this.Reader.Name))
-        this.UnknownNode((object) o);
+        this.UnknownNode(o);
     }
     this.Reader.MoveToElement();
     if (this.Reader.IsEmptyElement)
@@ -1142,10 +1142,10 @@ internal partial class CuiSerializationReader : XmlSerializationReader
               o.Add(p);
           }
           else
-            this.UnknownNode((object) o);
+            this.UnknownNode(o);
         }
         else
-          this.UnknownNode((object) o);
+          this.UnknownNode(o);
         this.Reader.MoveToContent();
       }
       this.ReadEndElement();

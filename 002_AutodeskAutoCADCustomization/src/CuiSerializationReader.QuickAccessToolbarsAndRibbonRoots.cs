@@ -33,7 +33,7 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[0] = true;
                 }
                 else if (!IsXmlnsAttribute(Reader.Name)) {
-                    UnknownNode(((object)(qatToolbar)));
+                    UnknownNode(qatToolbar);
                 }
             }
             // Attribute iteration leaves the reader on the last attribute, so it must return to
@@ -89,11 +89,11 @@ namespace Autodesk.AutoCAD.Customization {
                         ribbonItemCollection.Add(item);
                     }
                     else {
-                        UnknownNode(((object)(qatToolbar)));
+                        UnknownNode(qatToolbar);
                     }
                 }
                 else {
-                    UnknownNode(((object)(qatToolbar)));
+                    UnknownNode(qatToolbar);
                 }
                 Reader.MoveToContent();
             }
@@ -116,7 +116,7 @@ namespace Autodesk.AutoCAD.Customization {
                 }
             }
             while (Reader.MoveToNextAttribute())
-                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode((object)menuGroup.QuickAccessToolbars);
+                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode(menuGroup.QuickAccessToolbars);
             Reader.MoveToElement();
             if (Reader.IsEmptyElement) {
                 Reader.Skip();
@@ -132,11 +132,11 @@ namespace Autodesk.AutoCAD.Customization {
                             menuGroup.QuickAccessToolbars.Add(qatToolbar);
                     }
                     else {
-                        UnknownNode((object)menuGroup.QuickAccessToolbars);
+                        UnknownNode(menuGroup.QuickAccessToolbars);
                     }
                 }
                 else {
-                    UnknownNode((object)menuGroup.QuickAccessToolbars);
+                    UnknownNode(menuGroup.QuickAccessToolbars);
                 }
                 Reader.MoveToContent();
             }
@@ -167,7 +167,7 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[1] = true;
                 }
                 else if (!IsXmlnsAttribute(Reader.Name)) {
-                    UnknownNode(((object)(data)));
+                    UnknownNode(data);
                 }
             }
             Reader.MoveToElement();
@@ -181,10 +181,10 @@ namespace Autodesk.AutoCAD.Customization {
             // it before MoveToContent runs.
             while ((Reader.NodeType != System.Xml.XmlNodeType.EndElement)) {
                 if ((Reader.NodeType == System.Xml.XmlNodeType.Element)) {
-                        UnknownNode(((object)(data)));
+                        UnknownNode(data);
                 }
                 else {
-                    UnknownNode(((object)(data)));
+                    UnknownNode(data);
                 }
                 Reader.MoveToContent();
             }
@@ -205,7 +205,7 @@ namespace Autodesk.AutoCAD.Customization {
                 }
             }
             while (Reader.MoveToNextAttribute())
-                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode((object)ws);
+                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode(ws);
             Reader.MoveToElement();
             if (Reader.IsEmptyElement) {
                 Reader.Skip();
@@ -221,11 +221,11 @@ namespace Autodesk.AutoCAD.Customization {
                         ws.WorkspaceQuickAccessToolbar = wsQATToolbar;
                     }
                     else {
-                        UnknownNode((object)ws);
+                        UnknownNode(ws);
                     }
                 }
                 else {
-                    UnknownNode((object)ws);
+                    UnknownNode(ws);
                 }
                 Reader.MoveToContent();
             }
@@ -237,7 +237,7 @@ namespace Autodesk.AutoCAD.Customization {
         /// lowercase one, falls back to Above instead of throwing.
         /// </summary>
         private Autodesk.AutoCAD.Customization.QuickAccessToolbarOrientation Read_QuickAccessToolbarOrientation(string s) {
-            switch (((string)(s))) {
+            switch (s) {
                 case "Above":
                     return Autodesk.AutoCAD.Customization.QuickAccessToolbarOrientation.Above;
                 case "Below":
@@ -276,7 +276,7 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[3] = true;
                 }
                 else if (!IsXmlnsAttribute(Reader.Name)) {
-                    UnknownNode(((object)(wsQATReference)));
+                    UnknownNode(wsQATReference);
                 }
             }
             Reader.MoveToElement();
@@ -293,11 +293,11 @@ namespace Autodesk.AutoCAD.Customization {
                         paramsRead[4] = true;
                     }
                     else {
-                        UnknownNode(((object)(wsQATReference)));
+                        UnknownNode(wsQATReference);
                     }
                 }
                 else {
-                    UnknownNode(((object)(wsQATReference)));
+                    UnknownNode(wsQATReference);
                 }
                 Reader.MoveToContent();
             }
@@ -310,7 +310,7 @@ namespace Autodesk.AutoCAD.Customization {
         /// still loads.
         /// </summary>
         private RibbonAutoHideMode Read_RibbonAutoHideMode(string s) {
-            switch (((string)(s))) {
+            switch (s) {
                 case "None":
                     return RibbonAutoHideMode.None;
                 case "HidePanelBar":
@@ -365,7 +365,7 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[5] = true;
                 }
                 else if (!IsXmlnsAttribute(Reader.Name)) {
-                    UnknownNode(((object)(o)));
+                    UnknownNode(o);
                 }
             }
             Reader.MoveToElement();
@@ -402,11 +402,11 @@ namespace Autodesk.AutoCAD.Customization {
                         o.SerializedRevision = Read3_Revision(false, true);
                     }
                     else {
-                        UnknownNode(((object)(o)));
+                        UnknownNode(o);
                     }
                 }
                 else {
-                    UnknownNode(((object)(o)));
+                    UnknownNode(o);
                 }
                 Reader.MoveToContent();
             }
@@ -456,7 +456,7 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[5] = true;
                 }
                 else if (!IsXmlnsAttribute(Reader.Name)) {
-                    UnknownNode(((object)(wSRibbonTabSourceReference)));
+                    UnknownNode(wSRibbonTabSourceReference);
                 }
             }
             Reader.MoveToElement();
@@ -494,11 +494,11 @@ namespace Autodesk.AutoCAD.Customization {
                         wSRibbonTabSourceReference.SerializedToolPaletteGroupName = Read11_XlateString(false, false);
                     }
                     else {
-                        UnknownNode(((object)(wSRibbonTabSourceReference)));
+                        UnknownNode(wSRibbonTabSourceReference);
                     }
                 }
                 else {
-                    UnknownNode(((object)(wSRibbonTabSourceReference)));
+                    UnknownNode(wSRibbonTabSourceReference);
                 }
                 Reader.MoveToContent();
             }
@@ -511,7 +511,7 @@ namespace Autodesk.AutoCAD.Customization {
         /// which aborts reading the whole enclosing element.
         /// </summary>
         private RibbonPanelOrient Read_RibbonPanelOrient(string s) {
-            switch (((string)(s))) {
+            switch (s) {
                 case "Docked":
                     return RibbonPanelOrient.Docked;
                 case "Floating":
@@ -529,7 +529,7 @@ namespace Autodesk.AutoCAD.Customization {
         /// Any value other than the exact "Horizontal" or "Vertical" throws.
         /// </summary>
         private Orientation Read_RibbonPanelFloatingOrientation(string s) {
-            switch (((string)(s))) {
+            switch (s) {
                 case "Horizontal":
                     return Orientation.Horizontal;
                 case "Vertical":
@@ -540,7 +540,7 @@ namespace Autodesk.AutoCAD.Customization {
         }
 
         private RibbonPanelResizeStyle Read_RibbonPanelResizeStyle(string s) {
-            switch (((string)(s))) {
+            switch (s) {
                 case "Default":
                     return RibbonPanelResizeStyle.Default;
                 case "NoCollapse":
@@ -615,7 +615,7 @@ namespace Autodesk.AutoCAD.Customization {
                     paramsRead[10] = true;
                 }
                 else if (!IsXmlnsAttribute(Reader.Name)) {
-                    UnknownNode(((object)(wSRibbonPanelSourceReference)));
+                    UnknownNode(wSRibbonPanelSourceReference);
                 }
             }
             Reader.MoveToElement();
@@ -643,11 +643,11 @@ namespace Autodesk.AutoCAD.Customization {
                         wSRibbonPanelSourceReference.SerializedRevision = Read3_Revision(false, true);
                     }
                     else {
-                        UnknownNode(((object)(wSRibbonPanelSourceReference)));
+                        UnknownNode(wSRibbonPanelSourceReference);
                     }
                 }
                 else {
-                    UnknownNode(((object)(wSRibbonPanelSourceReference)));
+                    UnknownNode(wSRibbonPanelSourceReference);
                 }
                 Reader.MoveToContent();
             }
@@ -672,7 +672,7 @@ namespace Autodesk.AutoCAD.Customization {
                 }
             }
             while (Reader.MoveToNextAttribute())
-                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode((object)o);
+                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode(o);
             Reader.MoveToElement();
             if (Reader.IsEmptyElement) {
                 Reader.Skip();
@@ -692,11 +692,11 @@ namespace Autodesk.AutoCAD.Customization {
                         Read_RibbonTabSelectors(false, true, o);
                     }
                     else {
-                        UnknownNode((object)o);
+                        UnknownNode(o);
                     }
                 }
                 else {
-                    UnknownNode((object)o);
+                    UnknownNode(o);
                 }
                 Reader.MoveToContent();
             }
@@ -716,7 +716,7 @@ namespace Autodesk.AutoCAD.Customization {
                 }
             }
             while (Reader.MoveToNextAttribute())
-                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode((object)ribbonRoot.RibbonPanelSources);
+                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode(ribbonRoot.RibbonPanelSources);
             Reader.MoveToElement();
             if (Reader.IsEmptyElement) {
                 Reader.Skip();
@@ -733,11 +733,11 @@ namespace Autodesk.AutoCAD.Customization {
                         if (panelSource.IsCompatible)
                             ribbonRoot.RibbonPanelSources.Add(panelSource);
                     } else {
-                        UnknownNode((object)ribbonRoot.RibbonPanelSources);
+                        UnknownNode(ribbonRoot.RibbonPanelSources);
                     }
                 }
                 else {
-                  UnknownNode((object)ribbonRoot.RibbonPanelSources);
+                  UnknownNode(ribbonRoot.RibbonPanelSources);
                 }
                 Reader.MoveToContent();
             }
@@ -757,7 +757,7 @@ namespace Autodesk.AutoCAD.Customization {
                 }
             }
             while (Reader.MoveToNextAttribute())
-                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode((object)ribbonRoot.RibbonTabSources);
+                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode(ribbonRoot.RibbonTabSources);
 
             Reader.MoveToElement();
             if (Reader.IsEmptyElement) {
@@ -773,11 +773,11 @@ namespace Autodesk.AutoCAD.Customization {
                         if (tabSource.IsCompatible)
                             ribbonRoot.RibbonTabSources.Add(tabSource);
                       } else {
-                          UnknownNode((object)ribbonRoot.RibbonTabSources);
+                          UnknownNode(ribbonRoot.RibbonTabSources);
                       }
                 }
                 else {
-                  UnknownNode((object)ribbonRoot.RibbonTabSources);
+                  UnknownNode(ribbonRoot.RibbonTabSources);
                 }
                 Reader.MoveToContent();
             }
@@ -797,7 +797,7 @@ namespace Autodesk.AutoCAD.Customization {
                 }
             }
             while (Reader.MoveToNextAttribute())
-                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode((object)ribbonRoot.RibbonTabSelectors);
+                if (!IsXmlnsAttribute(Reader.Name)) UnknownNode(ribbonRoot.RibbonTabSelectors);
 
             Reader.MoveToElement();
             if (Reader.IsEmptyElement) {
@@ -814,11 +814,11 @@ namespace Autodesk.AutoCAD.Customization {
                             ribbonRoot.RibbonTabSelectors.Add(tabSelector);
                     }
                     else {
-                        UnknownNode((object)ribbonRoot.RibbonTabSelectors);
+                        UnknownNode(ribbonRoot.RibbonTabSelectors);
                     }
                 }
                 else {
-                  UnknownNode((object)ribbonRoot.RibbonTabSelectors);
+                  UnknownNode(ribbonRoot.RibbonTabSelectors);
                 }
                 Reader.MoveToContent();
             }

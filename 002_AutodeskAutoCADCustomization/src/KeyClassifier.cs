@@ -376,7 +376,7 @@ namespace Autodesk.AutoCAD.Customization
 				char ch = keyUpper[0];
 				if ( (ch >='0' && ch<='9') ||(ch>='A' && ch<='Z'))
 				{
-					return (uint)ch;
+					return ch;
 				}
 			}
 			return 0;

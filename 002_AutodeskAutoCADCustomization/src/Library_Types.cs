@@ -252,7 +252,7 @@ namespace Autodesk.AutoCAD.Customization
 
             string prodName = LocalAPIResources.GetString("NAME_QuickAccessToolbar");
             string aliasPropDesc = string.Format(LocalAPIResources.GetString("PROP_Description_Aliases"), prodName);
-            bag.AddProperty(this, "Aliases", LocalAPIResources.GetString("PROP_Name_Aliases"), CustomizationSection.ReadOnly ? typeof(string) : typeof(string[]), Util.PROP_CAT_Advanced, aliasPropDesc, (object)Aliases, "Autodesk.AutoCAD.Customization.AliasEditor", PropertyConverters.StringCollectionConverter);
+            bag.AddProperty(this, "Aliases", LocalAPIResources.GetString("PROP_Name_Aliases"), CustomizationSection.ReadOnly ? typeof(string) : typeof(string[]), Util.PROP_CAT_Advanced, aliasPropDesc, Aliases, "Autodesk.AutoCAD.Customization.AliasEditor", PropertyConverters.StringCollectionConverter);
 
             string xmlPropDesc = string.Format(LocalAPIResources.GetString("PROP_Description_UID"), prodName);
             bag.AddProperty(this, "ElementID", LocalAPIResources.GetString("PROP_Name_UID"), typeof(string), Util.PROP_CAT_Advanced, xmlPropDesc, ElementID, true);
@@ -763,7 +763,7 @@ namespace Autodesk.AutoCAD.Customization
                 {
                     QuickAccessToolbarData tbrData = new QuickAccessToolbarData();
                     ((CuiSerializationReader)reader).Read_QuickAccessToolbarData(tbrData, false, true);
-                    return (object)tbrData;
+                    return tbrData;
                 }
             }
             catch (Exception)

@@ -88,7 +88,7 @@ namespace Autodesk.AutoCAD.Customization
                 // Code is expected in "0x" hex form; an empty remainder gives 0, and non-hex text
                 // makes Parse throw.
                 string hexCode = Code.Replace("0x", "");
-                uint scancode = (uint)((0 < hexCode.Length) ? UInt32.Parse(hexCode, System.Globalization.NumberStyles.AllowHexSpecifier) : 0);
+                uint scancode = (0 < hexCode.Length) ? UInt32.Parse(hexCode, System.Globalization.NumberStyles.AllowHexSpecifier) : 0;
                 return scancode;
             }
         }
@@ -122,7 +122,7 @@ namespace Autodesk.AutoCAD.Customization
             StringBuilder fullTextKeyname = new StringBuilder(50);
             // GetKeyNameText expects the scan code in bits 16 and up of lParam, hence the shift by
             // 16.
-            Int32 ret = GetKeyNameText(new IntPtr((Int64)(scancode << 16)), fullTextKeyname, (Int32)fullTextKeyname.Capacity); ;
+            Int32 ret = GetKeyNameText(new IntPtr(scancode << 16), fullTextKeyname, fullTextKeyname.Capacity); ;
             string fullTextUpper = fullTextKeyname.ToString().ToUpper();
 
             // Single-character names, function keys and extended keypad keys are returned as the

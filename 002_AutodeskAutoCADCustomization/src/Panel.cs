@@ -610,7 +610,7 @@ namespace Autodesk.AutoCAD.Customization
         {
             //Name
             bag.AddProperty(this,
-                (string)"Name",
+                "Name",
                 LocalAPIResources.GetString("PROP_Name_Name"),
                 typeof(string),
                 Util.PROP_CAT_General,
@@ -623,7 +623,7 @@ namespace Autodesk.AutoCAD.Customization
 
             //Description
             bag.AddProperty(this,
-                (string)"Description",
+                "Description",
                 LocalAPIResources.GetString("PROP_Name_Description"),
                 typeof(string),
                 Util.PROP_CAT_General,
@@ -634,7 +634,7 @@ namespace Autodesk.AutoCAD.Customization
             // A read-only section shows Aliases as a single string, while an editable section uses
             // a string array with the alias editor.
             bag.AddProperty(this,
-                (string)"Aliases",
+                "Aliases",
                 LocalAPIResources.GetString("PROP_Name_Aliases"),
                 this.CustomizationSection.ReadOnly ? typeof(string) : typeof(string[]),     //bug 195146
                 Util.PROP_CAT_Advanced,
@@ -647,7 +647,7 @@ namespace Autodesk.AutoCAD.Customization
             tipTextS = string.Format(LocalAPIResources.GetString("PROP_Description_UID"), itemTypeS);
             // The element ID is always shown read-only.
             bag.AddProperty(this,
-                (string)"ElementID",
+                "ElementID",
                 LocalAPIResources.GetString("PROP_Name_UID"),
                 typeof(string),
                 Util.PROP_CAT_Advanced,
@@ -656,7 +656,7 @@ namespace Autodesk.AutoCAD.Customization
                 true);
 
             bag.AddProperty(this,
-                            (string)"SmallImage",
+                            "SmallImage",
                             LocalAPIResources.GetString("PROP_Name_Small_image"),
                             typeof(string),
                             LocalAPIResources.GetString("PROP_Category_Small_image"),
@@ -666,7 +666,7 @@ namespace Autodesk.AutoCAD.Customization
                             PropertyConverters.NOCONVERTER,
                             "Autodesk.AutoCAD.Customization.ImageFileNameValidator");
             bag.AddProperty(this,
-                (string)"LargeImage",
+                "LargeImage",
                 LocalAPIResources.GetString("PROP_Name_Large_image"),
                 typeof(string),
                 LocalAPIResources.GetString("PROP_Category_Large_image"),

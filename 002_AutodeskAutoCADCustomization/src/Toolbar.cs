@@ -552,7 +552,7 @@ namespace Autodesk.AutoCAD.Customization
         {
             //Name
             bag.AddProperty(this,
-                (string)"Name",
+                "Name",
                 LocalAPIResources.GetString("PROP_Name_Name"),
                 typeof(string),
                 Util.PROP_CAT_General,
@@ -564,7 +564,7 @@ namespace Autodesk.AutoCAD.Customization
 
             //Description
             bag.AddProperty(this,
-                (string)"Description",
+                "Description",
                 LocalAPIResources.GetString("PROP_Name_Description"),
                 typeof(string),
                 Util.PROP_CAT_General,
@@ -572,7 +572,7 @@ namespace Autodesk.AutoCAD.Customization
                 Description);
 
             bag.AddProperty(this,
-                (string)"ToolbarVisible",
+                "ToolbarVisible",
                 LocalAPIResources.GetString("PROP_Name_Visibility"),
                 typeof(ToolbarVisible),
                 Util.PROP_CAT_Appearance,
@@ -582,7 +582,7 @@ namespace Autodesk.AutoCAD.Customization
                 PropertyConverters.EnumDescConverter);
             //ToolbarOrient
             bag.AddProperty(this,
-                (string)"ToolbarOrient",
+                "ToolbarOrient",
                 LocalAPIResources.GetString("PROP_Name_Orientation"),
                 typeof(ToolbarOrient),
                 Util.PROP_CAT_Appearance,
@@ -591,7 +591,7 @@ namespace Autodesk.AutoCAD.Customization
                 "",
                 PropertyConverters.EnumDescConverter);
             bag.AddProperty(this,
-                (string)"XCoordinate",
+                "XCoordinate",
                 LocalAPIResources.GetString("PROP_Name_Default_X_Location"),
                 typeof(int),
                 Util.PROP_CAT_Appearance,
@@ -600,7 +600,7 @@ namespace Autodesk.AutoCAD.Customization
                 "",
                 PropertyConverters.NumberErrorReflector);
             bag.AddProperty(this,
-                (string)"YCoordinate",
+                "YCoordinate",
                 LocalAPIResources.GetString("PROP_Name_Default_Y_Location"),
                 typeof(int),
                 Util.PROP_CAT_Appearance,
@@ -609,7 +609,7 @@ namespace Autodesk.AutoCAD.Customization
                 "",
                 PropertyConverters.NumberErrorReflector);
             bag.AddProperty(this,
-                (string)"Rows",
+                "Rows",
                 LocalAPIResources.GetString("PROP_Name_Rows"),
                 typeof(int),
                 Util.PROP_CAT_Appearance,
@@ -621,7 +621,7 @@ namespace Autodesk.AutoCAD.Customization
             // A read-only section shows Aliases as a single string, while an editable section uses
             // a string array with the editor.
             bag.AddProperty(this,
-                (string)"Aliases",
+                "Aliases",
                 LocalAPIResources.GetString("PROP_Name_Aliases"),
                 this.CustomizationSection.ReadOnly ? typeof(string) : typeof(string[]),     //bug 195146
                 Util.PROP_CAT_Advanced,
@@ -633,7 +633,7 @@ namespace Autodesk.AutoCAD.Customization
             // unique id
             tipTextS = string.Format(LocalAPIResources.GetString("PROP_Description_UID"), itemTypeS);
             bag.AddProperty(this,
-                (string)"ElementID",
+                "ElementID",
                 LocalAPIResources.GetString("PROP_Name_UID"),
                 typeof(string),
                 Util.PROP_CAT_Advanced,

@@ -217,7 +217,7 @@ namespace Autodesk.AutoCAD.Customization {
             bool nameIsFree = !IsNameFree(sourceMenu.DisplayName);         
             if (nameIsFree) {
                 if (action == ContainerCloneAction.Check)
-                    throw new DuplicateContainerException((string)null);
+                    throw new DuplicateContainerException(null);
                 if (action == ContainerCloneAction.Replace) {
                     // Replace clears the existing toolbar's buttons and rebuilds them from the
                     // menu items, copying each item's macro.

@@ -347,9 +347,9 @@ namespace Autodesk.AutoCAD.Customization
 				{
 					string nm = ovr.Name;
 					if (shift.ContainsKey(nm))
-						shift[nm] = (Int32)3;
+						shift[nm] = 3;
 					else
-						shift[nm] = (Int32)this.shiftCode(ovr);
+						shift[nm] = this.shiftCode(ovr);
 				}
 			}
 

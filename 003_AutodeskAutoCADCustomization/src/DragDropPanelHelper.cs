@@ -137,7 +137,7 @@ namespace Autodesk.AutoCAD.Customization
 
 					/// - AutoCAD doesn't trigger Dragover on the End of the current form containor so we have to test 
 					/// if the mouse pointer goes out the parent form for an end stage move of a drag source item.
-					if ( (int)effect == (int)DragDropEffects.None)
+					if (effect == (int)DragDropEffects.None)
 					{
 						r = new Rectangle(dlg.Location,dlg.Size);
 						

@@ -132,7 +132,7 @@ namespace Autodesk.AutoCAD.Customization
 			// 
 			// m_toolpanelSeparation
 			// 
-			this.m_toolpanelSeparation.BackColor = System.Drawing.Color.FromArgb(((System.Byte)(168)), ((System.Byte)(167)), ((System.Byte)(177)));
+			this.m_toolpanelSeparation.BackColor = System.Drawing.Color.FromArgb(168, 167, 177);
 			this.m_toolpanelSeparation.Location = new System.Drawing.Point(0, 0);
 			this.m_toolpanelSeparation.Name = "m_toolpanelSeparation";
 			this.m_toolpanelSeparation.Size = new System.Drawing.Size(100, 23);
@@ -147,7 +147,7 @@ namespace Autodesk.AutoCAD.Customization
 			// 
 			// m_topBorder
 			// 
-			this.m_topBorder.BackColor = System.Drawing.Color.FromArgb(((System.Byte)(181)), ((System.Byte)(180)), ((System.Byte)(189)));
+			this.m_topBorder.BackColor = System.Drawing.Color.FromArgb(181, 180, 189);
 			this.m_topBorder.Dock = System.Windows.Forms.DockStyle.Top;
 			this.m_topBorder.Location = new System.Drawing.Point(0, 0);
 			this.m_topBorder.Name = "m_topBorder";
@@ -156,7 +156,7 @@ namespace Autodesk.AutoCAD.Customization
 			// 
 			// m_bottomBorder
 			// 
-			this.m_bottomBorder.BackColor = System.Drawing.Color.FromArgb(((System.Byte)(181)), ((System.Byte)(180)), ((System.Byte)(189)));
+			this.m_bottomBorder.BackColor = System.Drawing.Color.FromArgb(181, 180, 189);
 			this.m_bottomBorder.Dock = System.Windows.Forms.DockStyle.Bottom;
 			this.m_bottomBorder.Location = new System.Drawing.Point(0, 36);
 			this.m_bottomBorder.Name = "m_bottomBorder";
@@ -165,7 +165,7 @@ namespace Autodesk.AutoCAD.Customization
 			// 
 			// m_leftBorder
 			// 
-			this.m_leftBorder.BackColor = System.Drawing.Color.FromArgb(((System.Byte)(181)), ((System.Byte)(180)), ((System.Byte)(189)));
+			this.m_leftBorder.BackColor = System.Drawing.Color.FromArgb(181, 180, 189);
 			this.m_leftBorder.Dock = System.Windows.Forms.DockStyle.Left;
 			this.m_leftBorder.Location = new System.Drawing.Point(0, 1);
 			this.m_leftBorder.Name = "m_leftBorder";
@@ -174,7 +174,7 @@ namespace Autodesk.AutoCAD.Customization
 			// 
 			// m_rightBorder
 			// 
-			this.m_rightBorder.BackColor = System.Drawing.Color.FromArgb(((System.Byte)(181)), ((System.Byte)(180)), ((System.Byte)(189)));
+			this.m_rightBorder.BackColor = System.Drawing.Color.FromArgb(181, 180, 189);
 			this.m_rightBorder.Dock = System.Windows.Forms.DockStyle.Right;
 			this.m_rightBorder.Location = new System.Drawing.Point(291, 0);
 			this.m_rightBorder.Name = "m_rightBorder";
@@ -185,7 +185,7 @@ namespace Autodesk.AutoCAD.Customization
 			// 
 			this.AllowDrop = true;
 			this.AutoScaleBaseSize = new System.Drawing.Size(5, 13);
-			this.BackColor = System.Drawing.Color.FromArgb(((System.Byte)(237)), ((System.Byte)(236)), ((System.Byte)(234)));
+			this.BackColor = System.Drawing.Color.FromArgb(237, 236, 234);
 			this.ClientSize = new System.Drawing.Size(292, 37);
 			this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None;
 			this.MaximizeBox = false;

@@ -136,7 +136,7 @@ namespace Autodesk.AutoCAD.Customization
                 // Seconds between Start and Stop. For example, a difference of 25,000,000 ticks at
                 // a frequency of 10,000,000 gives 2.5. Before Stop, stopTime is 0 and the result
                 // is negative.
-                return (double)(stopTime - startTime) / (double)freq;
+                return (stopTime - startTime) / (double)freq;
             }
         }
 

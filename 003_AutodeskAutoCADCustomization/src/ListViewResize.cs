@@ -52,7 +52,7 @@ namespace Autodesk.AutoCAD.Customization
 			}
 			// Example: client width 434 leaves 400; auto widths 100 and 150 give ratio 1.6, so
 			// column 1 becomes 160.
-			float ratio = (float) verticalSize / (float) totalColWidth ;
+			float ratio = verticalSize / (float) totalColWidth ;
 			totalColWidth = 0 ;
 			int lastColumn = columnsCount - 1 ;
 			for ( i = 1 ; i < lastColumn ; i++ )
@@ -115,7 +115,7 @@ namespace Autodesk.AutoCAD.Customization
 			}
 			// Example: client width 554 minus 16 + 18 and keys and type widths of 80 + 40 leaves 400
 			// for the scaled columns.
-			float ratio = (float) verticalSize / (float) totalColWidth ;
+			float ratio = verticalSize / (float) totalColWidth ;
 			totalColWidth = 0 ;
 			int lastColumn = columnsCount - 1 ;
 			for ( i = 1 ; i < lastColumn ; i++ )

@@ -33,8 +33,8 @@ namespace Autodesk.AutoCAD.Customization
         /// </summary>
         public static GraphicsPath RoundedRect(Rectangle rect, [Optional]int cornerradius, [Optional]int margin, [Optional]Paths.Corner roundedcorners)
         {
-            return RoundedRect(new RectangleF((float)rect.Left, (float)rect.Top, 
-                                                (float)rect.Width, (float)rect.Height), 
+            return RoundedRect(new RectangleF(rect.Left, rect.Top,
+                                                rect.Width, rect.Height), 
                                                             cornerradius, 
                                                             margin, 
                                                             roundedcorners);
@@ -43,8 +43,8 @@ namespace Autodesk.AutoCAD.Customization
 
         public static GraphicsPath RoundedRect(Point location, Size size, [Optional]int cornerradius, [Optional]int margin, [Optional]Paths.Corner roundedcorners)
         {
-            return RoundedRect(new RectangleF((float)location.X, (float)location.Y, 
-                                                (float)size.Width, (float)size.Height), 
+            return RoundedRect(new RectangleF(location.X, location.Y,
+                                                size.Width, size.Height), 
                                                             cornerradius, 
                                                             margin, 
                                                             roundedcorners);
@@ -63,8 +63,8 @@ namespace Autodesk.AutoCAD.Customization
 
         public static GraphicsPath RoundedRect(int x, int y, int width, int height, [Optional]int cornerradius, [Optional]int margin, [Optional]Paths.Corner roundedcorners)
         {
-            return RoundedRect(new RectangleF((float)x, (float)y, 
-                                                (float)width, (float)height), 
+            return RoundedRect(new RectangleF(x, y,
+                                                width, height), 
                                                             cornerradius, 
                                                             margin, 
                                                             roundedcorners);
@@ -83,8 +83,8 @@ namespace Autodesk.AutoCAD.Customization
 
             // The margin insets all four sides. For a 100x40 rect at 0,0 with margin 2 and radius
             // 5, the outline runs from 2 to 98 across, and the top side is straight from 7 to 93.
-            float marg = (float)margin;
-            float radius = (float)cornerradius;
+            float marg = margin;
+            float radius = cornerradius;
 
             // One figure traced clockwise from the top-left, with arcs starting at 180, 270, 0 and
             // 90 degrees; each arc box is 2*radius square.

@@ -619,7 +619,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                     {
                         // Restoring the old values goes through SetCellsToText again, so read-only
                         // cells in the rectangle are skipped the same way.
-                        nullString = (string)saveClipboardObject.GetData(DataFormats.UnicodeText).ToString();
+                        nullString = saveClipboardObject.GetData(DataFormats.UnicodeText).ToString();
                         SetCellsToText(nullString, TextDataFormat.UnicodeText, "\t",
                                             nNumRowsWanted, nNumColsWanted,
                                             nMinRow, nMinCol, 1);
@@ -2945,7 +2945,7 @@ namespace Autodesk.Gis.Map.DataGrid.UI
                 {
                     DataGridViewRow clickedRow = dataGridView.Rows[m_nContextRow];
                     byte codeSelect = (byte)((false == clickedRow.Selected) ? 1 : 0);
-                    clickedRow.Selected = ((byte)codeSelect) != 0;
+                    clickedRow.Selected = codeSelect != 0;
                 }
                 catch (System.Exception __exception)
                 {

@@ -722,11 +722,11 @@ namespace Autodesk.Gis.GeoSpatialPlatform.UI
 			if (comboBox.DroppedDown)
 			{
 				float h = comboBox.DropDownHeight;
-				float elementh = h / (float)comboBox.Items.Count;
+				float elementh = h / comboBox.Items.Count;
 				Point cp = new Point(0, comboBox.Height);
 				// Estimates the hovered item by assuming equal item heights spread over
 				// DropDownHeight. Out-of-range results show no tooltip.
-				int index = (int)Math.Floor((float)(p.Y - cp.Y) / elementh);
+				int index = (int)Math.Floor((p.Y - cp.Y) / elementh);
 				if (index >= 0 && index < comboBox.Items.Count)
 				{
 					s = comboBox.Items[index].ToString();

@@ -380,7 +380,7 @@ namespace AcMapGMSchemaEditorStarter
                 (FdoApplySpatialContextCommand)fdoConn.FdoConnection.CreateCommand(CommandType.CommandType_ApplySpatialContext);
                 // Marks this context as the store's default, so geometry without an explicit
                 // context uses it.
-                fdoApply.IsDefaultSpatialContext = (bool) true;
+                fdoApply.IsDefaultSpatialContext = true;
                 acDocEd.WriteMessage("Apply Spatial Context.\n");
                 fdoApply.ApplySpatialContext(fdoSpatial);
                 }

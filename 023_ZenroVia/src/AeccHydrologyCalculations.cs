@@ -280,7 +280,7 @@ namespace ZenroVia
 				{
 					// The result is (0.98 - fraction) times the pervious CN, truncated. For
 					// example, a fraction of 0.2 with CN 70 gives 0.78 * 70 = 54.6, stored as 54.
-					CompositeCurveNumber = (uint)(((0.98 - PercentImperviousArea) / 1.0) * ((double)PerviousAreaCurveNumber));
+					CompositeCurveNumber = (uint)(((0.98 - PercentImperviousArea) / 1.0) * PerviousAreaCurveNumber);
 					bOK = true;
 				}
 				else

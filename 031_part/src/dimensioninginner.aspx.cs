@@ -3030,7 +3030,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
 
         switch (geomObj.GetGeometryType())
         {
-            case (int)MgGeometryType.CurvePolygon:
+            case MgGeometryType.CurvePolygon:
                 {
                     MgCurvePolygon geomObjCurvePolygon = (MgCurvePolygon)geomObj;
                     MgCurveRing curveRing = geomObjCurvePolygon.GetExteriorRing();
@@ -3038,7 +3038,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
                     coord = FindCoordinatesSnapPoint(iter, orgPoint, measure);
                     break;
                 }
-            case (int)MgGeometryType.CurveString:
+            case MgGeometryType.CurveString:
                 {
                     MgCurveString geomObjCurveString = (MgCurveString)geomObj;
                     for (int i = 0; i < geomObjCurveString.GetCount(); i++)
@@ -3052,13 +3052,13 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
                     }
                     break;
                 }
-            case (int)MgGeometryType.LineString:
+            case MgGeometryType.LineString:
                 {
                     MgLineString geomObjLineString = (MgLineString)geomObj;
                     coord = FindLineStringSnapPoint(geomObjLineString, orgPoint, measure);
                     break;
                 }
-            case (int)MgGeometryType.MultiCurvePolygon:
+            case MgGeometryType.MultiCurvePolygon:
                 {
                     MgMultiCurvePolygon geomObjMultiCurvePolygon = (MgMultiCurvePolygon)geomObj;
                     for (int i = 0; i < geomObjMultiCurvePolygon.GetCount(); i++)
@@ -3073,7 +3073,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
                     }
                     break;
                 }
-            case (int)MgGeometryType.MultiCurveString:
+            case MgGeometryType.MultiCurveString:
                 {
                     MgMultiCurveString geomObjMultiCurveString = (MgMultiCurveString)geomObj;
                     for (int i = 0; i < geomObjMultiCurveString.GetCount(); i++)
@@ -3091,7 +3091,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
                     }
                     break;
                 }
-            case (int)MgGeometryType.MultiGeometry:
+            case MgGeometryType.MultiGeometry:
                 {
                     MgMultiGeometry geomObjMultiGeometry = (MgMultiGeometry)geomObj;
                     for (int i = 0; i < geomObjMultiGeometry.GetCount(); i++)
@@ -3105,7 +3105,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
                     }
                     break;
                 }
-            case (int)MgGeometryType.MultiLineString:
+            case MgGeometryType.MultiLineString:
                 {
                     MgMultiLineString geomObjMultiLineString = (MgMultiLineString)geomObj;
                     for (int i = 0; i < geomObjMultiLineString.GetCount(); i++)
@@ -3119,7 +3119,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
                     }
                     break;
                 }
-            case (int)MgGeometryType.MultiPoint:
+            case MgGeometryType.MultiPoint:
                 {
                     MgMultiPoint geomObjMultiPoint = (MgMultiPoint)geomObj;
                     for (int i = 0; i < geomObjMultiPoint.GetCount(); i++)
@@ -3133,7 +3133,7 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
                     }
                     break;
                 }
-            case (int)MgGeometryType.MultiPolygon:
+            case MgGeometryType.MultiPolygon:
                 {
                     MgMultiPolygon geomObjMultiPolygon = (MgMultiPolygon)geomObj;
                     for (int i = 0; i < geomObjMultiPolygon.GetCount(); i++)
@@ -3147,14 +3147,14 @@ public class DimensioningInner : BasePage, System.Web.SessionState.IRequiresSess
                     }
                     break;
                 }
-            case (int)MgGeometryType.Point:
+            case MgGeometryType.Point:
                 {
                     MgPoint geomObjPoint = (MgPoint)geomObj;
                     MgCoordinateIterator iter = geomObjPoint.GetCoordinates();
                     coord = FindCoordinatesSnapPoint(iter, orgPoint, measure);
                     break;
                 }
-            case (int)MgGeometryType.Polygon:
+            case MgGeometryType.Polygon:
                 {
                     MgPolygon geomObjPolygon = (MgPolygon)geomObj;
                     MgCoordinateIterator iter = geomObjPolygon.GetCoordinates();

@@ -97,7 +97,7 @@ namespace Autodesk.Gis.Map.CoordinateSystem.Tracker
 				if ( (TrackerGroupCsType.Mgrs == m_groupCsType) || ((TrackerGroupCsType.MgrsAA == m_groupCsType || TrackerGroupCsType.MgrsAL == m_groupCsType) && (null == m_mgrs)) )
 				{
 					byte nLetteringScheme =	this.GetMgrsLetteringScheme();
-					m_mgrs = this.ParentWindow.Factory.GetMgrsEllipsoid( this.ParentWindow.CsInDwg.GetEllipsoid(), (short)nLetteringScheme, true );
+					m_mgrs = this.ParentWindow.Factory.GetMgrsEllipsoid( this.ParentWindow.CsInDwg.GetEllipsoid(), nLetteringScheme, true );
 
 					m_transformDwgToTracker = null;
 					m_transformTrackerToDwg = null;
@@ -137,10 +137,10 @@ namespace Autodesk.Gis.Map.CoordinateSystem.Tracker
 			switch ( m_groupCsType )
 			{
 				case TrackerGroupCsType.MgrsAA:
-					nLetteringScheme = (byte)0;
+					nLetteringScheme = 0;
 					break;
 				case TrackerGroupCsType.MgrsAL:
-					nLetteringScheme = (byte)1;
+					nLetteringScheme = 1;
 					break;
 				case TrackerGroupCsType.Mgrs:
 				default:		//By CS

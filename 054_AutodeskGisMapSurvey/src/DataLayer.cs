@@ -210,7 +210,7 @@ namespace Autodesk.Gis.Map.Survey
                   break;
                 case MgPropertyType.Single:
                   {
-                    row[pd.Name] = (float)fr.GetSingle(pd.Name);
+                    row[pd.Name] = fr.GetSingle(pd.Name);
                   }
                   break;
                 case MgPropertyType.Boolean:
@@ -230,19 +230,19 @@ namespace Autodesk.Gis.Map.Survey
 					if (myDate.IsDateTime())
 					{
 					 dtTime = new DateTime(
-						(int)myDate.Year,
-						(int)myDate.Month,
-						(int)myDate.Day,
-						(int)myDate.Hour,
-						(int)myDate.Minute,
-						(int)myDate.Second);
+                        myDate.Year,
+                        myDate.Month,
+                        myDate.Day,
+                        myDate.Hour,
+                        myDate.Minute,
+                        myDate.Second);
 					}
 					else if (myDate.IsDate())
 					{
 						dtTime = new DateTime(
-							(int)myDate.Year,
-							(int)myDate.Month,
-							(int)myDate.Day);
+                            myDate.Year,
+                            myDate.Month,
+                            myDate.Day);
 					}
 					else
 					{
@@ -250,9 +250,9 @@ namespace Autodesk.Gis.Map.Survey
 						// 0001-01-01 14:30:00.
 						DateTime dTime = DateTime.MinValue;
 						dtTime = new DateTime(dTime.Year, dTime.Month, dTime.Day);
-						dtTime = dtTime.AddHours((int)myDate.Hour);
-						dtTime = dtTime.AddMinutes((int)myDate.Minute);
-						dtTime = dtTime.AddSeconds((int)myDate.Second);
+						dtTime = dtTime.AddHours(myDate.Hour);
+						dtTime = dtTime.AddMinutes(myDate.Minute);
+						dtTime = dtTime.AddSeconds(myDate.Second);
 					}
 					row[pd.Name] = dtTime;
                   }
@@ -310,7 +310,7 @@ namespace Autodesk.Gis.Map.Survey
         {
             // Ids are read as Int32 and widened, so the id property must be stored as a 32-bit
             // integer.
-            idList.Add((long)fr.GetInt32(OBJECT_ID_COL_NAME));
+            idList.Add(fr.GetInt32(OBJECT_ID_COL_NAME));
         }
 
         fr.Close();

@@ -397,7 +397,7 @@ namespace Autodesk.Gis.Map.Survey
             MgDateTime pntDateTime = new MgDateTime(
                 (short)currentTime.Year, (short)currentTime.Month, (short)currentTime.Day,
                 (short)currentTime.Hour, (short)currentTime.Minute, (short)currentTime.Second,
-                (int)(short)currentTime.Millisecond);
+                (short)currentTime.Millisecond);
             geomPropCol.Add(new MgDateTimeProperty("TimeStamp", pntDateTime));
 
             long featureId = -1;
@@ -643,7 +643,7 @@ namespace Autodesk.Gis.Map.Survey
                         MgEnvelope envelope = mapLayer.GetExtents();
                         if (envelope != null && !envelope.IsNull())
                         {
-                            double factor = 1.0 / Math.Sqrt((double)points.Count);
+                            double factor = 1.0 / Math.Sqrt(points.Count);
                             double x1 = factor * envelope.Width;
                             double y1 = factor * envelope.Height;
                             smallx = smallx - x1;

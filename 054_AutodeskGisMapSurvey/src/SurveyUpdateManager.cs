@@ -573,7 +573,7 @@ namespace Autodesk.Gis.Map.Survey
                         DateTime time = isNull ? DateTime.Now : (DateTime) row[col.Ordinal];
                         MgDateTime t = new MgDateTime((Int16)time.Year, (Int16)time.Month, (Int16)time.Day,
                                                       (Int16)time.Hour, (Int16)time.Minute, (Int16)time.Second,
-                                                      (int)(Int16)time.Millisecond);
+                                                      (Int16)time.Millisecond);
                         property = new MgDateTimeProperty(propName, t);
                         if (isNull)
                             property.SetNull(true);

@@ -568,7 +568,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             GridCreator gridCreator = new GridCreator();
             foreach (string str in srcList)
             {
-                gridCreator.AddFile((string)str);
+                gridCreator.AddFile(str);
             }
             gridCreateParams.CellSize = gridCreator.CellSize;
             // Gap filling is always turned on by default; the other values come from GridCreator

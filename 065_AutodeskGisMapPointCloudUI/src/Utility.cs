@@ -183,7 +183,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
             }
             if (0 != uRes)
             {
-                if (!MapPCUtil.IsAmbercoreValidEPSG((int)uRes))
+                if (!MapPCUtil.IsAmbercoreValidEPSG(uRes))
                 {
                     uRes = 0;
                 }

@@ -173,7 +173,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             }
             set
             {
-                SetValue(ConnectionsProperty, (object)value);
+                SetValue(ConnectionsProperty, value);
             }
         }
 

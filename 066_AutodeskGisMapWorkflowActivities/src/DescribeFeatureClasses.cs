@@ -300,7 +300,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
 
             set
             {
-                SetValue(FeatureClassNamesProperty, (object)value);
+                SetValue(FeatureClassNamesProperty, value);
             }
         }
 

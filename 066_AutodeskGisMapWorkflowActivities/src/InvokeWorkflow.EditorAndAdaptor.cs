@@ -224,7 +224,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
         {
             get
             {
-                return ((object)(base.GetValue(ObjectProperty)));
+                return base.GetValue(ObjectProperty);
             }
             set
             {

@@ -386,7 +386,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 if (tcSourceChar >= 'A' && tcSourceChar <= 'Z')
                 {
                     // Convert the character to the matching key code.
-                    this.sourceKey = (Key)(((int)tcSourceChar - (int)'S') + (int)(Key.S));
+                    this.sourceKey = (Key)((tcSourceChar - 'S') + (int)(Key.S));
                 }
             }
 
@@ -399,7 +399,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                 if (tcOverlayChar >= 'A' && tcOverlayChar <= 'Z')
                 {
                     // Convert the character to the matching key code.
-                    this.overlayKey = (Key)(((int)tcOverlayChar - (int)'S') + (int)(Key.S));
+                    this.overlayKey = (Key)((tcOverlayChar - 'S') + (int)(Key.S));
                 }
             }
         }

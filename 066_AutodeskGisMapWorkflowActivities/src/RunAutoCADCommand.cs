@@ -369,7 +369,7 @@ namespace Autodesk.Gis.Map.Workflow.Activities
 
             // The table stores boxed shorts, so the value must be unboxed as short before widening
             // to int.
-            return new TypedValue((int)(short)resTypes[valType], val);
+            return new TypedValue((short)resTypes[valType], val);
         }
 
         public static int ExecuteCommand(params object[] args)

@@ -365,10 +365,10 @@ namespace Autodesk.Gis.Map.Workflow.Activities
             // Query the source layers based on the location of the feature in the target layer.
             MgFeatureQueryOptions sfeaturesQuery = new MgFeatureQueryOptions();
             // if mode is contains, query for source features lying within the target extents
-            int mode = (int)MgFeatureSpatialOperations.Intersects;
+            int mode = MgFeatureSpatialOperations.Intersects;
             if (SelectMode == SelectModeEnum.Contains)
             {
-                mode = (int)MgFeatureSpatialOperations.Within;
+                mode = MgFeatureSpatialOperations.Within;
             }
 
             // The filter uses only the target layer's bounding rectangle. It is a coarse

@@ -1585,7 +1585,7 @@ namespace ObreRel.Civil3D.Export
                 stopwatch.Stop();
                 // Milliseconds are divided by 1000.0f to give seconds, so 2500 ms is reported as
                 // 2.5.
-                vesperOutputInformation += string.Format("\nTotal Generation Time   : {0}\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f));
+                vesperOutputInformation += string.Format("\nTotal Generation Time   : {0}\n", stopwatch.ElapsedMilliseconds / 1000.0f);
 
                 toolStripStatusLabel.Text = "Saving Vesper File...";
                 Application.DoEvents();
@@ -1600,7 +1600,7 @@ namespace ObreRel.Civil3D.Export
                 stopwatch1.Stop();
                 // The save time is measured on its own stopwatch, separate from the generation
                 // time.
-                vesperOutputInformation += string.Format("Save Time               : {0}\n", (float)(stopwatch1.ElapsedMilliseconds / 1000.0f));
+                vesperOutputInformation += string.Format("Save Time               : {0}\n", stopwatch1.ElapsedMilliseconds / 1000.0f);
 
                 // Put the vesper output information into the text window.
                 rtbOutput.Text = vesperOutputInformation;
@@ -2512,7 +2512,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenBaselines(vesper, topCode);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Baselines               : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Baselines               : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             if (vesperGenerateOffsetBaselines && (exportContainer.NumberOfCorridorOffsetBaselines != 0))
@@ -2526,7 +2526,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenOffsetBaselines(vesper, topCode);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Offset Baselines        : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Offset Baselines        : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             // The featureline stage receives the material matcher, unlike the baseline stages.
@@ -2541,7 +2541,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenFeaturelines(vesper, topCode, materialMatcher);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Featurelines            : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Featurelines            : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             // Corridor Meshes require corridor strips which is dependent on a specifiable material matcher
@@ -2559,7 +2559,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenCorridorMeshes(vesper, topCode, materialMatcher);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Corridor Meshes         : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Corridor Meshes         : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             if (vesperGenerateLinksRegionViaShapes)
@@ -2575,7 +2575,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenLinksRegion(vesper, topCode, true);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Links R (via Shapes)    : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Links R (via Shapes)    : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             if (vesperGenerateLinksRegionViaLinks)
@@ -2589,7 +2589,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenLinksRegion(vesper, topCode, false);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Links R (via Links)     : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Links R (via Links)     : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             if (vesperGenerateLinksAppliedAssemblyViaShapes)
@@ -2603,7 +2603,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenLinksAppliedAssembly(vesper, topCode, true);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Links AA (via Shapes)   : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Links AA (via Shapes)   : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             if (vesperGenerateLinksAppliedAssemblyViaLinks)
@@ -2617,7 +2617,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenLinksAppliedAssembly(vesper, topCode, false);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Links AA (via Links)    : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Links AA (via Links)    : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             if (vesperGenerateLinksAppliedSubAssemblyViaShapes)
@@ -2631,7 +2631,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenLinksAppliedSubAssembly(vesper, topCode, true);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Links ASA (via Shapes)  : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Links ASA (via Shapes)  : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             if (vesperGenerateLinksAppliedSubAssemblyViaLinks)
@@ -2645,7 +2645,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenLinksAppliedSubAssembly(vesper, topCode, false);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Links ASA (via Links)   : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Links ASA (via Links)   : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             // Note - Linkstrips for applied subassemblies.
@@ -2665,7 +2665,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenStripLinksAppliedSubAssemblyExcludeDuplicatePoints(vesper, topCode, materialMatcher);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Strip Links             : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Strip Links             : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             if (vesperGenerateStripLinksAppliedSubAssemblyIndividualExcludeDuplicatePoints)
@@ -2679,7 +2679,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenStripLinksAppliedSubAssemblyIndividualExcludeDuplicatePoints(vesper, topCode, materialMatcher);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Strip Links (Indiv)     : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Strip Links (Indiv)     : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             if (vesperGenerateUnconnectedLinksInCorridorMeshesByLinkStrips)
@@ -2693,7 +2693,7 @@ namespace ObreRel.Civil3D.Export
                 amount = exportContainer.VesperGenUnconnectedLinksInCorridorMeshes(vesper, topCode, materialMatcher);
 
                 stopwatch.Stop();
-                vesperOutputInformation += string.Format("Unconnected Links       : {0} (for {1} items)\n", (float)(stopwatch.ElapsedMilliseconds / 1000.0f), amount);
+                vesperOutputInformation += string.Format("Unconnected Links       : {0} (for {1} items)\n", stopwatch.ElapsedMilliseconds / 1000.0f, amount);
             }
 
             return vesper;
@@ -3447,7 +3447,7 @@ namespace ObreRel.Civil3D.Export
             // 
             this.rtbOutput.BackColor = SystemColors.Info;
             this.rtbOutput.Dock = DockStyle.Fill;
-            this.rtbOutput.Font = new Font("Consolas", 8.25F, FontStyle.Regular, GraphicsUnit.Point, ((byte)(0)));
+            this.rtbOutput.Font = new Font("Consolas", 8.25F, FontStyle.Regular, GraphicsUnit.Point, 0);
             this.rtbOutput.Location = new Point(0, 0);
             this.rtbOutput.Name = "rtbOutput";
             this.rtbOutput.Size = new Size(491, 526);

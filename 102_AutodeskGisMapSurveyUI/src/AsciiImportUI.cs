@@ -549,7 +549,7 @@ namespace Autodesk.Gis.Map.Survey.UI
 
         private void ShowHelp()
         {
-            Autodesk.AutoCAD.ApplicationServices.Application.InvokeHelp((string)null, "import_ascii_points_dialog_box");
+            Autodesk.AutoCAD.ApplicationServices.Application.InvokeHelp(null, "import_ascii_points_dialog_box");
         }
 
         private void RefreshCoordSysChange()

@@ -719,8 +719,8 @@ namespace Autodesk.UUDM.Embedded {
             // Offsets 24-27 and 92-95 are compared big-endian; the page count at 28-31 is only
             // taken when they match, and dbLength is -1 otherwise so listeners can tell the total
             // is unknown.
-            uint headerChange = (((uint) header[24])<<24) + (((uint) header[25])<<16) + (((uint) header[26])<<8) + (uint) header[27];
-            uint versionValidFor = (((uint) header[92])<<24) + (((uint) header[93])<<16) + (((uint) header[94])<<8) + (uint) header[95];
+            uint headerChange = (((uint) header[24])<<24) + (((uint) header[25])<<16) + (((uint) header[26])<<8) + header[27];
+            uint versionValidFor = (((uint) header[92])<<24) + (((uint) header[93])<<16) + (((uint) header[94])<<8) + header[95];
             if (headerChange == versionValidFor) {
                 // The cast to uint keeps a page count with the top bit set from turning negative
                 // before it is widened to long.
@@ -778,7 +778,7 @@ namespace Autodesk.UUDM.Embedded {
         // Does a binary descent on the list of gaps.
         private static void RecursiveRemoveZerosFromPage(byte[] data, int offset, int length, System.Collections.Generic.List<System.Collections.Generic.KeyValuePair<int,int>> gaps, int startGapIndex, int endGapIndex, System.IO.Stream output) {
             if (startGapIndex > endGapIndex) {
-                output.WriteByte((byte) 0);
+                output.WriteByte(0);
                 output.Write(data, offset, length);
             }
             else if (startGapIndex == endGapIndex) {
@@ -789,11 +789,11 @@ namespace Autodesk.UUDM.Embedded {
                 if (pair.Key + pair.Value == (offset + length)) {
                     var n = length - pair.Value;
                     if (n < 256) {
-                        output.WriteByte((byte) 1);
+                        output.WriteByte(1);
                         SqLiteCompressStream.WriteFixedLengthInteger(output,n,1);
                     }
                     else {
-                        output.WriteByte((byte) 2);
+                        output.WriteByte(2);
                         SqLiteCompressStream.WriteFixedLengthInteger(output,n,2);
                     }
                     output.Write(data, offset, n);
@@ -805,24 +805,24 @@ namespace Autodesk.UUDM.Embedded {
                     var n2 = length - n1 - pair.Value;
                     if (n1 < 256) {
                         if (n2 < 256) {
-                            output.WriteByte((byte) 3);
+                            output.WriteByte(3);
                             SqLiteCompressStream.WriteFixedLengthInteger(output,n1,1);
                             SqLiteCompressStream.WriteFixedLengthInteger(output,n2,1);
                         }
                         else {
-                            output.WriteByte((byte) 4);
+                            output.WriteByte(4);
                             SqLiteCompressStream.WriteFixedLengthInteger(output,n1,1);
                             SqLiteCompressStream.WriteFixedLengthInteger(output,n2,2);
                         }
                     }
                     else {
                         if (n2 < 256) {
-                            output.WriteByte((byte) 5);
+                            output.WriteByte(5);
                             SqLiteCompressStream.WriteFixedLengthInteger(output,n1,2);
                             SqLiteCompressStream.WriteFixedLengthInteger(output,n2,1);
                         }
                         else {
-                            output.WriteByte((byte) 6);
+                            output.WriteByte(6);
                             SqLiteCompressStream.WriteFixedLengthInteger(output,n1,2);
                             SqLiteCompressStream.WriteFixedLengthInteger(output,n2,2);
                         }
@@ -837,7 +837,7 @@ namespace Autodesk.UUDM.Embedded {
                 var m = (startGapIndex + endGapIndex) >> 1;
                 var pair = gaps[m];
                 var n1 = pair.Key + pair.Value;
-                output.WriteByte((byte) 7);
+                output.WriteByte(7);
                 SqLiteCompressStream.WriteVariableLengtInteger(output,n1 - offset);
                 RecursiveRemoveZerosFromPage(data, offset, n1 - offset, gaps, startGapIndex, m, output);
                 RecursiveRemoveZerosFromPage(data, n1, offset + length - n1, gaps, m + 1, endGapIndex, output);

@@ -94,7 +94,7 @@ namespace Subassembly
                 _GetLogicalNamesMethod = assemblyType.GetMethod("GetLogicalNames");
                 _GetInputParametersMethod = assemblyType.GetMethod("GetInputParameters");
                 _GetOutputParametersMethod = assemblyType.GetMethod("GetOutputParameters");
-                _subassemblyProxy = (object)Activator.CreateInstance(assemblyType);
+                _subassemblyProxy = Activator.CreateInstance(assemblyType);
             }
             catch (Exception)
             {

@@ -82,7 +82,7 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         {
             this.ExplicitColor = node.InnerText;
         }
-        private bool _ExplicitColor_Required = (bool)false;
+        private bool _ExplicitColor_Required = false;
         private string _Band_Default = "";
 
         private string _Band = "";
@@ -108,7 +108,7 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         {
             this.Band = node.InnerText;
         }
-        private bool _Band_Required = (bool)false;
+        private bool _Band_Required = false;
 
         private GridColorBands _Bands;
         /// <summary>
@@ -173,6 +173,6 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
             // interpreted.
             this.ExtendedData1 = node.InnerXml;
         }
-        private bool _ExtendedData1_Required = (bool)false;
+        private bool _ExtendedData1_Required = false;
     }
 }

@@ -133,10 +133,10 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         {
             this.TransparencyColor = node.InnerText;
         }
-        private bool _TransparencyColor_Required = (bool)false;
-        private double _BrightnessFactor_Default = (double)0.0;
+        private bool _TransparencyColor_Required = false;
+        private double _BrightnessFactor_Default = 0.0;
 
-        private double _BrightnessFactor = (double)0.0;
+        private double _BrightnessFactor = 0.0;
         public double BrightnessFactor
         {
             get { return _BrightnessFactor; }
@@ -162,10 +162,10 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
             // Non-numeric text throws here and stops the load of the whole stylization.
             this.BrightnessFactor = Double.Parse(node.InnerText, CultureInfo.InvariantCulture.NumberFormat);
         }
-        private bool _BrightnessFactor_Required = (bool)false;
-        private double _ContrastFactor_Default = (double)0.0;
+        private bool _BrightnessFactor_Required = false;
+        private double _ContrastFactor_Default = 0.0;
 
-        private double _ContrastFactor = (double)0.0;
+        private double _ContrastFactor = 0.0;
         public double ContrastFactor
         {
             get { return _ContrastFactor; }
@@ -187,7 +187,7 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         {
             this.ContrastFactor = Double.Parse(node.InnerText, CultureInfo.InvariantCulture.NumberFormat);
         }
-        private bool _ContrastFactor_Required = (bool)false;
+        private bool _ContrastFactor_Required = false;
 
         private GridColorRuleCollection _ColorRules;
         public GridColorRuleCollection ColorRules
@@ -247,6 +247,6 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         {
             this.ExtendedData1 = node.InnerXml;
         }
-        private bool _ExtendedData1_Required = (bool)false;
+        private bool _ExtendedData1_Required = false;
     }
 }

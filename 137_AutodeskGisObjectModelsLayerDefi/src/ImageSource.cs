@@ -73,7 +73,7 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         /// <summary>
         /// Forces ResourceId to be written on every save.
         /// </summary>
-        private bool _ResourceId_Required = (bool)true;
+        private bool _ResourceId_Required = true;
         private string _LibraryItemName_Default = "";
 
         private string _LibraryItemName = "";
@@ -98,6 +98,6 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         {
             this.LibraryItemName = node.InnerText;
         }
-        private bool _LibraryItemName_Required = (bool)false;
+        private bool _LibraryItemName_Required = false;
     }
 }

@@ -114,7 +114,7 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         {
             this.ExtendedData1 = node.InnerXml;
         }
-        private bool _ExtendedData1_Required = (bool)false;
+        private bool _ExtendedData1_Required = false;
     }
 
     public class LineRuleCollection : ObservableCollection<LineRule>

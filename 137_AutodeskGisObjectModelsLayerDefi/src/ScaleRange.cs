@@ -51,9 +51,9 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
             return new ScaleRange(node);
         }
 
-        private double _MinScale_Default = (double)0.0;
+        private double _MinScale_Default = 0.0;
 
-        private double _MinScale = (double)0.0;
+        private double _MinScale = 0.0;
         public double MinScale
         {
             get { return _MinScale; }
@@ -82,14 +82,14 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
             // constructor.
             this.MinScale = Double.Parse(node.InnerText, CultureInfo.InvariantCulture.NumberFormat);
         }
-        private bool _MinScale_Required = (bool)false;
+        private bool _MinScale_Required = false;
         /// <summary>
         /// The upper bound defaults to 1E+12, so a range with no MaxScale element covers every
         /// scale above MinScale.
         /// </summary>
-        private double _MaxScale_Default = (double)1E+12;
+        private double _MaxScale_Default = 1E+12;
 
-        private double _MaxScale = (double)1E+12;
+        private double _MaxScale = 1E+12;
         public double MaxScale
         {
             get { return _MaxScale; }
@@ -111,6 +111,6 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
         {
             this.MaxScale = Double.Parse(node.InnerText, CultureInfo.InvariantCulture.NumberFormat);
         }
-        private bool _MaxScale_Required = (bool)false;
+        private bool _MaxScale_Required = false;
     }
 }

@@ -105,7 +105,7 @@ namespace Autodesk.Gis.ObjectModels.LayerDefinition
             // and save.
             this.ExtendedData1 = node.InnerXml;
         }
-        private bool _ExtendedData1_Required = (bool)false;
+        private bool _ExtendedData1_Required = false;
     }
 
     public class VectorScaleRangeCollection : ObservableCollection<VectorScaleRange>

@@ -18,8 +18,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             stringList.Add(LocalizedStrings.GetString("BoolString.True"));
             stringList.Add(LocalizedStrings.GetString("BoolString.False"));
             valueList = new List<object>();
-            valueList.Add((Boolean)true);
-            valueList.Add((Boolean)false);
+            valueList.Add(true);
+            valueList.Add(false);
         }
 
         public override bool compare(object object1, object object2)

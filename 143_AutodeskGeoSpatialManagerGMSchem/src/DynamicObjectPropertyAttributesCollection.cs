@@ -36,7 +36,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
             DynamicObjectPropertyAttributesCollection dyPptAttr = new DynamicObjectPropertyAttributesCollection(Owner);
             CloneData(dyPptAttr);
 
-            return (object)dyPptAttr;
+            return dyPptAttr;
         }
 
         private bool isFiltered(PropertyDescriptor property)

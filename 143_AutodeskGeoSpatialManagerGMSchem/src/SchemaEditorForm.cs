@@ -1512,7 +1512,7 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
 								ToolStripMenuItem item = new ToolStripMenuItem();
 
                                 item.Name = action;
-                                item.Text = translateMenuText((string)action);
+                                item.Text = translateMenuText(action);
 								item.Click += new System.EventHandler(this.contextMenuItem_Click);
 
                                 // A delete entry is disabled when the node reports it cannot be

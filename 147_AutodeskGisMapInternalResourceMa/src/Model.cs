@@ -299,7 +299,7 @@ namespace Autodesk.Gis.Map.Internal.ResourceManager
             dataGrid.DataMember = "";
             dataGrid.Dock = DockStyle.Fill;
             dataGrid.FlatMode = true;
-            dataGrid.Font = new Font("Comic Sans MS", 9.25f, FontStyle.Regular, GraphicsUnit.Point, ((byte)(0)));
+            dataGrid.Font = new Font("Comic Sans MS", 9.25f, FontStyle.Regular, GraphicsUnit.Point, 0);
             dataGrid.ForeColor = Color.DarkSlateGray;
             dataGrid.GridLineColor = Color.Tan;
             dataGrid.HeaderBackColor = Color.Wheat;

@@ -73,7 +73,7 @@ namespace Renritor.Web.App
             {
             #region Get Layer
             //Get a resource service from our server connection
-            var resourceSrvc = (MgResourceService)conn.CreateService((int)MgServiceType.ResourceService);
+            var resourceSrvc = (MgResourceService)conn.CreateService(MgServiceType.ResourceService);
 
             //Open a map
             var map = new MgMap();
@@ -89,7 +89,7 @@ namespace Renritor.Web.App
             // directly through the map server's feature service.
             if (!IsRenritorLayer(resourceSrvc, layer.FeatureSourceId))
             {
-                var featureSvc = (MgFeatureService)conn.CreateService((int)MgServiceType.FeatureService);
+                var featureSvc = (MgFeatureService)conn.CreateService(MgServiceType.FeatureService);
                 UpdateNonTBSourceGeometry(map, featureSvc, layer, fid, geometryWKT);
                 return string.Empty;
             }

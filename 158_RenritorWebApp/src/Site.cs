@@ -119,7 +119,7 @@ namespace Renritor.Web.App
                 siteConn.Open(userInfo);
 
                 //get resource service
-                resourceService = siteConn.CreateService((int)MgServiceType.ResourceService) as MgResourceService;
+                resourceService = siteConn.CreateService(MgServiceType.ResourceService) as MgResourceService;
 
                 //create resource identifier of the application definition
                 resourceID = new MgResourceIdentifier(appDef);

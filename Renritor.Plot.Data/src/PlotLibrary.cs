@@ -105,7 +105,7 @@ namespace Renritor.Plot.Data
                 return rows;
             string sql = "SELECT ID FROM \"" + table + "\"" + (grouped ? (groupFid.HasValue ? " WHERE FID_PARENT_GROUP = @group" : " WHERE FID_PARENT_GROUP IS NULL") : string.Empty) + " ORDER BY ID";
             List<long> ids = new List<long>();
-            using (IDbCommand command = Connection.TBSysConnection.CreateCommand(sql, "@group", groupFid.HasValue ? (object)groupFid.Value : DBNull.Value))
+            using (IDbCommand command = Connection.TBSysConnection.CreateCommand(sql, "@group", groupFid.HasValue ? groupFid.Value : DBNull.Value))
             using (IDataReader reader = command.ExecuteReader())
             {
                 while (reader.Read())

@@ -134,7 +134,7 @@ namespace OSGeo.FDO.Common.Xml
                 e.Add(new XAttribute(a.Key.Contains(':') ? Resolve(a.Key, "") : XName.Get(a.Key), a.Value));
             }
             foreach (var c in n.Children)
-                e.Add(c is Node child ? (object)Build(child, defaultNs, false) : c);
+                e.Add(c is Node child ? Build(child, defaultNs, false) : c);
             return e;
         }
 

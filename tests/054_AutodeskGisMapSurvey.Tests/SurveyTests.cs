@@ -193,7 +193,7 @@ public class SurveyTests
                     point.Save();
                     point.UnloadFullObject();
                     savedLatitude = !point.IsNull("Latitude");
-                    latitude = savedLatitude ? (object)point.Latitude : null;
+                    latitude = savedLatitude ? point.Latitude : null;
                     engine.Close(false);
                 }
                 catch (Exception e) { error = e; }

@@ -70,12 +70,12 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             ArrayList formatList = new ArrayList();
 
             // DNEZC
-            int SeparatorChar = (int)',';
+            int SeparatorChar = ',';
             ParserConfig parserConfig = null;
             ImportAsciiFormat importAsciiFormat = null;
 
             //1. DNEZC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Point>>,<<Northing>>,<<Easting>>,<<Elevation>>
             Type[] expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Northing>>,<<Easting>>,<<Elevation>>,<<property>>,<<Point>>
@@ -84,7 +84,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //2. DNEZS
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Point>>,<<Northing>>,<<Easting>>,<<Elevation>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Northing>>,<<Easting>>,<<Elevation>>,<<property>>,<<Point>>
@@ -93,7 +93,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //3. ENZC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Easting>>,<<Northing>>,<<Elevation>>
             expectedTypes = new Type[] { typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Easting>>,<<Northing>>,<<Property>>,<<Elevation>>
@@ -102,7 +102,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //4. ENZS
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Easting>>,<<Northing>>,<<Elevation>>
             expectedTypes = new Type[] { typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Easting>>,<<Northing>>,<<Property>>,<<Elevation>>
@@ -111,7 +111,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //5. ENZDC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Easting>>,<<Northing>>,<<Elevation>>,<<Description>>
             expectedTypes = new Type[] { typeof(double), typeof(double), typeof(double), typeof(String) };
             //-Mapping <<Easting>>,<<Northing>>,<<Property>>,<<Elevation>>,<<Description>>
@@ -120,7 +120,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //6. ENZDS
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Easting>>,<<Northing>>,<<Elevation>>,<<Description>>
             expectedTypes = new Type[] { typeof(double), typeof(double), typeof(double), typeof(String) };
             //-Mapping <<Easting>>,<<Northing>>,<<Property>>,<<Elevation>>,<<Description>>
@@ -129,7 +129,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //7. NEZC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Northing>>,<<Easting>>,<<Elevation>>
             expectedTypes = new Type[] { typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Northing>>,<<Easting>>,<<Property>>,<<Elevation>>
@@ -138,7 +138,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //8. NEZS
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Northing>>,<<Easting>>,<<Elevation>>
             expectedTypes = new Type[] { typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Northing>>,<<Easting>>,<<Property>>,<<Elevation>>
@@ -148,7 +148,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
 
 
             //9. NEZDC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Northing>>,<<Easting>>,<<Elevation>>,<<Description>>
             expectedTypes = new Type[] { typeof(double), typeof(double), typeof(double), typeof(String) };
             //-Mapping <<Northing>>,<<Easting>>,<<Property>>,<<Elevation>>,<<Description>>
@@ -157,7 +157,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //10. NEZDS
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Northing>>,<<Easting>>,<<Elevation>>,<<Description>>
             expectedTypes = new Type[] { typeof(double), typeof(double), typeof(double), typeof(String) };
             //-Mapping <<Northing>>,<<Easting>>,<<Property>>,<<Elevation>>,<<Description>>
@@ -166,7 +166,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             // PENZC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Point>>,<<Easting>>,<<Northing>>,<<Elevation>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Easting>>,<<Northing>>,<<Elevation>>,<<Point>>,<<Description>>
@@ -175,7 +175,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //2. PENZS
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Point>>,<<Easting>>,<<Northing>>,<<Elevation>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Easting>>,<<Northing>>,<<Elevation>>,<<Point>>,<<Description>>
@@ -184,7 +184,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //3. PENZDC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Point>>,<<Easting>>,<<Northing>>,<<Elevation>>,<<Description>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double), typeof(String) };
             //-Mapping <<Easting>>,<<Northing>>,<<Elevation>>,<<Point>>,<<Description>>
@@ -193,7 +193,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //4. PENZDS
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Point>>,<<Easting>>,<<Northing>>,<<Elevation>>,<<Description>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double), typeof(String) };
             //-Mapping <<Easting>>,<<Northing>>,<<Elevation>>,<<Point>>,<<Description>>
@@ -202,7 +202,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             // PNEC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Point>>,<<Northing>>,<<Easting>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double) };
             //-Mapping <<Northing>>,<<Easting>>,<<Elevation>>,<<Point>>
@@ -211,7 +211,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //2. PNES
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Point>>,<<Northing>>,<<Easting>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double) };
             //-Mapping <<Northing>>,<<Easting>>,<<Elevation>>,<<Point>>
@@ -220,7 +220,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //3. PNEZC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Point>>,<<Northing>>,<<Easting>>,<<Elevation>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Northing>>,<<Easting>>,<<Elevation>>,<<Point>>
@@ -229,7 +229,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //4. PNEZS
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Point>>,<<Northing>>,<<Easting>>,<<Elevation>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double) };
             //-Mapping <<Northing>>,<<Easting>>,<<Elevation>>,<<Point>>
@@ -238,7 +238,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //5. PNEZDC
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Point>>,<<Northing>>,<<Easting>>,<<Elevation>>,<<Description>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double), typeof(String) };
             //-Mapping <<Northing>>,<<Easting>>,<<Elevation>>,<<Point>>,<<Description>>
@@ -247,7 +247,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             //6. PNEZDS
-            SeparatorChar = (int)' ';
+            SeparatorChar = ' ';
             //-Types definition <<Point>>,<<Northing>>,<<Easting>>,<<Elevation>>,<<Description>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double), typeof(String) };
             //-Mapping <<Northing>>,<<Easting>>,<<Elevation>>,<<Point>>,<<Description>>
@@ -256,7 +256,7 @@ namespace Autodesk.Gis.Map.AsciiImport.UI
             formatList.Add(importAsciiFormat);
 
             // AUTODESK (PNEZD)
-            SeparatorChar = (int)',';
+            SeparatorChar = ',';
             //-Types definition <<Point>>,<<Northing>>,<<Easting>>,<<Elevation>>,<<Description>>
             expectedTypes = new Type[] { typeof(String), typeof(double), typeof(double), typeof(double), typeof(String) };
             //-Mapping <<Northing>>,<<Easting>>,<<Elevation>>,<<Point>>,<<Description>>

@@ -65,14 +65,14 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
                 case SvIoOperationType.Export:
                   if (exportPlugIns[(object)supportedFormat] == null)
                   {
-                    exportPlugIns.Add((object)supportedFormat, (object)key);
+                    exportPlugIns.Add(supportedFormat, key);
                     break;
                   }
                   break;
                 case SvIoOperationType.Import:
                   if (importPlugIns[(object)supportedFormat] == null)
                   {
-                    importPlugIns.Add((object)supportedFormat, (object)key);
+                    importPlugIns.Add(supportedFormat, key);
                     break;
                   }
                   break;
@@ -81,7 +81,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
                     importPlugIns.Add((object)supportedFormat, (object)key);
                   if (exportPlugIns[(object)supportedFormat] == null)
                   {
-                    exportPlugIns.Add((object)supportedFormat, (object)key);
+                    exportPlugIns.Add(supportedFormat, key);
                     break;
                   }
                   break;
@@ -107,7 +107,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
           {
             if (format1 != null && format1.Length != 0 && hashtable[(object)format1] == null)
             {
-              hashtable.Add((object)format1, (object)new object());
+              hashtable.Add(format1, new object());
               buf.Append(format1);
               buf.Append('|');
             }
@@ -129,7 +129,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
         foreach (ISvIoFormat key1 in importPlugIns.Keys)
         {
           if (key1.Key == key)
-            list.Add((object)key1);
+            list.Add(key1);
         }
       }
       ISvIoFormat[] formats = new ISvIoFormat[list.Count];
@@ -147,7 +147,7 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
         foreach (ISvIoFormat key1 in exportPlugIns.Keys)
         {
           if (key1.Key == key)
-            list.Add((object)key1);
+            list.Add(key1);
         }
       }
       ISvIoFormat[] formats = new ISvIoFormat[list.Count];
@@ -207,15 +207,15 @@ namespace Autodesk.Gis.Map.Survey.ImportExport
       switch (format.IoOperationType)
       {
         case SvIoOperationType.Export:
-          handler = exportPlugIns[(object)format] as ISvImportExportHandler;
+          handler = exportPlugIns[format] as ISvImportExportHandler;
           break;
         case SvIoOperationType.Import:
-          handler = importPlugIns[(object)format] as ISvImportExportHandler;
+          handler = importPlugIns[format] as ISvImportExportHandler;
           break;
         case SvIoOperationType.ImportExport:
-          handler = importPlugIns[(object)format] as ISvImportExportHandler;
+          handler = importPlugIns[format] as ISvImportExportHandler;
           if (handler == null)
-            handler = exportPlugIns[(object)format] as ISvImportExportHandler;
+            handler = exportPlugIns[format] as ISvImportExportHandler;
           break;
       }
       return handler;

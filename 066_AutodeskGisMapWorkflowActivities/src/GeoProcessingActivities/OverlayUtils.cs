@@ -74,21 +74,21 @@ namespace Autodesk.Gis.Map.Workflow.Activities.GeoProcessingActivities
             // through to the empty label.
             switch (geometricTypes)
             {
-                case (int)MgFeatureGeometricType.mfgtPoint:
+                case MgFeatureGeometricType.mfgtPoint:
                     geomType = "(Points)";
                     break;
-                case (int)MgFeatureGeometricType.mfgtCurve:
+                case MgFeatureGeometricType.mfgtCurve:
                     geomType = "(Lines)";
                     break;
-                case (int)MgFeatureGeometricType.mfgtSurface:
+                case MgFeatureGeometricType.mfgtSurface:
                     geomType = "(Polygons)";
                     break;
                 // Every listed combination of two or more kinds gets the same label.
-                case (int)MgFeatureGeometricType.mfgtPoint | (int)MgFeatureGeometricType.mfgtCurve:
-                case (int)MgFeatureGeometricType.mfgtCurve | (int)MgFeatureGeometricType.mfgtSurface:
-                case (int)MgFeatureGeometricType.mfgtPoint | (int)MgFeatureGeometricType.mfgtSurface:
-                case (int)MgFeatureGeometricType.mfgtPoint | (int)MgFeatureGeometricType.mfgtCurve | (int)MgFeatureGeometricType.mfgtSurface:
-                case (int)MgFeatureGeometricType.mfgtPoint | (int)MgFeatureGeometricType.mfgtCurve | (int)MgFeatureGeometricType.mfgtSurface | (int)MgFeatureGeometricType.mfgtSolid:
+                case MgFeatureGeometricType.mfgtPoint | MgFeatureGeometricType.mfgtCurve:
+                case MgFeatureGeometricType.mfgtCurve | MgFeatureGeometricType.mfgtSurface:
+                case MgFeatureGeometricType.mfgtPoint | MgFeatureGeometricType.mfgtSurface:
+                case MgFeatureGeometricType.mfgtPoint | MgFeatureGeometricType.mfgtCurve | MgFeatureGeometricType.mfgtSurface:
+                case MgFeatureGeometricType.mfgtPoint | MgFeatureGeometricType.mfgtCurve | MgFeatureGeometricType.mfgtSurface | MgFeatureGeometricType.mfgtSolid:
                     geomType = "(Multi-Geometry)";
                     break;
             }

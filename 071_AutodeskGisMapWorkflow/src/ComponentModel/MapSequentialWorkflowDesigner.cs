@@ -262,7 +262,7 @@ namespace Autodesk.Gis.Map.Workflow.ComponentModel
             // The current transform is saved so it can be put back after the translation;
             // otherwise later painting would be shifted by the designer's location.
             Matrix transform = graphics.Transform;
-            graphics.TranslateTransform((float)offset.X, (float)offset.Y);
+            graphics.TranslateTransform(offset.X, offset.Y);
             // The path is built at the origin by offsetting by minus the location, and the
             // translated graphics moves it back, so image sizes are worked out from zero.
             using (GraphicsPath path = MapSequentialWorkflowDesigner.GetDesignerPath(designer, new Point(-offset.X, -offset.Y), Size.Empty, DesignerEdges.None, false))

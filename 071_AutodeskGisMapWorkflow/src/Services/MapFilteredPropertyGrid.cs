@@ -381,7 +381,7 @@ namespace Autodesk.Gis.Map.Workflow.Services
                 {
                     Workflow.ComponentModel.MapActivityPropertyGridBindUI bindEditor = new Workflow.ComponentModel.MapActivityPropertyGridBindUI((selectedObjects[0] as System.Workflow.ComponentModel.Activity), context.PropertyDescriptor.PropertyType);
                     bool? dialogResult = bindEditor.ShowDialog();
-                    if (dialogResult.HasValue && dialogResult.HasValue && (bool)dialogResult.Value)
+                    if (dialogResult.HasValue && dialogResult.HasValue && dialogResult.Value)
                     {
                         oldvalue = bindEditor.PropertyValue;
                     }

@@ -175,7 +175,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
 			try
 			{
 				dlgOpenFormat.FormatIndex = 0;
-				dlgOpenFormat.Tag = (object)ioFormats;
+				dlgOpenFormat.Tag = ioFormats;
 				dlgOpenFormat.EnablePreviewPanel = true;
 				dlgOpenFormat.Icon = Icons.MapIcon;
 

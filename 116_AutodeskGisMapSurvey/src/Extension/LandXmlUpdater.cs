@@ -64,7 +64,7 @@ namespace Autodesk.Gis.Map.Survey.Extension
 
             if (landXmlData.crc != null)
             {
-                surveyProject.CRC = (string)landXmlData.crc;
+                surveyProject.CRC = landXmlData.crc;
             }
 
             // LandXMLId and readOnly are value types that rely on a matching Specified flag. That
@@ -166,7 +166,7 @@ namespace Autodesk.Gis.Map.Survey.Extension
 
             if (landXmlData.crc != null)
             {
-                surveyProject.CRC = (string)landXmlData.crc;
+                surveyProject.CRC = landXmlData.crc;
             }
 
             if (landXmlData.LandXMLIdSpecified)
@@ -261,7 +261,7 @@ namespace Autodesk.Gis.Map.Survey.Extension
 
             if (landXmlData.crc != null)
             {
-                surveyProject.CRC = (string)landXmlData.crc;
+                surveyProject.CRC = landXmlData.crc;
             }
 
             if (landXmlData.LandXMLIdSpecified)

@@ -1669,7 +1669,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
         private void RotateExtend(ref double width, ref double height, double rotation)
         {
             PointF p3 = RotatePointF(new PointF(0, 0), new PointF((float)width, (float)height), rotation);
-            PointF p2 = RotatePointF(new PointF(0, 0), new PointF((float)width, (float)0), rotation);
+            PointF p2 = RotatePointF(new PointF(0, 0), new PointF((float)width, 0), rotation);
             PointF p4 = RotatePointF(new PointF(0, 0), new PointF(0, (float)height), rotation);
             float xMin = Math.Min(Math.Min(p3.X, p2.X), Math.Min(p4.X, 0));
             float xMax = Math.Max(Math.Max(p3.X, p2.X), Math.Max(p4.X, 0));

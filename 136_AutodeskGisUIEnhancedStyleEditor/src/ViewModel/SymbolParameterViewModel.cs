@@ -34,7 +34,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.ViewModel
 
         public SymbolParameterViewModel(SymbolInstanceViewModel owner, SimpleSymbolDefinition symbolDefinition,
             string originalValue, string defaultValue)
-            : this(owner, symbolDefinition, originalValue, defaultValue, (string)null)
+            : this(owner, symbolDefinition, originalValue, defaultValue, null)
         {
         }
 

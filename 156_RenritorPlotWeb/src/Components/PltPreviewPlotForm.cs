@@ -103,18 +103,18 @@ namespace Renritor.Plot.Web.Components
             // is it portrait or landscape original plot?
             
             double ratio = plotCover.Bounds.Width / plotCover.Bounds.Height;
-            double panelRatio = (double)viewerSize.Width / (double)viewerSize.Height;
+            double panelRatio = viewerSize.Width / (double)viewerSize.Height;
 
             if (ratio >= panelRatio)
             {
                 // set height
-                viewerSize.Height = (int)((double)viewerSize.Width / ratio);
+                viewerSize.Height = (int)(viewerSize.Width / ratio);
         
             }
             else
             {
                 // set width
-                 viewerSize.Width = (int)((double) viewerSize.Height * ratio);
+                 viewerSize.Width = (int)(viewerSize.Height * ratio);
             }
 
 

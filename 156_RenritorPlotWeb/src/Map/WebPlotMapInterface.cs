@@ -133,13 +133,13 @@ namespace Renritor.Plot.Web.Map
             mgSiteConnection.Open(mgSessionInfo);
 
             //Create Resource Service
-            resourceService = (MgResourceService)mgSiteConnection.CreateService((int) MgServiceType.ResourceService);
+            resourceService = (MgResourceService)mgSiteConnection.CreateService(MgServiceType.ResourceService);
 
             // Create Feature Service
-            featureService = (MgFeatureService)mgSiteConnection.CreateService((int)MgServiceType.FeatureService);
+            featureService = (MgFeatureService)mgSiteConnection.CreateService(MgServiceType.FeatureService);
 
             // Create Rendering Service
-            renderingService = (MgRenderingService)mgSiteConnection.CreateService((int)MgServiceType.RenderingService);
+            renderingService = (MgRenderingService)mgSiteConnection.CreateService(MgServiceType.RenderingService);
 
             CreateRedliningLayers();
         }

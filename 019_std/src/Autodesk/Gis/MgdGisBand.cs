@@ -79,7 +79,7 @@ namespace Autodesk.Gis
 
 		public unsafe uint GetColorValue(uint i, uint j)
 		{
-			return (uint)Module1.band_getColorValue((GisBand*)this.m_pvUnmngdObject, i, j);
+			return Module1.band_getColorValue((GisBand*)this.m_pvUnmngdObject, i, j);
 		}
 
 		public unsafe double GetMean()
@@ -96,7 +96,7 @@ namespace Autodesk.Gis
 		{
 			get
 			{
-				return (uint)Module1.band_getXCount((GisBand*)this.m_pvUnmngdObject);
+				return Module1.band_getXCount((GisBand*)this.m_pvUnmngdObject);
 			}
 		}
 
@@ -104,7 +104,7 @@ namespace Autodesk.Gis
 		{
 			get
 			{
-				return (uint)Module1.band_getYCount((GisBand*)this.m_pvUnmngdObject);
+				return Module1.band_getYCount((GisBand*)this.m_pvUnmngdObject);
 			}
 		}
 

@@ -48,7 +48,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                 }
 
                 // Byte alpha 0 to 255 becomes the slider value, e.g. alpha 128 gives 128.0.
-                slider.Value = (double)slider._color.A;
+                slider.Value = slider._color.A;
                 slider._bInitializing = false;
             }
             catch

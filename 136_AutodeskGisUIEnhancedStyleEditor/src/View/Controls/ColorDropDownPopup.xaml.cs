@@ -152,7 +152,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
         protected virtual System.Drawing.Color? OnPickColor()
         {
             Color color= StringToColor(SelectedColor);
-            System.Drawing.Color originalColor = System.Drawing.Color.FromArgb((int)color.A, (int)color.R, (int)color.G, (int)color.B);
+            System.Drawing.Color originalColor = System.Drawing.Color.FromArgb(color.A, color.R, color.G, color.B);
             System.Drawing.Color newColor = StyleContext.InvokeColorPicker(originalColor);
             if (newColor.IsEmpty)
             {

@@ -72,11 +72,11 @@ namespace OSGeo.Map.BulkCopyManager
             // part gives DateTime.MinValue.
             OSGeo.MapGuide.MgDateTime dt = mFeatureReader.GetDateTime(name);
             if (dt.IsDateTime())
-                return new DateTime((int)dt.Year, (int)dt.Month, (int)dt.Day, (int)dt.Hour, (int)dt.Minute, (int)dt.Second);
+                return new DateTime(dt.Year, dt.Month, dt.Day, dt.Hour, dt.Minute, dt.Second);
             else if (dt.IsDate())
-                return new DateTime((int)dt.Year, (int)dt.Month, (int)dt.Day);
+                return new DateTime(dt.Year, dt.Month, dt.Day);
             else if (dt.IsTime())
-                return new DateTime(1, 1, 1, (int)dt.Hour, (int)dt.Minute, (int)dt.Second);
+                return new DateTime(1, 1, 1, dt.Hour, dt.Minute, dt.Second);
             else
                 return new DateTime();
         }
@@ -149,11 +149,11 @@ namespace OSGeo.Map.BulkCopyManager
             // Same mapping as the by-name overload; keep both alike.
             OSGeo.MapGuide.MgDateTime dt = mFeatureReader.GetDateTime(index);
             if (dt.IsDateTime())
-                return new DateTime((int)dt.Year, (int)dt.Month, (int)dt.Day, (int)dt.Hour, (int)dt.Minute, (int)dt.Second);
+                return new DateTime(dt.Year, dt.Month, dt.Day, dt.Hour, dt.Minute, dt.Second);
             else if (dt.IsDate())
-                return new DateTime((int)dt.Year, (int)dt.Month, (int)dt.Day);
+                return new DateTime(dt.Year, dt.Month, dt.Day);
             else if (dt.IsTime())
-                return new DateTime(1, 1, 1, (int)dt.Hour, (int)dt.Minute, (int)dt.Second);
+                return new DateTime(1, 1, 1, dt.Hour, dt.Minute, dt.Second);
             else
                 return new DateTime();
         }

@@ -506,7 +506,7 @@ namespace OSGeo.Map.BulkCopyManager
                     break;
                 }
             }
-            MgResourceService mapManager = AcMapServiceFactory.GetService((int)MgServiceType.ResourceService) as MgResourceService;
+            MgResourceService mapManager = AcMapServiceFactory.GetService(MgServiceType.ResourceService) as MgResourceService;
             MgResourceIdentifier featureIdentifier = new MgResourceIdentifier(layer.GetFeatureSourceId());
             string featureXml = mapManager.GetResourceContent(featureIdentifier).ToString();
             XmlDocument xDoc = new XmlDocument();
@@ -531,7 +531,7 @@ namespace OSGeo.Map.BulkCopyManager
                     }
                 }
             }
-            MgFeatureService featureManager = AcMapServiceFactory.GetService((int)MgServiceType.FeatureService) as MgFeatureService;
+            MgFeatureService featureManager = AcMapServiceFactory.GetService(MgServiceType.FeatureService) as MgFeatureService;
             MgSpatialContextReader spatialReader = featureManager.GetSpatialContexts(featureIdentifier, false);
             while (spatialReader.ReadNext())
             {
@@ -561,7 +561,7 @@ namespace OSGeo.Map.BulkCopyManager
             string sourceCS = "";
             if (featureSource == null)
                 return sourceCS;
-            MgResourceService mapManager = AcMapServiceFactory.GetService((int)MgServiceType.ResourceService) as MgResourceService;
+            MgResourceService mapManager = AcMapServiceFactory.GetService(MgServiceType.ResourceService) as MgResourceService;
             // featureSource is a Library path without the scheme or extension, and both are added
             // here.
             MgResourceIdentifier featureIdentifier = new MgResourceIdentifier("Library://" + featureSource + ".FeatureSource");
@@ -584,7 +584,7 @@ namespace OSGeo.Map.BulkCopyManager
                     }
                 }
             }
-            MgFeatureService featureManager = AcMapServiceFactory.GetService((int)MgServiceType.FeatureService) as MgFeatureService;
+            MgFeatureService featureManager = AcMapServiceFactory.GetService(MgServiceType.FeatureService) as MgFeatureService;
             HashSet<string> spatialContexts = new HashSet<string>();
             foreach (FeatureSchema schema in schemas)
             {
@@ -661,7 +661,7 @@ namespace OSGeo.Map.BulkCopyManager
         private string GetFilterText(MgLayerBase layer)
         {
             string filterInfo = LocalizedStrings.GetString("BulkCopyForm.NoFilter");
-            MgResourceService resourceService = AcMapServiceFactory.GetService((int)MgServiceType.ResourceService) as MgResourceService;
+            MgResourceService resourceService = AcMapServiceFactory.GetService(MgServiceType.ResourceService) as MgResourceService;
             MgResourceIdentifier featureIdentifier = new MgResourceIdentifier(layer.GetFeatureSourceId());
             string featureXml = resourceService.GetResourceContent(featureIdentifier).ToString();
             MgResourceIdentifier layerIdentifier = layer.GetLayerDefinition();

@@ -26,7 +26,7 @@ namespace OSGeo.FDO.Schema
         /// </summary>
         public static bool test(SchemaElementState st)
         {
-            return (((int)st & UsedFlag) != (int)0) ? true : false;
+            return (((int)st & UsedFlag) != 0) ? true : false;
         }
     }
 }

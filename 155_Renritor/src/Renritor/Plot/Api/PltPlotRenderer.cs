@@ -343,7 +343,7 @@ namespace Renritor.Plot.Api
                 // stick: the setter adds it straight back.
                 const RenderingModeOptions lvcMask = RenderingModeOptions.MultiDmMapAutoHandlingAll | RenderingModeOptions.MultiDmMapAutoHandling;
 
-                if (0 == (int) (value & lvcMask))
+                if (0 == (value & lvcMask))
                 {
                     value |= RenderingModeOptions.MultiDmMapAutoHandling;
                 }
@@ -2154,7 +2154,7 @@ namespace Renritor.Plot.Api
         private
         void NotifyListener(int percentage)
         {
-            this.NotifyListener((string)null, percentage);
+            this.NotifyListener(null, percentage);
         }
 
 
@@ -2182,7 +2182,7 @@ namespace Renritor.Plot.Api
         private
         void NotifyListenerIncrement(int increment)
         {
-            this.NotifyListenerIncrement((string)null, increment);
+            this.NotifyListenerIncrement(null, increment);
         }
 
 
@@ -2196,7 +2196,7 @@ namespace Renritor.Plot.Api
             // Cached after the first successful lookup. Despite its name, the field holds the
             // coordinate system name returned by the factory. An empty document WKT returns an
             // empty string without caching, so it is queried again on each call.
-            if (null != (string)mCoordinateSystemWKT)
+            if (null != mCoordinateSystemWKT)
                 return mCoordinateSystemWKT;
 
             TBConnection lvpConnection = mpPlotBase.Connection.Connection;

@@ -93,7 +93,7 @@ namespace Renritor.Plot.Api
             }
             // An unknown key gives null from the ResourceManager; callers always get a non-null
             // string.
-            if ((string)null == ret)
+            if (null == ret)
             {
                 ret = string.Empty;
             }
