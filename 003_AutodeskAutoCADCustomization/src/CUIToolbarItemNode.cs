@@ -33,7 +33,7 @@ namespace Autodesk.AutoCAD.Customization
 		}
 
 		public CUIToolbarItemNode(ToolbarButton tb, CustomizationSection cuiFile) : 
-			base(cuiFile, tb, NodeTypes.ToolBar, TreeNodeImageIndex.Command, null, false)
+			base(cuiFile, tb, NodeTypes.ToolBarItem, TreeNodeImageIndex.Command, null, false)
 		{
 			UpdateLabel();
 		}
