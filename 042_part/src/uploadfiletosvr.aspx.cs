@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using System.Web;
 using System.Web.SessionState;
 using System.Web.UI;
@@ -39,7 +40,14 @@ public partial class UploadFileToSvr : BasePage
             {
                 //保存客户端文件路径
                 Session["ClientFileName"] = this.FileInput.Value;
-                FileInput.PostedFile.SaveAs(mServerFileName);
+                // The file is saved only inside the server's temporary folder.
+                string folder = Path.GetTempPath();
+                string serverFileName = Path.GetFullPath(Path.Combine(folder, mServerFileName));
+                if (!serverFileName.StartsWith(folder, StringComparison.OrdinalIgnoreCase))
+                {
+                    throw new UnauthorizedAccessException(mServerFileName);
+                }
+                FileInput.PostedFile.SaveAs(serverFileName);
 
                 LabelError.Text = Resource.FileUploadSuccess;
 

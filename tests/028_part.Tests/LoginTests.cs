@@ -118,6 +118,12 @@ namespace Renritor.Web.Site.Tests
             string answer = browser.PostFile(page, form, new Dictionary<string, string> { { "ButtonUpload", "Upload" } }, "FileInput", "points.txt", "1,1000,2000");
             Assert.Contains(">FileUploadSuccess</span>", answer);
             Assert.Equal("1,1000,2000", System.IO.File.ReadAllText(target));
+            // A name outside the server's temporary folder is not written.
+            string outside = System.IO.Path.Combine(site.OutFolder, "028-upload.txt");
+            page = "uploadfiletosvr.aspx?ServerFileName=" + System.Uri.EscapeDataString(outside);
+            answer = browser.PostFile(page, browser.Get(page), new Dictionary<string, string> { { "ButtonUpload", "Upload" } }, "FileInput", "points.txt", "1,1000,2000");
+            Assert.Contains(">FileUploadError", answer);
+            Assert.False(System.IO.File.Exists(outside));
         }
 
         [Fact]
