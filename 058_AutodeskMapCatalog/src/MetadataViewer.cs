@@ -928,7 +928,7 @@ namespace Autodesk.Map.Catalog
                     ExportToText(newMetadata.Content, sb, 0, _metadataService.Standard);
                     // Newlines become <br> and every space becomes &nbsp;, so the indentation from
                     // ExportToText survives in HTML.
-                    string srcText = sb.ToString().Replace(Environment.NewLine, "<br>");
+                    string srcText = System.Net.WebUtility.HtmlEncode(sb.ToString()).Replace(Environment.NewLine, "<br>");
                     // To support legacy browser, convert continuous space to html supported space
                     srcText = srcText.Replace(" ", "&nbsp;");
                     _metadataBrowser.DocumentText = srcText;
@@ -2454,7 +2454,7 @@ namespace Autodesk.Map.Catalog
                                 }
                             }
                         }
-                        string srcText = allDisplayStr.ToString();
+                        string srcText = System.Net.WebUtility.HtmlEncode(allDisplayStr.ToString());
                         srcText = srcText.Replace(Environment.NewLine, "<br>");
                         // To support legacy browser, convert continuous space to html supported space
                         srcText = srcText.Replace(" ", "&nbsp;");
