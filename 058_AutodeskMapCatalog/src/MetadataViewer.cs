@@ -2439,11 +2439,9 @@ namespace Autodesk.Map.Catalog
                                 }
                                 Metadata.Metadata metadata = resourceStorage.GetResourceMetadata(resource.Identifer, standard, resource.Type);
 
-                                // Encoding runs before the null check, so EncodeMetadata receives
-                                // null when a profile has no metadata.
-                                this._metadataService.GetHandler(standard).EncodeMetadata(metadata, standard);
                                 if (metadata != null)
                                 {
+                                    this._metadataService.GetHandler(standard).EncodeMetadata(metadata, standard);
                                     allDisplayStr.AppendLine(standard);
                                     this.ExportToText(metadata.Content, allDisplayStr, 0, standard);
                                     allDisplayStr.AppendLine("---------------------------------------------------------------------------------------");
