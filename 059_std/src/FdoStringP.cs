@@ -16,7 +16,7 @@ internal struct FdoStringP
     {
         // Both pointers go to the native helper, which owns the copy semantics; the struct's bytes
         // are never copied directly.
-        Module1.ConcatFdoStrings(This, other);
+        Module1.AssignFdoString(This, other);
     }
 
     /// <summary>

@@ -9,7 +9,7 @@ internal static unsafe class Module1
 {
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern void ConcatFdoStrings(FdoStringP* target, FdoStringP* source);
+    public static extern void AssignFdoString(FdoStringP* target, FdoStringP* source);
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     public static extern void FreeFdoString(FdoStringP* target);
