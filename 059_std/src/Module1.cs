@@ -18,7 +18,7 @@ internal static unsafe class Module1
     public static extern void CopyBuffer(std.Buffer* target, std.Buffer* source);
     [SuppressUnmanagedCodeSecurity]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
-    public static extern void AppendStringHandle(std.Handle* target, std.Handle* source);
+    public static extern void AssignStringHandle(std.Handle* target, std.Handle* source);
 }
 
 /// <summary>The drawing's native object id (eight bytes), kept by the map and layer resources.</summary>

@@ -8,7 +8,7 @@ namespace std
         unsafe public static void Assign(Handle* This, Handle* other)
         {
             // Assignment is delegated to the native helper with both pointers unchanged.
-            Module1.AppendStringHandle(This, other);
+            Module1.AssignStringHandle(This, other);
         }
     };
 }
