@@ -68,6 +68,16 @@ public class SurveyTests
         Assert.Equal("2230", cs.EpsgCode);
         Assert.Equal(Autodesk.Gis.Map.Shared.AsciiImport.LinearType.USSurveyFoot, units.LinearType);
         Assert.Equal(SvAngularType.decimal_degrees, units.AngularType);
+
+        // A coordinate system with no name is named by its horizontal coordinate system.
+        string file = Path.Combine(Path.GetTempPath(), "survey" + Guid.NewGuid().ToString("N") + ".xml");
+        try
+        {
+            File.WriteAllText(file, File.ReadAllText(Sample("site.xml")).Replace("name=\"CA83-VIF\"", "horizontalCoordinateSystemName=\"CA83-VIF\""));
+            Assert.True(engine.GetFileMeasures(file, format, ref units, ref cs));
+            Assert.Equal("CA83-VIF", cs.Name);
+        }
+        finally { File.Delete(file); }
     }
 
     [Theory]

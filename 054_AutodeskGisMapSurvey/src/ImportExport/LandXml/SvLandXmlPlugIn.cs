@@ -306,11 +306,9 @@ namespace Autodesk.Gis.Map.Survey.ImportExport.LandXml
                       coordSys.GeographicCoordinateSystemName = sysInfo.geographicCoordinateSystemName;
                       coordSys.ProjectedCoordinateSystemName = sysInfo.projectedCoordinateSystemName;
                       coordSys.HorizontalCoordSysName = sysInfo.horizontalCoordinateSystemName;
-                      // This updates only sysInfo after coordSys has already been built from the
-                      // possibly empty name, so coordSys keeps that name.
                       if (String.IsNullOrEmpty(sysInfo.name))
                       {
-                          sysInfo.name = sysInfo.horizontalCoordinateSystemName;
+                          coordSys.Name = sysInfo.horizontalCoordinateSystemName;
                       }
                   }
                   UnitsInfo unitInfo = xmlInfo.Units;
