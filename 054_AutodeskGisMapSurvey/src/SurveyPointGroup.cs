@@ -730,7 +730,7 @@ namespace Autodesk.Gis.Map.Survey
 			DataRow[] rows = table.Select(filter);
 			foreach (DataRow row in rows)
 			{
-				if (row.RowState != DataRowState.Unchanged)
+				if (row.RowState != DataRowState.Unchanged && val is SurveyUpdateManager)
 					((SurveyUpdateManager)val).SaveRow(row);
 			}
 		}
