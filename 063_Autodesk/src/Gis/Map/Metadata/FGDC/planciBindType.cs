@@ -33,8 +33,6 @@ namespace Autodesk.Map.Metadata.FGDC {
     }
     
     /// <remarks/>
-    [System.Xml.Serialization.XmlElementAttribute("distbrep", typeof(distbrepBindType))]
-    [System.Xml.Serialization.XmlElementAttribute("coordrep", typeof(coordrepBindType))]
     public System.Collections.Generic.List<System.Collections.Generic.List<string>> Param {
       get {
         return this.param;
