@@ -1073,9 +1073,6 @@ namespace Autodesk.Map.Metadata.FGDC
 		}
 
 		#region Property
-		[XmlElement("gridsys", typeof(gridsysBindType))]
-		[XmlElement("localp", typeof(localpBindType))]
-		[XmlElement("mapproj", typeof(mapprojBindType))]
 		public Planar ProjectType
 		{
 			get
