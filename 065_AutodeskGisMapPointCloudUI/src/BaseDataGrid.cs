@@ -562,10 +562,8 @@ namespace Autodesk.Gis.Map.PointCloud.UI
                 using (new PaletteSetRollUpOverride(this.ParentWindow))
                 {
                     PointCloudFilter ndwin = new PointCloudFilter(currentDatumView, commandDocumentName);
-                    AcMgd.ShowModalWindow(ndwin);
-                    // ShowModalWindow has already returned by this point, so the handler is
-                    // attached only after the dialog has closed.
                     ndwin.OnFinished += new PointCloudFilter.OnFinishedEventHandler(OnFinished);
+                    AcMgd.ShowModalWindow(ndwin);
                 }
             }
         }
