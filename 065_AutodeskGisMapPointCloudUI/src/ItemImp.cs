@@ -513,19 +513,19 @@ namespace Autodesk.Gis.Map.PointCloud.UI
       switch (sft)
       {
         case Utility.SourceFileType.ISD:
-          // When source and destination match, no task is added, and the coordinate system is not
-          // reassigned either.
+          // When source and destination match, no copy is added; the coordinate system is still
+          // reassigned when it differs.
           if (!dest.Equals(src))
           {
             CopyTask copyTask = new CopyTask(src, dest);
             tasks.Add(copyTask);
+          }
 
-            if (embeddedEPSGCode != epsgCodeTarget)
-            {
-              //When we know we just need CoorSysAssigner (which is a mutable operation), and don't need real import task (which involves copying)
-              CoorSysAssignerTask coorSysAssignerTask = new CoorSysAssignerTask(dest, epsgCodeTarget);
-              tasks.Add(coorSysAssignerTask);
-            }
+          if (embeddedEPSGCode != epsgCodeTarget)
+          {
+            //When we know we just need CoorSysAssigner (which is a mutable operation), and don't need real import task (which involves copying)
+            CoorSysAssignerTask coorSysAssignerTask = new CoorSysAssignerTask(dest, epsgCodeTarget);
+            tasks.Add(coorSysAssignerTask);
           }
           break;
 
