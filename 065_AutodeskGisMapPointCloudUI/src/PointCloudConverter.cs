@@ -279,7 +279,7 @@ namespace Autodesk.Gis.Map.PointCloud.UI
 
     public class LevelToIndentConverter : IValueConverter
     {
-        const double c_IndentSize = 0.0;
+        const double c_IndentSize = 19.0;
 
         #region IValueConverter Members
 
