@@ -98,9 +98,15 @@ namespace WorkflowTestManager
                 string expectedFile = AddBaseDir(Path.GetFileNameWithoutExtension(executedWorkflowFile) + ".Base.log");
                 if (File.Exists(logFile))
                 {                    
-                    // File.Move throws if the .Base.log already exists; this runs on a watcher
-                    // thread, so the exception is not caught by UI code.
-                    File.Move(logFile, expectedFile);
+                    // File.Move throws while the log is still open or when the .Base.log already
+                    // exists; this runs on a watcher thread, so the log stays for a later change.
+                    try
+                    {
+                        File.Move(logFile, expectedFile);
+                    }
+                    catch (IOException)
+                    {
+                    }
                 }
             }
         }
