@@ -58,6 +58,10 @@ namespace ObreRel.Civil3D.Export
       // build before it calls Read.
       ExportElement.WriteBinString(bw, ElementType.ToString());
       WriteElementData(bw);
+      bw.Write(Station);
+      bw.Write(sections.Count);
+      for (int i = 0; i < sections.Count; i++)
+        sections[i].Write(bw);
     }
     /// <summary>
     /// Reads the object from the binary file
@@ -66,8 +70,15 @@ namespace ObreRel.Civil3D.Export
     public override void Read(BinaryReader br)
     {
       // Read does not consume the type string; the caller has already read it to pick this class.
-      // Station and Sections are not written, so they are not restored.
       ReadElementData(br);
+      Station = br.ReadDouble();
+      int count = br.ReadInt32();
+      for (int i = 0; i < count; i++)
+      {
+        ExportAppliedSubAssembly section = new ExportAppliedSubAssembly();
+        section.Read(br);
+        sections.Add(section);
+      }
     }
     /// <summary>
     /// Returns the first link in the corridor with generated faces (triangles)

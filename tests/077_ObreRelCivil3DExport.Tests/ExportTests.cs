@@ -291,6 +291,20 @@ public class ExportTests
             Assert.Same(road.BaseLines[0], left.BaselineHookedTo);
             Assert.Equal(new[] { 25, -3.5, -0.07 }, left.CalculatedLinks.Single().CalculatedPoints[1].StationOffsetElevationToBaseline);
             Assert.True(File.Exists(File3D));
+
+            // A station written to a container's stream reads back with its station and sections.
+            ExportCorridorStation station = ((ExportCorridor)extracted[0]).Strips[0].Stations[1];
+            MemoryStream stream = new MemoryStream();
+            station.Write(new BinaryWriter(stream));
+            stream.Position = 0;
+            BinaryReader reader = new BinaryReader(stream);
+            Assert.Equal("CorridorStation", ExportElement.ReadBinString(reader));
+            ExportCorridorStation read = new ExportCorridorStation();
+            read.Read(reader);
+            Assert.Equal(25, read.Station);
+            Assert.NotEmpty(read.Sections);
+            Assert.Equal(station.Sections.Select(s => s.SubAssemblyDbEntity.Name), read.Sections.Select(s => s.SubAssemblyDbEntity.Name));
+            Assert.Equal(stream.Length, stream.Position);
         }
         finally
         {
