@@ -308,7 +308,6 @@ namespace Autodesk.Gis.Map.Workflow.Services
                     string providerName = xmlNode.Attributes["ProviderName"].Value;
                     if (providerName.ToUpper().Contains("SHP"))
                     {
-                        xmlNode.Attributes["FileName"].Value = attr.Value;
                         xmlNode.Attributes["ProviderName"].Value = "OSGeo.SHP.3.4";
                     }
                     else if(providerName.ToUpper().Contains("SDF"))
