@@ -446,10 +446,6 @@ namespace Autodesk.Gis.Map.Workflow.Services.Runtime
 
         private WorkflowInstance CreateWorkflow(string fileName, Dictionary<string, Object> parameters, bool useOrigin)
         {
-            // Has to happen before the runtime can raise Created. The placeholder pushed here is
-            // what UpdateInfo later rewrites.
-            InitializeExecution(fileName);
-
             string rulesFileName = FilerUtil.GetRulesFileName(fileName);
             bool isExisting = File.Exists(rulesFileName);
             if (useOrigin)
@@ -478,6 +474,10 @@ namespace Autodesk.Gis.Map.Workflow.Services.Runtime
             XmlReader rulesReader = null;
             try
             {
+                // Has to happen before the runtime can raise Created. The placeholder pushed here
+                // is what UpdateInfo later rewrites.
+                InitializeExecution(fileName);
+
                 if (isExisting)
                 {
                     rulesReader = XmlReader.Create(FilerUtil.GetWorkingFileName(rulesFileName));
