@@ -123,13 +123,9 @@ Partial Friend Class IDFCOEFF
                     MIN60(I).EngValue = (Inten / (60.0! + D) ^ E)
                 Next I
             Else
-                IDFFILN = CMDialog1Open.FileName
-                IDFTITLE = Path.GetFileName(CMDialog1Open.FileName)
                 ' True means the file's values are in SI, because the save writes
                 ' UnitConvertersManager.IsSI here.
                 Input(1, ICUnits)
-                ' IDFFILN and IDFTITLE are already set to this file, so declining the conversion
-                ' still shows its name.
                 If ICUnits <> UnitConvertersManager.IsSI Then
                     Select Case ICUnits
                         Case True
@@ -143,6 +139,8 @@ Partial Friend Class IDFCOEFF
                         GoTo ENDLIN
                     End If
                 End If
+                IDFFILN = CMDialog1Open.FileName
+                IDFTITLE = Path.GetFileName(CMDialog1Open.FileName)
                 Dim IDFTypeStr As String = String.Empty
                 ' IDFType must be read before the D, E and F reads, because
                 ' SetIntensityValueByPoly branches on it.

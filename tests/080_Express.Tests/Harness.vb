@@ -73,8 +73,9 @@ Module Harness
         Return form
     End Function
 
-    ''' <summary>Runs an action that opens modal boxes, pressing their default button as a user would.</summary>
-    Public Function Answering(ByVal action As Action, Optional ByVal fileName As String = Nothing) As List(Of String)
+    ''' <summary>Runs an action that opens modal boxes, pressing their default button as a user would (No in a
+    ''' message box when declining).</summary>
+    Public Function Answering(ByVal action As Action, Optional ByVal fileName As String = Nothing, Optional ByVal declining As Boolean = False) As List(Of String)
         Dim seen As New List(Of String)
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
@@ -82,7 +83,13 @@ Module Harness
                                        If f.Modal Then
                                            seen.Add(f.Text & ": " & Describe(f))
                                            If fileName IsNot Nothing Then TypeFileName(f, fileName)
-                                           If f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.Close()
+                                           If declining AndAlso f.GetType().Name = "MessageBoxForm" Then
+                                               f.DialogResult = DialogResult.No
+                                           ElseIf f.AcceptButton IsNot Nothing Then
+                                               f.AcceptButton.PerformClick()
+                                           Else
+                                               f.Close()
+                                           End If
                                        End If
                                    Next
                                End Sub

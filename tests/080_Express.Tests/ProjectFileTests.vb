@@ -51,17 +51,30 @@ Public Class ProjectFileTests
     Public Sub IDFCurvesSaveAndOpen()
         StartBehindCheck()
         Dim file = Path.Combine(Harness.DataDir, "Sample.idf")
+        Dim metric = Path.Combine(Harness.DataDir, "Metric.idf")
         IO.File.Delete(file)
+        IO.File.Delete(metric)
         IDFType = EnumIDFType.ExpressApp_FHA
         B2.Value = 61.5!
+        ' A file saved in SI units, and one in US units.
+        UnitConvertersManager.IsSI = True
+        IDFFILN = metric
+        Using f = Show(New IDFCOEFF())
+            Answering(Sub() f.SAVEIDF.PerformClick())
+        End Using
+        UnitConvertersManager.IsSI = False
         IDFFILN = file
         Using f = Show(New IDFCOEFF())
             Answering(Sub() f.SAVEIDF.PerformClick())
             Assert.True(IO.File.Exists(file))
             B2.Value = 0
             Answering(Sub() f.OPENIDF.PerformClick(), file)
+            ' Declining to convert the SI file opens nothing: the curves, their name and the next save's file stay.
+            Answering(Sub() f.OPENIDF.PerformClick(), metric, declining:=True)
+            Assert.Equal("Sample.idf", f.FILNAM.Text)
         End Using
         Assert.Equal(61.5!, B2.Value)
         Assert.Equal("Sample.idf", IDFTITLE)
+        Assert.Equal("Sample.idf", Path.GetFileName(IDFFILN))
     End Sub
 End Class
