@@ -67,11 +67,11 @@ Public Class dlgPTravParam
     End Sub
 
     ''' <summary>
-    ''' Layouts are appended to _lsLayout, and nothing here empties it, so a second load shows its
-    ''' layouts after those already in the list.
+    ''' The layouts read replace those already in _lsLayout, so a second load shows only its own.
     ''' </summary>
     Private Sub ReadIniFile(sFileName As String)
 
+        _lsLayout.Clear()
         Dim ini As IniReader = New IniReader(sFileName)
 
         If System.IO.File.Exists(sFileName) = False Then 'Lecture du fichier Ini

@@ -47,6 +47,16 @@ Public Class ReportTests
         CType(dialog.Controls.Find(button, True)(0), Button).PerformClick()
     End Sub
 
+    ''' <summary>The editable file name box of a file dialog.</summary>
+    Private Shared Function NameBox(ByVal c As Control) As ComboBox
+        For Each child As Control In c.Controls
+            Dim box As ComboBox = TryCast(child, ComboBox)
+            If box Is Nothing OrElse box.DropDownStyle <> ComboBoxStyle.DropDown Then box = NameBox(child)
+            If box IsNot Nothing Then Return box
+        Next
+        Return Nothing
+    End Function
+
     ''' <summary>Runs a report whose dialog saves to a file: fill prepares the dialog, then the
     ''' file is set, Create and Quit are pressed. Returns the file's text.</summary>
     Friend Shared Function RunReport(ByVal method As String, ByVal formName As String, Optional ByVal fill As Action(Of Form) = Nothing, Optional ByVal before As String = "", Optional ByVal edit As Func(Of String, String) = Nothing) As String
@@ -161,13 +171,23 @@ Public Class ReportTests
         File.WriteAllText(folder & "PTrav_File_DefaultName", "[PTrav_Ini_Section]" & vbLf & "PTrav_Ini_NbLayout=1" & vbLf & "[PTrav_Ini_Layout 1]" & vbLf &
                           "PTrav_Ini_Name=A1 50e" & vbLf & "PTrav_Ini_Width=800" & vbLf & "PTrav_Ini_Scale=50" & vbLf)
         Dim rows As New List(Of String)
+        Dim reloaded As Integer
         Dim settings As EventHandler =
             Sub(s, e)
+                ' The template file chosen in the open dialog is the settings file itself.
+                Dim open As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "FileDialog_PTrav")
+                If open IsNot Nothing Then
+                    NameBox(open).Text = folder & "PTrav_File_DefaultName"
+                    open.AcceptButton.PerformClick()
+                End If
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = "dlgPTravParam")
                 If dialog Is Nothing OrElse rows.Count > 0 Then Exit Sub
-                For Each row As DataGridViewRow In CType(dialog.Controls.Find("dgvParam", True)(0), DataGridView).Rows
+                Dim grid As DataGridView = CType(dialog.Controls.Find("dgvParam", True)(0), DataGridView)
+                For Each row As DataGridViewRow In grid.Rows
                     rows.Add(String.Join(" ", row.Cells.Cast(Of DataGridViewCell)().Take(8).Select(Function(c) Convert.ToString(c.Value))))
                 Next
+                Click(dialog, "butLoadTemplate")
+                reloaded = grid.Rows.Cast(Of DataGridViewRow)().Count(Function(r) Not r.IsNewRow)
                 Click(dialog, "butCancel")
             End Sub
         AddHandler Application.Idle, settings
@@ -182,5 +202,7 @@ Public Class ReportTests
         End Try
         ' Keys missing from the layout take the A3 1:100 values.
         Assert.Equal("A1 50e 256 800 50 87 15 20 65", rows(0))
+        ' Loading a template replaces the layouts shown, not adds to them.
+        Assert.Equal(1, reloaded)
     End Sub
 End Class
