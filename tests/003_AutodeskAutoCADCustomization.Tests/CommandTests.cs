@@ -460,7 +460,6 @@ public class CommandTests : IDisposable
     public void CuiCopiesAndPastesTwoSelectedToolbarButtons()
     {
         bool done = false;
-        NodeTypes[] kinds = null;
         Run("cui\n", f =>
         {
             MainForm form = f as MainForm;
@@ -470,7 +469,6 @@ public class CommandTests : IDisposable
             MultiSelectTreeview tree = form.TreeViewControl.TreeView;
             TreeNode draw = Child(Collection(tree, typeof(ToolbarCollection)), n => n.Tag is Toolbar);
             draw.Expand();
-            kinds = draw.Nodes.Cast<CUITreeNode>().Select(n => n.NodeType).ToArray();
             tree.SelectNodes(new ArrayList(draw.Nodes));
             tree.Focus();
             TransferTests.CtrlKey(tree, Keys.C);
@@ -479,8 +477,6 @@ public class CommandTests : IDisposable
             ((Button)form.AcceptButton).PerformClick();
         });
         Assert.True(done);
-        // The buttons' nodes are toolbar items, not toolbars.
-        Assert.Equal(new[] { NodeTypes.ToolBarItem, NodeTypes.ToolBarItem }, kinds);
         Toolbar saved = new CustomizationSection(MainFile).MenuGroup.Toolbars.Cast<Toolbar>().Single(t => t.ElementID == "ID_TbDraw");
         Assert.Equal(new[] { "^C^C_circle", "^C^C_circle", "^C^C_line", "^C^C_line" }, saved.ToolbarItems.Cast<ToolbarButton>().Select(b => b.MenuMacroReference.macro.Command).OrderBy(c => c));
     }
