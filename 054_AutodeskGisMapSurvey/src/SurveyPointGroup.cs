@@ -72,12 +72,10 @@ namespace Autodesk.Gis.Map.Survey
 
         public bool Visible {
             get { return _pointGroupRow.Visible;}
-            // The row state is read before the write. If the row was Unchanged, the new Visible
-            // value stays pending. If it was already Added or Modified, every pending change on
-            // the row is accepted, and that includes the new value.
+            // An Unchanged row stays Unchanged; a row with pending edits keeps them for Save.
             set { DataRowState state = _pointGroupRow.RowState;
                 _pointGroupRow.Visible = value;
-                if (state != DataRowState.Unchanged)
+                if (state == DataRowState.Unchanged)
                     _pointGroupRow.AcceptChanges();
             }
         }

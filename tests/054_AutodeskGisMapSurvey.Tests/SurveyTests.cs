@@ -215,4 +215,39 @@ public class SurveyTests
         Assert.True(savedLatitude);
         Assert.Equal(47.5, latitude);
     }
+
+    [Fact]
+    public void ANewPointGroupHiddenBeforeItsSaveIsSaved()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "survey" + Guid.NewGuid().ToString("N") + ".sdf");
+        Exception error = null;
+        int saved = 0;
+        try
+        {
+            SurveyEngine.CreateDataStore(file, "LL84", "GEOGCS[\"LL84\"]", "lat/long");
+            Host.Run(new[] { Plugin }, new Steps(() =>
+            {
+                try
+                {
+                    var engine = new SurveyEngine(file);
+                    SurveyProject project = engine.CreateNewProjectDefinition();
+                    SurveyPointGroup group = engine.NewPointGroup();
+                    group.Name = "G";
+                    project.AssignNewPointGroup(group);
+                    engine.Add(group);
+                    group.Visible = false;
+                    group.Save();
+                    engine.Close(false);
+                    engine = new SurveyEngine(file);
+                    foreach (SurveyPointGroup g in engine.PointGroups)
+                        if (!g.IsNull("Name") && g.Name == "G") saved++;
+                    engine.Close(false);
+                }
+                catch (Exception e) { error = e; }
+            }), new StringWriter());
+        }
+        finally { File.Delete(file); }
+        Assert.Null(error);
+        Assert.Equal(1, saved);
+    }
 }
