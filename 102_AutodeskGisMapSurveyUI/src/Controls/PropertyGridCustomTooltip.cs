@@ -256,7 +256,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                 }
                 else
                 {
-                    toolTipLocation = GetLabelToolTipLocation(entry, p.X - location.X, p.Y - location.Y);
+                    toolTipLocation = GetLabelToolTipLocation(entry, e.X - location.X, e.Y - location.Y);
                 }   
 
                 // An entry reports the sentinel when its text fits and no tooltip is needed.
