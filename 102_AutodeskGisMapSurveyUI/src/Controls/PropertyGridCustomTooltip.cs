@@ -282,10 +282,6 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                 {
                     ucNodeToolTip.Close();
                 }
-
-                // This overwrites the screen point stored above with the entry-relative location,
-                // so the next comparison uses this value.
-                activePoint = toolTipLocation;
             }
         }
     }
