@@ -231,6 +231,8 @@ Public Class FormRPNCalc
                 Case "/"
                     If (d2 = 0) Then
                         MsgBox(My.Resources.AECCTRT_STR_ERROR_DIVIDED_BY_ZERO)
+                        stack.Push(d1)
+                        stack.Push(d2)
                         Exit Sub
                     End If
                     d1 = d1 / d2
@@ -274,6 +276,8 @@ Public Class FormRPNCalc
                 Case "deltapercent"
                     If (d1 = 0) Then
                         MsgBox(My.Resources.AECCTRT_STR_ERROR_DIVIDED_BY_ZERO)
+                        stack.Push(d1)
+                        stack.Push(d2)
                         Exit Sub
                     End If
                     ' Percent change from Y to X, so Y must be nonzero. Example: Y=80, X=100 gives

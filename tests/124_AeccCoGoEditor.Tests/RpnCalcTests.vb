@@ -59,16 +59,22 @@ Public Class RpnCalcTests
 
     <Fact>
     Public Sub DivisionByZeroIsRefusedWithAMessage()
-        Dim shown As String = ""
+        Dim shown As String = "", kept As String = ""
         Dim script As New FormScript()
         script.On("FormRPNCalc", Sub(f)
                                      Press(f, "Button5", "ButtonEnter", "Button0", "ButtonDivide")
                                      shown = Display(f)
+                                     ' the refused operations keep X and Y: 5 + 0, then 0 (Y) times 5 after a refused delta percent
+                                     Press(f, "ButtonPlus", "ButtonDeltaPercent")
+                                     kept = Display(f)
+                                     Press(f, "ButtonMultiply")
+                                     kept &= " " & Display(f)
                                      f.Close()
                                  End Sub)
         script.Run("AeccRPNCalc")
 
-        Assert.Equal({"AECCTRT_STR_ERROR_DIVIDED_BY_ZERO"}, script.Messages)
+        Assert.Equal({"AECCTRT_STR_ERROR_DIVIDED_BY_ZERO", "AECCTRT_STR_ERROR_DIVIDED_BY_ZERO"}, script.Messages)
         Assert.Equal("0", shown)
+        Assert.Equal("5.0000 0.0000", kept)
     End Sub
 End Class
