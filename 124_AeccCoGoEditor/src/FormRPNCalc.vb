@@ -97,6 +97,8 @@ Public Class FormRPNCalc
             TextBoxDisplay.Text = 0.ToString(sFormatString)
             stack.Pop()
             stack.Push(0)
+            bEnterPressed = True
+            bCalculated = False
             Exit Sub
         End If
         strText = strText.Remove(Len(strText) - 1, 1)
@@ -183,6 +185,7 @@ Public Class FormRPNCalc
         stack.Pop()
         stack.Push(0)
         bEnterPressed = True
+        bCalculated = False
     End Sub
 
     Private Sub ButtonEnter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonEnter.Click

@@ -29,12 +29,15 @@ Public Class RpnCalcTests
                                      ' 3 ENTER 4 + gives 7; the picked distance 12.5 is lifted above it; * gives 87.5
                                      Press(f, "Button3", "ButtonEnter", "Button4", "ButtonPlus", "ToolStripButton2", "ButtonMultiply", "ToolStripButton1")
                                      shown = Display(f)
+                                     ' a digit after Clear X or Back replaces the cleared result: 87.5 + 3, then 90.5 + 1
+                                     Press(f, "Button2", "ButtonX2", "ButtonClearX", "Button3", "ButtonPlus", "Button2", "ButtonX2", "ButtonBack", "Button1", "ButtonPlus")
+                                     shown &= " " & Display(f)
                                      f.Close()
                                  End Sub)
         Dim output As String = script.Run("AeccRPNCalc", "12.5")
 
         Assert.False(script.TimedOut, output)
-        Assert.Equal("87.5000", shown)
+        Assert.Equal("87.5000 91.5000", shown)
         Assert.Contains("87.5000", output)
     End Sub
 
