@@ -54,13 +54,15 @@ Public Class CoGoEditorTests
         script.On("DialogBase", Sub(f)
                                     Click(f, "OpenButton")
                                     Click(f, "SaveAsButton")
+                                    ClickCell(Grid(f, "dataGridPoints"), 2, 1)
                                     Click(f, "SaveAsButton")
                                     CloseAll(f)
                                 End Sub).ChooseFile(Sample("rectangle.trvx")).ChooseFile(newLayout).ChooseFile(oldLayout)
-        script.Run(PointOne.Concat({"AeccCoGoEditor"}).ToArray())
+        ' the point of closure is picked as COGO point 2 before the old layout is saved
+        script.Run(PointOne.Concat({"CREATEPOINTS", "5300,5400,0", "", "", "", "AeccCoGoEditor", "101"}).ToArray())
 
         Assert.Equal(File.ReadAllText(Sample("rectangle.trvx")), File.ReadAllText(newLayout))
-        Assert.Equal({"""Record Data file""", """1""", """1"""}, File.ReadAllLines(oldLayout).Take(3))
+        Assert.Equal({"""Record Data file""", """1""", """2"""}, File.ReadAllLines(oldLayout).Take(3))
     End Sub
 
     <Fact>
