@@ -97,6 +97,8 @@ Public Class FormRPNCalc
             TextBoxDisplay.Text = 0.ToString(sFormatString)
             stack.Pop()
             stack.Push(0)
+            bEnterPressed = True
+            bCalculated = False
             Exit Sub
         End If
         strText = strText.Remove(Len(strText) - 1, 1)
@@ -183,6 +185,7 @@ Public Class FormRPNCalc
         stack.Pop()
         stack.Push(0)
         bEnterPressed = True
+        bCalculated = False
     End Sub
 
     Private Sub ButtonEnter_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonEnter.Click
@@ -231,6 +234,8 @@ Public Class FormRPNCalc
                 Case "/"
                     If (d2 = 0) Then
                         MsgBox(My.Resources.AECCTRT_STR_ERROR_DIVIDED_BY_ZERO)
+                        stack.Push(d1)
+                        stack.Push(d2)
                         Exit Sub
                     End If
                     d1 = d1 / d2
@@ -274,6 +279,8 @@ Public Class FormRPNCalc
                 Case "deltapercent"
                     If (d1 = 0) Then
                         MsgBox(My.Resources.AECCTRT_STR_ERROR_DIVIDED_BY_ZERO)
+                        stack.Push(d1)
+                        stack.Push(d2)
                         Exit Sub
                     End If
                     ' Percent change from Y to X, so Y must be nonzero. Example: Y=80, X=100 gives
