@@ -28,8 +28,7 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
 
         /// <summary>
         /// Moves the PropertyChanged subscription from the old view model to the new one, so edits
-        /// to the old one stop updating this editor. A null new value returns before unsubscribing
-        /// the old one.
+        /// to the old one stop updating this editor. A null new value only unsubscribes the old one.
         /// </summary>
         private static void ColorPropertyChanged(DependencyObject obj, DependencyPropertyChangedEventArgs args)
         {
@@ -39,15 +38,15 @@ namespace Autodesk.Gis.UI.EnhancedStyleEditor.View.Controls
                 return;
             }
 
-            if (editor.ColorParameterOverride == null)
-            { 
-                return;
-            }
-
             ParameterOverrideViewModel oldModel = args.OldValue as ParameterOverrideViewModel;
             if (oldModel != null)
             {
                 oldModel.PropertyChanged -= editor.ParameterValueChanged;
+            }
+
+            if (editor.ColorParameterOverride == null)
+            { 
+                return;
             }
 
             editor.ColorParameterOverride.PropertyChanged += editor.ParameterValueChanged;
