@@ -50,8 +50,8 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
         }
 
         /// <summary>
-        /// Unlike GetOvPhysicalMapping, there is no SQLServerSpatial branch here, so such a mapping
-        /// returns null.
+        /// Handles the same four mapping types as GetOvPhysicalMapping; any other mapping returns
+        /// null.
         /// </summary>
         public static OSGeo.FDO.Providers.Rdbms.Override.OvClassDefinition GetOvClassDefintion( OSGeo.FDO.Providers.Rdbms.Override.OvPhysicalSchemaMapping physicalMapping, String featureClassName)
         {
@@ -80,6 +80,11 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                 {
                     OSGeo.FDO.Providers.Rdbms.Override.MySQL.OvPhysicalSchemaMapping ovPhysicalSchemaMappingMySql = ( OSGeo.FDO.Providers.Rdbms.Override.MySQL.OvPhysicalSchemaMapping )physicalMapping;
                     ovClassDef = ovPhysicalSchemaMappingMySql.Classes[featureClassName];
+                }
+                else if ( physicalMapping as OSGeo.FDO.Providers.Rdbms.Override.SQLServerSpatial.OvPhysicalSchemaMapping != null )
+                {
+                    OSGeo.FDO.Providers.Rdbms.Override.SQLServerSpatial.OvPhysicalSchemaMapping ovPhysicalSchemaMappingSQLServerSpatial = ( OSGeo.FDO.Providers.Rdbms.Override.SQLServerSpatial.OvPhysicalSchemaMapping )physicalMapping;
+                    ovClassDef = ovPhysicalSchemaMappingSQLServerSpatial.Classes[featureClassName];
                 }
             }
             catch (OSGeo.FDO.Common.Exception)
