@@ -31,11 +31,16 @@ namespace Autodesk.GeoSpatialManager.GMSchemaEditor
                     }
                 case "delete":
                     {
-                         // Only delete needs the gws reference; all the other commands are built
-                         // from the item alone.
+                         // Only delete and connect need the gws reference; all the other commands
+                         // are built from the item alone.
                          Command deleteCommand = new DeleteCommand(gws, item);
 
                         return deleteCommand;
+                    }
+                case "connect":
+                    {
+                        Command connectCommand = new ConnectCommand(gws, item);
+                        return connectCommand;
                     }
                 case "importxmi":
                      {

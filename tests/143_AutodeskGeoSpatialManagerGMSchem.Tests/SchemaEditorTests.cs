@@ -189,6 +189,8 @@ public class SchemaEditorTests
             form.RemoveUserControl(Panel(form), true);
             new ConnectAction(form, store.Item, store).MainExecute();
             AssertLaidOut(form);
+            // Connect committed: the connect command runs (an SDF store under no service does not connect).
+            Click(Panel(form).AcceptButton);
             Click(Panel(form).CancelButton);
             form.Close();
         });
