@@ -90,8 +90,7 @@ namespace Autodesk.Gis.Map.Platform.Utils
                     {
                         MgPropertyDefinition identityProp = identityProps[i];
                         // An identity property with no matching data column gives a null key entry
-                        // here, which makes setting PrimaryKey throw; the outer catch then leaves
-                        // the table only partly built.
+                        // here, which makes setting PrimaryKey throw.
                         primaryKeys[i] = Columns[identityProp.Name];
                     }
                     this.PrimaryKey = primaryKeys;
@@ -175,14 +174,15 @@ namespace Autodesk.Gis.Map.Platform.Utils
                             }
                         }
 
-                        // Each row is added as soon as it is filled, so an exception in a later
-                        // row keeps all the earlier rows.
+                        // Each row is added as soon as it is filled; an exception on a row is
+                        // thrown on to the caller.
                         Rows.Add(newRow);
                     }
                 }
             }
             catch (Exception)
             {
+                throw;
             }
 
 

@@ -53,6 +53,9 @@ public class UtilTests
         Assert.Equal("Road", table.Rows.Find(2)["Name"]);
         Assert.Equal(new System.DateTime(2024, 5, 4), table.Rows.Find(2)["Surveyed"]);
         Assert.Equal(MgFeatureGeometricType.Surface, ((MgGeometricPropertyDefinition)cls.GetProperties()["geometry"]).GeometryTypes);
+        // A row that breaks the key (a feature read twice) fails the table instead of leaving it part-filled.
+        batch.Add(batch[0]);
+        Assert.Throws<System.Data.ConstraintException>(() => new Features(cls, batch, null));
     }
 
     // All classes of a feature source added to the current map (in a drawing): its class and its extension (a
