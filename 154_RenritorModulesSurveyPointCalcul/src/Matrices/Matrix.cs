@@ -50,11 +50,7 @@ namespace Renritor.Modules.Survey.PointCalculation.Matrices
 			get
 			{
 				bool result = true;
-				if (_hasSymmetricFlag == SymmetricFlag.UNKNOWN)
-				{
-					result = true;
-				}
-				else if (_hasSymmetricFlag == SymmetricFlag.NO)
+				if (_hasSymmetricFlag == SymmetricFlag.NO)
 				{
 					result = false;
 				}
