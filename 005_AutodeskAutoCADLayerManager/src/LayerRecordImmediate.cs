@@ -1660,9 +1660,8 @@ namespace Autodesk.AutoCAD.LayerManager {
 
     /// <summary>
     /// Echo events from the drawing-side item come through here. A zero PiperCub.LayerCount means
-    /// no echo is pending, so the cache is refreshed from the sender. Above one, the count is
-    /// stepped down and the refresh is skipped. At exactly one, the count is left as it is, so
-    /// later events are also skipped until it reaches zero elsewhere.
+    /// no echo is pending, so the cache is refreshed from the sender. Above zero, the count is
+    /// stepped down and the refresh is skipped.
     /// </summary>
     private void LayerRecordImmediate_PropertyChanged(object sender, PropertyChangedEventArgs e) {
       // The current viewport is fetched before the refresh because the override branch of
@@ -1672,7 +1671,7 @@ namespace Autodesk.AutoCAD.LayerManager {
         SynchCachedProperties((ICustomTypeDescriptor)(sender));
       }
       else {
-        if (PiperCub.LayerCount > 1) {
+        if (PiperCub.LayerCount > 0) {
           PiperCub.LayerCount--;
         }
       }
