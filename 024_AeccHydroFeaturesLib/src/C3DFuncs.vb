@@ -2685,6 +2685,10 @@ Public Module C3DFuncs
 
                         sDash = My.Resources.AeccHFL_LeftBankDash
 
+                    Case 1
+
+                        sDash = My.Resources.AeccHFL_RightBankDash
+
                 End Select
 
                 ' An empty slot in the selection sets is skipped, and nothing is counted for it.
