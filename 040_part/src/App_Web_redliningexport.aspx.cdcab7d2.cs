@@ -175,7 +175,7 @@ public class RedliningExport : BasePage, IRequiresSessionState
                                 Array.Copy(tempByte, 0, kmlBytes, readIndex, bytesRead);
                                 readIndex += bytesRead;
                             }
-                            var xmlstr = Encoding.Default.GetString(kmlBytes);
+                            var xmlstr = Encoding.UTF8.GetString(kmlBytes);
                             // The first non-empty layer becomes the base document. An empty one is
                             // skipped with isFirst still true, so the next layer gets the chance
                             // to be the base.
