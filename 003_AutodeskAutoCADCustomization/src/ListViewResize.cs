@@ -117,7 +117,7 @@ namespace Autodesk.AutoCAD.Customization
 			// for the scaled columns.
 			float ratio = verticalSize / (float) totalColWidth ;
 			totalColWidth = 0 ;
-			int lastColumn = columnsCount - 1 ;
+			int lastColumn = columnsCount > 4 ? columnsCount - 1 : 1 ;
 			for ( i = 1 ; i < lastColumn ; i++ )
 			{
 				switch(i)

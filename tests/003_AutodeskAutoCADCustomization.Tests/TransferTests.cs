@@ -213,6 +213,24 @@ public class TransferTests : IDisposable
         Assert.Equal("^C^C_textedit", new CustomizationSection(MainFile).MenuGroup.Accelerators[0].MenuMacroReference.macro.Command);
     }
 
+    /// <summary>A shortcut list of four columns: the name fills the width the icon, keys and type leave; the type keeps its width.</summary>
+    [Fact]
+    public void AFourColumnShortcutListKeepsItsTypeColumn()
+    {
+        using (Form form = new Form { ClientSize = new Size(600, 200) })
+        {
+            ListViewResize list = new ListViewResize { View = View.Details, Dock = DockStyle.Fill };
+            foreach (string heading in new[] { "", "Name", "Keys", "Type" })
+                list.Columns.Add(heading, 50);
+            list.Items.Add(new ListViewItem(new[] { "", "Open", "CTRL+O", "Temporary override" }));
+            form.Controls.Add(list);
+            form.Show();
+            list.resizeShortcutColumns();
+            Assert.True(list.Columns[3].Width > 50, list.Columns[3].Width.ToString());
+            Assert.Equal(list.ClientSize.Width - 34 - list.Columns[2].Width - list.Columns[3].Width, list.Columns[1].Width);
+        }
+    }
+
     /// <summary>On a file with no shortcut keys (a temporary override on F8) the shortcut rows and their headings read
     /// whole. Line pasted on Shortcut Keys (Ctrl+C in the list, Ctrl+V on the node) is given Ctrl+Shift+Q in the keys
     /// dialog; Circle, dragged from the list onto Shortcut Keys in the opened tree (it scrolls; the node on its second
