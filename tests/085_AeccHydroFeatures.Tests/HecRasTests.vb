@@ -66,7 +66,9 @@ Public Class HecRasTests
         ' Bank lines 10 units inside the 80-unit sample lines; the polylines became bank alignments.
         Assert.Equal(3, File.ReadAllLines(geo & ".geo").Count(Function(l) l = "BANK POSITIONS: 0.125, 0.875"))
         Using tr As Transaction = S.Database.TransactionManager.StartTransaction()
-            Assert.Contains("<--Creek", CivilApplication.ActiveDocument.GetAlignmentIds().Cast(Of ObjectId)().Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Alignment).Name))
+            Dim names = CivilApplication.ActiveDocument.GetAlignmentIds().Cast(Of ObjectId)().Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), Alignment).Name).ToList()
+            Assert.Contains("<--Creek", names)
+            Assert.Contains("-->Creek", names)
         End Using
     End Sub
 
