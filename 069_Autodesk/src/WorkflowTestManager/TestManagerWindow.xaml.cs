@@ -92,10 +92,9 @@ namespace WorkflowTestManager
         {
             if (e.ChangeType == WatcherChangeTypes.Changed)
             {
-                // The names come from the most recently started workflow, not from e.FullPath, so
-                // any change event renames only that workflow's log.
-                string logFile = AddBaseDir(Path.GetFileNameWithoutExtension(executedWorkflowFile) + ".RunResult.log");                
-                string expectedFile = AddBaseDir(Path.GetFileNameWithoutExtension(executedWorkflowFile) + ".Base.log");
+                // The names come from the log that changed, so each queued workflow's log is renamed.
+                string logFile = AddBaseDir(e.Name);                
+                string expectedFile = AddBaseDir(Path.GetFileNameWithoutExtension(Path.GetFileNameWithoutExtension(e.Name)) + ".Base.log");
                 if (File.Exists(logFile))
                 {                    
                     // File.Move throws while the log is still open or when the .Base.log already
@@ -235,7 +234,7 @@ namespace WorkflowTestManager
                     {
                         // SendStringToExecute only queues commands, so the loop finishes before
                         // any script runs and executedWorkflowFile ends up holding only the last
-                        // file; the watcher renames logs by that name alone.
+                        // file; the watcher takes each log's name from its change event.
                         executedWorkflowFile = destinationFile;
                         fsWatcher.EnableRaisingEvents = true;
                         Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.SendStringToExecute("FILEDIA 0\n", false, false, true);
