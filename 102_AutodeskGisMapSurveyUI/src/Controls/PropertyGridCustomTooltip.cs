@@ -256,7 +256,7 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                 }
                 else
                 {
-                    toolTipLocation = GetLabelToolTipLocation(entry, p.X - location.X, p.Y - location.Y);
+                    toolTipLocation = GetLabelToolTipLocation(entry, e.X - location.X, e.Y - location.Y);
                 }   
 
                 // An entry reports the sentinel when its text fits and no tooltip is needed.
@@ -282,10 +282,6 @@ namespace Autodesk.Gis.Map.Survey.UI.Controls
                 {
                     ucNodeToolTip.Close();
                 }
-
-                // This overwrites the screen point stored above with the entry-relative location,
-                // so the next comparison uses this value.
-                activePoint = toolTipLocation;
             }
         }
     }
