@@ -504,10 +504,6 @@ namespace Autodesk.Gis.Map.Workflow.Activities
                     e.Cancel = true;
                     e.Reason = Autodesk.Gis.Map.Workflow.Resource.LocalizedStrings.GetString("SameNameExist");
                 }
-                // The flag flips on every OutputFile commit, so the name check runs only on
-                // alternate commits: the first commit is checked and the next one passes through
-                // unchecked.
-                ignoreCommit = !ignoreCommit;
             }
 
             if (e.PropertyInfo.Name == "CeilingTolerance" || e.PropertyInfo.Name == "FloorTolerance")
