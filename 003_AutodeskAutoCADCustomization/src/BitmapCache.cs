@@ -214,11 +214,14 @@ namespace Autodesk.AutoCAD.Customization
 			// 16x16 images.
 			images.ImageSize = new System.Drawing.Size(strip.Height, strip.Height);
 			images.Images.AddStrip((System.Drawing.Image)strip);
-			// Strip images go into the cache without resource ids, so they can only be reached by
-			// position.
+			// Each strip image takes the next id registered without an image; one beyond those ids
+			// gets an empty id slot, so later ids keep their positions in the cache and image list.
 			foreach (Bitmap b in images.Images)
 			{
+				if (m_imageCache.Count >= m_resourceIds.Count)
+					m_resourceIds.Add(null);
 				m_imageCache.Add(b);
+				AddImageToImageList(b, -1);
 			}
 		}
 
@@ -234,12 +237,13 @@ namespace Autodesk.AutoCAD.Customization
 			// the id is gone.
 			int i = resourceIndex(resourceId);
 			// Later entries shift down by one in the cache and image list, and indices stored for
-			// the ids after it are lowered to match.
+			// the ids after it are lowered to match (a strip image's empty slot has no index).
 			m_imageCache.RemoveAt(i);
 			RemoveResourceId(resourceId);
 			m_ImageList.Images.RemoveAt(i);
 			for (int k = i; k < m_resourceIds.Count; k++)
-				m_resourceIndices[m_resourceIds[k]] = k;
+				if (m_resourceIds[k] != null)
+					m_resourceIndices[m_resourceIds[k]] = k;
 		}
 
 		/// <summary>

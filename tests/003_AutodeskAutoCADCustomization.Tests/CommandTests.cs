@@ -354,6 +354,22 @@ public class CommandTests : IDisposable
     }
 
     [Fact]
+    public void ImagesAddedAfterAnImageStripAreFoundAndRemovedByTheirIds()
+    {
+        // An image, a strip of two tiles as the program hands over for its old menus, another image.
+        System.Drawing.Bitmap a = new System.Drawing.Bitmap(16, 16), b = new System.Drawing.Bitmap(16, 16);
+        BitmapCache.Clear();
+        BitmapCache.AddImage(a, "RCDATA_16_A");
+        BitmapCache.AddImageStrip(new System.Drawing.Bitmap(32, 16));
+        BitmapCache.AddImage(b, "RCDATA_16_B");
+        Assert.Same(b, BitmapCache.GetImage("RCDATA_16_B", true, true));
+        BitmapCache.RemoveImage("RCDATA_16_A");
+        Assert.Same(b, BitmapCache.GetImage("RCDATA_16_B", true, true));
+        BitmapCache.RemoveImage("RCDATA_16_B");
+        BitmapCache.Clear();
+    }
+
+    [Fact]
     public void CuixListListsThePartsOfAPackage()
     {
         string output = Run("cuixlist\n", f =>
