@@ -293,6 +293,7 @@ namespace Autodesk.Map.Catalog
                 // Show the palette again if it was hidden when the previous drawing was destroyed.
                 if (_needShowMetadataViewer)
                 {
+                    _needShowMetadataViewer = false;
                     MetadataCatalogExtApp.PaletteSet.Visible = true;
                 }
             }

@@ -70,6 +70,33 @@ public class ViewerCommandTests
         Assert.True(shown, output);
     }
 
+    // A drawing closed while the palette shows hides it until the next drawing becomes current, which shows it
+    // again; hidden by the user after that, the palette stays hidden on later drawing switches.
+    [Fact]
+    public void PaletteHiddenByTheUserStaysHiddenOnTheNextDrawing()
+    {
+        Start();
+        bool shownAgain = false, forced = true;
+        // The host's document event, raised as the CAD program raises it on closing or switching drawings.
+        Action<string> raise = name =>
+        {
+            object documents = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager;
+            ((Delegate)documents.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(documents)).DynamicInvoke(documents, null);
+        };
+        WhenViewerShown(viewer =>
+        {
+            raise("DocumentDestroyed");
+            raise("DocumentBecameCurrent");
+            shownAgain = MetadataCatalogExtApp.PaletteSet.Visible;
+            MetadataCatalogExtApp.PaletteSet.Visible = false;
+            raise("DocumentBecameCurrent");
+            forced = MetadataCatalogExtApp.PaletteSet.Visible;
+        });
+        string output = Run("MAPMETADATAVIEWER\n");
+        Assert.True(shownAgain, output);
+        Assert.False(forced, "the palette the user hid is shown again on a drawing switch");
+    }
+
     // Export (from the tree of a drawing opened from its file) writes the selected resource's metadata into the folder the export dialog
     // names, one file named after the resource.
     [Fact]
