@@ -183,9 +183,9 @@ namespace WorkflowTestManager
                     // with the same name is never copied over it.
                     if (!File.Exists(destinationFile)) // not already existed
                     {
-                        // Single throws if two added paths share the same file name, so adding the
-                        // same name twice from different folders aborts OK.
-                        string newlyAddedSourceFile = addedFiles.Where(file => Path.GetFileName(file) == workflowFileName).Single();
+                        // The first added path with this name is copied; a later one with the same
+                        // name finds it in the suite directory and is skipped above.
+                        string newlyAddedSourceFile = addedFiles.Where(file => Path.GetFileName(file) == workflowFileName).FirstOrDefault();
                         if (string.IsNullOrEmpty(newlyAddedSourceFile) == false)
                         {
                             // add the workflow file
@@ -446,7 +446,7 @@ namespace WorkflowTestManager
                     try
                     {
                         if (addedFiles.Count > 0)
-                            actualFile = addedFiles.Where(file => Path.GetFileName(file) == lstFile).Single();
+                            actualFile = addedFiles.Where(file => Path.GetFileName(file) == lstFile).FirstOrDefault();
                     }
                     catch (Exception)
                     {
