@@ -142,8 +142,8 @@ Public Class AeccHECRASImport
                 Dim EndXSectMarker As String = "END CROSS-SECTIONS:"
 
                 Do Until txtln = EndXSectMarker
+                    coninc = 2
                     If txtln.Length >= coninc + xSectMarker.Length Then
-                        coninc = 2
                         AlreadyUsed = (txtln.Substring(coninc, xSectMarker.Length) = xSectMarker)
                         If AlreadyUsed = True Then
                             txtln = LineInput(fn)

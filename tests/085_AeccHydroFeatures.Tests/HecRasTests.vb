@@ -115,6 +115,25 @@ Public Class HecRasTests
         End Using
     End Sub
 
+    ' A geometry export without water surfaces: no line of a cross-section block is longer than its
+    ' marker line, and each section is counted.
+    <Fact>
+    Public Sub BrowseCountsEachSectionOfAFileWithShortSectionLines()
+        Dim sdf As String = Path.Combine(folder, "short.sdf")
+        File.WriteAllLines(sdf, {"# RAS export", "  NUMBER OF PROFILES: 0", "  PROFILE NAMES:", " STREAM ID: Creek", "ENDSTREAMNETWORK:"}.
+            Concat(Enumerable.Repeat({"  CROSS-SECTION:", "    STREAM ID: Creek", "  END:"}, 3).SelectMany(Function(l) l)).Concat({"END CROSS-SECTIONS:"}))
+        Dim counts As String = ""
+        Dim session As New Session
+        session.On("AeccHECRASImport", Sub(f)
+                                           S.Click(f, "Browse")
+                                           counts = S.Control(Of ComboBox)(f, "Streamnames").Text & " " & S.Control(Of TextBox)(f, "SectCount").Text
+                                           S.Click(f, "OKButton")
+                                       End Sub).
+            Run("SETVAR", "FILEDIA", "0", "AeccImportHECRAS", sdf)
+
+        Assert.Equal("Creek 3", counts)
+    End Sub
+
     <Fact>
     Public Sub ImportRejectsAFileThatIsNoRiverAnalysisExport()
         Dim shown As String = ""
