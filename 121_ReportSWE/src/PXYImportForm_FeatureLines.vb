@@ -81,6 +81,7 @@ Partial Friend Class PXYImportForm_FeatureLines
 
         Dim sPointName As String
         Dim sDesc As String = ""
+        Dim sRunDesc As String = ""
         Dim sFL As String
 
         aeccFeatureLineStyles = aeccLandApp.FeatureLineStyles
@@ -163,6 +164,7 @@ Partial Friend Class PXYImportForm_FeatureLines
                     If iIndex <> 0 And bCreatePolyLine = False Then
                         bCreatePolyLine = True
                         dPoint = sPointName
+                        sRunDesc = sDesc
                         colVertexs.Clear()
 
                         colVertexs.Add(dCoord(0))
@@ -260,46 +262,46 @@ Partial Friend Class PXYImportForm_FeatureLines
                         'Create the FeatureLine from the 3dPolyline.
                         numPts = aeccFeatureLineStyles.Count
                                          
-                        ' A feature line style named after the description is used when one
-                        ' exists, otherwise Standard.
+                        ' A feature line style named after the run's first description is used
+                        ' when one exists, otherwise Standard.
                         If numPts = 0 Then
                             aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, "Standard")
                         Else
                             bExist = False
                             For iCont = 0 To numPts - 1
                                 aeccFeatureLineStyle = aeccFeatureLineStyles(iCont)
-                                If aeccFeatureLineStyle.Name = sDesc Then
+                                If aeccFeatureLineStyle.Name = sRunDesc Then
                                     bExist = True
                                     Exit For
                                 End If
                             Next
                             If bExist = True Then
-                                aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, sDesc)
+                                aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, sRunDesc)
                             Else
                                 aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, "Standard")
                             End If
                         End If
 
-                        ' The layer named after the description is created only if no layer has
-                        ' that name yet.
+                        ' The layer named after the run's first description is created only if no
+                        ' layer has that name yet.
                         numPts = oLayers.Count
                         If numPts = 0 Then
-                            oLayers.Add(sDesc)
+                            oLayers.Add(sRunDesc)
                         Else
                             bExist = False
                             For iCont = 0 To numPts - 1
                                 oLayer = oLayers.Item(iCont)
-                                If oLayer.Name = sDesc Then
+                                If oLayer.Name = sRunDesc Then
                                     bExist = True
                                     Exit For
                                 End If
                             Next
                             If bExist = False Then
-                                oLayers.Add(sDesc)
+                                oLayers.Add(sRunDesc)
                             End If
                         End If
 
-                        oLayer = oLayers.Item(sDesc)
+                        oLayer = oLayers.Item(sRunDesc)
                         aeccFeatureLine.Layer = oLayer.Name
 
                         'Erase the temporary AutoCAD polyline.
@@ -335,13 +337,13 @@ Partial Friend Class PXYImportForm_FeatureLines
                         bExist = False
                         For iCont = 0 To numPts - 1
                             aeccFeatureLineStyle = aeccFeatureLineStyles(iCont)
-                            If aeccFeatureLineStyle.Name = sDesc Then
+                            If aeccFeatureLineStyle.Name = sNewPointDesc Then
                                 bExist = True
                                 Exit For
                             End If
                         Next
                         If bExist = True Then
-                            aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, sDesc)
+                            aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, sNewPointDesc)
                         Else
                             aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, "Standard")
                         End If
@@ -349,22 +351,22 @@ Partial Friend Class PXYImportForm_FeatureLines
 
                     numPts = oLayers.Count
                     If numPts = 0 Then
-                        oLayers.Add(sDesc)
+                        oLayers.Add(sNewPointDesc)
                     Else
                         bExist = False
                         For iCont = 0 To numPts - 1
                             oLayer = oLayers.Item(iCont)
-                            If oLayer.Name = sDesc Then
+                            If oLayer.Name = sNewPointDesc Then
                                 bExist = True
                                 Exit For
                             End If
                         Next
                         If bExist = False Then
-                            oLayers.Add(sDesc)
+                            oLayers.Add(sNewPointDesc)
                         End If
                     End If
 
-                    oLayer = oLayers.Item(sDesc)
+                    oLayer = oLayers.Item(sNewPointDesc)
                     aeccFeatureLine.Layer = oLayer.Name
                     aeccFeatureLine.Update()
 

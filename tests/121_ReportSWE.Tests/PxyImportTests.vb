@@ -70,10 +70,10 @@ Public Class PxyImportTests
         Assert.Equal("4 5 6", groups("AXE"))
         Assert.Equal("7 8", groups("ARBRE"))
 
-        ' The BORD string, the run 1.1-1.3 (ended by point 10, so on AXE), the AXE string and the
-        ' ARBRE string; the temporary 3D polylines are gone.
+        ' The BORD string, the run 1.1-1.3 (ended by point 10 of AXE, on its own BORD), the AXE string
+        ' and the ARBRE string; the temporary 3D polylines are gone.
         Dim lines = FeatureLines()
-        Assert.Equal({"BORD", "AXE", "AXE", "ARBRE"}, lines.Select(Function(f) f.Layer))
+        Assert.Equal({"BORD", "BORD", "AXE", "ARBRE"}, lines.Select(Function(f) f.Layer))
         Assert.Equal("(1000,2000,100)", lines(1).GetPoints()(0).ToString())
         Assert.Equal("(1000,2020,101)", lines(1).GetPoints()(lines(1).GetPoints().Count - 1).ToString())
         Assert.Equal("(1020,2015,98.5)", lines(3).GetPoints()(lines(3).GetPoints().Count - 1).ToString())
@@ -90,12 +90,12 @@ Public Class PxyImportTests
     End Sub
 
     ' strings.pxy closes every string with a -10 line, and its run 5.1-5.4 changes from TALUD to
-    ' PIED at 5.3. Each point is a vertex once; each string is drawn on the layer of the
-    ' description read last, each run on that of the point after it.
+    ' PIED at 5.3. Each point is a vertex once; each string and each run is drawn on the layer of
+    ' its first point's description.
     <Fact>
     Public Sub StringsClosedByMinusTenLinesHoldEachPointOnce()
         Import(Path.Combine(Samples, "strings.pxy"))
-        Assert.Equal({"BORD 3", "AXE 3", "AXE 3", "PIED 2", "ARBRE 4", "ARBRE 2"}, FeatureLines().Select(Function(f) f.Layer & " " & f.GetPoints().Count))
+        Assert.Equal({"BORD 3", "BORD 3", "AXE 3", "TALUD 2", "TALUD 4", "ARBRE 2"}, FeatureLines().Select(Function(f) f.Layer & " " & f.GetPoints().Count))
     End Sub
 
     <Fact>
