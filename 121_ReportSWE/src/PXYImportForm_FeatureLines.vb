@@ -374,8 +374,10 @@ Partial Friend Class PXYImportForm_FeatureLines
                     A3dPolyline.Delete()
                     Autodesk.AutoCAD.ApplicationServices.Core.Application.UpdateScreen()
                 End If
-                ' The next point read starts a fresh description string.
+                ' The next point read starts a fresh description string; a closing line before it
+                ' finds no vertices left to draw.
                 bNewLine = True
+                colVertexs0.Clear()
             End If
         End While
 

@@ -98,6 +98,16 @@ Public Class PxyImportTests
         Assert.Equal({"BORD 3", "BORD 3", "AXE 3", "TALUD 2", "TALUD 4", "ARBRE 2"}, FeatureLines().Select(Function(f) f.Layer & " " & f.GetPoints().Count))
     End Sub
 
+    ' A -10 line after a string that -1 closed already draws nothing more.
+    <Fact>
+    Public Sub AMinusTenLineAfterAClosedStringDrawsItOnce()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "closed-twice.pxy")
+        IO.File.WriteAllText(file, IO.File.ReadAllText(Path.Combine(Samples, "survey.pxy")).Replace("AXE       -1", "AXE       -1" & vbLf & "-10"))
+        Import(file)
+        IO.File.Delete(file)
+        Assert.Equal({"BORD", "BORD", "AXE", "ARBRE"}, FeatureLines().Select(Function(f) f.Layer))
+    End Sub
+
     <Fact>
     Public Sub AFileWithDecimalCommasReadsTheSameUnderACommaCulture()
         Dim file As String = Path.Combine(Path.GetTempPath(), "survey-comma.pxy")
