@@ -100,9 +100,11 @@ Partial Friend Class PXYImportForm_FeatureLines
         bSkipPoint = False
         Dim numPts As Integer
 
-        ' Peek returns -1 at end of file, which ends the loop.
-        While oStreamReader.Peek() > 0
+        ' Peek returns -1 at end of file, which ends the loop once no run or string is open.
+        While oStreamReader.Peek() > 0 Or bCreatePolyLine Or Not bNewLine
             Dim readLine As String = oStreamReader.ReadLine()
+            ' After the last line, the open run ends and a -10 line closes the open string.
+            If readLine Is Nothing Then readLine = "-10" : bEndOfString = bCreatePolyLine : bCreatePolyLine = False
             Dim dVertex As Double
 
             ' A line can pass through this loop twice. When a numbered run ends here, the same

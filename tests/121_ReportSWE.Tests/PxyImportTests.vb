@@ -108,6 +108,16 @@ Public Class PxyImportTests
         Assert.Equal({"BORD", "BORD", "AXE", "ARBRE"}, FeatureLines().Select(Function(f) f.Layer))
     End Sub
 
+    ' strings.pxy cut after point 5.4: the file ends inside the run 5.1-5.4 and the TALUD string.
+    <Fact>
+    Public Sub AFileEndingInsideARunAndAStringDrawsBoth()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "open-end.pxy")
+        IO.File.WriteAllLines(file, IO.File.ReadAllLines(Path.Combine(Samples, "strings.pxy")).Take(14))
+        Import(file)
+        IO.File.Delete(file)
+        Assert.Equal({"BORD 3", "BORD 3", "AXE 3", "TALUD 4", "TALUD 2"}, FeatureLines().Select(Function(f) f.Layer & " " & f.GetPoints().Count))
+    End Sub
+
     <Fact>
     Public Sub AFileWithDecimalCommasReadsTheSameUnderACommaCulture()
         Dim file As String = Path.Combine(Path.GetTempPath(), "survey-comma.pxy")
