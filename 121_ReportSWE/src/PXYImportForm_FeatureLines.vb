@@ -126,6 +126,7 @@ Partial Friend Class PXYImportForm_FeatureLines
                     ' Fixed columns are name 1-10, Y 11-26, X 27-38, Z 40-50 and description
                     ' 51-60. Y comes before X in the file.
                     sPointName = Trim(Strings.Left(readLine, 10))
+                    Err.Clear()
                     If bLandDesktopInternationalization = True Then
                         dCoord(1) = CDbl(Trim(Mid(readLine, 11, 16)))
                         dCoord(0) = CDbl(Trim(Mid(readLine, 27, 12)))
@@ -135,6 +136,8 @@ Partial Friend Class PXYImportForm_FeatureLines
                         dCoord(0) = CDbl(DeleteStartAndEndSpaces(Mid(readLine, 27, 12)))
                         dCoord(2) = CDbl(DeleteStartAndEndSpaces(Mid(readLine, 40, 11)))
                     End If
+                    ' A line whose coordinates do not read is reported and adds no point.
+                    If Err.Number <> 0 Then MessageBox.Show(Me, "Invalid coordinates, line skipped: " & readLine, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error) : Continue While
 
                     sDesc = Trim(Mid(readLine, 51, 10))
                     ' A value of -1 here closes the current description string once this line has

@@ -13,18 +13,22 @@ Public Class PxyImportTests
     Private Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(PxyImportTests).Assembly.Location)
     Private Shared ReadOnly Plugin As String = Path.Combine(Folder, "ReportSWE.dll")
     Private Shared ReadOnly Samples As String = Path.Combine(Folder, "samples")
+    Private Shared messageShown As Boolean
 
     ''' <summary>Runs NETRUN; the dialog gets the file name and OK (or Cancel) when it shows.</summary>
     Private Shared Sub Import(ByVal fileName As String, Optional ByVal button As String = "ButtonOK")
         Dim done As Boolean = False
         Dim fill As EventHandler =
             Sub(s, e)
+                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+                If box IsNot Nothing Then messageShown = True : box.Controls.OfType(Of Button)().First().PerformClick()
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = "PXYImportForm_FeatureLines")
                 If dialog Is Nothing OrElse done Then Exit Sub
                 done = True
                 dialog.Controls("FileNameEdit").Text = fileName
                 CType(dialog.Controls(button), Button).PerformClick()
             End Sub
+        messageShown = False
         AddHandler Application.Idle, fill
         Try
             Host.Run({Plugin}, New StringReader(File.ReadAllText(Path.Combine(Samples, "NETRUN.txt"))), New StringWriter())
@@ -116,6 +120,17 @@ Public Class PxyImportTests
         Import(file)
         IO.File.Delete(file)
         Assert.Equal({"BORD 3", "BORD 3", "AXE 3", "TALUD 4", "TALUD 2"}, FeatureLines().Select(Function(f) f.Layer & " " & f.GetPoints().Count))
+    End Sub
+
+    ' Point 11 has no elevation: it is reported and left out, not put at point 10's elevation.
+    <Fact>
+    Public Sub ALineWithoutAnElevationIsReportedAndAddsNoPoint()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "no-elevation.pxy")
+        IO.File.WriteAllText(file, IO.File.ReadAllText(Path.Combine(Samples, "survey.pxy")).Replace("99.500", "      "))
+        Import(file)
+        IO.File.Delete(file)
+        Assert.True(messageShown)
+        Assert.Equal({"1.1", "1.2", "1.3", "10", "12", "20", "21"}, Points().Select(Function(p) p.PointName))
     End Sub
 
     <Fact>
