@@ -81,6 +81,7 @@ Partial Friend Class PXYImportForm_FeatureLines
 
         Dim sPointName As String
         Dim sDesc As String = ""
+        Dim sRunDesc As String = ""
         Dim sFL As String
 
         aeccFeatureLineStyles = aeccLandApp.FeatureLineStyles
@@ -99,9 +100,11 @@ Partial Friend Class PXYImportForm_FeatureLines
         bSkipPoint = False
         Dim numPts As Integer
 
-        ' Peek returns -1 at end of file, which ends the loop.
-        While oStreamReader.Peek() > 0
+        ' Peek returns -1 at end of file, which ends the loop once no run or string is open.
+        While oStreamReader.Peek() > 0 Or bCreatePolyLine Or Not bNewLine
             Dim readLine As String = oStreamReader.ReadLine()
+            ' After the last line, the open run ends and a -10 line closes the open string.
+            If readLine Is Nothing Then readLine = "-10" : bEndOfString = bCreatePolyLine : bCreatePolyLine = False
             Dim dVertex As Double
 
             ' A line can pass through this loop twice. When a numbered run ends here, the same
@@ -123,6 +126,7 @@ Partial Friend Class PXYImportForm_FeatureLines
                     ' Fixed columns are name 1-10, Y 11-26, X 27-38, Z 40-50 and description
                     ' 51-60. Y comes before X in the file.
                     sPointName = Trim(Strings.Left(readLine, 10))
+                    Err.Clear()
                     If bLandDesktopInternationalization = True Then
                         dCoord(1) = CDbl(Trim(Mid(readLine, 11, 16)))
                         dCoord(0) = CDbl(Trim(Mid(readLine, 27, 12)))
@@ -132,6 +136,8 @@ Partial Friend Class PXYImportForm_FeatureLines
                         dCoord(0) = CDbl(DeleteStartAndEndSpaces(Mid(readLine, 27, 12)))
                         dCoord(2) = CDbl(DeleteStartAndEndSpaces(Mid(readLine, 40, 11)))
                     End If
+                    ' A line whose coordinates do not read is reported and adds no point.
+                    If Err.Number <> 0 Then MessageBox.Show(Me, "Invalid coordinates, line skipped: " & readLine, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error) : Continue While
 
                     sDesc = Trim(Mid(readLine, 51, 10))
                     ' A value of -1 here closes the current description string once this line has
@@ -163,6 +169,7 @@ Partial Friend Class PXYImportForm_FeatureLines
                     If iIndex <> 0 And bCreatePolyLine = False Then
                         bCreatePolyLine = True
                         dPoint = sPointName
+                        sRunDesc = sDesc
                         colVertexs.Clear()
 
                         colVertexs.Add(dCoord(0))
@@ -260,46 +267,46 @@ Partial Friend Class PXYImportForm_FeatureLines
                         'Create the FeatureLine from the 3dPolyline.
                         numPts = aeccFeatureLineStyles.Count
                                          
-                        ' A feature line style named after the description is used when one
-                        ' exists, otherwise Standard.
+                        ' A feature line style named after the run's first description is used
+                        ' when one exists, otherwise Standard.
                         If numPts = 0 Then
                             aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, "Standard")
                         Else
                             bExist = False
                             For iCont = 0 To numPts - 1
                                 aeccFeatureLineStyle = aeccFeatureLineStyles(iCont)
-                                If aeccFeatureLineStyle.Name = sDesc Then
+                                If aeccFeatureLineStyle.Name = sRunDesc Then
                                     bExist = True
                                     Exit For
                                 End If
                             Next
                             If bExist = True Then
-                                aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, sDesc)
+                                aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, sRunDesc)
                             Else
                                 aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, "Standard")
                             End If
                         End If
 
-                        ' The layer named after the description is created only if no layer has
-                        ' that name yet.
+                        ' The layer named after the run's first description is created only if no
+                        ' layer has that name yet.
                         numPts = oLayers.Count
                         If numPts = 0 Then
-                            oLayers.Add(sDesc)
+                            oLayers.Add(sRunDesc)
                         Else
                             bExist = False
                             For iCont = 0 To numPts - 1
                                 oLayer = oLayers.Item(iCont)
-                                If oLayer.Name = sDesc Then
+                                If oLayer.Name = sRunDesc Then
                                     bExist = True
                                     Exit For
                                 End If
                             Next
                             If bExist = False Then
-                                oLayers.Add(sDesc)
+                                oLayers.Add(sRunDesc)
                             End If
                         End If
 
-                        oLayer = oLayers.Item(sDesc)
+                        oLayer = oLayers.Item(sRunDesc)
                         aeccFeatureLine.Layer = oLayer.Name
 
                         'Erase the temporary AutoCAD polyline.
@@ -335,13 +342,13 @@ Partial Friend Class PXYImportForm_FeatureLines
                         bExist = False
                         For iCont = 0 To numPts - 1
                             aeccFeatureLineStyle = aeccFeatureLineStyles(iCont)
-                            If aeccFeatureLineStyle.Name = sDesc Then
+                            If aeccFeatureLineStyle.Name = sNewPointDesc Then
                                 bExist = True
                                 Exit For
                             End If
                         Next
                         If bExist = True Then
-                            aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, sDesc)
+                            aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, sNewPointDesc)
                         Else
                             aeccFeatureLine = aeccFeatureLines.AddFromPolyline(A3dPolyline.ObjectID, "Standard")
                         End If
@@ -349,22 +356,22 @@ Partial Friend Class PXYImportForm_FeatureLines
 
                     numPts = oLayers.Count
                     If numPts = 0 Then
-                        oLayers.Add(sDesc)
+                        oLayers.Add(sNewPointDesc)
                     Else
                         bExist = False
                         For iCont = 0 To numPts - 1
                             oLayer = oLayers.Item(iCont)
-                            If oLayer.Name = sDesc Then
+                            If oLayer.Name = sNewPointDesc Then
                                 bExist = True
                                 Exit For
                             End If
                         Next
                         If bExist = False Then
-                            oLayers.Add(sDesc)
+                            oLayers.Add(sNewPointDesc)
                         End If
                     End If
 
-                    oLayer = oLayers.Item(sDesc)
+                    oLayer = oLayers.Item(sNewPointDesc)
                     aeccFeatureLine.Layer = oLayer.Name
                     aeccFeatureLine.Update()
 
@@ -372,8 +379,10 @@ Partial Friend Class PXYImportForm_FeatureLines
                     A3dPolyline.Delete()
                     Autodesk.AutoCAD.ApplicationServices.Core.Application.UpdateScreen()
                 End If
-                ' The next point read starts a fresh description string.
+                ' The next point read starts a fresh description string; a closing line before it
+                ' finds no vertices left to draw.
                 bNewLine = True
+                colVertexs0.Clear()
             End If
         End While
 

@@ -13,18 +13,22 @@ Public Class PxyImportTests
     Private Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(PxyImportTests).Assembly.Location)
     Private Shared ReadOnly Plugin As String = Path.Combine(Folder, "ReportSWE.dll")
     Private Shared ReadOnly Samples As String = Path.Combine(Folder, "samples")
+    Private Shared messageShown As Boolean
 
     ''' <summary>Runs NETRUN; the dialog gets the file name and OK (or Cancel) when it shows.</summary>
     Private Shared Sub Import(ByVal fileName As String, Optional ByVal button As String = "ButtonOK")
         Dim done As Boolean = False
         Dim fill As EventHandler =
             Sub(s, e)
+                Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+                If box IsNot Nothing Then messageShown = True : box.Controls.OfType(Of Button)().First().PerformClick()
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = "PXYImportForm_FeatureLines")
                 If dialog Is Nothing OrElse done Then Exit Sub
                 done = True
                 dialog.Controls("FileNameEdit").Text = fileName
                 CType(dialog.Controls(button), Button).PerformClick()
             End Sub
+        messageShown = False
         AddHandler Application.Idle, fill
         Try
             Host.Run({Plugin}, New StringReader(File.ReadAllText(Path.Combine(Samples, "NETRUN.txt"))), New StringWriter())
@@ -70,10 +74,10 @@ Public Class PxyImportTests
         Assert.Equal("4 5 6", groups("AXE"))
         Assert.Equal("7 8", groups("ARBRE"))
 
-        ' The BORD string, the run 1.1-1.3 (ended by point 10, so on AXE), the AXE string and the
-        ' ARBRE string; the temporary 3D polylines are gone.
+        ' The BORD string, the run 1.1-1.3 (ended by point 10 of AXE, on its own BORD), the AXE string
+        ' and the ARBRE string; the temporary 3D polylines are gone.
         Dim lines = FeatureLines()
-        Assert.Equal({"BORD", "AXE", "AXE", "ARBRE"}, lines.Select(Function(f) f.Layer))
+        Assert.Equal({"BORD", "BORD", "AXE", "ARBRE"}, lines.Select(Function(f) f.Layer))
         Assert.Equal("(1000,2000,100)", lines(1).GetPoints()(0).ToString())
         Assert.Equal("(1000,2020,101)", lines(1).GetPoints()(lines(1).GetPoints().Count - 1).ToString())
         Assert.Equal("(1020,2015,98.5)", lines(3).GetPoints()(lines(3).GetPoints().Count - 1).ToString())
@@ -90,12 +94,43 @@ Public Class PxyImportTests
     End Sub
 
     ' strings.pxy closes every string with a -10 line, and its run 5.1-5.4 changes from TALUD to
-    ' PIED at 5.3. Each point is a vertex once; each string is drawn on the layer of the
-    ' description read last, each run on that of the point after it.
+    ' PIED at 5.3. Each point is a vertex once; each string and each run is drawn on the layer of
+    ' its first point's description.
     <Fact>
     Public Sub StringsClosedByMinusTenLinesHoldEachPointOnce()
         Import(Path.Combine(Samples, "strings.pxy"))
-        Assert.Equal({"BORD 3", "AXE 3", "AXE 3", "PIED 2", "ARBRE 4", "ARBRE 2"}, FeatureLines().Select(Function(f) f.Layer & " " & f.GetPoints().Count))
+        Assert.Equal({"BORD 3", "BORD 3", "AXE 3", "TALUD 2", "TALUD 4", "ARBRE 2"}, FeatureLines().Select(Function(f) f.Layer & " " & f.GetPoints().Count))
+    End Sub
+
+    ' A -10 line after a string that -1 closed already draws nothing more.
+    <Fact>
+    Public Sub AMinusTenLineAfterAClosedStringDrawsItOnce()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "closed-twice.pxy")
+        IO.File.WriteAllText(file, IO.File.ReadAllText(Path.Combine(Samples, "survey.pxy")).Replace("AXE       -1", "AXE       -1" & vbLf & "-10"))
+        Import(file)
+        IO.File.Delete(file)
+        Assert.Equal({"BORD", "BORD", "AXE", "ARBRE"}, FeatureLines().Select(Function(f) f.Layer))
+    End Sub
+
+    ' strings.pxy cut after point 5.4: the file ends inside the run 5.1-5.4 and the TALUD string.
+    <Fact>
+    Public Sub AFileEndingInsideARunAndAStringDrawsBoth()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "open-end.pxy")
+        IO.File.WriteAllLines(file, IO.File.ReadAllLines(Path.Combine(Samples, "strings.pxy")).Take(14))
+        Import(file)
+        IO.File.Delete(file)
+        Assert.Equal({"BORD 3", "BORD 3", "AXE 3", "TALUD 4", "TALUD 2"}, FeatureLines().Select(Function(f) f.Layer & " " & f.GetPoints().Count))
+    End Sub
+
+    ' Point 11 has no elevation: it is reported and left out, not put at point 10's elevation.
+    <Fact>
+    Public Sub ALineWithoutAnElevationIsReportedAndAddsNoPoint()
+        Dim file As String = Path.Combine(Path.GetTempPath(), "no-elevation.pxy")
+        IO.File.WriteAllText(file, IO.File.ReadAllText(Path.Combine(Samples, "survey.pxy")).Replace("99.500", "      "))
+        Import(file)
+        IO.File.Delete(file)
+        Assert.True(messageShown)
+        Assert.Equal({"1.1", "1.2", "1.3", "10", "12", "20", "21"}, Points().Select(Function(p) p.PointName))
     End Sub
 
     <Fact>
