@@ -239,7 +239,7 @@ Partial Public Class Traverse
                         dblStartWidth = oPoly.GetStartWidthAt(0)
                         dblEndWidth = oPoly.GetEndWidthAt(0)
                     End If
-                    oPoly.Reset(True, iVertexCount)
+                    oPoly.Reset(False, 0)
 
                     iCurrentVertex = 0
                     For Each lineSeg In cLegs
