@@ -194,8 +194,8 @@ Partial Public Class Traverse
         Next
     End Sub
     ''' <summary>
-    ''' Rebuilds the vertices as the start point of each leg followed by the end of the last
-    ''' leg. Every vertex takes the widths of the first existing vertex.
+    ''' Rebuilds the vertices as the start point of each leg (with a curve's bulge) followed by
+    ''' the end of the last leg. Every vertex takes the widths of the first existing vertex.
     ''' </summary>
     Public Sub UpdatePolyline()
         If (g_bUpdatePolyline AndAlso g_oidPolyline <> Nothing) Then
@@ -243,7 +243,7 @@ Partial Public Class Traverse
 
                     iCurrentVertex = 0
                     For Each lineSeg In cLegs
-                        oPoly.AddVertexAt(iCurrentVertex, New Point2d(lineSeg.sPt.X, lineSeg.sPt.Y), 0, dblStartWidth, dblEndWidth)
+                        oPoly.AddVertexAt(iCurrentVertex, New Point2d(lineSeg.sPt.X, lineSeg.sPt.Y), If(TypeOf lineSeg Is TraverseLegCurve, CType(lineSeg, TraverseLegCurve).dBulge, 0), dblStartWidth, dblEndWidth)
                         iCurrentVertex += 1
                     Next
                     If (cLegs.Count > 0) Then

@@ -166,6 +166,39 @@ Public Class CoGoEditorTests
     End Sub
 
     <Fact>
+    Public Sub UpdatingThePolylineReplacesItsVerticesAndKeepsItsArcs()
+        Dim script As New FormScript()
+        script.On("DialogBase", Sub(f)
+                                    ' a side east, then a quarter circle to the north (handle 100)
+                                    Dim db As Database = CadApplication.DocumentManager.MdiActiveDocument.Database
+                                    Using tr As Transaction = db.TransactionManager.StartTransaction()
+                                        Dim pline As New Polyline()
+                                        pline.AddVertexAt(0, New Point2d(1000, 1000), 0, 0, 0)
+                                        pline.AddVertexAt(1, New Point2d(1300, 1000), Math.Tan(Math.PI / 8), 0, 0)
+                                        pline.AddVertexAt(2, New Point2d(1300, 1400), 0, 0, 0)
+                                        CType(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForWrite), BlockTableRecord).AppendEntity(pline)
+                                        tr.Commit()
+                                    End Using
+                                    Click(f, "CreateFromPolyline")
+                                    Click(f, "UpdatePolyline")
+                                    CloseAll(f)
+                                End Sub)
+        script.Run("AeccCoGoEditor", "100")
+
+        Assert.Equal({"1000.0000,1000.0000 0.0000", "1300.0000,1000.0000 0.4142", "1300.0000,1400.0000 0.0000"}, Polylines().Single())
+    End Sub
+
+    ''' <summary>Each polyline of the drawing as its vertices and their bulges.</summary>
+    Private Shared Function Polylines() As List(Of String())
+        Dim db As Database = CadApplication.DocumentManager.MdiActiveDocument.Database
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = CType(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(db), OpenMode.ForRead), BlockTableRecord)
+            Return ms.Cast(Of ObjectId)().Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of Polyline)().Select(
+                Function(p) Enumerable.Range(0, p.NumberOfVertices).Select(Function(i) XY(p.GetPoint3dAt(i)) & " " & p.GetBulgeAt(i).ToString("0.0000")).ToArray()).ToList()
+        End Using
+    End Function
+
+    <Fact>
     Public Sub SettingsChangeThePrecisionTheSidesAreShownWith()
         Dim shown As New List(Of String)
         Dim script As New FormScript()
