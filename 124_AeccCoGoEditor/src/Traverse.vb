@@ -989,7 +989,7 @@ Partial Public Class Traverse
                     Dim bulge As Double = CType(tLeg, TraverseLegCurve).dBulge
                     pline.SetBulge(i, bulge)
                 End If
-                i += 1
+                If Not TypeOf tLeg Is TraverseLegSideShot Then i += 1
             Next tLeg
 
             pline.Layer = My.Settings.TraverseLayer

@@ -188,6 +188,20 @@ Public Class CoGoEditorTests
         Assert.Equal({"1000.0000,1000.0000 0.0000", "1300.0000,1000.0000 0.4142", "1300.0000,1400.0000 0.0000"}, Polylines().Single())
     End Sub
 
+    <Fact>
+    Public Sub APolylineKeepsTheArcOfACurveAfterASideShot()
+        Dim script As New FormScript()
+        script.On("DialogBase", Sub(f)
+                                    Click(f, "OpenButton")
+                                    Click(f, "AddTraverseAsPolylineButton")
+                                    CloseAll(f)
+                                End Sub).ChooseFile(Sample("sideshot.trvx"))
+        script.Run("AeccCoGoEditor")
+
+        ' line E 100, a side shot (no vertex), tangent curve R 100 Δ 90° to the left
+        Assert.Equal({"1000.0000,1000.0000 0.0000", "1100.0000,1000.0000 0.4142", "1200.0000,1100.0000 0.0000"}, Polylines().Single())
+    End Sub
+
     ''' <summary>Each polyline of the drawing as its vertices and their bulges.</summary>
     Private Shared Function Polylines() As List(Of String())
         Dim db As Database = CadApplication.DocumentManager.MdiActiveDocument.Database
