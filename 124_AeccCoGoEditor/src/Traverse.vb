@@ -511,7 +511,7 @@ Partial Public Class Traverse
                 i = 2
             End If
 
-            ' n legs give n + 1 points.
+            ' n legs give at most n + 1 points; a side shot adds none.
             Dim nData As Integer = cLegs.Count + 1
             Dim dx(nData), dy(nData) As Double
             Dim order As Integer
@@ -524,15 +524,18 @@ Partial Public Class Traverse
             Dim rdblAverage As Double
             i = 0
             For Each tLeg In cLegs
-                dx(i) = tLeg.sPt.X
-                dy(i) = tLeg.sPt.Y
-                i += 1
+                If tLeg.eSideType <> SideType.eSideShot Then
+                    dx(i) = tLeg.sPt.X
+                    dy(i) = tLeg.sPt.Y
+                    i += 1
+                End If
             Next
             tLeg = cLegs(cLegs.Count)
             dx(i) = tLeg.ePt.X
             dy(i) = tLeg.ePt.Y
             LeastSquares(dx, dy, nData, a, order, rdblAverage)
             Dim dx0(nData) As Double
+            nData = i + 1
             ' Horner evaluation of a(0) + a(1)t + ... + a(5)t^5 with t = x - mean, the form
             ' LeastSquares fits in.
             For i = 0 To nData - 1

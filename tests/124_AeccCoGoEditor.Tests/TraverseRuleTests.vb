@@ -68,4 +68,12 @@ Public Class TraverseRuleTests
         Dim ends As String() = WithTraverse("angles.trvx", Function(f) Legs(f).Select(Function(leg) XY(leg.ePt)).ToArray())
         Assert.Equal({"1000.0000,1100.0000", "900.0000,1100.0000", "900.0000,1200.0000", "800.0000,1200.0000", "700.0000,1100.0000"}, ends)
     End Sub
+
+    <Fact>
+    Public Sub LeastSquaresEndsEachSideOnItsOwnFittedPointPastASideShot()
+        ' three points fit a parabola exactly, so each side ends where it was computed
+        Dim ends As String() = WithTraverse("sideshot.trvx", AddressOf AdjustedEnds,
+                                            Sub(f) CType(f, DialogBase).g_Traverse.Adjust("AECCTRT_STR_LEAST_SQUARES"))
+        Assert.Equal({"1100.0000,1000.0000", "1200.0000,1100.0000"}, ends)
+    End Sub
 End Class
