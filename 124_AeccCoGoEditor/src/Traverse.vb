@@ -251,6 +251,8 @@ Partial Public Class Traverse
                         oPoly.AddVertexAt(iCurrentVertex, New Point2d(lineSeg.ePt.X, lineSeg.ePt.Y), 0, dblStartWidth, dblEndWidth)
                     End If
                 Catch
+                    PrintError("update polyline")
+                    Return
                 End Try
                 oTrans.Commit()
             End Using
@@ -533,9 +535,9 @@ Partial Public Class Traverse
             tLeg = cLegs(cLegs.Count)
             dx(i) = tLeg.ePt.X
             dy(i) = tLeg.ePt.Y
+            nData = i + 1
             LeastSquares(dx, dy, nData, a, order, rdblAverage)
             Dim dx0(nData) As Double
-            nData = i + 1
             ' Horner evaluation of a(0) + a(1)t + ... + a(5)t^5 with t = x - mean, the form
             ' LeastSquares fits in.
             For i = 0 To nData - 1
