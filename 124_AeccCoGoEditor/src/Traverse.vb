@@ -194,8 +194,8 @@ Partial Public Class Traverse
         Next
     End Sub
     ''' <summary>
-    ''' Rebuilds the vertices as the start point of each leg followed by the end of the last
-    ''' leg. Every vertex takes the widths of the first existing vertex.
+    ''' Rebuilds the vertices as the start point of each leg (with a curve's bulge) followed by
+    ''' the end of the last leg. Every vertex takes the widths of the first existing vertex.
     ''' </summary>
     Public Sub UpdatePolyline()
         If (g_bUpdatePolyline AndAlso g_oidPolyline <> Nothing) Then
@@ -239,11 +239,11 @@ Partial Public Class Traverse
                         dblStartWidth = oPoly.GetStartWidthAt(0)
                         dblEndWidth = oPoly.GetEndWidthAt(0)
                     End If
-                    oPoly.Reset(True, iVertexCount)
+                    oPoly.Reset(False, 0)
 
                     iCurrentVertex = 0
                     For Each lineSeg In cLegs
-                        oPoly.AddVertexAt(iCurrentVertex, New Point2d(lineSeg.sPt.X, lineSeg.sPt.Y), 0, dblStartWidth, dblEndWidth)
+                        oPoly.AddVertexAt(iCurrentVertex, New Point2d(lineSeg.sPt.X, lineSeg.sPt.Y), If(TypeOf lineSeg Is TraverseLegCurve, CType(lineSeg, TraverseLegCurve).dBulge, 0), dblStartWidth, dblEndWidth)
                         iCurrentVertex += 1
                     Next
                     If (cLegs.Count > 0) Then
@@ -251,6 +251,8 @@ Partial Public Class Traverse
                         oPoly.AddVertexAt(iCurrentVertex, New Point2d(lineSeg.ePt.X, lineSeg.ePt.Y), 0, dblStartWidth, dblEndWidth)
                     End If
                 Catch
+                    PrintError("update polyline")
+                    Return
                 End Try
                 oTrans.Commit()
             End Using
@@ -511,7 +513,7 @@ Partial Public Class Traverse
                 i = 2
             End If
 
-            ' n legs give n + 1 points.
+            ' n legs give at most n + 1 points; a side shot adds none.
             Dim nData As Integer = cLegs.Count + 1
             Dim dx(nData), dy(nData) As Double
             Dim order As Integer
@@ -524,13 +526,16 @@ Partial Public Class Traverse
             Dim rdblAverage As Double
             i = 0
             For Each tLeg In cLegs
-                dx(i) = tLeg.sPt.X
-                dy(i) = tLeg.sPt.Y
-                i += 1
+                If tLeg.eSideType <> SideType.eSideShot Then
+                    dx(i) = tLeg.sPt.X
+                    dy(i) = tLeg.sPt.Y
+                    i += 1
+                End If
             Next
             tLeg = cLegs(cLegs.Count)
             dx(i) = tLeg.ePt.X
             dy(i) = tLeg.ePt.Y
+            nData = i + 1
             LeastSquares(dx, dy, nData, a, order, rdblAverage)
             Dim dx0(nData) As Double
             ' Horner evaluation of a(0) + a(1)t + ... + a(5)t^5 with t = x - mean, the form
@@ -989,7 +994,7 @@ Partial Public Class Traverse
                     Dim bulge As Double = CType(tLeg, TraverseLegCurve).dBulge
                     pline.SetBulge(i, bulge)
                 End If
-                i += 1
+                If Not TypeOf tLeg Is TraverseLegSideShot Then i += 1
             Next tLeg
 
             pline.Layer = My.Settings.TraverseLayer
