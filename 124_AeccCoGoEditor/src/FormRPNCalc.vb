@@ -419,8 +419,11 @@ Public Class FormRPNCalc
 
     Private Sub PercisionList_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PercisionList.SelectedIndexChanged
         sFormatString = PercisionList.Text
-        ' d1 is the last result or value last loaded into it, not read from the stack, and is
-        ' redisplayed at the new precision.
+        ' X, the top entry (0 on an empty stack), is redisplayed at the new precision.
+        If (Not stack.IsEmpty()) Then
+            d1 = CDbl(stack.Pop())
+            stack.Push(d1)
+        End If
         TextBoxDisplay.Text = d1.ToString(sFormatString)
     End Sub
 

@@ -80,4 +80,22 @@ Public Class RpnCalcTests
         Assert.Equal("0", shown)
         Assert.Equal("5.0000 0.0000", kept)
     End Sub
+
+    <Fact>
+    Public Sub APrecisionChangeRedisplaysTheTypedNumber()
+        Dim shown As String = ""
+        Dim script As New FormScript()
+        script.On("FormRPNCalc", Sub(f)
+                                     ' 3 ENTER 4 + gives 7, then 12 is typed above it and shown at two decimals
+                                     Press(f, "Button3", "ButtonEnter", "Button4", "ButtonPlus", "Button1", "Button2")
+                                     FormScript.Control(Of ComboBox)(f, "PercisionList").SelectedIndex = 2
+                                     shown = Display(f)
+                                     Press(f, "ButtonPlus")
+                                     shown &= " " & Display(f)
+                                     f.Close()
+                                 End Sub)
+        script.Run("AeccRPNCalc")
+
+        Assert.Equal("12.00 19.00", shown)
+    End Sub
 End Class
