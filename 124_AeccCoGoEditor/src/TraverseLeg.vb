@@ -615,6 +615,7 @@ Public Class TraverseLeg
 
     Else
 
+      dBearing = gHost.dRotation
       sAngle = RadianAngleToDegreeString(dDeflectionAngle - dBearing, DialogBase.g_formatAnglePrec)
       sDir = AngleToBearing(dDirection - dBearing, DialogBase.g_formatDirectionPrec)
       ' In rotated mode the printed length comes from vec, not from the typed length.
