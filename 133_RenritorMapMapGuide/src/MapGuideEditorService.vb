@@ -167,7 +167,8 @@ Public Class MapGuideEditorService
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Public Function HasRenritorLayers(ByVal tbConnection As TBConnection) As Boolean Implements IMapEditorService.HasRenritorLayers
-		Return mapInterface.ConnectedToServer
+		' Without a map no layers are shown; with one, those of the connections added to it.
+		Return mapInterface IsNot Nothing AndAlso tbConnection IsNot Nothing AndAlso mapInterface.GetConnectionHandle(tbConnection) <> 0
 	End Function
 
 	''' <summary>

@@ -66,6 +66,28 @@ Partial Public Class MapInterfaceTests
     End Sub
 
     <Fact>
+    Public Sub OnlyAConnectionAddedToTheMapHasLayersInIt()
+        ' A session without a map interface: the editor service finds no map and no layers.
+        Dim bare As New Renritor.Forms.Application()
+        bare.Login(New ConnectionIdentifier.SQLite(SampleDatabase()), "admin", "renritor")
+        Dim plugIn As New MapGuideEditorPlugin()
+        plugIn.Application = bare
+        plugIn.OnPreLoad(plugIn, EventArgs.Empty)
+        Dim editor As MapGuideEditorService = CType(bare.Services.GetService(GetType(MapGuideEditorService)), MapGuideEditorService)
+        Assert.False(editor.HasRenritorLayers(New Renritor.Data.TBConnection(bare.Connection)))
+
+        Dim application As Renritor.Forms.Application = Nothing
+        Dim map As MapInterface = LoadSession(application)
+        editor = CType(application.Services.GetService(GetType(MapGuideEditorService)), MapGuideEditorService)
+        Dim shown As New Renritor.Data.TBConnection(application.Connection)
+        shown.Jobs = New Renritor.Data.JobCollection()
+        shown.Jobs.Selected = New Renritor.Data.Job() With {.ID = 7}
+        map.AddConnection(shown)
+        Assert.True(editor.HasRenritorLayers(shown))
+        Assert.False(editor.HasRenritorLayers(New Renritor.Data.TBConnection(application.Connection)))
+    End Sub
+
+    <Fact>
     Public Sub MessagesGoToTheStatusLineUnlessAListenerCancelsThem()
         Dim application As Renritor.Forms.Application = Nothing
         Dim map As MapInterface = LoadSession(application)
