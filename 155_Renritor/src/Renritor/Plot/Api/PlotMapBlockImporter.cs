@@ -94,8 +94,8 @@ namespace Renritor.Plot.Api
 
         /// <summary>
         /// Handler for Database.ObjectAppended while a drawing is inserted: collects every layer
-        /// record appended to the target database so it can later be tagged with the map's extended
-        /// data. Other object types are ignored here.
+        /// and block table record appended to the target database so it can later be tagged with
+        /// the map's extended data. Other object types are ignored here.
         /// </summary>
         void OnObjectAppended(Object sender, ObjectEventArgs evArgs)
         {
@@ -110,6 +110,12 @@ namespace Renritor.Plot.Api
                 // appendedLayers is only non-null between its creation in ImportAsBlock and the
                 // finally block that detaches this handler.
                 appendedLayers.Put(layerRec);
+            }
+
+            BlockTableRecord blockRec = newObj as BlockTableRecord;
+            if (null != blockRec)
+            {
+                appendedBlockRecords.Put(blockRec);
             }
         }
 
@@ -190,8 +196,8 @@ namespace Renritor.Plot.Api
                     HashSet<BlockTableRecord> blockRecords;                    
                     try
                     {
-                        // Fresh sets per import; layers appended during the insertion are gathered
-                        // by OnObjectAppended.
+                        // Fresh sets per import; layers and block records appended during the
+                        // insertion are gathered by OnObjectAppended.
                         appendedLayers = new HashSet<LayerTableRecord>();
                         appendedBlockRecords = new HashSet<BlockTableRecord>();
                         // Subscribed just before the insertion and removed in finally, so only
@@ -264,10 +270,10 @@ namespace Renritor.Plot.Api
                     {
                         ObjectId btrId = btr.ObjectId;
                         // Model space and paper space are skipped; they belong to the target
-                        // drawing, not to the map.
-                        if (btrId == modelSpaceBlockId || btrId == paperSpaceBlockId)
+                        // drawing, not to the map. The map's own block keeps its type 1 data.
+                        if (btrId == modelSpaceBlockId || btrId == paperSpaceBlockId || btrId == blockTableRecId)
                         {
-                            // don't reload for spaces
+                            // don't reload for spaces and the map block
                             continue;
                         }
                         // The trailing true arguments open the record even when it is erased,
