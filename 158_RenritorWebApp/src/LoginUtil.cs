@@ -30,22 +30,31 @@ namespace Renritor.Web.App
         {
             var sysConnection = new SysConnection(connectionIdentifier);
             sysConnection.Open();
-            // The special user name "WINDOWS_USERNAME", in any case and with surrounding spaces
-            // ignored, switches to the caller's Windows identity. That requires integrated
-            // authentication to provide a name.
-            if ("WINDOWS_USERNAME".Equals(username.Trim(), StringComparison.InvariantCultureIgnoreCase))
+            try
             {
-                if (string.IsNullOrEmpty(user.Identity.Name))
+                // The special user name "WINDOWS_USERNAME", in any case and with surrounding spaces
+                // ignored, switches to the caller's Windows identity. That requires integrated
+                // authentication to provide a name.
+                if ("WINDOWS_USERNAME".Equals(username.Trim(), StringComparison.InvariantCultureIgnoreCase))
                 {
-                    throw new ArgumentException(Properties.Resources.Exception_IntegrateWindowsAuthentication);
+                    if (string.IsNullOrEmpty(user.Identity.Name))
+                    {
+                        throw new ArgumentException(Properties.Resources.Exception_IntegrateWindowsAuthentication);
+                    }
+                    sysConnection.SetSelectedUserToOSUser(user);
                 }
-                sysConnection.SetSelectedUserToOSUser(user);
+                else
+                {
+                    // Otherwise the given user name and password are used. A null user name throws at
+                    // Trim above.
+                    sysConnection.SetSelectedUser(username, password);
+                }
             }
-            else
+            catch
             {
-                // Otherwise the given user name and password are used. A null user name throws at
-                // Trim above.
-                sysConnection.SetSelectedUser(username, password);
+                // A sign-in that fails closes the connection opened for it.
+                sysConnection.Dispose();
+                throw;
             }
             return sysConnection;
         }
