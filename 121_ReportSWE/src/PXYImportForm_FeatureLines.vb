@@ -11,7 +11,9 @@ Imports System.Threading.Thread
 Partial Friend Class PXYImportForm_FeatureLines
     Inherits System.Windows.Forms.Form
     Public Shared Sub Run()
-        Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(New PXYImportForm_FeatureLines)
+        Using form As New PXYImportForm_FeatureLines
+            Autodesk.AutoCAD.ApplicationServices.Application.ShowModalDialog(form)
+        End Using
     End Sub
 
     Private Sub ButtonOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ButtonOK.Click

@@ -18,6 +18,7 @@ Public Class PxyImportTests
     ''' <summary>Runs NETRUN; the dialog gets the file name and OK (or Cancel) when it shows.</summary>
     Private Shared Sub Import(ByVal fileName As String, Optional ByVal button As String = "ButtonOK")
         Dim done As Boolean = False
+        Dim shown As Form = Nothing
         Dim fill As EventHandler =
             Sub(s, e)
                 Dim box As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
@@ -25,6 +26,7 @@ Public Class PxyImportTests
                 Dim dialog As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = "PXYImportForm_FeatureLines")
                 If dialog Is Nothing OrElse done Then Exit Sub
                 done = True
+                shown = dialog
                 dialog.Controls("FileNameEdit").Text = fileName
                 CType(dialog.Controls(button), Button).PerformClick()
             End Sub
@@ -36,6 +38,9 @@ Public Class PxyImportTests
             RemoveHandler Application.Idle, fill
         End Try
         Assert.True(done)
+        ' A dialog left to Mono's finalizer is laid out again after its fonts are gone, when it owned a
+        ' message box, and the host crashes as it exits.
+        Assert.True(shown.IsDisposed)
     End Sub
 
     Private Shared Function Points() As List(Of PointEntity)
